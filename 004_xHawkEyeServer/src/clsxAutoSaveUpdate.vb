@@ -1,0 +1,5 @@
+Imports ClassLibrary
+
+Public Class clsxAutoSaveUpdate
+
+End Class

@@ -1,0 +1,62 @@
+Imports ClassLibrary
+
+Public Class clsFormFunction
+    ''' <summary>
+    ''' Returns one clsUploadData per definition row, or Nothing if any step fails. Only the file
+    ''' group is trimmed.
+    ''' </summary>
+    Function PopulateData(ByVal sFileGroup As String, ByVal m_sSegment As String) As clsUploadData()
+        Try
+            Dim m_clsadoCommon As New ClassLibrary.clsADO
+            m_clsadoCommon.BuildNewSQLCommand("PROC_GetAllScripMasters")
+            m_clsadoCommon.AddParameterToSQLCommand(SqlDbType.VarChar, "@FileGroup", sFileGroup.Trim, ParameterDirection.Input)
+            m_clsadoCommon.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", m_sSegment, ParameterDirection.Input)
+            Dim objDT As DataTable = m_clsadoCommon.GetDataTableFromSP(g_sScripConnStr)
+            If objDT Is Nothing AndAlso objDT.Rows.Count <= 0 Then
+                PopulateData = Nothing
+            Else
+                ' Sizes the return array to the row count before it is filled.
+                ReDim Preserve PopulateData(objDT.Rows.Count - 1)
+                For N As Integer = 0 To objDT.Rows.Count - 1
+                    PopulateData(N) = New clsUploadData
+                    PopulateData(N).Update(objDT.Rows(N).Item("FileName").ToString())
+                    PopulateData(N).FileType = objDT.Rows(N).Item("FileType").ToString()
+                    ' CShort and CBool throw on null or non-numeric values, which makes the whole
+                    ' result Nothing.
+                    PopulateData(N).Segment = CShort(objDT.Rows(N).Item("Segment"))
+                    ' TableName is stored trimmed and in upper case, so compare against upper-case
+                    ' names.
+                    PopulateData(N).TableName = objDT.Rows(N).Item("TableName").ToString.Trim.ToUpper
+                    PopulateData(N).Description = objDT.Rows(N).Item("Description").ToString
+                    PopulateData(N).Fields = objDT.Rows(N).Item("Fields").ToString
+                    PopulateData(N).IgnoreFirstLine = CBool(objDT.Rows(N).Item("IgnoreFirstLine"))
+                    PopulateData(N).Separator = objDT.Rows(N).Item("Separator").ToString
+                    PopulateData(N).PreSP = objDT.Rows(N).Item("PreSP").ToString
+                    PopulateData(N).PostSP = objDT.Rows(N).Item("PostSP").ToString
+                Next
+
+            End If
+        Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
+            PopulateData = Nothing
+        End Try
+        Return PopulateData
+    End Function
+    ''' <summary>
+    ''' Records an imported file. Failures are only logged and never reach the caller.
+    ''' </summary>
+    Sub UpdateFileNameInDataBase(ByVal sFullpath As String, ByVal sFiletype As String, ByVal sFilegroup As String)
+        Try
+            Dim objAdoUtils As New ClassLibrary.clsADO
+            With objAdoUtils
+                .BuildNewSQLCommand("Proc_UpdateFileImport")
+                .AddParameterToSQLCommand(SqlDbType.VarChar, "@FullPath", sFullpath, ParameterDirection.Input)
+                .AddParameterToSQLCommand(SqlDbType.VarChar, "@Filetype", sFiletype, ParameterDirection.Input)
+                .AddParameterToSQLCommand(SqlDbType.VarChar, "@Filegroup", sFilegroup, ParameterDirection.Input)
+                .ExecuteStoredProcedure(g_sScripConnStr)
+            End With
+        Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
+        End Try
+    End Sub
+End Class
