@@ -56,7 +56,7 @@ Public Module mdlCommon
     End Structure
 
     ''' <summary>
-    ''' The answer to ChangePasswordRequest: ReturnStatus 1 when the password was changed.
+    ''' The answer to ChangePasswordRequest: ReturnStatus is non-zero when the password was changed.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)> Public Structure ChangePasswordResponse
         Public ReturnStatus As Byte
@@ -78,7 +78,7 @@ Public Module mdlCommon
     ''' </summary>
     Public Sub ErrorLog(ByVal ex As Exception)
         If ex Is Nothing Then Exit Sub
-        WriteErrLog(ex.GetType.Name & ": " & ex.Message & vbCrLf & ex.StackTrace)
+        WriteErrLog(ex.ToString)
     End Sub
 
     Public Sub ErrorLog(ByVal sMsg As String)
@@ -269,29 +269,19 @@ Public Module mdlCommon
 #End Region
 
 #Region "Date numbers"
-    Private ReadOnly m_dtBase1970 As New Date(1970, 1, 1)
     Private ReadOnly m_dtBase1980 As New Date(1980, 1, 1)
 
     ''' <summary>
-    ''' A date as the whole seconds since 01-Jan-1970 00:00; N2D turns it back.
+    ''' A date as a number for the clients and the database: the whole seconds since 01-Jan-1980,
+    ''' the unit of SecondsFrom1980 (the server writes a D2N value back through
+    ''' SecondsFrom1980ToDt). N2D turns it back.
     ''' </summary>
     Public Function D2N(ByVal oDate As Object) As Long
-        Try
-            If IsEmptyValue(oDate) Then Return 0
-            Return CLng(Math.Floor((CDate(oDate) - m_dtBase1970).TotalSeconds))
-        Catch ex As Exception
-            ErrorLog(ex)
-            Return 0
-        End Try
+        Return SecondsFrom1980(oDate)
     End Function
 
     Public Function N2D(ByVal oNumber As Object) As Date
-        Try
-            Return m_dtBase1970.AddSeconds(Conv2Int64(oNumber))
-        Catch ex As Exception
-            ErrorLog(ex)
-            Return m_dtBase1970
-        End Try
+        Return SecondsFrom1980ToDt(oNumber)
     End Function
 
     ''' <summary>

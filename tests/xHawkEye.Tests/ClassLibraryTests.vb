@@ -11,10 +11,10 @@ Public Class ClassLibraryTests
     <Fact>
     Public Sub DateNumbersRoundTrip()
         Dim dt As New Date(2024, 3, 15, 14, 30, 45)
-        Assert.Equal(86400L, mdlCommon.D2N(New Date(1970, 1, 2)))
+        Assert.Equal(86400L, mdlCommon.D2N(New Date(1980, 1, 2)))
         Assert.Equal(dt, mdlCommon.N2D(CUInt(mdlCommon.D2N(dt))))
-        Assert.Equal(60L, mdlCommon.SecondsFrom1980(New Date(1980, 1, 1, 0, 1, 0)))
-        Assert.Equal(dt, mdlCommon.SecondsFrom1980ToDt(CInt(mdlCommon.SecondsFrom1980(dt))))
+        ' The server logs a D2N time through SecondsFrom1980ToDt, so both count in one unit.
+        Assert.Equal(dt, mdlCommon.SecondsFrom1980ToDt(CInt(mdlCommon.D2N(dt))))
     End Sub
 
     <Fact>
