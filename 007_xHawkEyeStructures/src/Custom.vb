@@ -28,10 +28,15 @@ Public Module Custom
         NSECash = 0
         BSECash = 1
         NSEFO = 2
+        NSEFNO = NSEFO
         NSECurr = 3
+        IRF = NSECurr
         MCXComm = 4
+        MCX = MCXComm
         MCXCurr = 5
+        MCXSX = MCXCurr
         NCDEXComm = 6
+        NCDEX = NCDEXComm
         ICEXComm = 7
         BSEFO = 8
         ACEComm = 9
@@ -47,9 +52,60 @@ Public Module Custom
         DGCEX = 15
         BSECURR = 16
         NSEComm = 17
+        NCOMM = NSEComm
         BSEComm = 18
+        BCOMM = BSEComm
         Segments = 19
         IPSTA = 20
+        ''' <summary>
+        ''' Other names the callers give the segments above (trade imports, SPAN reads, token offsets).
+        ''' </summary>
+        NSE = NSECash
+        CASH = NSECash
+        BSE = BSECash
+        FO = NSEFO
+        FNO = NSEFO
+        ncFNO = NSEFO
+        FNSe = NSECurr
+        CURR = NSECurr
+        ncCURR = NSECurr
+        mcCOMM = MCXComm
+        BSEFNO = BSEFO
+        bfFNO = BSEFO
+        ICEX = ICEXComm
+        NSELSPOT = NSEL
+        nmCOMM = NCME
+        MCXSXTD = MCXSXFNO
+        DGCX = DGCEX
+        dgmcfno = DGCEX
+        bfBSECURR = BSECURR
+        NGCOMM = NSEComm
+        ncCOMM = NSEComm
+        bgBSECOMM = BSEComm
+        BullionIndia = BSEComm
+        ''' <summary>
+        ''' Segments the callers name with no counterpart above; each has a value of its own.
+        ''' </summary>
+        SLBM = 21
+        NSECM = 22
+        NSECDS = 23
+        MCXEQ = 24
+        BSESX = 25
+        cSCOM = 26
+        cSCURR = 27
+        NCO = 28
+        BCO = 29
+        NCDEXMCXCOMM = 30
+        NSEF_GOLD = 31
+        BSECommodities = 32
+        MCommx = 33
+        MCXCommStar = 34
+        MCXCurrStar = 35
+        MCXCOMMFUT = 36
+        NSEFUT = 37
+        BSEFUT = 38
+        MCXFUT = 39
+        NSECurFUT = 40
         All = -2
         AllCash = -3
         AllNSE = -4

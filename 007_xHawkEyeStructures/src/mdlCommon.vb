@@ -124,6 +124,14 @@ Public Module mdlCommon
                 End If
             End Set
         End Property
+        ''' <summary>
+        ''' True where the segment is not permitted for viewing (cVIEWING) or trading (cTRADING).
+        ''' </summary>
+        Public ReadOnly Property SegDenied(ByVal iViewOrTrade As Integer, ByVal Segment As ExchSegment) As Boolean
+            Get
+                Return Not Permit(iViewOrTrade, Segment)
+            End Get
+        End Property
     End Structure
     ''' <summary>
     ''' Converts a count of seconds from the DateSerial base below; 86400 gives the day after it. On

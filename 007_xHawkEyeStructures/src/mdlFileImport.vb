@@ -5,7 +5,9 @@ Public Module mdlFileImport
     Public Enum UploadCategory As Int16
         ScripMaster = 1
         SPAN = 2
+        SpanFile = SPAN
         Other = 3
+        ContractFile = Other
         AutoSPAN = 4
     End Enum
 

@@ -782,44 +782,6 @@ Public Structure stGetScripNames
     End Structure
 
     <StructLayout(LayoutKind.Sequential, Pack:=2, Size:=0, CharSet:=CharSet.Ansi)> _
-    Public Structure stClientRequest
-        ''' <summary>
-        ''' The header is embedded by value at offset 0, so its size decides where the text arrays
-        ''' begin.
-        ''' </summary>
-        <MarshalAs(UnmanagedType.Struct)> Public MsgHdr As MSGHEADER
-        ''' <summary>
-        ''' These arrays are Public. Assigning them directly skips the padding and cutting done by
-        ''' the ClientCode and LoginID setters.
-        ''' </summary>
-        <MarshalAs(UnmanagedType.ByValArray, sizeconst:=SizeConst10)> Public _ClientCode() As Byte
-        <MarshalAs(UnmanagedType.ByValArray, sizeconst:=SizeConst10)> Public _LoginID() As Byte
-        ''' <summary>
-        ''' A 4-byte Integer that ends the record.
-        ''' </summary>
-        Public iReport As Integer
-
-
-        Public Property ClientCode() As String
-            Get
-                Return Byte2String(_ClientCode)
-            End Get
-            Set(ByVal value As String)
-                _ClientCode = System.Text.Encoding.ASCII.GetBytes(value.PadRight(SizeConst11).Remove(SizeConst10))
-            End Set
-        End Property
-        Public Property LoginID() As String
-            Get
-                Return Byte2String(_LoginID)
-            End Get
-            Set(ByVal value As String)
-                _LoginID = System.Text.Encoding.ASCII.GetBytes(value.PadRight(SizeConst11).Remove(SizeConst10))
-            End Set
-        End Property
-
-    End Structure
-
-    <StructLayout(LayoutKind.Sequential, Pack:=2, Size:=0, CharSet:=CharSet.Ansi)> _
     Public Structure stCompanyWisePositionData
 
         <MarshalAs(UnmanagedType.ByValArray, sizeconst:=SizeConst10)> Private _ScripCode() As Byte

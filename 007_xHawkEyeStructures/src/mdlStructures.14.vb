@@ -5,8 +5,6 @@ Imports System.Runtime.InteropServices
 Partial Public Module mdlStructures
 
     Partial Public Structure stCONCashSummaryData
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> _
-        Private _Remarks() As Byte
         Public Property Remarks() As String
             Get
                 Return Byte2String(_Remarks)
@@ -726,35 +724,6 @@ Partial Public Module mdlStructures
                 PIndexName = System.Text.Encoding.ASCII.GetBytes(value)
             End Set
         End Property
-    End Structure
-
-    <StructLayout(LayoutKind.Sequential, Pack:=2)>
-    Public Structure FileData
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=50)>
-        Private _FileName() As Byte
-        Public Property FileName() As String
-            Get
-                Return Byte2String(Me._FileName)
-            End Get
-            Set(ByVal Value As String)
-                Me._FileName = System.Text.Encoding.ASCII.GetBytes((Value.PadRight(51)).Remove(50))
-            End Set
-        End Property
-        ''' <summary>
-        ''' No property sets this array, so whoever fills it must assign exactly 1000 bytes before
-        ''' marshaling.
-        ''' </summary>
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=1000)>
-        Public FileContent() As Byte
-        ''' <summary>
-        ''' LastData sits at offset 1050, so one padding byte comes before FileLength at 1052.
-        ''' </summary>
-        <MarshalAs(UnmanagedType.I1)>
-        Public LastData As Byte
-        <MarshalAs(UnmanagedType.I4)>
-        Public FileLength As Int32
-        Public AllDone As Int16
-
     End Structure
 
     <Runtime.InteropServices.StructLayout(Runtime.InteropServices.LayoutKind.Sequential, Pack:=2)>

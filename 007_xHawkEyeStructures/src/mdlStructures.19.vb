@@ -7,7 +7,6 @@ Partial Public Module mdlStructures
 
     Partial Public Structure stClientWiseUncoveredReportData
 
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Private _Ageing() As Byte
 
         Public Property Ageing() As String
             Get

@@ -133,10 +133,28 @@ Partial Public Module mdlStructures
 
     Public Enum eAMDFlag As Short
         ADD = 1
+        Added = ADD
+        Insert = ADD
         MODIFY = 2
+        Updated = MODIFY
         DELETE = 3
         VIEW = 4
         ViewAll = 5
+        Browse = 6
+        BrowseData = 7
+        FillPart = 8
+        FillPart1 = 9
+        IPO = 10
+        Levis = 11
+        PMLA = 12
+    End Enum
+
+    ''' <summary>
+    ''' Outcome of a login check, read as the response's Success flag.
+    ''' </summary>
+    Public Enum Enum_SuccessCode As Byte
+        SessionAlreadyBigin = 0
+        RequestProcessedAndSuccessfull = 1
     End Enum
 
     Public Enum eAction2Perform As Integer
@@ -192,6 +210,15 @@ Partial Public Module mdlStructures
         AlertDetails = 4
         HolidayMaster = 5
         TenderMaster = 6
+        eClient = ClientMaster
+        MemberMaster = MemberExchange
+        SegWiseHoliday = HolidayMaster
+        HoldayMaster = HolidayMaster
+        TenderSymbol = TenderMaster
+        ContractMaster = 7
+        TerminalMaster = 8
+        BlackList = 9
+        Brokerage = 10
     End Enum
 
     ''' <summary>

@@ -688,6 +688,10 @@ Partial Public Module mdlStructures
         DynamicReport
         Report6
         CombinedReport
+        RMSnONnFOR
+        RMSnFNnbeforFOR
+        RMSCOMMnFOR
+        VWDYNAMICMENUS
     End Enum
 
     ''' <summary>

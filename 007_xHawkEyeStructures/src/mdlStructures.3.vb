@@ -8,8 +8,6 @@ Partial Public Module mdlStructures
         ''' array whose SizeConst must equal the length its setter writes, or the record's size and
         ''' offsets no longer match the other side.
         ''' </summary>
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=10)> _
-        Private _DealerID As Byte()
         Public Property DealerID() As String
             Get
                 Return Byte2String(_DealerID)
@@ -26,8 +24,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=10)> _
-        Private _LoginID As Byte()
         Public Property LoginID() As String
             Get
                 ' In a default-initialised structure every byte array is Nothing until its setter
@@ -46,8 +42,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=30)> _
-        Private _ClientCode As Byte()
         Public Property ClientCode() As String
             Get
                 Return Byte2String(_ClientCode)
@@ -58,8 +52,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=30)> _
-        Private _ScripName As Byte()
         Public Property ScripName() As String
             Get
                 Return Byte2String(_ScripName)
@@ -69,8 +61,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=30)> _
-        Private _MktIncDec As Byte()
         Public Property MktIncDec() As String
             Get
                 Return Byte2String(_MktIncDec)
@@ -81,8 +71,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=10)> _
-        Private _BranchCode As Byte()
         Public Property BranchCode() As String
             Get
                 Return Byte2String(_BranchCode)
@@ -93,8 +81,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=12)> _
-        Private _Series As Byte()
         Public Property Series() As String
             Get
                 Return Byte2String(_Series)
@@ -105,8 +91,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=10)> _
-        Private _Segment As Byte()
         Public Property Segment() As String
             Get
                 ' Only Segment is trimmed in this record, so callers get the code without the
@@ -137,8 +121,6 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        <MarshalAsAttribute(UnmanagedType.ByValArray, SizeConst:=30)> _
-        Private _Lineage As Byte()
         Public Property Lineage() As String
             Get
                 ' NUL bytes are removed first, so the spaces before them are also trimmed. For

@@ -36,7 +36,7 @@ Partial Public Module mdlStructures
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=255)> Private _ErrorMessage() As Byte
         Dim MsgCd As MessageCodes
         Dim seg As Custom.ExchSegment
-        Property e As String
+        Property ErrorMessage As String
             Get
                 ' Trim removes spaces at both ends, so a value set with leading or trailing
                 ' spaces does not read back unchanged.
@@ -363,6 +363,17 @@ Partial Public Module mdlStructures
             Set(value As String)
                 value = value.PadRight(256).Remove(255)
                 _Message = ASCIIEncoding.ASCII.GetBytes(value)
+            End Set
+        End Property
+        ''' <summary>
+        ''' The same message under the name the server's login code writes it.
+        ''' </summary>
+        Property Message As String
+            Get
+                Return Msg
+            End Get
+            Set(value As String)
+                Msg = value
             End Set
         End Property
 

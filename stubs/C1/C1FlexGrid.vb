@@ -33,6 +33,7 @@ Namespace C1.Win.C1FlexGrid
         Private m_SortCol As Integer = -1
         Private m_SortAsc As Boolean = True
         Private m_ResizeCol As Integer = -1
+        Private m_ResizeRow As Integer = -1
         Private m_ResizeStartX As Integer
         Private m_ResizeStartW As Integer
         Private m_Selecting As Boolean
@@ -299,7 +300,7 @@ Namespace C1.Win.C1FlexGrid
             If m_Redraw Then Invalidate()
         End Sub
 
-        Public Function GetCellImage(ByVal iRow As Integer, ByVal iCol As Integer) As Image
+        Friend Function GetCellImage(ByVal iRow As Integer, ByVal iCol As Integer) As Image
             Dim row As Row = m_Rows(iRow)
             Dim img As Image = Nothing
             If row.m_Images IsNot Nothing Then row.m_Images.TryGetValue(m_Cols(iCol), img)
@@ -314,10 +315,6 @@ Namespace C1.Win.C1FlexGrid
                 If (flags And ClearFlags.UserData) <> 0 Then row.UserData = Nothing
             Next
             LayoutChanged()
-        End Sub
-
-        Public Sub Clear()
-            Clear(ClearFlags.All)
         End Sub
 
         Public Sub RemoveItem(ByVal iRow As Integer)
@@ -380,7 +377,6 @@ Namespace C1.Win.C1FlexGrid
                     m_Rows.Count = m_Rows.Fixed + dv.Count
                     For r As Integer = 0 To dv.Count - 1
                         Dim row As Row = m_Rows(m_Rows.Fixed + r)
-                        row.m_DataRow = dv(r)
                         For i As Integer = 0 To dv.Table.Columns.Count - 1
                             Dim o As Object = dv(r)(i)
                             If o IsNot DBNull.Value Then row.m_Values(m_Cols(iColFixed + i)) = o
@@ -419,22 +415,6 @@ Namespace C1.Win.C1FlexGrid
                 m_RowSel = value
                 Invalidate()
             End Set
-        End Property
-
-        Public Property ColSel() As Integer
-            Get
-                Return m_ColSel
-            End Get
-            Set(ByVal value As Integer)
-                m_ColSel = value
-                Invalidate()
-            End Set
-        End Property
-
-        Public ReadOnly Property Selection() As CellRange
-            Get
-                Return New CellRange(Me, m_Row, m_Col, m_RowSel, m_ColSel)
-            End Get
         End Property
 
         Public ReadOnly Property MouseRow() As Integer
@@ -489,7 +469,26 @@ Namespace C1.Win.C1FlexGrid
 #Region "Layout"
         Friend Sub LayoutChanged()
             m_LayoutDirty = True
+            ClampCursor()
             If m_Redraw Then Invalidate()
+        End Sub
+
+        ''' <summary>
+        ''' Keeps the cursor on a cell that exists: the first scrolling cell once the grid has one,
+        ''' the last row/column after rows or columns are removed, none when there is no cell.
+        ''' </summary>
+        Private Sub ClampCursor()
+            If m_Rows Is Nothing OrElse m_Cols Is Nothing Then Exit Sub
+            If m_Rows.Count > m_Rows.Fixed AndAlso m_Cols.Count > m_Cols.Fixed Then
+                If m_Row < 0 OrElse m_Col < 0 Then
+                    m_Row = m_Rows.Fixed : m_RowSel = m_Row
+                    m_Col = m_Cols.Fixed : m_ColSel = m_Col
+                End If
+                m_Row = Math.Min(m_Row, m_Rows.Count - 1) : m_RowSel = Math.Min(m_RowSel, m_Rows.Count - 1)
+                m_Col = Math.Min(m_Col, m_Cols.Count - 1) : m_ColSel = Math.Min(m_ColSel, m_Cols.Count - 1)
+            ElseIf m_Row >= m_Rows.Count OrElse m_Col >= m_Cols.Count OrElse m_Rows.Count <= m_Rows.Fixed Then
+                m_Row = -1 : m_RowSel = -1 : m_Col = -1 : m_ColSel = -1
+            End If
         End Sub
 
         Private Sub EnsureLayout()
@@ -548,7 +547,7 @@ Namespace C1.Win.C1FlexGrid
         End Function
 
         ''' <summary>Scrolls so that the cell is in view.</summary>
-        Public Sub ShowCell(ByVal iRow As Integer, ByVal iCol As Integer)
+        Private Sub ShowCell(ByVal iRow As Integer, ByVal iCol As Integer)
             EnsureLayout()
             If iRow < 0 OrElse iRow >= m_Rows.Count OrElse iCol < 0 OrElse iCol >= m_Cols.Count Then Exit Sub
             Dim sx As Integer = ScrollX, sy As Integer = ScrollY
@@ -624,10 +623,6 @@ Namespace C1.Win.C1FlexGrid
                 AutoSizeCol(c, iExtra)
             Next
             Redraw = bRedraw
-        End Sub
-
-        Public Sub AutoSizeCols()
-            AutoSizeCols(0, m_Cols.Count - 1, 0)
         End Sub
 
         Public Sub AutoSizeCol(ByVal iCol As Integer, Optional ByVal iExtra As Integer = 0)
@@ -736,9 +731,9 @@ Namespace C1.Win.C1FlexGrid
                 g.FillRectangle(br, rc)
             End Using
             Dim rcContent As Rectangle = Rectangle.Inflate(rc, -2, 0)
-            ' ellipsis button
+            ' ellipsis/list button of an editable cell
             Dim sCombo As String = If(m_Cols(iCol).ComboList <> "", m_Cols(iCol).ComboList, m_Rows(iRow).ComboList)
-            If Not bFixed AndAlso sCombo <> "" AndAlso (ShowButtons = ShowButtonsEnum.Always OrElse ShowButtons = ShowButtonsEnum.AlwaysCombo OrElse (iRow = m_Row AndAlso iCol = m_Col)) Then
+            If Not bFixed AndAlso sCombo <> "" AndAlso CanEdit(iRow, iCol) AndAlso (ShowButtons = ShowButtonsEnum.Always OrElse ShowButtons = ShowButtonsEnum.AlwaysCombo OrElse (iRow = m_Row AndAlso iCol = m_Col)) Then
                 Dim rcBtn As Rectangle = ButtonRect(rc)
                 ControlPaint.DrawButton(g, rcBtn, ButtonState.Normal)
                 TextRenderer.DrawText(g, If(sCombo = "...", "...", "v"), Font, rcBtn, SystemColors.ControlText, TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter)
@@ -758,11 +753,16 @@ Namespace C1.Win.C1FlexGrid
                 End If
                 If ia <> ImageAlignEnum.Hide Then g.DrawImage(img, rcImg)
             End If
-            Dim sText As String = GetDataDisplay(iRow, iCol)
-            If sText <> "" Then
-                Dim ta As TextAlignEnum = cs.TextAlign
-                If iRow < m_Rows.Fixed AndAlso m_Cols(iCol).m_StyleFixed Is Nothing AndAlso cs Is m_Styles.Fixed Then ta = m_Styles.Fixed.TextAlign
-                TextRenderer.DrawText(g, sText, If(cs.Font, Font), rcContent, clrFore, AlignFlags(ta, Me(iRow, iCol)) Or TextFormatFlags.EndEllipsis Or TextFormatFlags.NoPrefix Or If(cs.WordWrap, TextFormatFlags.WordBreak, TextFormatFlags.SingleLine))
+            If Not bFixed AndAlso IsCheckCell(iCol) Then
+                ' a Boolean column shows a check box
+                Dim iBox As Integer = Math.Min(13, Math.Min(rc.Width, rc.Height) - 2)
+                If iBox > 0 Then
+                    Dim o As Object = Me(iRow, iCol)
+                    Dim bChecked As Boolean = o IsNot Nothing AndAlso TypeOf o Is Boolean AndAlso CBool(o)
+                    ControlPaint.DrawCheckBox(g, New Rectangle(rc.X + (rc.Width - iBox) \ 2, rc.Y + (rc.Height - iBox) \ 2, iBox, iBox), If(bChecked, ButtonState.Checked Or ButtonState.Flat, ButtonState.Normal Or ButtonState.Flat))
+                End If
+            Else
+                PaintText(g, iRow, iCol, cs, rcContent, clrFore)
             End If
             ' cell lines on the right and bottom sides
             Dim bd As CellBorder = cs.Border
@@ -775,6 +775,24 @@ Namespace C1.Win.C1FlexGrid
             If Not bFixed AndAlso iRow = m_Row AndAlso iCol = m_Col AndAlso FocusRect <> FocusRectEnum.None AndAlso Focused Then
                 ControlPaint.DrawFocusRectangle(g, Rectangle.Inflate(rc, -1, -1))
             End If
+        End Sub
+
+        Private Sub PaintText(ByVal g As Graphics, ByVal iRow As Integer, ByVal iCol As Integer, ByVal cs As CellStyle, ByVal rcContent As Rectangle, ByVal clrFore As Color)
+            Dim sText As String = GetDataDisplay(iRow, iCol)
+            If sText <> "" Then
+                Dim ta As TextAlignEnum = cs.TextAlign
+                TextRenderer.DrawText(g, sText, If(cs.Font, Font), rcContent, clrFore, AlignFlags(ta, Me(iRow, iCol)) Or TextFormatFlags.EndEllipsis Or TextFormatFlags.NoPrefix Or If(cs.WordWrap, TextFormatFlags.WordBreak, TextFormatFlags.SingleLine))
+            End If
+        End Sub
+
+        ''' <summary>A scrolling cell of a Boolean column: drawn and edited as a check box.</summary>
+        Private Function IsCheckCell(ByVal iCol As Integer) As Boolean
+            Return m_Cols(iCol).DataType Is GetType(Boolean)
+        End Function
+
+        Private Sub ToggleCheck(ByVal iRow As Integer, ByVal iCol As Integer)
+            Dim o As Object = Me(iRow, iCol)
+            Me(iRow, iCol) = Not (o IsNot Nothing AndAlso TypeOf o Is Boolean AndAlso CBool(o))
         End Sub
 
         Private Shared Function ButtonRect(ByVal rc As Rectangle) As Rectangle
@@ -808,13 +826,18 @@ Namespace C1.Win.C1FlexGrid
             If e.Button = MouseButtons.Left Then
                 FinishEditing(True)
                 Dim iResize As Integer = ResizeColumnAt(e.Location)
+                Dim iResizeRow As Integer = ResizeRowAt(e.Location)
                 If iResize >= 0 Then
                     m_ResizeCol = iResize
                     m_ResizeStartX = e.X
                     m_ResizeStartW = m_Cols(iResize).WidthDisplay
+                ElseIf iResizeRow >= 0 Then
+                    m_ResizeRow = iResizeRow
+                    m_ResizeStartX = e.Y
+                    m_ResizeStartW = m_Rows(iResizeRow).HeightDisplay
                 ElseIf iRow >= m_Rows.Fixed AndAlso iCol >= m_Cols.Fixed Then
                     Dim sCombo As String = If(m_Cols(iCol).ComboList <> "", m_Cols(iCol).ComboList, m_Rows(iRow).ComboList)
-                    Dim bButton As Boolean = sCombo <> "" AndAlso ButtonRect(GetCellRect(iRow, iCol, False)).Contains(e.Location) AndAlso
+                    Dim bButton As Boolean = sCombo <> "" AndAlso CanEdit(iRow, iCol) AndAlso ButtonRect(GetCellRect(iRow, iCol, False)).Contains(e.Location) AndAlso
                         (ShowButtons = ShowButtonsEnum.Always OrElse ShowButtons = ShowButtonsEnum.AlwaysCombo OrElse (iRow = m_Row AndAlso iCol = m_Col))
                     If (ModifierKeys And Keys.Shift) <> 0 AndAlso m_Row >= 0 Then
                         m_RowSel = iRow : m_ColSel = iCol
@@ -823,7 +846,10 @@ Namespace C1.Win.C1FlexGrid
                         [Select](iRow, iCol, False)
                         m_Selecting = True
                     End If
-                    If bButton Then
+                    If IsCheckCell(iCol) AndAlso CanEdit(iRow, iCol) AndAlso (ModifierKeys And Keys.Shift) = 0 Then
+                        m_Selecting = False
+                        ToggleCheck(iRow, iCol)
+                    ElseIf bButton Then
                         m_Selecting = False
                         If sCombo = "..." Then
                             RaiseEvent CellButtonClick(Me, New RowColEventArgs(iRow, iCol))
@@ -849,6 +875,18 @@ Namespace C1.Win.C1FlexGrid
             Return -1
         End Function
 
+        ''' <summary>The row whose bottom edge, in a fixed column, is under the point (for resizing); -1 if none.</summary>
+        Private Function ResizeRowAt(ByVal pt As Point) As Integer
+            If AllowResizing <> AllowResizingEnum.Rows AndAlso AllowResizing <> AllowResizingEnum.Both Then Return -1
+            EnsureLayout()
+            If pt.X >= FixedWidth() Then Return -1
+            Dim hit As Point = HitTestCell(New Point(pt.X, pt.Y - 3))
+            If hit.Y < 0 Then Return -1
+            Dim rc As Rectangle = GetCellRect(hit.Y, Math.Max(0, hit.X), False)
+            If Math.Abs(pt.Y - rc.Bottom) <= 3 Then Return hit.Y
+            Return -1
+        End Function
+
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
             Dim hit As Point = HitTestCell(e.Location)
             m_MouseRow = hit.Y : m_MouseCol = hit.X
@@ -862,6 +900,8 @@ Namespace C1.Win.C1FlexGrid
                 Else
                     m_Cols(m_ResizeCol).Width = iWidth
                 End If
+            ElseIf m_ResizeRow >= 0 Then
+                m_Rows(m_ResizeRow).Height = Math.Max(Math.Max(2, m_Rows.MinSize), m_ResizeStartW + e.Y - m_ResizeStartX)
             ElseIf m_Selecting AndAlso e.Button = MouseButtons.Left AndAlso hit.Y >= m_Rows.Fixed AndAlso hit.X >= m_Cols.Fixed Then
                 If SelectionMode <> SelectionModeEnum.Cell Then
                     If m_RowSel <> hit.Y OrElse m_ColSel <> hit.X Then
@@ -870,13 +910,14 @@ Namespace C1.Win.C1FlexGrid
                     End If
                 End If
             Else
-                Cursor = If(ResizeColumnAt(e.Location) >= 0, Cursors.VSplit, Cursors.Default)
+                Cursor = If(ResizeColumnAt(e.Location) >= 0, Cursors.VSplit, If(ResizeRowAt(e.Location) >= 0, Cursors.HSplit, Cursors.Default))
             End If
             MyBase.OnMouseMove(e)
         End Sub
 
         Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
             m_Selecting = False
+            m_ResizeRow = -1
             If m_ResizeCol >= 0 Then
                 Dim iCol As Integer = m_ResizeCol
                 m_ResizeCol = -1
@@ -942,7 +983,7 @@ Namespace C1.Win.C1FlexGrid
             MyBase.OnKeyDown(e)
             If e.Handled Then Exit Sub
             If e.Control AndAlso e.KeyCode = Keys.C AndAlso AutoClipboard AndAlso m_Row >= 0 Then
-                Dim rg As CellRange = Selection
+                Dim rg As New CellRange(Me, m_Row, m_Col, m_RowSel, m_ColSel)
                 Clipboard.SetText(GetClip(rg.TopRow, rg.LeftCol, rg.BottomRow, rg.RightCol, ControlChars.Tab, ControlChars.CrLf))
                 e.Handled = True
                 Exit Sub
@@ -1018,6 +1059,10 @@ Namespace C1.Win.C1FlexGrid
         Private Sub StartEditing(ByVal iRow As Integer, ByVal iCol As Integer, ByVal sFirstChar As String)
             If Not CanEdit(iRow, iCol) Then Exit Sub
             FinishEditing(True)
+            If IsCheckCell(iCol) Then
+                If sFirstChar Is Nothing OrElse sFirstChar = " " Then ToggleCheck(iRow, iCol)
+                Exit Sub
+            End If
             Dim sCombo As String = If(m_Cols(iCol).ComboList <> "", m_Cols(iCol).ComboList, m_Rows(iRow).ComboList)
             Dim ctl As Control = If(m_Cols(iCol).Editor, m_Rows(iRow).Editor)
             If ctl Is Nothing AndAlso sCombo.Contains("|") Then
@@ -1093,14 +1138,6 @@ Namespace C1.Win.C1FlexGrid
         ''' <summary>Writes the grid as a tab-separated sheet that Excel opens (sheet name unused in text).</summary>
         Public Sub SaveExcel(ByVal sFileName As String, ByVal sSheetName As String, ByVal flags As FileFlags)
             WriteText(sFileName, ControlChars.Tab, flags)
-        End Sub
-
-        Public Sub SaveExcel(ByVal sFileName As String, ByVal flags As FileFlags)
-            WriteText(sFileName, ControlChars.Tab, flags)
-        End Sub
-
-        Public Sub SaveExcel(ByVal sFileName As String)
-            WriteText(sFileName, ControlChars.Tab, FileFlags.IncludeFixedCells)
         End Sub
 
         Private Sub WriteText(ByVal sFileName As String, ByVal sSep As String, ByVal flags As FileFlags)

@@ -34,19 +34,12 @@ Namespace C1.C1Zip
             m_Entries = New C1ZipEntryCollection(Me)
         End Sub
 
-        ''' <summary>Starts a new, empty archive (replacing any file of that name).</summary>
-        Public Sub Create(ByVal sFileName As String)
-            Using za As ZipArchive = ZipFile.Open(sFileName, ZipArchiveMode.Create)
-            End Using
-            Open(sFileName)
-        End Sub
-
         Public Sub Close()
             m_Entries = Nothing
             m_FileName = Nothing
         End Sub
 
-        Public ReadOnly Property FileName() As String
+        Friend ReadOnly Property FileName() As String
             Get
                 Return m_FileName
             End Get
@@ -81,35 +74,10 @@ Namespace C1.C1Zip
             m_Owner = owner
             Using za As ZipArchive = ZipFile.OpenRead(owner.FileName)
                 For Each ze As ZipArchiveEntry In za.Entries
-                    m_List.Add(New C1ZipEntry(ze.FullName, ze.Length, ze.CompressedLength, ze.LastWriteTime.DateTime))
+                    m_List.Add(New C1ZipEntry(ze.FullName))
                 Next
             End Using
         End Sub
-
-        Public ReadOnly Property Count() As Integer
-            Get
-                Return m_List.Count
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal iIndex As Integer) As C1ZipEntry
-            Get
-                Return m_List(iIndex)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal sName As String) As C1ZipEntry
-            Get
-                Return m_List(IndexOf(sName))
-            End Get
-        End Property
-
-        Public Function IndexOf(ByVal sName As String) As Integer
-            For i As Integer = 0 To m_List.Count - 1
-                If String.Equals(m_List(i).FileName, sName, StringComparison.OrdinalIgnoreCase) Then Return i
-            Next
-            Return -1
-        End Function
 
         ''' <summary>Writes the entry's content to sDestFile (its folder is created if missing).</summary>
         Public Sub Extract(ByVal sEntryName As String, ByVal sDestFile As String)
@@ -127,37 +95,17 @@ Namespace C1.C1Zip
             End Using
         End Sub
 
-        ''' <summary>Writes the entry into sDestFolder under its own name.</summary>
-        Public Sub Extract(ByVal sEntryName As String)
-            Extract(sEntryName, Path.Combine(Path.GetDirectoryName(Path.GetFullPath(m_Owner.FileName)), sEntryName))
-        End Sub
-
-        ''' <summary>Adds a file to the archive under its file name.</summary>
-        Public Sub Add(ByVal sFileName As String)
-            Using za As ZipArchive = ZipFile.Open(m_Owner.FileName, ZipArchiveMode.Update)
-                za.CreateEntryFromFile(sFileName, Path.GetFileName(sFileName))
-            End Using
-            Dim fi As New FileInfo(sFileName)
-            m_List.Add(New C1ZipEntry(fi.Name, fi.Length, -1, fi.LastWriteTime))
-        End Sub
-
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return m_List.GetEnumerator()
         End Function
     End Class
 
-    ''' <summary>One entry of an archive: its name (with any folder inside the archive) and sizes.</summary>
+    ''' <summary>One entry of an archive: its name (with any folder inside the archive).</summary>
     Public Class C1ZipEntry
         Private m_FileName As String
-        Private m_SizeUncompressed As Long
-        Private m_SizeCompressed As Long
-        Private m_Date As DateTime
 
-        Friend Sub New(ByVal sName As String, ByVal lSize As Long, ByVal lCompressed As Long, ByVal dtDate As DateTime)
+        Friend Sub New(ByVal sName As String)
             m_FileName = sName
-            m_SizeUncompressed = lSize
-            m_SizeCompressed = lCompressed
-            m_Date = dtDate
         End Sub
 
         Public ReadOnly Property FileName() As String
@@ -166,23 +114,6 @@ Namespace C1.C1Zip
             End Get
         End Property
 
-        Public ReadOnly Property SizeUncompressed() As Long
-            Get
-                Return m_SizeUncompressed
-            End Get
-        End Property
-
-        Public ReadOnly Property SizeCompressed() As Long
-            Get
-                Return m_SizeCompressed
-            End Get
-        End Property
-
-        Public ReadOnly Property [Date]() As DateTime
-            Get
-                Return m_Date
-            End Get
-        End Property
     End Class
 
 End Namespace

@@ -92,7 +92,7 @@ Namespace C1.Win.C1FlexGrid
             If m_Owner IsNot Nothing Then m_Owner.RaiseChanged()
         End Sub
 
-        Public ReadOnly Property Name() As String
+        Friend ReadOnly Property Name() As String
             Get
                 Return m_Name
             End Get
@@ -142,7 +142,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property ImageAlign() As ImageAlignEnum
+        Friend Property ImageAlign() As ImageAlignEnum
             Get
                 If m_ImageAlign.HasValue Then Return m_ImageAlign.Value
                 If BasedOn IsNot Nothing Then Return BasedOn.ImageAlign
@@ -153,7 +153,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property Format() As String
+        Friend Property Format() As String
             Get
                 If m_Format IsNot Nothing Then Return m_Format
                 If BasedOn IsNot Nothing Then Return BasedOn.Format
@@ -164,7 +164,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property DataType() As Type
+        Friend Property DataType() As Type
             Get
                 If m_DataType IsNot Nothing Then Return m_DataType
                 If BasedOn IsNot Nothing Then Return BasedOn.DataType
@@ -175,7 +175,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property WordWrap() As Boolean
+        Friend Property WordWrap() As Boolean
             Get
                 If m_WordWrap.HasValue Then Return m_WordWrap.Value
                 If BasedOn IsNot Nothing Then Return BasedOn.WordWrap
@@ -296,13 +296,13 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
 
-        Public ReadOnly Property Highlight() As CellStyle
+        Friend ReadOnly Property Highlight() As CellStyle
             Get
                 Return m_Styles("Highlight")
             End Get
         End Property
 
-        Public ReadOnly Property Focus() As CellStyle
+        Friend ReadOnly Property Focus() As CellStyle
             Get
                 Return m_Styles("Focus")
             End Get
@@ -316,13 +316,13 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
 
-        Public ReadOnly Property Count() As Integer
+        Friend ReadOnly Property Count() As Integer
             Get
                 Return m_Order.Count
             End Get
         End Property
 
-        Public Function Contains(ByVal sName As String) As Boolean
+        Friend Function Contains(ByVal sName As String) As Boolean
             Return m_Styles.ContainsKey(sName)
         End Function
 
@@ -330,11 +330,6 @@ Namespace C1.Win.C1FlexGrid
         Public Function Add(ByVal sName As String) As CellStyle
             If Contains(sName) Then Return Item(sName)
             Return AddStyle(sName, Normal)
-        End Function
-
-        Public Function Add(ByVal sName As String, ByVal oBasedOn As CellStyle) As CellStyle
-            If Contains(sName) Then Return Item(sName)
-            Return AddStyle(sName, If(oBasedOn, Normal))
         End Function
 
         ''' <summary>A style for one cell range; not listed by name.</summary>

@@ -24,12 +24,6 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
 
-        Public ReadOnly Property Grid() As C1FlexGrid
-            Get
-                Return m_Grid
-            End Get
-        End Property
-
         Public Property Visible() As Boolean
             Get
                 Return m_Visible
@@ -191,21 +185,13 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public ReadOnly Property HeightDisplay() As Integer
+        Friend ReadOnly Property HeightDisplay() As Integer
             Get
                 If Not Visible Then Return 0
-                If m_Size >= 0 Then Return m_Size
-                Return m_Grid.Rows.DefaultSize
+                Return Math.Max(If(m_Size >= 0, m_Size, m_Grid.Rows.DefaultSize), m_Grid.Rows.MinSize)
             End Get
         End Property
 
-        ''' <summary>The row of the bound table behind this row, if any.</summary>
-        Public ReadOnly Property DataSource() As Object
-            Get
-                Return m_DataRow
-            End Get
-        End Property
-        Friend m_DataRow As Object
     End Class
 
     ''' <summary>One grid column: name, caption (the text of fixed row 0), width, format, editing.</summary>
@@ -227,16 +213,19 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        ''' <summary>The heading shown in fixed row 0.</summary>
+        ''' <summary>The heading shown in fixed row 0 (kept aside while the grid has no fixed row).</summary>
         Public Property Caption() As String
             Get
-                If m_Grid.Rows.Count = 0 Then Return ""
+                If m_Grid.Rows.Fixed = 0 OrElse m_Grid.Rows.Count = 0 Then Return m_Caption
                 Return m_Grid.GetDataDisplay(0, m_Index)
             End Get
             Set(ByVal value As String)
-                If m_Grid.Rows.Count > 0 Then m_Grid(0, m_Index) = value
+                m_Caption = If(value, "")
+                If m_Grid.Rows.Fixed > 0 AndAlso m_Grid.Rows.Count > 0 Then m_Grid(0, m_Index) = value
             End Set
         End Property
+        Private m_Caption As String = ""
+
 
         Default Public Property Item(ByVal iRow As Integer) As Object
             Get
@@ -258,11 +247,10 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public ReadOnly Property WidthDisplay() As Integer
+        Friend ReadOnly Property WidthDisplay() As Integer
             Get
                 If Not Visible Then Return 0
-                If m_Size >= 0 Then Return m_Size
-                Return m_Grid.Cols.DefaultSize
+                Return Math.Max(If(m_Size >= 0, m_Size, m_Grid.Cols.DefaultSize), m_Grid.Cols.MinSize)
             End Get
         End Property
 
@@ -278,7 +266,7 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property ImageAlignFixed() As ImageAlignEnum
+        Friend Property ImageAlignFixed() As ImageAlignEnum
             Get
                 If m_StyleFixed Is Nothing Then Return ImageAlignEnum.LeftCenter
                 Return m_StyleFixed.ImageAlign
@@ -304,7 +292,6 @@ Namespace C1.Win.C1FlexGrid
         Private m_Fixed As Integer = 1
         Private m_DefaultSize As Integer
         Private m_MinSize As Integer
-        Private m_Frozen As Integer
 
         Friend Sub New(ByVal grid As C1FlexGrid, ByVal iDefaultSize As Integer)
             m_Grid = grid
@@ -352,15 +339,6 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
-        Public Property Frozen() As Integer
-            Get
-                Return m_Frozen
-            End Get
-            Set(ByVal value As Integer)
-                m_Frozen = value
-            End Set
-        End Property
-
         Public Property DefaultSize() As Integer
             Get
                 Return m_DefaultSize
@@ -371,12 +349,14 @@ Namespace C1.Win.C1FlexGrid
             End Set
         End Property
 
+        ''' <summary>No row/column is drawn smaller than this.</summary>
         Public Property MinSize() As Integer
             Get
                 Return m_MinSize
             End Get
             Set(ByVal value As Integer)
                 m_MinSize = value
+                m_Grid.LayoutChanged()
             End Set
         End Property
 
@@ -395,15 +375,6 @@ Namespace C1.Win.C1FlexGrid
         Public Sub Remove(ByVal iIndex As Integer)
             m_List(iIndex).m_Index = -1
             m_List.RemoveAt(iIndex)
-            Renumber(iIndex)
-            m_Grid.LayoutChanged()
-        End Sub
-
-        Public Sub RemoveRange(ByVal iIndex As Integer, ByVal iCount As Integer)
-            For i As Integer = iIndex To iIndex + iCount - 1
-                m_List(i).m_Index = -1
-            Next
-            m_List.RemoveRange(iIndex, iCount)
             Renumber(iIndex)
             m_Grid.LayoutChanged()
         End Sub
@@ -476,46 +447,28 @@ Namespace C1.Win.C1FlexGrid
             r1 = iRow1 : c1 = iCol1 : r2 = iRow2 : c2 = iCol2
         End Sub
 
-        Public ReadOnly Property TopRow() As Integer
+        Friend ReadOnly Property TopRow() As Integer
             Get
                 Return Math.Min(r1, r2)
             End Get
         End Property
 
-        Public ReadOnly Property BottomRow() As Integer
+        Friend ReadOnly Property BottomRow() As Integer
             Get
                 Return Math.Max(r1, r2)
             End Get
         End Property
 
-        Public ReadOnly Property LeftCol() As Integer
+        Friend ReadOnly Property LeftCol() As Integer
             Get
                 Return Math.Min(c1, c2)
             End Get
         End Property
 
-        Public ReadOnly Property RightCol() As Integer
+        Friend ReadOnly Property RightCol() As Integer
             Get
                 Return Math.Max(c1, c2)
             End Get
-        End Property
-
-        Public Function Contains(ByVal iRow As Integer, ByVal iCol As Integer) As Boolean
-            Return iRow >= TopRow AndAlso iRow <= BottomRow AndAlso iCol >= LeftCol AndAlso iCol <= RightCol
-        End Function
-
-        ''' <summary>The value of the top-left cell; setting writes every cell of the range.</summary>
-        Public Property Data() As Object
-            Get
-                Return m_Grid(r1, c1)
-            End Get
-            Set(ByVal value As Object)
-                For r As Integer = TopRow To BottomRow
-                    For c As Integer = LeftCol To RightCol
-                        m_Grid(r, c) = value
-                    Next
-                Next
-            End Set
         End Property
 
         ''' <summary>The style of the top-left cell; setting gives it to every cell of the range.</summary>
@@ -546,32 +499,12 @@ Namespace C1.Win.C1FlexGrid
             End Get
         End Property
 
-        Public Property Image() As Image
-            Get
-                Return m_Grid.GetCellImage(r1, c1)
-            End Get
-            Set(ByVal value As Image)
-                For r As Integer = TopRow To BottomRow
-                    For c As Integer = LeftCol To RightCol
-                        m_Grid.SetCellImage(r, c, value)
-                    Next
-                Next
-            End Set
-        End Property
-
-        ''' <summary>The cells as text: columns by tab, rows by new line.</summary>
-        Public ReadOnly Property Clip() As String
-            Get
-                Return m_Grid.GetClip(TopRow, LeftCol, BottomRow, RightCol, ControlChars.Tab, ControlChars.CrLf)
-            End Get
-        End Property
     End Structure
 
     Public Class RowColEventArgs
         Inherits EventArgs
         Private m_Row As Integer
         Private m_Col As Integer
-        Public Cancel As Boolean
 
         Public Sub New(ByVal iRow As Integer, ByVal iCol As Integer)
             m_Row = iRow
@@ -597,20 +530,19 @@ Namespace C1.Win.C1FlexGrid
         Inherits EventArgs
         Private m_Old As CellRange
         Private m_New As CellRange
-        Public Cancel As Boolean
 
         Public Sub New(ByVal oldRange As CellRange, ByVal newRange As CellRange)
             m_Old = oldRange
             m_New = newRange
         End Sub
 
-        Public ReadOnly Property OldRange() As CellRange
+        Friend ReadOnly Property OldRange() As CellRange
             Get
                 Return m_Old
             End Get
         End Property
 
-        Public ReadOnly Property NewRange() As CellRange
+        Friend ReadOnly Property NewRange() As CellRange
             Get
                 Return m_New
             End Get

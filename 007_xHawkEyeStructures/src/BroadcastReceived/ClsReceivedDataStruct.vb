@@ -34,4 +34,50 @@ Public Structure MS_AUCTION_INQ_DATA
 End Structure
 
 
+''' <summary>
+''' Exchange broadcast header in front of every broadcast record (40 bytes).
+''' </summary>
+<StructLayout(LayoutKind.Sequential, Pack:=2)> _
+Public Structure BCAST_HEADER
+    <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)> Public Reserved1() As Byte
+    Public LogTime As Int32
+    <MarshalAs(UnmanagedType.ByValArray, SizeConst:=2)> Public AlphaChar() As Byte
+    Public TransactionCode As Int16
+    Public ErrorCode As Int16
+    Public BCSeqNo As Int32
+    <MarshalAs(UnmanagedType.ByValArray, SizeConst:=4)> Public Reserved2() As Byte
+    <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)> Public TimeStamp2() As Byte
+    <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8)> Public Filler2() As Byte
+    Public MessageLength As Int16
+End Structure
+
+''' <summary>
+''' Auction activity of one security (36 bytes).
+''' </summary>
+<StructLayout(LayoutKind.Sequential, Pack:=2)> _
+Public Structure ST_AUCTION_INQ_INFO
+    Public Token As Int32
+    Public AuctionNumber As Int16
+    Public AuctionStatus As Int16
+    Public InitiatorType As Int16
+    Public TotalBuyQty As Int32
+    Public BestBuyPrice As Int32
+    Public TotalSellQty As Int32
+    Public BestSellPrice As Int32
+    Public AuctionPrice As Int32
+    Public AuctionQty As Int32
+    Public SettlementPeriod As Int16
+End Structure
+
+''' <summary>
+''' One price level of the market-by-price depth (12 bytes).
+''' </summary>
+<StructLayout(LayoutKind.Sequential, Pack:=2)> _
+Public Structure MBP_INFORMATION
+    Public Quantity As Int32
+    Public Price As Int32
+    Public NumberOfOrders As Int16
+    Public BbBuySellFlag As Int16
+End Structure
+
 End Namespace

@@ -1,0 +1,15 @@
+Imports xHawkEyeDataLayer
+
+''' <summary>
+''' The server's login through the data layer (005 clsDAL) against the SQL Server stand-in and the user of db/001_tables.sql.
+''' </summary>
+Public Class DatabaseLoginTests
+
+    <Fact>
+    Public Sub CheckLoginAcceptsTheShippedUserAndRefusesAWrongPassword()
+        Dim oDAL As New clsDAL(DatabaseTests.ConnStr())
+        ' The login form upper-cases what is typed before the check.
+        Assert.True(oDAL.CheckLogin("ADMIN", "ADMIN@123"))
+        Assert.False(oDAL.CheckLogin("ADMIN", "WRONG"))
+    End Sub
+End Class
