@@ -22,12 +22,15 @@ Partial Public Class clsFormSettings
 	Private m_LTWH As Rectangle
 	Private m_WS As System.Windows.Forms.FormWindowState
 
-	Private m_bSizeIsEmpty As Boolean
+	Private m_bSizeIsEmpty As Boolean = True
 
-	ReadOnly Property FormName() As String
+	Property FormName() As String
 		Get
 			FormName = m_sFormName
 		End Get
+		Set(value As String)
+			m_sFormName = value
+		End Set
 	End Property
 
 	Property LTWH() As Rectangle
@@ -105,6 +108,49 @@ Partial Public Class clsFormSettings
 		End Set
 	End Property
 
+	Private WithEvents m_frmParent As System.Windows.Forms.Form
+
+	Public Shadows Property ParentForm() As System.Windows.Forms.Form
+		Get
+			Return MyBase.ParentForm
+		End Get
+		Set(value As System.Windows.Forms.Form)
+			MyBase.ParentForm = value
+			m_frmParent = value
+		End Set
+	End Property
+
+	''' <summary>
+	''' The saved layout is put on the form as it loads and written back when it closes.
+	''' </summary>
+	Private Sub m_frmParent_Load(sender As Object, e As EventArgs) Handles m_frmParent.Load
+		Try
+			If ReadSettings() Then ApplySettings()
+		Catch ex As Exception
+			Call ErrorLog(ex)
+		End Try
+	End Sub
+
+	Private Sub m_frmParent_FormClosed(sender As Object, e As System.Windows.Forms.FormClosedEventArgs) Handles m_frmParent.FormClosed
+		WriteSettings()
+	End Sub
+
+	''' <summary>
+	''' Takes the state, and the bounds while the state is Normal; a minimized form keeps the last
+	''' state.
+	''' </summary>
+	Public Overrides Sub GetSettingsFromUI()
+		MyBase.GetSettingsFromUI()
+		Try
+			If ParentForm.WindowState <> System.Windows.Forms.FormWindowState.Minimized Then m_WS = ParentForm.WindowState
+			If ParentForm.WindowState = System.Windows.Forms.FormWindowState.Normal Then
+				m_LTWH = New Rectangle(ParentForm.Location, ParentForm.Size)
+			End If
+		Catch ex As Exception
+			Call ErrorLog(ex)
+		End Try
+	End Sub
+
 	Public Overrides Sub OnResize(sender As Object, e As EventArgs)
 		Try
 			MyBase.OnResize(sender, e)
@@ -128,7 +174,7 @@ Partial Public Class clsFormSettings
 			End If
 			MyBase.OnMove(sender, e)
 			If ParentForm.WindowState = System.Windows.Forms.FormWindowState.Normal Then
-				Location = m_LTWH.Location
+				Location = ParentForm.Location
 			End If
 		Catch ex As Exception
 			Call ErrorLog(ex)

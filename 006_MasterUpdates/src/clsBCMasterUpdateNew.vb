@@ -142,7 +142,7 @@ Public Class clsBCMasterUpdateNew
                 If odt.Rows.Count > 0 Then
 
                     RaiseEvent EchoMsg("Updating Scripmaster to database")
-                    Dim oData As New ClientServer.ClsMain_Temp()
+                    Dim oData As New ClassLibrary.clsADO()
                     ' Rows are staged in scripmastertemp first. The stored procedure then carries
                     ' them into the master tables, so it must run after the bulk copy.
                     oData.BulkCopy(odt, "scripmastertemp", sConnStr)

@@ -16,24 +16,25 @@ Public Class clsFormFunction
                 PopulateData = Nothing
             Else
                 ' Sizes the return array to the row count before it is filled.
-                ReDim Preserve PopulateData(objDT.Rows.Count - 1)
+                Dim arrData(objDT.Rows.Count - 1) As clsUploadData
                 For N As Integer = 0 To objDT.Rows.Count - 1
-                    PopulateData(N) = New clsUploadData
-                    PopulateData(N).Update(objDT.Rows(N).Item("FileName").ToString())
-                    PopulateData(N).FileType = objDT.Rows(N).Item("FileType").ToString()
+                    arrData(N) = New clsUploadData
+                    arrData(N).Update(objDT.Rows(N).Item("FileName").ToString())
+                    arrData(N).FileType = objDT.Rows(N).Item("FileType").ToString()
                     ' CShort and CBool throw on null or non-numeric values, which makes the whole
                     ' result Nothing.
-                    PopulateData(N).Segment = CShort(objDT.Rows(N).Item("Segment"))
+                    arrData(N).Segment = CShort(objDT.Rows(N).Item("Segment"))
                     ' TableName is stored trimmed and in upper case, so compare against upper-case
                     ' names.
-                    PopulateData(N).TableName = objDT.Rows(N).Item("TableName").ToString.Trim.ToUpper
-                    PopulateData(N).Description = objDT.Rows(N).Item("Description").ToString
-                    PopulateData(N).Fields = objDT.Rows(N).Item("Fields").ToString
-                    PopulateData(N).IgnoreFirstLine = CBool(objDT.Rows(N).Item("IgnoreFirstLine"))
-                    PopulateData(N).Separator = objDT.Rows(N).Item("Separator").ToString
-                    PopulateData(N).PreSP = objDT.Rows(N).Item("PreSP").ToString
-                    PopulateData(N).PostSP = objDT.Rows(N).Item("PostSP").ToString
+                    arrData(N).TableName = objDT.Rows(N).Item("TableName").ToString.Trim.ToUpper
+                    arrData(N).Description = objDT.Rows(N).Item("Description").ToString
+                    arrData(N).Fields = objDT.Rows(N).Item("Fields").ToString
+                    arrData(N).IgnoreFirstLine = CBool(objDT.Rows(N).Item("IgnoreFirstLine"))
+                    arrData(N).Separator = objDT.Rows(N).Item("Separator").ToString
+                    arrData(N).PreSP = objDT.Rows(N).Item("PreSP").ToString
+                    arrData(N).PostSP = objDT.Rows(N).Item("PostSP").ToString
                 Next
+                PopulateData = arrData
 
             End If
         Catch ex As Exception

@@ -76,7 +76,7 @@ Partial Class frmMasterImport
         '
         Me.cfgImport.AutoSearch = C1.Win.C1FlexGrid.AutoSearchEnum.FromCursor
         Me.cfgImport.BorderStyle = C1.Win.C1FlexGrid.Util.BaseControls.BorderStyleEnum.FixedSingle
-        Me.cfgImport.ColumnInfo = "10,0,0,0,0,90,Columns:"
+        Me.cfgImport.ColumnInfo = "3,0,0,0,0,90,Columns:0{Width:50;Name:""Import"";Caption:""Import"";DataType:System.Boolean;}" & Global.Microsoft.VisualBasic.ChrW(9) & "1{Width:200;Name:""FileType"";Caption:""File Type"";AllowEditing:False;}" & Global.Microsoft.VisualBasic.ChrW(9) & "2{Width:180;Name:""FileName"";Caption:""File Name"";}" & Global.Microsoft.VisualBasic.ChrW(9)
         Me.cfgImport.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.cfgImport.Location = New System.Drawing.Point(12, 33)
         Me.cfgImport.Name = "cfgImport"

@@ -1,0 +1,81 @@
+' Tests of 006 MasterUpdates: a scrip master file read into its staging table and carried into ScripMaster by its
+' procedure, through the SQL Server stand-in that ./test.sh starts (db/050_scripmaster.sql).
+Imports System.Windows.Forms
+Imports ClassLibrary
+
+<Collection("MasterUpdates")>
+Public Class MasterUpdatesTests
+
+    ' One line of the NSE cash security file: 54 "|"-separated fields, those the reader takes filled in.
+    Private Shared Function NseCashLine(ByVal iToken As Integer, ByVal sSymbol As String, ByVal sBand As String, ByVal sEligible As String) As String
+        Dim asField(53) As String
+        For i As Integer = 0 To 53
+            asField(i) = ""
+        Next
+        asField(0) = iToken.ToString
+        asField(1) = sSymbol
+        asField(2) = "EQ"
+        asField(6) = sBand
+        asField(8) = sEligible
+        asField(18) = "0"
+        asField(19) = "1"
+        asField(20) = "5"
+        asField(22) = "10"
+        asField(53) = "INE000A0" & iToken.ToString
+        Return String.Join("|", asField)
+    End Function
+
+    <Fact>
+    Public Sub NseCashMasterFileIsStagedAndCarriedIntoScripMaster()
+        Dim sConn As String = DatabaseTests.ConnStr()
+        Dim oADO As New clsADO
+        Assert.True(oADO.ExecuteNonQuery("DELETE FROM ScripMaster WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode >= 990000", sConn))
+        ' A scrip already in the master: the file renames it, and its rate is kept.
+        Assert.True(oADO.ExecuteNonQuery("INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 990001, 'OLDNAME', 'EQ', 1, 101.5)", sConn))
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "security_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllLines(sFile, New String() {"NEATCM|" & Format(Now, "ddMMyyyy"),
+                                                 NseCashLine(990001, "NEWNAME", "90.10-110.20", "1"),
+                                                 NseCashLine(990002, "SECOND", "-50", "0"),
+                                                 NseCashLine(990003, "", "1-2", "1")})
+        ' A message box (the readers' error path) would wait for a click: the timer closes it and the test fails.
+        Dim sMsg As String = Nothing
+        Dim tmr As New Timer With {.Interval = 500}
+        AddHandler tmr.Tick, Sub()
+                                 For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
+                                     If f.GetType.FullName.Contains("MessageBox") Then
+                                         sMsg = String.Join(" ", f.Controls.Cast(Of Control).Select(Function(c) c.Text))
+                                         f.Close()
+                                     End If
+                                 Next
+                             End Sub
+        tmr.Start()
+        Try
+            Dim oScrip As New MasterUpdates.clsScripMasterUpdate
+            oScrip.ConnectionString = sConn
+            Assert.True(MasterUpdates.mdlCommon.ProcessScripMasterUpdate(0, sFile, ""))
+        Finally
+            tmr.Stop()
+            File.Delete(sFile)
+        End Try
+        Assert.Null(sMsg)
+
+        ' The staging table holds the file's rows; the line without a symbol is left out.
+        Dim dtTemp As DataTable = oADO.GetDataTable("SELECT scripcode FROM scripmastertempnc ORDER BY scripcode", sConn)
+        Assert.Equal(2, dtTemp.Rows.Count)
+
+        Dim dt As DataTable = oADO.GetDataTable("SELECT ScripCode, Name, AllowedInMaster, LowerCIR, UpperCIR, TickSize, LastRate, ISIN FROM ScripMaster " &
+                                                "WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode >= 990000 ORDER BY ScripCode", sConn)
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("NEWNAME", dt.Rows(0)("Name").ToString)
+        Assert.Equal("Y", dt.Rows(0)("AllowedInMaster").ToString)
+        Assert.Equal(90.1, CDbl(dt.Rows(0)("LowerCIR")), 3)
+        Assert.Equal(110.2, CDbl(dt.Rows(0)("UpperCIR")), 3)
+        Assert.Equal(0.05, CDbl(dt.Rows(0)("TickSize")), 3)
+        Assert.Equal(101.5, CDbl(dt.Rows(0)("LastRate")), 3)
+        Assert.Equal("INE000A0990001", dt.Rows(0)("ISIN").ToString)
+        Assert.Equal("SECOND", dt.Rows(1)("Name").ToString)
+        Assert.Equal("N", dt.Rows(1)("AllowedInMaster").ToString)
+        Assert.Equal(0.0, CDbl(dt.Rows(1)("LowerCIR")), 3)
+        Assert.Equal(50.0, CDbl(dt.Rows(1)("UpperCIR")), 3)
+    End Sub
+End Class
