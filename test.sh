@@ -7,7 +7,7 @@ export MONO_IOMAP=all
 dotnet build xHawkEye.sln -c Debug -nologo -v q || exit 1
 # The runner is copied beside the tests, so Application.StartupPath (logs, settings, downloads) is this checkout's own.
 TESTBIN=tests/xHawkEye.Tests/bin/Debug
-cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe* "$TESTBIN/" || exit 1
+cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.* "$TESTBIN/" || exit 1
 mkdir -p TestResults
 # SQL Server stand-in (stubs/SqlServer, db/*.sql) on port 14330 for the database tests; stopped when this script ends.
 dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q || exit 1
