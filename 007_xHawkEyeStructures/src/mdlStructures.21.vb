@@ -98,7 +98,7 @@ Public Structure stGreekRequest
                 Return _SendComp = 1
             End Get
             Set(ByVal value As Boolean)
-                If value Then _SendComp = 1 Else : _SendComp = 0
+                If value Then _SendComp = 1 Else _SendComp = 0
             End Set
         End Property
         Public PktCount As Integer
@@ -726,7 +726,7 @@ Public Structure stCustomerLastTradeData
                 Return _IntraDay = 1
             End Get
             Set(ByVal value As Boolean)
-                If value Then _IntraDay = 1 Else : _IntraDay = 0
+                If value Then _IntraDay = 1 Else _IntraDay = 0
             End Set
         End Property
         ''' <summary>
@@ -832,7 +832,7 @@ Public Structure stCustomerLastTradeData
                 Return _ExcludeFromBrokerMargin = 1
             End Get
             Set(ByVal value As Boolean)
-                If value Then _ExcludeFromBrokerMargin = 1 Else : _ExcludeFromBrokerMargin = 0
+                If value Then _ExcludeFromBrokerMargin = 1 Else _ExcludeFromBrokerMargin = 0
             End Set
         End Property
         Dim _CrossMargin As Short
@@ -841,7 +841,7 @@ Public Structure stCustomerLastTradeData
                 Return _CrossMargin = 1
             End Get
             Set(ByVal value As Boolean)
-                If value Then _CrossMargin = 1 Else : _CrossMargin = 0
+                If value Then _CrossMargin = 1 Else _CrossMargin = 0
             End Set
         End Property
         ''' <summary>
@@ -855,7 +855,7 @@ Public Structure stCustomerLastTradeData
                 Return _MTMinFundDeploy = 1
             End Get
             Set(ByVal value As Boolean)
-                If value Then _MTMinFundDeploy = 1 Else : _MTMinFundDeploy = 0
+                If value Then _MTMinFundDeploy = 1 Else _MTMinFundDeploy = 0
             End Set
         End Property
         Public MarginAlert As Single

@@ -1,4 +1,4 @@
-using xHawkEyeStructures.mdlStructures;
+using static xHawkEyeStructures.mdlStructures;
 using System.Data;
 
 namespace xHawkeyeClientUtil

@@ -25,7 +25,7 @@ namespace xHawkeyeClientUtil
 
         private eMasterData MasterData;
         private frmMasterData m_ofrmBrowse;
-        private GlobalVars m_gblvar = null;
+        private GlobalVars m_gblvar;
 
         public GlobalVars gblvar
         {
@@ -72,7 +72,7 @@ namespace xHawkeyeClientUtil
                         MasterData.NoOfDays = mdlCommon.Conv2Int(xtbTenderNoOfDays.Text);
                         break;
                 }
-                MasterData.AMDFlag = eAMDFlag.Add;
+                MasterData.AMDFlag = eAMDFlag.ADD;
                 DataSave.Invoke(MasterData);
             }
             catch (Exception ex)
@@ -120,6 +120,10 @@ namespace xHawkeyeClientUtil
                         {
                             cmbTenderStatus.Properties.Items.Add(new clsValDescPair(eStatus, eStatus.ToString()));
 
+                        }
+                        foreach (Object eType in Enum.GetValues(typeof(eTenderType)))
+                        {
+                            cmbTenderType.Items.Add(new clsValDescPair(eType, eType.ToString()));
                         }
                         iPnlHeight = this.pnlTender.Height + this.pnlTender.Top;
                         break;

@@ -15,8 +15,8 @@ namespace xHawkeyeClientUtil
     using System.IO;
     using System.Timers;
     using System.Windows.Forms;
-    using xHawkEyeStructures.Custom;
-    using xHawkEyeStructures.mdlStructures;
+    using static xHawkEyeStructures.Custom;
+    using static xHawkEyeStructures.mdlStructures;
 
     public class frmDevxReportsNew : XtraForm
     {
@@ -38,7 +38,7 @@ namespace xHawkeyeClientUtil
         private eMasterData m_MasterData;
         private string m_sTitle = "";
         private string m_sClientCode = "";
-        private ExchSegment m_Seg = ExchSegment.X;
+        private ExchSegment m_Seg = ExchSegment.None;
         private ToolStripMenuItem m_ParentMenu;
         private int m_iReportCode = 0;
         private DataTable m_menuDt = new DataTable();

@@ -4,6 +4,7 @@ using System.Windows.Forms;
 using xHawkEyeStructures;
 using System;
 using DevExpress.XtraGrid;
+using mdlCommon = ClassLibrary.mdlCommon;
 
 namespace xHawkeyeClientUtil
 {

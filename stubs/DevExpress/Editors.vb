@@ -59,7 +59,15 @@ Namespace DevExpress.XtraEditors
 
     Public Class GroupControl
         Inherits GroupBox
+        Implements ISupportInitialize
         Private WithEvents m_Appearance As New AppearanceObject
+
+        ''' <summary>The designer brackets its set-up with these; a group box needs nothing deferred.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
+        End Sub
 
         Public ReadOnly Property Appearance() As AppearanceObject
             Get
@@ -229,6 +237,7 @@ Namespace DevExpress.XtraEditors.Repository
 
     ''' <summary>Settings of a text editor, applied to its control.</summary>
     Public Class RepositoryItemTextEdit
+        Implements ISupportInitialize
         Protected m_Owner As Control
         Private WithEvents m_Appearance As New AppearanceObject
         Private m_Mask As New Mask.MaskProperties
@@ -236,6 +245,13 @@ Namespace DevExpress.XtraEditors.Repository
 
         Friend Sub New(ByVal owner As Control)
             m_Owner = owner
+        End Sub
+
+        ''' <summary>The designer brackets an editor's settings with these; each setting applies at once.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         Public Property MaxLength() As Integer
