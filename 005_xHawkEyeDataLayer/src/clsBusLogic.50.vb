@@ -186,7 +186,7 @@ Partial Public Class clsBusLogic
             If isParameterExists(sProcedure, "@ReportCode", ConnectionString) Then clsAD.AddParameterToSQLCommand(SqlDbType.VarChar, "@ReportCode", stDtDetails.ReportNo, ParameterDirection.Input)
             If isParameterExists(sProcedure, "@LoginID", ConnectionString) Then clsAD.AddParameterToSQLCommand(SqlDbType.VarChar, "@LoginID", stDtDetails.LoginID.Trim(), ParameterDirection.Input)
             If msgcd = MessageCodes.MSG_UPDATECLIENTMASTER Then
-                If isParameterExists(sProcedure, "@amdFlag", ConnectionString) Then clsAD.AddParameterToSQLCommand(SqlDbType.Int, "@amdFlag", eAMDFlag.eModify, ParameterDirection.Input)
+                If isParameterExists(sProcedure, "@amdFlag", ConnectionString) Then clsAD.AddParameterToSQLCommand(SqlDbType.Int, "@amdFlag", eAMDFlag.MODIFY, ParameterDirection.Input)
             End If
 
             Arr = stDtDetails.QryStr.Split("~"c)

@@ -50,7 +50,7 @@ Public Class clsUser
                         Else
                             oClientLoginResponse.Success = mdlStructures.Enum_SuccessCode.RequestProcessedAndSuccessfull
                         End If
-                        oClientLoginResponse.Message = dtRetTable.Rows(0)("Msg")
+                        oClientLoginResponse.Msg = dtRetTable.Rows(0)("Msg")
                         ValidateUser = oClientLoginResponse
                         Exit Function
                     End If

@@ -121,25 +121,27 @@ Public Class clsDAL
                         ' through the loop returns the rows filled so far. An empty or missing
                         ' result returns Nothing.
                         ReDim getServerMenus(dt.Rows.Count)
+                        ' getServerMenus(i) would call this function again: fill the same array through a local.
+                        Dim arrMenus() As stMenu = getServerMenus
                         For i As Integer = 0 To dt.Rows.Count - 1
-                            getServerMenus(i).Caption = Conv2Str(dt.Rows(i)("Caption"))
-                            getServerMenus(i).Name = Conv2Str(dt.Rows(i)("name"))
+                            arrMenus(i).Caption = Conv2Str(dt.Rows(i)("Caption"))
+                            arrMenus(i).Name = Conv2Str(dt.Rows(i)("name"))
                             ' Seg and type must hold values convertible to the enum's integer
                             ' type. A NULL or text value throws, which ends the loop.
-                            getServerMenus(i).Seg = CType(dt.Rows(i)("Seg"), ExchSegment)
-                            getServerMenus(i).Type = CType(dt.Rows(i)("type"), UploadCategory)
+                            arrMenus(i).Seg = CType(dt.Rows(i)("Seg"), ExchSegment)
+                            arrMenus(i).Type = CType(dt.Rows(i)("type"), UploadCategory)
                             ' Param1 to Param10 are optional columns. Each is copied only when the
                             ' result set contains it and is otherwise left at its default.
-                            If dt.Columns.IndexOf("Param1") <> -1 Then getServerMenus(i).Param1 = Conv2Str(dt.Rows(i)("Param1"))
-                            If dt.Columns.IndexOf("Param2") <> -1 Then getServerMenus(i).Param2 = Conv2Str(dt.Rows(i)("Param2"))
-                            If dt.Columns.IndexOf("Param3") <> -1 Then getServerMenus(i).Param3 = Conv2Str(dt.Rows(i)("Param3"))
-                            If dt.Columns.IndexOf("Param4") <> -1 Then getServerMenus(i).Param4 = Conv2Str(dt.Rows(i)("Param4"))
-                            If dt.Columns.IndexOf("Param5") <> -1 Then getServerMenus(i).Param5 = Conv2Str(dt.Rows(i)("Param5"))
-                            If dt.Columns.IndexOf("Param6") <> -1 Then getServerMenus(i).Param6 = Conv2Str(dt.Rows(i)("Param6"))
-                            If dt.Columns.IndexOf("Param7") <> -1 Then getServerMenus(i).Param7 = Conv2Str(dt.Rows(i)("Param7"))
-                            If dt.Columns.IndexOf("Param8") <> -1 Then getServerMenus(i).Param8 = Conv2Str(dt.Rows(i)("Param8"))
-                            If dt.Columns.IndexOf("Param9") <> -1 Then getServerMenus(i).Param9 = Conv2Str(dt.Rows(i)("Param9"))
-                            If dt.Columns.IndexOf("Param10") <> -1 Then getServerMenus(i).Param10 = Conv2Str(dt.Rows(i)("Param10"))
+                            If dt.Columns.IndexOf("Param1") <> -1 Then arrMenus(i).Param1 = Conv2Str(dt.Rows(i)("Param1"))
+                            If dt.Columns.IndexOf("Param2") <> -1 Then arrMenus(i).Param2 = Conv2Str(dt.Rows(i)("Param2"))
+                            If dt.Columns.IndexOf("Param3") <> -1 Then arrMenus(i).Param3 = Conv2Str(dt.Rows(i)("Param3"))
+                            If dt.Columns.IndexOf("Param4") <> -1 Then arrMenus(i).Param4 = Conv2Str(dt.Rows(i)("Param4"))
+                            If dt.Columns.IndexOf("Param5") <> -1 Then arrMenus(i).Param5 = Conv2Str(dt.Rows(i)("Param5"))
+                            If dt.Columns.IndexOf("Param6") <> -1 Then arrMenus(i).Param6 = Conv2Str(dt.Rows(i)("Param6"))
+                            If dt.Columns.IndexOf("Param7") <> -1 Then arrMenus(i).Param7 = Conv2Str(dt.Rows(i)("Param7"))
+                            If dt.Columns.IndexOf("Param8") <> -1 Then arrMenus(i).Param8 = Conv2Str(dt.Rows(i)("Param8"))
+                            If dt.Columns.IndexOf("Param9") <> -1 Then arrMenus(i).Param9 = Conv2Str(dt.Rows(i)("Param9"))
+                            If dt.Columns.IndexOf("Param10") <> -1 Then arrMenus(i).Param10 = Conv2Str(dt.Rows(i)("Param10"))
                         Next
                     End If
                 End With

@@ -572,6 +572,7 @@ Public Module mdlCommon
     Public g_SP_PROC_DALNELIXRiskMonitoring As String = "PROC_LKPRISKREPORT"
     Public g_SP_PROC_RiskMonitoringComparison As String = "PROC_RiskReportComparison"
     Public g_SP_PROC_ALTEVIA_RiskReport As String = "PROC_ALTEVIA_RiskReport"
+    Public g_SP_PROC_FUTCAP_RiskReport As String = "PROC_FUTCAP_RiskReport"
     Public g_SP_PROC_RiskMonitoringCommodity As String = "PROC_RiskReportCommodity"
     Public g_SP_PROC_RiskMonitoringSummary As String = "PROC_RiskMonitoringSummary"
     Public g_SP_Proc_CommMCXM2MSummary As String = "Proc_MCXCOMM2MSummary"
@@ -738,4 +739,8 @@ Public Module mdlCommon
             Call ErrorLog(ex)
         End Try
     End Function
+    ' mdlCommon.ErrorLog(ex) written in this project binds here: hand it on to ClassLibrary's log.
+    Public Sub ErrorLog(ByVal ex As Exception)
+        ClassLibrary.mdlCommon.ErrorLog(ex)
+    End Sub
 End Module
