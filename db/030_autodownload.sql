@@ -93,7 +93,9 @@ CREATE PROCEDURE dbo.Proc_UpdateAutoDownload
 AS
 BEGIN
     SET NOCOUNT ON
-    UPDATE dbo.autodownload SET username = @UserName, pwd = @Pwd WHERE 'Key' + CONVERT(varchar(10), sno) = @SrNo
+    DECLARE @iSno int
+    SET @iSno = CONVERT(int, REPLACE(@SrNo, 'Key', ''))
+    UPDATE dbo.autodownload SET username = @UserName, pwd = @Pwd WHERE sno = @iSno
 END
 GO
 IF OBJECT_ID('dbo.Proc_GetNextFile2Dn') IS NOT NULL DROP PROCEDURE dbo.Proc_GetNextFile2Dn

@@ -129,7 +129,7 @@ Public Class clsWinScp
         End Try
     End Sub
 
-    Public Sub New(ByVal sDwnldAddr As String, ByVal sSaveTo As String, ByVal sKey As String, ByVal sProxyIP As String, ByVal iProxyPort As Integer, ByVal sProxyUserName As String, ByVal sProxyPwd As String, ByVal sUserID As String, ByVal sUserName As String, ByVal sPwd As String, ByVal iUseProxy As Int16)
+    Public Sub New(ByVal sDwnldAddr As String, ByVal sSaveTo As String, ByVal sKey As String, ByVal sProxyIP As String, ByVal iProxyPort As Integer, ByVal sProxyUserName As String, ByVal sProxyPwd As String, ByVal sUserID As String, ByVal sUserName As String, ByVal sPwd As String, Optional ByVal iUseProxy As Int16 = 1)
         Try
             m_sRawURL = sDwnldAddr
             m_sRawSaveTo = sSaveTo

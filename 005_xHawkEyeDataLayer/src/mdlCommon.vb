@@ -740,7 +740,7 @@ Public Module mdlCommon
         End Try
     End Function
     ' mdlCommon.ErrorLog(ex) written in this project binds here: hand it on to ClassLibrary's log.
-    Public Sub ErrorLog(ByVal ex As Exception)
+    Friend Sub ErrorLog(ByVal ex As Exception)
         ClassLibrary.mdlCommon.ErrorLog(ex)
     End Sub
 End Module

@@ -86,14 +86,25 @@ Namespace CheckComboBoxTest
             m_lst.SetItemCheckState(iIndex, eState)
         End Sub
 
-        ' The list's state changes only after ItemCheck, so the text is built with the new value
-        ' of the item being changed (as the handlers left it).
+        ' The list's state changes only after ItemCheck, so the text (and TextChanged, whose handlers read
+        ' CheckedItems) follows once the list holds the new check.
         Private Sub m_lst_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles m_lst.ItemCheck
             RaiseEvent ItemCheck(Me, e)
+            If m_lst.IsHandleCreated Then
+                m_lst.BeginInvoke(New MethodInvoker(AddressOf BuildText))
+            Else
+                BuildText(e.Index, e.NewValue = CheckState.Checked)
+            End If
+        End Sub
+
+        Private Sub BuildText()
+            BuildText(-1, False)
+        End Sub
+
+        Private Sub BuildText(ByVal iChanged As Integer, ByVal bNewValue As Boolean)
             Dim sb As New StringBuilder
             For i As Integer = 0 To m_lst.Items.Count - 1
-                Dim bChecked As Boolean = If(i = e.Index, e.NewValue = CheckState.Checked, m_lst.GetItemChecked(i))
-                If bChecked Then
+                If If(i = iChanged, bNewValue, m_lst.GetItemChecked(i)) Then
                     If sb.Length > 0 Then sb.Append(m_sValueSeparator)
                     sb.Append(m_lst.GetItemText(m_lst.Items(i)))
                 End If
