@@ -458,7 +458,7 @@ Partial Public Class MDIRiskPert
     ''' </summary>
     Private Sub mnuBulkPortfolio_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuBulkPortfolio.Click
         Try
-            Dim ofrmBulkPortFolio As New frmBulkPortfolio
+            Dim ofrmBulkPortFolio As New frmBulkPortfolioFile
             ofrmBulkPortFolio.MdiParent = Me
             ofrmBulkPortFolio.Text = ""
             Me.mnuBulkPortfolio.Enabled = True

@@ -19,7 +19,7 @@ Partial Public Class MDIRiskPert
             Dim oWtr_RAD As New ClassLibrary.clsWriteLog(sFilePath)
 
             oWtr_RAD.Add("Key,AddLong,AddPreExpiryMargin,AddShort,ANOV,ContDesc,Delta,NCDEXExpMgn,Price,SpCashMarginLong,SpCashMarginShort,TenderMgn,RA")
-            Dim oRAD As RMS.mdlFNORMS.RAD
+            Dim oRAD As xSPAN.mdlCommon.RAD
             Dim oEnum As IDictionaryEnumerator
             Dim sLine As String = ""
             ' Hashtable order is not defined, so rows come out unsorted. Any exception ends the
@@ -48,7 +48,7 @@ Partial Public Class MDIRiskPert
 
             oWtr_StrikePrices.Add("Key, ContDesc, StrikePrice")
             sLine = ""
-            Dim oStrikePrices As RMS.mdlFNORMS.StrikePrices
+            Dim oStrikePrices As xSPAN.mdlCommon.StrikePrices
             oEnum = xSPAN.mdlCommon.g_htStrikePrices.GetEnumerator
             While oEnum.MoveNext
                 oDE = oEnum.Current
@@ -70,7 +70,7 @@ Partial Public Class MDIRiskPert
 
             oWtr_ContractDetails.Add("Key,AddLong,AddShort,Contract,ExpMgn,IMSpread,IntraSpreads,Price,Seg,SOM,SpCashMarginLong,SpCashMarginShort,TenderMgn")
             sLine = ""
-            Dim oContractDetails As RMS.mdlFNORMS.ContractDetails
+            Dim oContractDetails As xSPAN.mdlCommon.ContractDetails
             oEnum = xSPAN.mdlCommon.g_htContractDetails.GetEnumerator
             While oEnum.MoveNext
                 oDE = oEnum.Current
@@ -95,7 +95,7 @@ Partial Public Class MDIRiskPert
 
             oWtr_UnderlyingDetails.Add("Key,GND,PDE")
             sLine = ""
-            Dim oUnderlyingDetails As RMS.mdlFNORMS.UnderlyingDetails
+            Dim oUnderlyingDetails As xSPAN.mdlCommon.UnderlyingDetails
             oEnum = xSPAN.mdlCommon.g_htUnderlyingDetails.GetEnumerator
             While oEnum.MoveNext
                 oDE = oEnum.Current

@@ -235,7 +235,6 @@ Partial Public Class MDIRiskPert
         End Try
     End Sub
 
-    Delegate Sub dgupdateInitialSpan(ByVal bInitialSpan As Boolean)
     Public Sub updateInitialSpan(ByVal bInitialSpan As Boolean)
         Try
             If Me.InvokeRequired Then
@@ -254,7 +253,6 @@ Partial Public Class MDIRiskPert
         End Try
     End Sub
 
-    Delegate Sub dgStartAutoProcess(ByVal sSegment As String, ByVal seg As xHawkEyeStructures.Custom.ExchSegment)
     ''' <summary>
     ''' Marshals to the UI thread before starting the segment process. Any exception is dropped
     ''' without logging, and the caller is not told.
@@ -272,7 +270,6 @@ Partial Public Class MDIRiskPert
     End Sub
 
 
-    Delegate Sub dgSetMenusBasedOnRights(ByVal Rightsassigned As String)
 
     ''' <summary>
     ''' Rights is a pipe-separated list matched against each menu item's Tag. The whole tree under
@@ -297,7 +294,6 @@ Partial Public Class MDIRiskPert
         End Try
     End Sub
 
-    Delegate Sub dggetSubMenus(ByVal oMenu As ToolStripItem, ByVal RightsAssigned As String)
 
     Public Sub GetSubMenus(ByVal oMenu As ToolStripItem, ByVal RightsAssigned As String)
         Try
@@ -357,7 +353,6 @@ Partial Public Class MDIRiskPert
         End Try
     End Function
 
-    Delegate Sub dgCreateMenus(ByVal dtMenus As DataTable)
     ''' <summary>
     ''' Adds one item under Tools per row, captioned from Caption, and all of them share
     ''' tlstrpClicked. Nothing is cleared first, so a second call adds duplicates. A null or empty

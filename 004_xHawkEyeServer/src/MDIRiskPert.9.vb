@@ -119,6 +119,8 @@ Partial Public Class MDIRiskPert
             If g_sScripConnStr = "" Then
                 g_sScripConnStr = g_sConnStr
             End If
+            ' The files lie in the folder the AutoDownload screen downloads to (its own gblVar).
+            gblVar.DwnldPath = AutoDownload.mdlCommon.gblVar.DwnldPath
             Dim bUploaded As Boolean = False
             ' With no configured entries nothing is logged and the response stays False with an
             ' empty message.

@@ -215,7 +215,7 @@ Module SPANNEW
                 If Not IsNothing(g_oClsAutoProcessBSECOMM) AndAlso m_Seg = xHawkEyeStructures.Custom.ExchSegment.BSECOMM Then
                     g_oClsAutoProcessBSECOMM.isSpanUploadDn = True
                 End If
-                If Not IsNothing(g_oClsAutoProcessBSECURR) AndAlso m_Seg = xHawkEyeStructures.Custom.ExchSegment.BSECOMM Then
+                If Not IsNothing(g_oClsAutoProcessBSECURR) AndAlso m_Seg = xHawkEyeStructures.Custom.ExchSegment.BSECURR Then
                     g_oClsAutoProcessBSECURR.isSpanUploadDn = True
                 End If
 
@@ -279,7 +279,7 @@ Module SPANNEW
     ''' </summary>
     Private Sub SortData(ByVal state As Object)
         Try
-            Dim objStrikePrices As New RMS.mdlFNORMS.StrikePrices
+            Dim objStrikePrices As New xSPAN.mdlCommon.StrikePrices
             Dim LSPs() As Single
             Dim Keys As Collections.ICollection = RMS.mdlFNORMS.htStrikePrices.Keys
             ' Keys are copied to an array first because assigning Item inside a loop over Keys
@@ -1406,7 +1406,7 @@ Module SPANNEW
     ''' </summary>
     Private Sub UpdateExpiry(ByVal sKey As String, ByVal sExpiry As String)
         Try
-            Dim cd As New RMS.mdlFNORMS.ContractDetails
+            Dim cd As New xSPAN.mdlCommon.ContractDetails
             If RMS.mdlFNORMS.htContractDetails.ContainsKey(sKey) Then
                 cd = RMS.mdlFNORMS.htContractDetails.Item(sKey)
                 Dim ExpDt() As String
@@ -1442,7 +1442,7 @@ Module SPANNEW
     ''' </summary>
     Private Sub UpdateRiskArrays(ByVal sKey As String, ByVal a() As Single, ByVal sngANOV As Single, ByVal sngDelta As Single, ByVal sngPrice As Single)
         Try
-            Dim rad As New RMS.mdlFNORMS.RAD
+            Dim rad As New xSPAN.mdlCommon.RAD
             If RMS.mdlFNORMS.htRiskArrays.ContainsKey(sKey) Then
                 rad = RMS.mdlFNORMS.htRiskArrays.Item(sKey)
                 rad.RA = a
@@ -1464,7 +1464,7 @@ Module SPANNEW
     End Sub
     Private Sub UpdateStrikePrices(ByVal sKey As String, ByVal sngStrikePrice As Single)
         Try
-            Dim LSP As New RMS.mdlFNORMS.StrikePrices
+            Dim LSP As New xSPAN.mdlCommon.StrikePrices
             If RMS.mdlFNORMS.htStrikePrices.ContainsKey(sKey) Then
                 LSP = RMS.mdlFNORMS.htStrikePrices.Item(sKey)
                 Dim LSPs() As Single
@@ -1494,7 +1494,7 @@ Module SPANNEW
     ''' </summary>
     Private Sub UpdateContDet(ByVal sKey As String, ByVal sngInterMonSpread As Single, ByVal sngSOM As Single, ByVal dblIMMult As Double)
         Try
-            Dim cd As New RMS.mdlFNORMS.ContractDetails
+            Dim cd As New xSPAN.mdlCommon.ContractDetails
             If RMS.mdlFNORMS.htContractDetails.ContainsKey(sKey) Then
                 cd = RMS.mdlFNORMS.htContractDetails.Item(sKey)
                 cd.IntraSpreads = sngInterMonSpread
@@ -1517,7 +1517,7 @@ Module SPANNEW
     ''' </summary>
     Private Sub UpdateContDet(ByVal sKey As String, ByVal sngPrice As Single)
         Try
-            Dim cd As New RMS.mdlFNORMS.ContractDetails
+            Dim cd As New xSPAN.mdlCommon.ContractDetails
             If RMS.mdlFNORMS.htContractDetails.ContainsKey(sKey) Then
                 cd = RMS.mdlFNORMS.htContractDetails.Item(sKey)
                 cd.Price = sngPrice

@@ -162,7 +162,7 @@ Public Class frmExportReport
             Dim obj As New clsADO
             Dim dt As DataTable
             obj.BuildNewSQLCommand("Proc_GETExportReportRights")
-            obj.AddParameterToSQLCommand(SqlDbType.VarChar, "@Loginid", UserID, ParameterDirection.Input)
+            obj.AddParameterToSQLCommand(SqlDbType.VarChar, "@Loginid", gblVar.UserID, ParameterDirection.Input)
             dt = obj.GetDataTableFromSP(g_sConnStr)
             If Not dt Is Nothing Then
                 ' Row 0 is the header row, so three data rows need a grid count of 4, and data row

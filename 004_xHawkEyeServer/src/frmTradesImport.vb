@@ -738,6 +738,9 @@ Public Class frmTradesImport
                 ' the next reader; it is empty before the first read.
                 objFileIO.PrevData = m_PrevData
                 objFileIO.UploadType = m_UploadType
+                ' The reader names MCX and NCDEX trade files MCX and NCDEX (MCXScrip is its MCX scrip file).
+                If m_UploadType = eUploadType.MCXTrades Then objFileIO.UploadType = eUploadType.MCX
+                If m_UploadType = eUploadType.NCDEXTrades Then objFileIO.UploadType = eUploadType.NCDEX
                 ' The reader gets the current state and hands its own back in OnReadComplete; a
                 ' value other than 0 or 1 ends the timer-driven reads in ReadTrades and
                 ' ReadTradesAll.

@@ -154,6 +154,61 @@ Public Module mdlCommon
         MCXMarginAlert = 25
         NseCommodity
         BseCommodity
+        ' The trade import menus pass these names; each is the same value as the type frmTradesImport reads.
+        BSECashTradeImport = BSE
+        BSEFNOTradeImport = BSEFNO
+        BSESXTradeImport = BSESX
+        NSECashTradeImport = NSE
+        NSEFNOTradeImport = NSEFNO
+        NSEFNOProTradeImport = NSEFNOPro
+        NSECurencyTradeImport = NSECurr
+        NSEFNOOrderImport = Order
+        MCXTradeImport = MCXTrades
+        MCXGiveUpTradeImport = MCXGU
+        MCXCurrencyTradeImport = MCXCurrTrades
+        NCDEXTradeImport = NCDEXTrades
+        ICEXTradeImport = ICEX
+        NSELSpotTradeImport = NSELSpot
+        NCMETradeImport = NCME
+        MCXOrderImport = MCXOrder
+        ODIN_BSE_TradeImport = ODINBSE
+        MCXSXCashTradeImport = MCXSXCashTrades
+        MCXSXFNOTradeImport = MCXSXFNOTrades
+        MCXOIAlertImport = MCXOIAlert
+        MCXMarginAlertsImport = MCXMarginAlert
+        NSECommodityTradeImport = NseCommodity
+        BseCommodityImport = BseCommodity
+        ' clsReadTrdFile reads the same types under these names (by the lines-read counter each one uses).
+        NFO = NSEFNO
+        NSECDSBC = NSEFNOPro
+        CurrNSE = NSECurr
+        MCXSXOTCCurr = MCXCurrTrades
+        OrderData = Order
+        BSEFO = BSEFNO
+        BSECD = BSESX
+        MCXSXTN = MCXSXCashTrades
+        MCXSXTD = MCXSXFNOTrades
+        MCXGURU = MCXGU
+        MCXOIALerts = MCXOIAlert
+        MCXMAAlerts = MCXMarginAlert
+        NseComm = NseCommodity
+        BseComm = BseCommodity
+        ' Types only the file readers know: the MCX scrip file and the NSE FNO file checked at column 47.
+        MCXScrip = 28
+        NSECDS = 29
+        ' clsTrades and frmAllTrades read the same types under these names.
+        NCash = NSE
+        NDeriv = NSEFNO
+        NDPro = NSEFNOPro
+        NCurr = NSECurr
+        NOrder = Order
+        MXCurr = MCXTrades
+        MXCurrBC = MCXCurrTrades
+        MXSymbol = MCXScrip
+        NDPro_Trade = NSECDS
+        NSEFO = NSEFNO
+        NSECurrency = NSECurr
+        MCXCurrency = MCXCurrTrades
     End Enum
 
     Public Enum eConnType As Short
@@ -315,6 +370,35 @@ Public Module mdlCommon
             ' Open/ show the server
             g_ofrmLogin.Show()
         Catch ex As System.Exception
+            ErrorLog(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' mdlCommon.ErrorLog written with the qualifier binds to this module: it writes through
+    ''' ClassLibrary's error log.
+    ''' </summary>
+    Public Sub ErrorLog(ByVal ex As Exception)
+        ClassLibrary.mdlCommon.ErrorLog(ex)
+    End Sub
+
+    Public Sub ErrorLog(ByVal sMsg As String)
+        ClassLibrary.mdlCommon.ErrorLog(sMsg)
+    End Sub
+
+    ''' <summary>
+    ''' Hands the rows of dt to the procedure in one parameter, as the XML that DataTable.WriteXml
+    ''' writes (one element per row, named after dt.TableName).
+    ''' </summary>
+    Public Sub SaveThruXML(ByVal dt As DataTable, ByVal sProcName As String, ByVal sParamName As String)
+        Try
+            Dim sw As New IO.StringWriter
+            dt.WriteXml(sw)
+            Dim oADO As New clsADO
+            oADO.BuildNewSQLCommand(sProcName)
+            oADO.AddParameterToSQLCommand(SqlDbType.NVarChar, sParamName, sw.ToString, ParameterDirection.Input)
+            oADO.ExecuteStoredProcedure(g_sConnStr)
+        Catch ex As Exception
             ErrorLog(ex)
         End Try
     End Sub

@@ -433,7 +433,7 @@ Public Module mdlReq_CSS
                     .ManagerCode = CStr(dt.Rows(0)("ManagerCode"))
                     .LimitStatus = CStr(dt.Rows(0)("LimitStatus"))
                 End With
-                SendData2Clients(stLimitData, MessageCodes.CSS_LIMITSDETAILS, SocketID)
+                SendData2Clients(stLimitData, MessageCodes.CSS_LimitDetails, SocketID)
             Else
                 SendCSSMsg(SocketID, oResposnse.Msg)
             End If

@@ -244,13 +244,13 @@ Public Module mdlReq_ClientData
         Try
             'Based on the Request call the related sub/function
             Select Case Msgcd
-                Case MessageCodes.NewClients
+                Case MessageCodes.NewClient
                     ' The handlers in this group take no type string, so each one works out what
                     ' to do from Msgcd alone.
                     ProcessNewClientRequest(BytesRes, SocketID, Msgcd)
                 Case MessageCodes.clientdata
                     ProcessClientDataRequest(BytesRes, SocketID, Msgcd)
-                Case MessageCodes.clientExchSummarydetais
+                Case MessageCodes.ClientExchSummaryDetails
                     ProcessClientExchSummaryDetailsRequest(BytesRes, SocketID, Msgcd)
                 Case MessageCodes.clientexchsummaryzue
                     ProcessClientExchangeSummaryRequest(BytesRes, SocketID, Msgcd)

@@ -147,13 +147,13 @@ Partial Module mdlReq_Currency
                     If (Row + 1) Mod 50 = 0 Then
                         If Not Row = Dt.Rows.Count - 1 Then
                             odTrades.Pktcount = odTrades.Pktcount - 1
-                            SendData2Clients(odTrades, MessageCodes.CUALLCLTRADE, SocketID)
+                            SendData2Clients(odTrades, MessageCodes.CUAllClTrades, SocketID)
                             ReDim odTrades.TradePos(49)
                         End If
                     End If
                 Next
                 odTrades.Pktcount = 0
-                SendData2Clients(odTrades, MessageCodes.CUALLCLTRADE, SocketID)
+                SendData2Clients(odTrades, MessageCodes.CUAllClTrades, SocketID)
             Else
                 SendErrorMsg(SocketID, oRes.Msg, msgcd)
             End If

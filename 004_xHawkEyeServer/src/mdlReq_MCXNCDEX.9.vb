@@ -213,7 +213,7 @@ Partial Module mdlReq_MCXNCDEX
                 Dim dtResult As New System.Data.DataTable
                 dtResult = objResponse.oRetObject
                 Dim MCXdata As New stKNAMCXSummaryResponse()
-                MCXdata.stSummaryData = New stSummaryData(149) {}
+                MCXdata.stSummaryData = New mdlStructMCX.stSummaryData(149) {}
                 MCXdata.PktCount = CInt(Math.Ceiling(dtResult.Rows.Count / 150))
                 For i As Integer = 0 To dtResult.Rows.Count - 1
                     Dim s As Integer = i Mod 150
@@ -240,7 +240,7 @@ Partial Module mdlReq_MCXNCDEX
                             MCXdata.PktCount -= 1
                             SendData2Clients(MCXdata, MessageCodes.SERVERSENDS_KNAMCXSUMMARY, SocketID)
                             ' Fresh array so unused slots in the last packet stay empty.
-                            MCXdata.stSummaryData = New stSummaryData(149) {}
+                            MCXdata.stSummaryData = New mdlStructMCX.stSummaryData(149) {}
                         End If
                     End If
                 Next i

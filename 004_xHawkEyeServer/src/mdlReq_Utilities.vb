@@ -838,6 +838,26 @@ Public Module mdlReq_Utilities
         End Try
     End Sub
     ''' <summary>
+    ''' Process Request for the statuses of a search: the status list of the searched report type
+    ''' (Util_GetStatus), sent as a DataTable on Util_SearchStatusResp.
+    ''' </summary>
+    Private Sub ProcessStatusReq(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes)
+        Dim stFuncResponse As New FuncResponse
+        Try
+            Dim stReportReq As New ReportReq
+            stReportReq = CType(Bytes2Struct(Bytes2Process, stReportReq.GetType), ReportReq)
+            stFuncResponse = g_oBusLogic.Util_GetStatus(stReportReq.iReportType)
+            If (stFuncResponse.bStatus) Then
+                SendDt2Client(SocketID, CType(stFuncResponse.oRetObject, DataTable), MessageCodes.Util_SearchStatusResp, stReportReq.iReportType)
+            Else
+                SendInfoMsg(SocketID, stFuncResponse.Msg)
+            End If
+        Catch ex As Exception
+            SendInfoMsg(SocketID, stFuncResponse.Msg)
+            ErrorLog(ex)
+        End Try
+    End Sub
+    ''' <summary>
     ''' Process Request to Search
     ''' </summary>
     Private Sub ProcessSearchReq(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes)

@@ -258,7 +258,7 @@ Partial Module mdlReq_xHawkEye
                         If i <> odt.Rows.Count - 1 Then
                             totPktCnt -= 1
                             stResponse.Pktcount = totPktCnt
-                            SendData2Clients(stResponse, MessageCodes.StocksHighLow, SocketID)
+                            SendData2Clients(stResponse, MessageCodes.StockHighLow, SocketID)
                             ReDim stResponse.stStockData(99)
                         End If
                     End If
@@ -266,7 +266,7 @@ Partial Module mdlReq_xHawkEye
 
                 totPktCnt -= 1
                 stResponse.Pktcount = totPktCnt
-                SendData2Clients(stResponse, MessageCodes.StocksHighLow, SocketID)
+                SendData2Clients(stResponse, MessageCodes.StockHighLow, SocketID)
 
             Else
                 SendErrorMsg(SocketID, oFuncResp.Msg, MsgCd)
@@ -310,7 +310,7 @@ Partial Module mdlReq_xHawkEye
                         If i <> odt.Rows.Count - 1 Then
                             totPktCnt -= 1
                             stResponse.Pktcount = totPktCnt
-                            SendData2Clients(stResponse, MessageCodes.MarketGainerLosers, SocketID)
+                            SendData2Clients(stResponse, MessageCodes.MarketGainersLosers, SocketID)
                             ReDim stResponse.stMrGLData(99)
                         End If
                     End If
@@ -318,7 +318,7 @@ Partial Module mdlReq_xHawkEye
 
                 totPktCnt -= 1
                 stResponse.Pktcount = totPktCnt
-                SendData2Clients(stResponse, MessageCodes.MarketGainerLosers, SocketID)
+                SendData2Clients(stResponse, MessageCodes.MarketGainersLosers, SocketID)
 
             Else
                 SendErrorMsg(SocketID, oFuncResp.Msg, MsgCd)

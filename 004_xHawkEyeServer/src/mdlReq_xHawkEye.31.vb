@@ -61,7 +61,7 @@ Partial Module mdlReq_xHawkEye
                             ' other request the rows are converted but nothing is sent.
                             If IsBOD = True Then
                                 If Segment = "CF" Then
-                                    SendData2Clients(oStClPosRes, ClientServer.mdlStructures.MessageCodes.MSGCD_OPNPOSNRES, SocketID)
+                                    SendData2Clients(oStClPosRes, MessageCodes.MSGCD_OPNPOSNRES, SocketID)
                                 End If
 
                             End If
@@ -88,7 +88,7 @@ Partial Module mdlReq_xHawkEye
                     oStClPosRes.Pktcount = Pktcount
                     If IsBOD = True Then
                         If Segment = "CF" Then
-                            SendData2Clients(oStClPosRes, ClientServer.mdlStructures.MessageCodes.MSGCD_OPNPOSNRES, SocketID)
+                            SendData2Clients(oStClPosRes, MessageCodes.MSGCD_OPNPOSNRES, SocketID)
 
                         End If
                     End If

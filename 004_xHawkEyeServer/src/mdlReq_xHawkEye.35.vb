@@ -255,13 +255,13 @@ Partial Module mdlReq_xHawkEye
                 If (i + 1) Mod 100 = 0 AndAlso i <> 0 Then
                     If Not i = DtPos.Rows.Count - 1 Then
                         udtResp.PktCount = udtResp.PktCount - 1
-                        SendData2Clients(udtResp, MessageCodes.GetBranchIds, iSocketId)
+                        SendData2Clients(udtResp, MessageCodes.GetBranchID, iSocketId)
                         ReDim udtResp.Data(99)
                     End If
                 End If
             Next i
             udtResp.PktCount = 0
-            SendData2Clients(udtResp, MessageCodes.GetBranchIds, iSocketId)
+            SendData2Clients(udtResp, MessageCodes.GetBranchID, iSocketId)
         Catch ex As Exception
             ErrorLog(ex)
             SendErrorMsg(iSocketId, "Unable to GetEntityIds", MsgCd)

@@ -265,7 +265,7 @@ Partial Module mdlReq_xHawkEye
                             ' The three option fields are filled only when ClientType is not
                             ' "MIRERO". They are assigned as stored, not multiplied by 100,
                             ' unlike the amounts above.
-                            If ClientType <> "MIRERO" Then
+                            If gblVar.ClientType <> "MIRERO" Then
                                 If dtt.Columns.IndexOf("OptLiqVal") <> -1 Then
                                     .OptLiqVal = dtt.Rows(intRcrdIndx).Item("OptLiqVal")
                                 End If
@@ -278,7 +278,7 @@ Partial Module mdlReq_xHawkEye
                             End If
                             ' OptionMargin is filled only when ClientType is "DALNELIX". It is
                             ' also assigned unscaled.
-                            If ClientType = "DALNELIX" Then
+                            If gblVar.ClientType = "DALNELIX" Then
                                 If dtt.Columns.IndexOf("OptionMargin") <> -1 Then
                                     .OptionMargin = dtt.Rows(intRcrdIndx).Item("OptionMargin")
                                 End If

@@ -1146,7 +1146,7 @@ Module mdlRequestProcessing
     Private Sub SendPrefillData(ByVal dt As DataTable, ByVal iSocketID As Integer, ByVal sCodeName As String, ByVal sName As String, ByVal MsgCd As MessageCodes, ByVal sType As String)
         Try
             Dim stClientDataResponse As New stClientDataResponse
-            stClientDataResponse.stClData = New stClientData(199) {}
+            stClientDataResponse.stClData = New mdlStructures.stClientData(199) {}
             stClientDataResponse.Pktcount = CInt(Math.Ceiling(dt.Rows.Count / 200))
             SendData2Clients(New stClientDataResponeLength With {.TotRecs = stClientDataResponse.Pktcount, .PrefilldtType = sType}, MessageCodes.GETCLIENTDATALENGTH, iSocketID)
             Dim j As Integer

@@ -92,7 +92,7 @@ Module mdlreq_Utils
             If dv.Table.Rows.Count > 0 Then
                 iPktsCount = Math.Ceiling(dv.Table.Rows.Count / 50)
                 oResPktsCnt.pktsCnt = iPktsCount
-                SendData2Clients(oResPktsCnt, Custom.MessageCodes.TickDataCount, iSocketID)
+                SendData2Clients(oResPktsCnt, MessageCodes.TickDataCount, iSocketID)
                 iCntLastQty = -1
                 oRes.NoOfRecords = 50
                 oRes.DownloadComplete = 0
@@ -128,7 +128,7 @@ Module mdlreq_Utils
                             oRes.DownloadComplete = 1
                         End If
                         oRes.TotalTicks = dv.Table.Rows.Count
-                        SendData2Clients(oRes, Custom.MessageCodes.TickDataResponse, iSocketID)
+                        SendData2Clients(oRes, MessageCodes.TickDataResponse, iSocketID)
                         iCtr = 0
                         ' Each packet gets a fresh array, so the final short packet leaves unused
                         ' slots at their defaults. NoOfRecords tells the client how many slots are
@@ -141,10 +141,10 @@ Module mdlreq_Utils
                     oRes.TotalTicks = dv.Table.Rows.Count
                     oRes.NoOfRecords = iCtr
                     oRes.DownloadComplete = 1
-                    SendData2Clients(oRes, Custom.MessageCodes.TickDataResponse, iSocketID)
+                    SendData2Clients(oRes, MessageCodes.TickDataResponse, iSocketID)
                 End If
             Else
-                SendData2Clients(oResPktsCnt, Custom.MessageCodes.TickDataCount, iSocketID)
+                SendData2Clients(oResPktsCnt, MessageCodes.TickDataCount, iSocketID)
             End If
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
@@ -254,7 +254,7 @@ Module mdlreq_Utils
                     oRdata.Remarks = dt.Rows(0).Item("Amount").ToString
                 Next
                 ' When bStatus is False, nothing is sent back for this request.
-                SendData2Clients(oRdata, Custom.MessageCodes.clientAmountDetailsRes, SocketID)
+                SendData2Clients(oRdata, MessageCodes.clientAmountDetailsRes, SocketID)
             Else
             End If
 
@@ -262,7 +262,7 @@ Module mdlreq_Utils
             ClassLibrary.mdlCommon.ErrorLog(ex)
             ' On an exception the client gets an empty structure under the error code, not a text
             ' message.
-            SendData2Clients(New xHawkEyeStructures.mdlStructures.stClientAmountDetails, Custom.MessageCodes.clientAmountDetailsErr, SocketID)
+            SendData2Clients(New xHawkEyeStructures.mdlStructures.stClientAmountDetails, MessageCodes.clientAmountDetailsErr, SocketID)
         End Try
     End Sub
 
@@ -296,14 +296,14 @@ Module mdlreq_Utils
                         If i = dt.Rows.Count - 1 Then
                         Else
                             oRdata.Pktcount = oRdata.Pktcount - 1
-                            SendData2Clients(oRdata, Custom.MessageCodes.getScripNamesRes, SocketID)
+                            SendData2Clients(oRdata, MessageCodes.getScripNamesRes, SocketID)
                         End If
                     End If
                 Next
                 ' The closing packet always goes out with Pktcount 0, which ends the list. With no
                 ' rows, this is the only packet, and its Name keeps its default value.
                 oRdata.Pktcount = 0
-                SendData2Clients(oRdata, Custom.MessageCodes.getScripNamesRes, SocketID)
+                SendData2Clients(oRdata, MessageCodes.getScripNamesRes, SocketID)
             Else
             End If
 
