@@ -770,8 +770,8 @@ Public Module mdlCommon
         End Try
     End Sub
 
-    Public Sub UpdateGrid(ByVal SocketId As Integer, ByVal Message As String, ByVal UserId As String, _
-                          ByVal IPAdd As String, Optional ByVal VerNo As String = "")
+    Public Sub UpdateGrid(ByVal SocketId As Integer, ByVal Message As String, Optional ByVal UserId As String = "", _
+                          Optional ByVal IPAdd As String = "", Optional ByVal VerNo As String = "")
         Try
 
 

@@ -542,6 +542,40 @@ Public Class clsCTCLStructures
         End Property
     End Structure
 
+    ''' <summary>
+    ''' One CTCL user ID and its segment.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure stUserData
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Private _Userid() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Private _Segment() As Byte
+        Public Property Userid() As String
+            Get
+                Return Byte2String(_Userid)
+            End Get
+            Set(ByVal value As String)
+                _Userid = System.Text.Encoding.ASCII.GetBytes(value.PadRight(11).Remove(10))
+            End Set
+        End Property
+        Public Property Segment() As String
+            Get
+                Return Byte2String(_Segment)
+            End Get
+            Set(ByVal value As String)
+                _Segment = System.Text.Encoding.ASCII.GetBytes(value.PadRight(11).Remove(10))
+            End Set
+        End Property
+    End Structure
+
+    ''' <summary>
+    ''' Up to 5 CTCL user IDs per packet; SendComplete is 1 on the last.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure stCTCLUserIDResponse
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Public Userdata() As stUserData
+        Public SendComplete As Byte
+    End Structure
+
     <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
     Public Structure stUpdateCTCLReq
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=50)> Public DisplayUpdateData() As stUpdateCTCLData

@@ -968,4 +968,17 @@ Public Class clsDashBoardStructures
 
     End Structure
 
+    ''' <summary>
+    ''' The client's dashboard form names the client reports it asks for in stClientRequest.iReport;
+    ''' the data layer reads the same values (ClsDashBoard.getClientData: 2 HL, 3 CO, 4 BN, 5 PL).
+    ''' </summary>
+    Public Class frmDashBoard
+        Public Enum eDBClientReport
+            HL = 2
+            CO = 3
+            BN = 4
+            PL = 5
+        End Enum
+    End Class
+
 End Class

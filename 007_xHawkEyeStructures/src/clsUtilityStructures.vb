@@ -504,4 +504,20 @@ Public Class clsUtilityStructures
         Public isLastPacket As Byte
         Public IsHo As Byte
     End Structure
+
+    ''' <summary>
+    ''' One field of a utility form and whether it must be filled.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure ReqdFld
+        Public iFld As Integer
+        <MarshalAs(UnmanagedType.U1)> Public IsActive As Boolean
+    End Structure
+
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure ReqdFlds
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=200)> Public ReqdFldDet() As ReqdFld
+        Public isLastPacket As Byte
+        Public iFormtype As Integer
+    End Structure
 End Class

@@ -67,6 +67,9 @@ Public Module mdlStructureSalesMis
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _EntityID() As Byte
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=50)> Private _EntityName() As Byte
         Public TOVer As Long
+        Public Brokerage As Double
+        Public ActLevPer As Single
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _Designation() As Byte
         Public Property EntityID() As String
             Get
                 Return Byte2String(_EntityID)
@@ -83,6 +86,14 @@ Public Module mdlStructureSalesMis
                 _EntityName = System.Text.Encoding.ASCII.GetBytes(value.PadRight(51).Remove(50))
             End Set
         End Property
+        Public Property Designation() As String
+            Get
+                Return Byte2String(_Designation)
+            End Get
+            Set(ByVal value As String)
+                _Designation = System.Text.Encoding.ASCII.GetBytes(value.PadRight(21).Remove(20))
+            End Set
+        End Property
     End Structure
 
     ''' <summary>
@@ -91,6 +102,31 @@ Public Module mdlStructureSalesMis
     <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
     Public Structure BrokGridData
         <MarshalAs(UnmanagedType.ByValArray, SizeConst:=100)> Public Data() As GridData
+        Public PktCount As Integer
+    End Structure
+
+    ''' <summary>
+    ''' One exchange (or segment) name.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure GetExchData
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Private _Exchange() As Byte
+        Public Property Exchange() As String
+            Get
+                Return Byte2String(_Exchange)
+            End Get
+            Set(ByVal value As String)
+                _Exchange = System.Text.Encoding.ASCII.GetBytes(value.PadRight(11).Remove(10))
+            End Set
+        End Property
+    End Structure
+
+    ''' <summary>
+    ''' Up to 10 exchange names per packet; PktCount counts down to 0 on the last.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure GetExchange
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Public stGetExchData() As GetExchData
         Public PktCount As Integer
     End Structure
 End Module

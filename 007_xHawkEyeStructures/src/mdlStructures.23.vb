@@ -3830,6 +3830,24 @@ Partial Public Module mdlStructures
         <Description("")> MSGLISTCLIENTPOSITION = 52507
         <Description("")> MSGINDBROKEAGEPOSTJRNLELGMETRIC = 52508
         <Description("")> MSGCUSTOMREPORTSREQ = 52509
+        ' 004 mdlReq_xHawkEye.31
+        <Description("")> MSGCD_OPNPOSNRES = 52510
+    End Enum
+
+    ''' <summary>
+    ''' Trade request types; the Current ones read the trades of a given date.
+    ''' </summary>
+    Public Enum Trades
+        EquityTradeClientCurrent = 1
+        EquityTradeScripCurrent = 2
+        FnoTradesCurrent = 3
+    End Enum
+
+    ''' <summary>
+    ''' SpanResend: the SPAN file status sent ahead of a report, the code the other reports send it under.
+    ''' </summary>
+    Public Enum Others As UInt16
+        SpanResend = MessageCodes.FileDetails
     End Enum
 
 End Module

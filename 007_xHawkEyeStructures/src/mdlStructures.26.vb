@@ -237,6 +237,10 @@ Partial Public Module mdlStructures
         Public ClientWiseSMgn() As ClientWiseScripMargin
         Public PktCount As Integer
     End Structure
+    ''' <summary>
+    ''' Records per stClientWiseScripMarginResp packet.
+    ''' </summary>
+    Public Const MaxClientWiseSMgnPkt As Integer = stClientWiseScripMarginResp.cNoOfRecs
     <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)> Public Structure stClientWiseUncoveredReportResp
         Public Const cNoOfRecs As Short = 200
         <MarshalAs(UnmanagedType.ByValArray, sizeconst:=cNoOfRecs)> _

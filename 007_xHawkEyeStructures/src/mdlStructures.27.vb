@@ -371,6 +371,10 @@ Partial Public Module mdlStructures
 
         Public PktCount As Integer 'if records are < 100
     End Structure
+    ''' <summary>
+    ''' Records per stLatestSPANResponse packet.
+    ''' </summary>
+    Public Const MaxLatestSPANPkt As Integer = stLatestSPANResponse.cNoOfRecs
 
     <StructLayout(LayoutKind.Sequential, Pack:=2)> _
     Public Structure stNSECurrencyLatestSPANResponse

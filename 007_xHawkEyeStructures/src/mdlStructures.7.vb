@@ -937,6 +937,18 @@ Partial Public Module mdlStructures
                 _ClientType = Encoding.ASCII.GetBytes(value.PadRight(21).Remove(20))
             End Set
         End Property
+        ''' <summary>
+        ''' The loan figure after VarELMNetColl: the server fills it from the SYDETIXLoan column,
+        ''' and it travels in RFLLoan, the field at that place.
+        ''' </summary>
+        Public Property SYDETIXLoan() As Long
+            Get
+                Return RFLLoan
+            End Get
+            Set(ByVal value As Long)
+                RFLLoan = value
+            End Set
+        End Property
 
     End Structure
 

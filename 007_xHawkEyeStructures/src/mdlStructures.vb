@@ -304,7 +304,11 @@ Partial Public Module mdlStructures
         Dim UserRight As Integer
         Dim iBCASTPort As Long
         Dim Product As Int64
-        Dim DateTime As Date
+        ''' <summary>
+        ''' The date travels as an OLE date (8 bytes, as a marshalled Date would): read and written
+        ''' through DateTime below.
+        ''' </summary>
+        Private _DateTime As Double
         Dim isNewVersionRel As Byte
         ''' <summary>
         ''' A Boolean field marshals by default as a 4-byte Win32 BOOL, unlike _Success and
@@ -329,6 +333,14 @@ Partial Public Module mdlStructures
         Dim iAction2Perform As eAction2Perform
         Dim bisHO As Boolean
 
+        Property DateTime As Date
+            Get
+                Return Date.FromOADate(_DateTime)
+            End Get
+            Set(value As Date)
+                _DateTime = value.ToOADate
+            End Set
+        End Property
         Property Success As Boolean
             Get
                 ' Only a byte of exactly 1 reads as True; any other non-zero value from the

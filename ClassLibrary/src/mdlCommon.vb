@@ -100,11 +100,28 @@ Public Module mdlCommon
 #End Region
 
     ''' <summary>
-    ''' The product writes Windows paths; on a system whose separator is "/" they are turned round.
+    ''' The product writes Windows paths; on a system whose separator is "/" they are turned round, and each part takes
+    ''' the case of a file or folder that exists.
     ''' </summary>
     Friend Function FixPath(ByVal sPath As String) As String
         If sPath Is Nothing OrElse IO.Path.DirectorySeparatorChar = "\"c Then Return sPath
-        Return sPath.Replace("\"c, IO.Path.DirectorySeparatorChar)
+        sPath = sPath.Replace("\"c, IO.Path.DirectorySeparatorChar)
+        ' Windows paths ignore case (the code writes both Logs\ and logs\): each part takes the case of one that exists.
+        Dim asParts() As String = sPath.Split(IO.Path.DirectorySeparatorChar)
+        Dim sDone As String = asParts(0)
+        For i As Integer = 1 To asParts.Length - 1
+            Dim sNext As String = sDone & IO.Path.DirectorySeparatorChar & asParts(i)
+            If asParts(i) <> "" AndAlso Directory.Exists(If(sDone = "", "/", sDone)) AndAlso Not File.Exists(sNext) AndAlso Not Directory.Exists(sNext) Then
+                For Each sEntry As String In Directory.GetFileSystemEntries(If(sDone = "", "/", sDone))
+                    If String.Equals(IO.Path.GetFileName(sEntry), asParts(i), StringComparison.OrdinalIgnoreCase) Then
+                        sNext = sDone & IO.Path.DirectorySeparatorChar & IO.Path.GetFileName(sEntry)
+                        Exit For
+                    End If
+                Next
+            End If
+            sDone = sNext
+        Next
+        Return sDone
     End Function
 
 #Region "Conversions"

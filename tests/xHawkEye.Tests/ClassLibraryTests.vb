@@ -69,7 +69,9 @@ Public Class ClassLibraryTests
     Public Sub ErrorLogWritesTodaysLog()
         Dim sMark As String = "ClassLibraryTests " & Guid.NewGuid.ToString("N")
         mdlCommon.ErrorLog(New InvalidOperationException(sMark))
-        Dim sLog As String = Path.Combine(Application.StartupPath, "Logs", "ErrLog" & Format(Now, "yyyyMMdd") & ".txt")
+        ' The code names the folder Logs and logs alike: it is found whatever its case.
+        Dim sLogs As String = Directory.GetDirectories(Application.StartupPath).First(Function(d) String.Equals(Path.GetFileName(d), "Logs", StringComparison.OrdinalIgnoreCase))
+        Dim sLog As String = Path.Combine(sLogs, "ErrLog" & Format(Now, "yyyyMMdd") & ".txt")
         Assert.Contains(sMark, File.ReadAllText(sLog))
     End Sub
 

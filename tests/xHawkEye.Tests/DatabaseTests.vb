@@ -56,7 +56,9 @@ Public Class DatabaseTests
     <Fact>
     Public Sub UndefinedProcedureGivesError2812()
         Dim oADO As New clsADO
-        Dim sLog As String = Path.Combine(Application.StartupPath, "Logs", "ErrLog" & Format(Now, "yyyyMMdd") & ".txt")
+        ' The code names the folder Logs and logs alike: it is found whatever its case.
+        Dim sLogs As String = Directory.GetDirectories(Application.StartupPath).First(Function(d) String.Equals(Path.GetFileName(d), "Logs", StringComparison.OrdinalIgnoreCase))
+        Dim sLog As String = Path.Combine(sLogs, "ErrLog" & Format(Now, "yyyyMMdd") & ".txt")
         Dim iBefore As Long = If(File.Exists(sLog), New FileInfo(sLog).Length, 0)
         oADO.BuildNewSQLCommand("Proc_NotInDb")
         Assert.False(oADO.ExecuteStoredProcedure(ConnStr()))

@@ -1,0 +1,169 @@
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Runtime.InteropServices
+Imports xHawkEyeStructures.mdlStructures
+
+''' <summary>
+''' The client program's first steps over a real socket: a short client connects to the server's listener (started through
+''' mdlServer.StartServer, as the server does once its login and licence check are behind it), sends its version, logs in with
+''' the client user of db/040_client_login.sql, downloads the BSE cash scrip master of db/060_client_master.sql, and sends a
+''' request of a menu family. The SQL Server stand-in (stubs/SqlServer) serves the database, as test.sh starts it.
+''' </summary>
+Public Class ServerRequestTests
+    Private Const cTimeOut As Integer = 10000
+    Private Shared ReadOnly m_oLock As New Object
+    Private Shared m_iPort As Integer
+
+    ''' <summary>
+    ''' What the server's start leaves set before it listens: the connection string, the data layer, the console form the
+    ''' listener reads its settings from, and the allowed client version (ServerConfig.cfg "VerNoAllowed").
+    ''' </summary>
+    Private Shared Function ServerPort() As Integer
+        SyncLock m_oLock
+            If m_iPort = 0 Then
+                Dim sConn As String = DatabaseTests.ConnStr()
+                xHawkEyeServer.mdlCommon.g_sConnStr = sConn
+                xHawkEyeServer.mdlCommon.g_oBusLogic.ConnectionString = sConn
+                xHawkEyeServer.mdlCommon.gblVar.VersionAllowed = "1.0.0.1"
+                xHawkEyeServer.mdlCommon.g_oFrmServer = New xHawkEyeServer.frmxHawkEyeServer
+                Dim oProbe As New TcpListener(IPAddress.Loopback, 0)
+                oProbe.Start()
+                Dim iPort As Integer = CType(oProbe.LocalEndpoint, IPEndPoint).Port
+                oProbe.Stop()
+                Assert.True(xHawkEyeServer.mdlServer.StartServer(iPort.ToString))
+                m_iPort = iPort
+            End If
+            Return m_iPort
+        End SyncLock
+    End Function
+
+    Private Shared Sub SendMsg(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes, ByVal DataPayLoad() As Byte)
+        Dim MH As New ClientServer.MSG_HEADER
+        MH.MsgCd = MsgCd
+        MH.MsgLen = DataPayLoad.Length + Marshal.SizeOf(MH)
+        Dim aBytes() As Byte = ClientServer.mdlCommon.AddUp(ClientServer.mdlCommon.Struct2Bytes(MH), DataPayLoad)
+        ns.Write(aBytes, 0, aBytes.Length)
+    End Sub
+
+    Private Shared Function ReadBytes(ByVal ns As NetworkStream, ByVal iCount As Integer) As Byte()
+        Dim aBytes(iCount - 1) As Byte
+        Dim iDone As Integer = 0
+        Do While iDone < iCount
+            Dim iRead As Integer = ns.Read(aBytes, iDone, iCount - iDone)
+            If iRead <= 0 Then Throw New IOException("The server closed the connection")
+            iDone += iRead
+        Loop
+        Return aBytes
+    End Function
+
+    ''' <summary>
+    ''' Reads messages until one with MsgCd arrives and returns its payload; the others (user details, menus, errors of
+    ''' what the database does not hold) are skipped.
+    ''' </summary>
+    Private Shared Function ReadUntil(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes) As Byte()
+        Dim iHdr As Integer = Marshal.SizeOf(GetType(ClientServer.MSG_HEADER))
+        Do
+            Dim stHdr As ClientServer.MSG_HEADER = CType(ClientServer.mdlCommon.Bytes2Struct(ReadBytes(ns, iHdr), GetType(ClientServer.MSG_HEADER)), ClientServer.MSG_HEADER)
+            Dim aPayLoad() As Byte = ReadBytes(ns, stHdr.MsgLen - iHdr)
+            If stHdr.MsgCd = CUShort(MsgCd) Then Return aPayLoad
+        Loop
+    End Function
+
+    Private Shared Function Connect() As TcpClient
+        Dim oClient As New TcpClient
+        oClient.Connect(IPAddress.Loopback, ServerPort())
+        oClient.ReceiveTimeout = cTimeOut
+        ' The version comes first: the server drops every other request of a client whose version it has not seen.
+        SendMsg(oClient.GetStream, MessageCodes.VerNo, Text.Encoding.ASCII.GetBytes("1.0.0.5".PadRight(15, vbNullChar)))
+        Return oClient
+    End Function
+
+    Private Shared Function Login(ByVal ns As NetworkStream, ByVal sPassword As String) As ClientLoginResponse
+        Dim stReq As New ClientLoginRequestNEW
+        stReq.ClientCode = "CLIENT1"
+        stReq.Password = sPassword
+        stReq.LocalIP = "127.0.0.1"
+        stReq.PublicIP = ""
+        stReq.HDSerialNumber = "HD01"
+        stReq.MACAddress = "00-00-00-00-00-01"
+        stReq.MachineID = "TESTPC"
+        SendMsg(ns, MessageCodes.LOGIN_REQUEST, ClientServer.mdlCommon.Struct2Bytes(stReq))
+        Return CType(ClientServer.mdlCommon.Bytes2Struct(ReadUntil(ns, MessageCodes.LOGIN_RESPONSE), GetType(ClientLoginResponse)), ClientLoginResponse)
+    End Function
+
+    <Fact>
+    Public Sub Login_ShippedClientUser_GetsSuccessfulLoginResponse()
+        Using oClient As TcpClient = Connect()
+            Dim stRes As ClientLoginResponse = Login(oClient.GetStream, "CLIENT@123")
+            Assert.True(stRes.Success)
+            Assert.Equal("HO", stRes.BranchID)
+            Assert.True(stRes.bisHO)
+            Assert.Equal("127.0.0.1", stRes.BroadCastIP)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Login_WrongPassword_GetsFailureReplyWithTheReason()
+        Using oClient As TcpClient = Connect()
+            Dim stRes As ClientLoginResponse = Login(oClient.GetStream, "WRONG")
+            Assert.False(stRes.Success)
+            Assert.Equal("Invalid Password", stRes.Message)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MasterDownload_BSECash_SendsSizeThenTheScripsOfTheMaster()
+        Using oClient As TcpClient = Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Assert.True(Login(ns, "CLIENT@123").Success)
+            Dim stReq As New xHawkEyeStructures.Custom.MasterDownloadRequest
+            stReq.Segment = xHawkEyeStructures.Custom.ExchSegment.BSE
+            SendMsg(ns, MessageCodes.REQ_MASTER_DATA_DOWNLOAD, ClientServer.mdlCommon.Struct2Bytes(stReq))
+
+            Dim stSize As xHawkEyeStructures.Custom.MasterDownloadResponseSize = CType(ClientServer.mdlCommon.Bytes2Struct(ReadUntil(ns, MessageCodes.MASTER_FILE_SIZE_RESPONSE), GetType(xHawkEyeStructures.Custom.MasterDownloadResponseSize)), xHawkEyeStructures.Custom.MasterDownloadResponseSize)
+            Assert.Equal(xHawkEyeStructures.Custom.ExchSegment.BSE, stSize.Segment)
+            ' The size message carries the row count less one: db/060_client_master.sql lists three BSE cash scrips.
+            Assert.Equal(2, stSize.RecdSize)
+
+            Dim stRes As xHawkEyeStructures.Custom.MasterDownloadResponse = CType(ClientServer.mdlCommon.Bytes2Struct(ReadUntil(ns, MessageCodes.MASTER_FILE_RESPONSE_CASH), GetType(xHawkEyeStructures.Custom.MasterDownloadResponse)), xHawkEyeStructures.Custom.MasterDownloadResponse)
+            Assert.Equal(xHawkEyeStructures.Custom.ExchSegment.BSE, stRes.Segment)
+            Assert.True(stRes.DownloadComplete)
+            Assert.True(stRes.Full)
+            Assert.Equal(CUInt(500209), stRes.scripDetails(0).ScripCode)
+            Assert.Equal("INFY", stRes.scripDetails(0).Symbol)
+            Assert.Equal("DIVIDEND", stRes.scripDetails(0).Purpose)
+            Assert.Equal(CUInt(500325), stRes.scripDetails(1).ScripCode)
+            Assert.Equal("INE002A01018", stRes.scripDetails(1).ISIN)
+            Assert.Equal(CUInt(532540), stRes.scripDetails(2).ScripCode)
+            Assert.Equal(CUInt(0), stRes.scripDetails(3).ScripCode)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A request of the client-data menu (ClBuyTrades), whose dispatcher mdlReq_xHawkEye.ProcessBytesResHawkEye chains:
+    ''' it reaches its handler, which answers with the trades or, with nothing in the database for them, with an error naming
+    ''' the request. A request that reached no handler gets no answer at all.
+    ''' </summary>
+    <Fact>
+    Public Sub ClientDataMenuRequest_ReachesItsHandler()
+        Using oClient As TcpClient = Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Dim stReq As New NetMarginBrWiseRequest
+            stReq.CLCode = "CL001"
+            stReq.BrCode = "HO"
+            stReq.UsrType = ""
+            SendMsg(ns, MessageCodes.ClBuyTrades, ClientServer.mdlCommon.Struct2Bytes(stReq))
+            Dim iHdr As Integer = Marshal.SizeOf(GetType(ClientServer.MSG_HEADER))
+            Do
+                Dim stHdr As ClientServer.MSG_HEADER = CType(ClientServer.mdlCommon.Bytes2Struct(ReadBytes(ns, iHdr), GetType(ClientServer.MSG_HEADER)), ClientServer.MSG_HEADER)
+                Dim aPayLoad() As Byte = ReadBytes(ns, stHdr.MsgLen - iHdr)
+                If stHdr.MsgCd = CUShort(MessageCodes.TradeRes) Then Exit Do
+                If stHdr.MsgCd = CUShort(MessageCodes.Error_Msg) Then
+                    Dim stErr As ErrorMessage = CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ErrorMessage)), ErrorMessage)
+                    Assert.Equal(MessageCodes.ClBuyTrades, stErr.MsgCd)
+                    Exit Do
+                End If
+            Loop
+        End Using
+    End Sub
+End Class
