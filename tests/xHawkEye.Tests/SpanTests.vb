@@ -12,6 +12,7 @@ Imports xSPAN.mdlCommon
 '''   ccDef cc NIFTY: dSpread 10 (base) and 12 for legs 20241226/20250130, somTiers val 5
 '''   phyPf NIFTY p 24100; exposure margin 2 %, additional exposure 1 % (ExposureMargin table)
 ''' </summary>
+<Collection("xSPAN tables")>
 Public Class SpanTests
 
     Private Shared Function RA(ByVal ParamArray a() As Single) As Single()
