@@ -9,7 +9,7 @@ Public Class DatabaseLoginTests
     Public Sub CheckLoginAcceptsTheShippedUserAndRefusesAWrongPassword()
         Dim oDAL As New clsDAL(DatabaseTests.ConnStr())
         ' The login form upper-cases what is typed before the check.
-        Assert.True(oDAL.CheckLogin("ADMIN", "ADMIN@123"))
+        Assert.True(oDAL.CheckLogin("ADMIN", "ADMIN123"))
         Assert.False(oDAL.CheckLogin("ADMIN", "WRONG"))
     End Sub
 End Class
