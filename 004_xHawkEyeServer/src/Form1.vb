@@ -1,19 +1,17 @@
-Imports System.Management
-Imports ClassLibrary.mdlStructure
 Imports ClassLibrary.mdlCommon
 ''' <summary>
-''' Help > System Info DashBoard: the processor load, memory and the free space of the drive the
-''' server runs from, read through WMI every few seconds. Closing the form turns the menu item
+''' Help > System Info DashBoard: the processor load, the memory in use and the free space of the
+''' drive the server runs from, refreshed every few seconds. Closing the form turns the menu item
 ''' back on.
 ''' </summary>
 Public Class Form1
 
-    Private wmiService As WMIService
-    Private buffer As PerfomanceInfo_CPU
+    Private m_pcCPU As PerformanceCounter
 
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Try
-            wmiService = WMIService.GetInstance(Nothing)
+            m_pcCPU = New PerformanceCounter("Processor", "% Processor Time", "_Total")
+            m_pcCPU.NextValue()
             ShowSysInfo()
             tmrRefresh.Enabled = True
         Catch ex As Exception
@@ -27,20 +25,13 @@ Public Class Form1
 
     Private Sub ShowSysInfo()
         Try
-            For Each obj As ManagementObject In wmiService.GetObjects("Select LoadPercentage From Win32_Processor", True)
-                buffer.CPUUsage = Conv2Sng(obj.Properties.Item("LoadPercentage").Value)
-            Next
-            lblCPU.Text = "CPU Usage : " & buffer.CPUUsage & " %"
-            For Each obj As ManagementObject In wmiService.GetObjects("Select TotalVisibleMemorySize, FreePhysicalMemory From Win32_OperatingSystem", False)
-                Dim dTotal As Double = Conv2Dbl(obj.Properties.Item("TotalVisibleMemorySize").Value) / 1024
-                Dim dFree As Double = Conv2Dbl(obj.Properties.Item("FreePhysicalMemory").Value) / 1024
-                lblMemory.Text = "Memory : " & Format(dTotal - dFree, "0") & " MB used of " & Format(dTotal, "0") & " MB"
-            Next
-            Dim sDrive As String = IO.Directory.GetDirectoryRoot(Application.ExecutablePath).Substring(0, 2)
-            For Each obj As ManagementObject In wmiService.GetObjects("Select Size, FreeSpace From Win32_LogicalDisk Where DeviceID = '" & sDrive & "'", False)
-                lblDisk.Text = "Disk " & sDrive & " : " & (Conv2Dbl(obj.Properties.Item("FreeSpace").Value) / 2 ^ 30).ToString("0") & _
-                               " GB free of " & (Conv2Dbl(obj.Properties.Item("Size").Value) / 2 ^ 30).ToString("0") & " GB"
-            Next
+            lblCPU.Text = "CPU Usage : " & Format(m_pcCPU.NextValue(), "0") & " %"
+            Dim oInfo As New Microsoft.VisualBasic.Devices.ComputerInfo
+            Dim dTotal As Double = oInfo.TotalPhysicalMemory / 2 ^ 20
+            lblMemory.Text = "Memory : " & Format(dTotal - oInfo.AvailablePhysicalMemory / 2 ^ 20, "0") & " MB used of " & Format(dTotal, "0") & " MB"
+            Dim oDrive As New IO.DriveInfo(IO.Path.GetPathRoot(Application.ExecutablePath))
+            lblDisk.Text = "Disk " & oDrive.Name & " : " & Format(oDrive.AvailableFreeSpace / 2 ^ 30, "0") & _
+                           " GB free of " & Format(oDrive.TotalSize / 2 ^ 30, "0") & " GB"
         Catch ex As Exception
             ErrorLog(ex)
         End Try

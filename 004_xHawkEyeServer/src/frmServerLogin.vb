@@ -99,6 +99,7 @@ Public Class frmServerLogin
             gblVar.VersionMsg = g_oUserINFO.ReadValue("Msg")
             gblVar.iPort = Conv2Int(g_oUserINFO.ReadValue("Port"))
             gblPref.SendRiskyClients = g_oUserINFO.ReadValue("SendRiskyClients") = "Y"
+            gblPref.SendRiskyClientsComm = g_oUserINFO.ReadValue("SendRiskyClientsComm") = "Y"
             gblPref.SendAlerts2Clients = g_oUserINFO.ReadValue("SendAlerts2Clients") = "Y"
             gblPref.SPANSpreadExist = g_oDAL.isTblExists("SPAN_Spread")
             ' Trading and viewing get the same allowed-segment value.

@@ -59,7 +59,13 @@ Public Class SpanReaderTests
         Dim t As New Thread(AddressOf oRead.StartReadingSpan)
         t.IsBackground = True
         t.Start(Nothing)
-        Assert.True(t.Join(120000), "the SPAN reader did not finish")
+        ' Messages are pumped meanwhile: the reader may Invoke onto windows an earlier test made on this thread.
+        Dim dtEnd As Date = Now.AddSeconds(120)
+        Do While t.IsAlive AndAlso Now < dtEnd
+            System.Windows.Forms.Application.DoEvents()
+            Thread.Sleep(20)
+        Loop
+        Assert.False(t.IsAlive, "the SPAN reader did not finish")
         Directory.Delete(sDir, True)
 
         Dim dt As New DataTable
