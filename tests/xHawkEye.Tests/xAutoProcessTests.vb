@@ -22,6 +22,9 @@ Public Class xAutoProcessTests
             AutoDownloadTestDb.Exec(sConn, "INSERT INTO SpanDownloadFiles (Exch, Seg, SeqNo, FName) VALUES ('SN', 2, 1, @fname)", "@fname", sFile)
 
             ' As the server starts it (004 mdlCommon): an MDI parent, Segment, Seg and the connection.
+            ' The program's UI thread posts WebClient's completion through WinForms, not through the test runner's context.
+            Dim oContext As SynchronizationContext = SynchronizationContext.Current
+            SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
             Dim oMdi As New Form With {.IsMdiContainer = True}
             Dim oAuto As New xAutoProcess.clsAutoProcess
             Dim sDownloaded As String = Nothing
@@ -40,6 +43,7 @@ Public Class xAutoProcessTests
             Finally
                 If oAuto.m_ofrmAutoPRocess IsNot Nothing Then oAuto.m_ofrmAutoPRocess.Close()
                 oMdi.Close()
+                SynchronizationContext.SetSynchronizationContext(oContext)
                 AutoDownloadTestDb.Exec(sConn, "DELETE FROM SpanDownloadFiles WHERE Exch = 'SN' AND FName = @fname", "@fname", sFile)
             End Try
             ' Handed on to the server as StartupPath\SPAN\<file>, with the bytes the server sent.
