@@ -146,7 +146,10 @@ Partial Public Class Engine
     End Sub
 
     Public Sub ExecBatch(ByVal sText As String, ByVal c As Ctx)
-        Dim l = New TSql.Parser(Tokenize(sText)).ParseAll()
+        Dim toks = Tokenize(sText)
+        ' A batch that begins with a procedure's name runs the procedure, as SQL Server does.
+        If toks.Count > 0 AndAlso toks(0).Kind = "w"c AndAlso Not StartWords.Contains(toks(0).Up) AndAlso toks(0).Up <> "WITH" Then toks.Insert(0, New Tok("w"c, "EXEC"))
+        Dim l = New TSql.Parser(toks).ParseAll()
         For Each st In l
             ExecStmt(st, c)
         Next

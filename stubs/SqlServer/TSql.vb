@@ -104,7 +104,7 @@ Public Module TSql
         Return l
     End Function
 
-    Private ReadOnly StartWords As New HashSet(Of String)({"SELECT", "INSERT", "UPDATE", "DELETE", "DECLARE", "SET", "IF", "ELSE", "BEGIN", "END",
+    Friend ReadOnly StartWords As New HashSet(Of String)({"SELECT", "INSERT", "UPDATE", "DELETE", "DECLARE", "SET", "IF", "ELSE", "BEGIN", "END",
         "RETURN", "EXEC", "EXECUTE", "PRINT", "WHILE", "CREATE", "DROP", "TRUNCATE", "ALTER", "RAISERROR", "BREAK", "CONTINUE", "COMMIT", "ROLLBACK"})
 
     ' Splits tokens into statements: IF/ELSE, WHILE, BEGIN...END, BEGIN TRY...END TRY BEGIN CATCH...END CATCH, and plain ones.
@@ -220,7 +220,7 @@ Public Module TSql
                             bGo = True
                         ElseIf sFirst = "UPDATE" AndAlso u = "SET" AndAlso Not bSet Then
                             bSet = True : bGo = True
-                        ElseIf sPrev = "ON" AndAlso (u = "DELETE" OrElse u = "UPDATE") Then
+                        ElseIf sPrev = "ON" AndAlso sFirst <> "SET" AndAlso (u = "DELETE" OrElse u = "UPDATE") Then
                             bGo = True
                         End If
                         If Not bGo Then Exit While

@@ -74,6 +74,18 @@ Partial Public Class Engine
                     ins.AddRange(expr) : ins.Add(New Tok("p"c, ")"))
                     t.InsertRange(k, ins)
                 End If
+            ElseIf u = "ISNULL" AndAlso k + 3 < t.Count AndAlso t(k + 1).IsP("(") Then
+                ' ISNULL takes its first argument's type: after a scalar function returning datetime, ISNULL(dbo.f(x), 0)
+                ' gives 1900-01-01, so the replacement is converted to datetime.
+                Dim iFn = If(t(k + 2).Up = "DBO" AndAlso t(k + 3).IsP("."), k + 4, k + 2)
+                Dim p As ProcDef = Nothing
+                If iFn + 1 < t.Count AndAlso t(iFn).Kind = "w"c AndAlso t(iFn + 1).IsP("(") AndAlso m_dFuncs.TryGetValue(t(iFn).Text, p) AndAlso p.ReturnsDecl.ToLowerInvariant().StartsWith("datetime") Then
+                    Dim e = MatchParen(t, iFn + 1)
+                    If e + 1 < t.Count AndAlso t(e + 1).IsP(",") Then
+                        t.Insert(MatchParen(t, k + 1), New Tok("p"c, ")"))
+                        t.InsertRange(e + 2, {New Tok("w"c, "CONVERT"), New Tok("p"c, "("), New Tok("w"c, "datetime"), New Tok("p"c, ",")})
+                    End If
+                End If
             ElseIf (u = "DATEADD" OrElse u = "DATEDIFF" OrElse u = "DATEPART" OrElse u = "DATENAME") AndAlso k + 2 < t.Count AndAlso t(k + 1).IsP("(") AndAlso t(k + 2).Kind = "w"c Then
                 t(k + 2) = New Tok("s"c, t(k + 2).Text)
             ElseIf u = "OBJECT_ID" AndAlso k + 2 < t.Count AndAlso t(k + 1).IsP("(") AndAlso t(k + 2).Kind = "s"c Then
