@@ -626,6 +626,8 @@ Namespace C1.Win.C1FlexGrid
         End Sub
 
         Public Sub AutoSizeCol(ByVal iCol As Integer, Optional ByVal iExtra As Integer = 0)
+            ' A column the grid does not have is left alone, as AutoSizeCols does with its range.
+            If iCol < 0 OrElse iCol >= m_Cols.Count Then Exit Sub
             ' The longest texts of the column are measured (a few per column, not every row).
             Dim lstTexts As New List(Of KeyValuePair(Of Integer, String))
             For r As Integer = 0 To m_Rows.Count - 1

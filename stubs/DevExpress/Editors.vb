@@ -321,11 +321,19 @@ Namespace DevExpress.XtraEditors.Repository
     End Class
 
     Public Class RepositoryItemCheckEdit
+        Implements ISupportInitialize
         Private m_Owner As CheckBox
         Private WithEvents m_Appearance As New AppearanceObject
 
         Friend Sub New(ByVal owner As CheckBox)
             m_Owner = owner
+        End Sub
+
+        ''' <summary>The designer brackets an editor's settings with these; each setting applies at once.</summary>
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        End Sub
+
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
         End Sub
 
         ''' <summary>The text beside the box.</summary>

@@ -72,7 +72,7 @@ Public Class clsSPANIMPORT
             If mnu Is Nothing OrElse Not mnu.Available Then Continue For
             If mnu.HasDropDownItems Then
                 AddSpanImports(mnu.DropDownItems, lstMenus)
-            ElseIf Not mnu Is m_tsmCallerMenu AndAlso mnu.Enabled AndAlso mnu.Text.Replace("&", "").ToUpper.Contains("SPAN IMPORT") Then
+            ElseIf Not mnu Is m_tsmCallerMenu AndAlso mnu.Enabled AndAlso If(mnu.Text, "").Replace("&", "").ToUpper.Contains("SPAN IMPORT") Then
                 lstMenus.Add(mnu)
             End If
         Next
