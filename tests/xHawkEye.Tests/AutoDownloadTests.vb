@@ -120,6 +120,8 @@ Friend Class LocalHttpServer
         End Try
         Try
             Dim bData() As Byte = Nothing
+            ' No kept-alive connection outlives this server (a later one may get the same port).
+            oCtx.Response.KeepAlive = False
             If Files.TryGetValue(oCtx.Request.Url.AbsolutePath, bData) Then
                 oCtx.Response.ContentType = "application/zip"
                 oCtx.Response.ContentLength64 = bData.Length

@@ -1,4 +1,3 @@
-Imports System.Threading
 
 ''' <summary>
 ''' The server's own SPAN reader (004 clsReadSpan → SPAN.ReadSpanFile) on a small NSE F&amp;O ("SN")
@@ -55,17 +54,9 @@ Public Class SpanReaderTests
         oRead.Segment = "SN"
         oRead.ConStr = ""
         oRead.Seg = xHawkEyeStructures.Custom.ExchSegment.NSEFO
-        ' On its own thread: a failure in the reader ends in a message box, which would hold the run.
-        Dim t As New Thread(AddressOf oRead.StartReadingSpan)
-        t.IsBackground = True
-        t.Start(Nothing)
-        ' Messages are pumped meanwhile: the reader may Invoke onto windows an earlier test made on this thread.
-        Dim dtEnd As Date = Now.AddSeconds(120)
-        Do While t.IsAlive AndAlso Now < dtEnd
-            System.Windows.Forms.Application.DoEvents()
-            Thread.Sleep(20)
-        Loop
-        Assert.False(t.IsAlive, "the SPAN reader did not finish")
+        ' Read on this thread: a reader on a short-lived thread of its own leaves Mono's WinForms bound to that thread,
+        ' and the later tests' windows then never get their async work back.
+        oRead.StartReadingSpan(Nothing)
         Directory.Delete(sDir, True)
 
         Dim dt As New DataTable
