@@ -56,14 +56,18 @@ Public Class DatabaseTests
     <Fact>
     Public Sub UndefinedProcedureGivesError2812()
         Dim oADO As New clsADO
-        ' The code names the folder Logs and logs alike: it is found whatever its case.
-        Dim sLogs As String = Directory.GetDirectories(Application.StartupPath).First(Function(d) String.Equals(Path.GetFileName(d), "Logs", StringComparison.OrdinalIgnoreCase))
-        Dim sLog As String = Path.Combine(sLogs, "ErrLog" & Format(Now, "yyyyMMdd") & ".txt")
-        Dim iBefore As Long = If(File.Exists(sLog), New FileInfo(sLog).Length, 0)
+        Dim iBefore As Integer = ErrLogText().Length
         oADO.BuildNewSQLCommand("Proc_NotInDb")
         Assert.False(oADO.ExecuteStoredProcedure(ConnStr()))
-        Dim sNew As String = File.ReadAllText(sLog).Substring(CInt(iBefore))
+        Dim sNew As String = ErrLogText().Substring(iBefore)
         Assert.Contains("Could not find stored procedure 'Proc_NotInDb'", sNew)
         Assert.Contains("Error Number:2812", sNew)
     End Sub
+
+    ' The code names the folder Logs and logs alike: it is found whatever its case.
+    Private Shared Function ErrLogText() As String
+        Dim sLogs As String = Directory.GetDirectories(Application.StartupPath).FirstOrDefault(Function(d) String.Equals(Path.GetFileName(d), "Logs", StringComparison.OrdinalIgnoreCase))
+        Dim sLog As String = If(sLogs Is Nothing, "", Path.Combine(sLogs, "ErrLog" & Format(Now, "yyyyMMdd") & ".txt"))
+        Return If(File.Exists(sLog), File.ReadAllText(sLog), "")
+    End Function
 End Class
