@@ -106,6 +106,7 @@ Public Module mdlCommon
     Friend Function FixPath(ByVal sPath As String) As String
         If sPath Is Nothing OrElse IO.Path.DirectorySeparatorChar = "\"c Then Return sPath
         sPath = sPath.Replace("\"c, IO.Path.DirectorySeparatorChar)
+        If File.Exists(sPath) OrElse Directory.Exists(sPath) Then Return sPath
         ' Windows paths ignore case (the code writes both Logs\ and logs\): each part takes the case of one that exists.
         Dim asParts() As String = sPath.Split(IO.Path.DirectorySeparatorChar)
         Dim sDone As String = asParts(0)
