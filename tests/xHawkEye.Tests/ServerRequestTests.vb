@@ -18,7 +18,7 @@ Public Class ServerRequestTests
     ''' What the server's start leaves set before it listens: the connection string, the data layer, the console form the
     ''' listener reads its settings from, and the allowed client version (ServerConfig.cfg "VerNoAllowed").
     ''' </summary>
-    Private Shared Function ServerPort() As Integer
+    Friend Shared Function ServerPort() As Integer
         SyncLock m_oLock
             If m_iPort = 0 Then
                 Dim sConn As String = DatabaseTests.ConnStr()
@@ -37,7 +37,7 @@ Public Class ServerRequestTests
         End SyncLock
     End Function
 
-    Private Shared Sub SendMsg(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes, ByVal DataPayLoad() As Byte)
+    Friend Shared Sub SendMsg(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes, ByVal DataPayLoad() As Byte)
         Dim MH As New ClientServer.MSG_HEADER
         MH.MsgCd = MsgCd
         MH.MsgLen = DataPayLoad.Length + Marshal.SizeOf(MH)
@@ -45,7 +45,7 @@ Public Class ServerRequestTests
         ns.Write(aBytes, 0, aBytes.Length)
     End Sub
 
-    Private Shared Function ReadBytes(ByVal ns As NetworkStream, ByVal iCount As Integer) As Byte()
+    Friend Shared Function ReadBytes(ByVal ns As NetworkStream, ByVal iCount As Integer) As Byte()
         Dim aBytes(iCount - 1) As Byte
         Dim iDone As Integer = 0
         Do While iDone < iCount
@@ -60,7 +60,7 @@ Public Class ServerRequestTests
     ''' Reads messages until one with MsgCd arrives and returns its payload; the others (user details, menus, errors of
     ''' what the database does not hold) are skipped.
     ''' </summary>
-    Private Shared Function ReadUntil(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes) As Byte()
+    Friend Shared Function ReadUntil(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes) As Byte()
         Dim iHdr As Integer = Marshal.SizeOf(GetType(ClientServer.MSG_HEADER))
         Do
             Dim stHdr As ClientServer.MSG_HEADER = CType(ClientServer.mdlCommon.Bytes2Struct(ReadBytes(ns, iHdr), GetType(ClientServer.MSG_HEADER)), ClientServer.MSG_HEADER)
@@ -69,7 +69,7 @@ Public Class ServerRequestTests
         Loop
     End Function
 
-    Private Shared Function Connect() As TcpClient
+    Friend Shared Function Connect() As TcpClient
         Dim oClient As New TcpClient
         oClient.Connect(IPAddress.Loopback, ServerPort())
         oClient.ReceiveTimeout = cTimeOut
@@ -78,7 +78,7 @@ Public Class ServerRequestTests
         Return oClient
     End Function
 
-    Private Shared Function Login(ByVal ns As NetworkStream, ByVal sPassword As String) As ClientLoginResponse
+    Friend Shared Function Login(ByVal ns As NetworkStream, ByVal sPassword As String) As ClientLoginResponse
         Dim stReq As New ClientLoginRequestNEW
         stReq.ClientCode = "CLIENT1"
         stReq.Password = sPassword
