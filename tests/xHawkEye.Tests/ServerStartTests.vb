@@ -17,7 +17,7 @@ Public Class ServerStartTests
     ''' <summary>
     ''' Pumps the window messages until fnDone holds; False after cTimeOut.
     ''' </summary>
-    Private Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
+    Friend Shared Function WaitFor(ByVal fnDone As Func(Of Boolean)) As Boolean
         Dim sw As Stopwatch = Stopwatch.StartNew
         Do Until fnDone()
             If sw.ElapsedMilliseconds > cTimeOut Then Return False
@@ -31,13 +31,13 @@ Public Class ServerStartTests
     ''' Answers No to each modal box the start shows (ReleaseNewVersion's " Client Updated successfully"); No, because
     ''' the console's closing question Ends the process on any other answer. The timer ticks inside the box's own loop.
     ''' </summary>
-    Private Shared Sub AnswerModalBoxes(ByVal sender As Object, ByVal e As EventArgs)
+    Friend Shared Sub AnswerModalBoxes(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
             If frm.Modal Then frm.DialogResult = DialogResult.No
         Next
     End Sub
 
-    Private Shared Function MenuItem(ByVal sName As String, Optional ByVal colItems As ToolStripItemCollection = Nothing) As ToolStripItem
+    Friend Shared Function MenuItem(ByVal sName As String, Optional ByVal colItems As ToolStripItemCollection = Nothing) As ToolStripItem
         For Each oItem As ToolStripItem In If(colItems, g_oMDIRiskPert.MainMenuStrip.Items)
             If oItem.Name = sName Then Return oItem
             If TypeOf oItem Is ToolStripMenuItem Then
@@ -48,7 +48,7 @@ Public Class ServerStartTests
         Return Nothing
     End Function
 
-    Private Shared Function ShippedFile(ByVal sRelPath As String) As String
+    Friend Shared Function ShippedFile(ByVal sRelPath As String) As String
         Dim sDir As String = Path.GetDirectoryName(GetType(ServerStartTests).Assembly.Location)
         While sDir IsNot Nothing AndAlso Not File.Exists(Path.Combine(sDir, sRelPath))
             sDir = Path.GetDirectoryName(sDir)
