@@ -2753,7 +2753,16 @@ Public Module mdlCommon
 
     Public Structure stClientDetails1
         Dim LoginID As String
-        Dim LoginTime As Date
+        Private _LoginTime As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property LoginTime As Date
+            Get
+                Return Date.FromOADate(_LoginTime)
+            End Get
+            Set(value As Date)
+                _LoginTime = value.ToOADate
+            End Set
+        End Property
         Dim MachineID As String
     End Structure
 

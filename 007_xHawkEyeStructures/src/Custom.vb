@@ -501,7 +501,16 @@ Public Module Custom
     <StructLayout(LayoutKind.Sequential, Pack:=1)> _
     Public Structure Tick_Data
 
-        Public TickDt As DateTime 'Date
+        Private _TickDt As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property TickDt As Date
+            Get
+                Return Date.FromOADate(_TickDt)
+            End Get
+            Set(value As Date)
+                _TickDt = value.ToOADate
+            End Set
+        End Property
         Public LastRate As UInt32
         Public LastQty As UInt32
         Public LastTime As UInt32 'Time

@@ -1961,7 +1961,16 @@ Public Class clsScripMaster
     Public Structure ContDesc
         Public Symbol As String
         Public InstType As mdlStructures.eInstType
-        Public Expiry As Date
+        Private _Expiry As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property Expiry As Date
+            Get
+                Return Date.FromOADate(_Expiry)
+            End Get
+            Set(value As Date)
+                _Expiry = value.ToOADate
+            End Set
+        End Property
         Public StrikePrice As Single
         Public MktLot As Integer
     End Structure

@@ -456,7 +456,16 @@ Partial Public Module mdlStructures
         ''' By default Date is marshalled as an 8-byte OLE date, a Double day count, not as
         ''' DateTime's internal ticks.
         ''' </summary>
-        Public Time As Date
+        Private _Time As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property Time As Date
+            Get
+                Return Date.FromOADate(_Time)
+            End Get
+            Set(value As Date)
+                _Time = value.ToOADate
+            End Set
+        End Property
         Public SpanHigh As Long
         Public ExpHigh As Long
         Public TotSpanExpHigh As Long

@@ -731,7 +731,16 @@ Public Structure DataRequest
         Public IndexValue As Double
         Public NoOfDownMove As Int64
         Public NoOfUpMove As Int64
-        Public tTime As Date
+        Private _tTime As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property tTime As Date
+            Get
+                Return Date.FromOADate(_tTime)
+            End Get
+            Set(value As Date)
+                _tTime = value.ToOADate
+            End Set
+        End Property
         Public Change As Double
         Public PChange As Double
     End Structure

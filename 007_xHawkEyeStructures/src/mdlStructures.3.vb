@@ -167,7 +167,16 @@ Partial Public Module mdlStructures
             End Set
         End Property
 
-        Public dt As Date
+        Private _dt As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property dt As Date
+            Get
+                Return Date.FromOADate(_dt)
+            End Get
+            Set(value As Date)
+                _dt = value.ToOADate
+            End Set
+        End Property
 
     End Structure
 #End Region

@@ -515,7 +515,16 @@ Public Structure MarginShortFall_Data
             End Set
         End Property
         Public Type As Integer
-        Public Datadt As Date
+        Private _Datadt As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property Datadt As Date
+            Get
+                Return Date.FromOADate(_Datadt)
+            End Get
+            Set(value As Date)
+                _Datadt = value.ToOADate
+            End Set
+        End Property
     End Structure
 
     <System.Runtime.InteropServices.StructLayout(System.Runtime.InteropServices.LayoutKind.Sequential, Charset:=System.Runtime.InteropServices.CharSet.Ansi, Pack:=2)> _

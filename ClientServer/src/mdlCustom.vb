@@ -42,7 +42,16 @@ Public Module mdlCustom
     ''' </summary>
     Public Structure FileDet
         Public Version As String
-        Public ModfDate As Date
+        Private _ModfDate As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property ModfDate As Date
+            Get
+                Return Date.FromOADate(_ModfDate)
+            End Get
+            Set(value As Date)
+                _ModfDate = value.ToOADate
+            End Set
+        End Property
     End Structure
 
     Public Enum eOSBit

@@ -189,6 +189,22 @@ Public Class ClientServerTests
         Return lst
     End Function
 
+    ''' <summary>
+    ''' Mono marshals no Date field: each wire structure with a date carries it as an OLE date, kept across the round trip.
+    ''' </summary>
+    <Fact>
+    Public Sub Bytes2Struct_Struct2Bytes_KeepsDates()
+        Dim dtWhen As New Date(2026, 12, 14, 10, 30, 15)
+        For Each oCase In {Tuple.Create(GetType(TradesRequest), "Datadt"), Tuple.Create(GetType(stdailyalertsdata), "dt"), Tuple.Create(GetType(xHawkEyeStructures.clsScripMaster.ContDesc), "Expiry"), Tuple.Create(GetType(xHawkEyeStructures.Custom.Tick_Data), "TickDt"),
+                           Tuple.Create(GetType(xHawkEyeStructures.MCastTransmit.CashNSE_Trans.CashNSE_52WeekDetails), "Low52WkOn"), Tuple.Create(GetType(stGlobeMaxMgnUtiRes), "Time"),
+                           Tuple.Create(GetType(IndicesData), "tTime"), Tuple.Create(GetType(xHawkEyeServer.mdlCommon.stClientDetails1), "LoginTime"), Tuple.Create(GetType(FileDet), "ModfDate")}
+            Dim oStruct As ValueType = CType(Activator.CreateInstance(oCase.Item1), ValueType)
+            oCase.Item1.GetProperty(oCase.Item2).SetValue(oStruct, dtWhen)
+            Dim oBack As Object = mdlCommon.Bytes2Struct(mdlCommon.Struct2Bytes(oStruct), oCase.Item1)
+            Assert.Equal(dtWhen, oCase.Item1.GetProperty(oCase.Item2).GetValue(oBack))
+        Next
+    End Sub
+
     <Fact>
     Public Sub FilePackets_RebuildFileFromChunks()
         Dim aData(24999) As Byte

@@ -188,12 +188,48 @@ Public Module CashNSE_Trans
     End Structure
     <StructLayout(LayoutKind.Sequential, Pack:=2)>
     Public Structure CashNSE_52WeekDetails
-        Dim HLDt As DateTime
+        Private _HLDt As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property HLDt As Date
+            Get
+                Return Date.FromOADate(_HLDt)
+            End Get
+            Set(value As Date)
+                _HLDt = value.ToOADate
+            End Set
+        End Property
         Dim High52Wk As UInt32
-        Dim High52WkOn As DateTime
+        Private _High52WkOn As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property High52WkOn As Date
+            Get
+                Return Date.FromOADate(_High52WkOn)
+            End Get
+            Set(value As Date)
+                _High52WkOn = value.ToOADate
+            End Set
+        End Property
         Dim Low52Wk As UInt32
-        Dim Low52WkOn As DateTime
-        Dim Update52WkDt As DateTime
+        Private _Low52WkOn As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property Low52WkOn As Date
+            Get
+                Return Date.FromOADate(_Low52WkOn)
+            End Get
+            Set(value As Date)
+                _Low52WkOn = value.ToOADate
+            End Set
+        End Property
+        Private _Update52WkDt As Double
+        ' The date travels as an OLE date (8 bytes, as a marshalled Date would).
+        Property Update52WkDt As Date
+            Get
+                Return Date.FromOADate(_Update52WkDt)
+            End Get
+            Set(value As Date)
+                _Update52WkDt = value.ToOADate
+            End Set
+        End Property
     End Structure
     Public Structure FnoNSE_OI
         <MarshalAs(UnmanagedType.Struct)>
