@@ -48,3 +48,49 @@ GO
 -- digits only). Rights: every menu tag but 9 (File > Database Process), so one tagged menu stays hidden.
 INSERT INTO dbo.ServerUsers (LoginID, Pwd, UserName, Rights) VALUES ('ADMIN', 'ADMIN123', 'Administrator', '1|2|3|4|5|6|7|8|10|11|12|13|14|15|16|17|18|19|20|21|22|23|24|25|26|27|28|29|30|31|32|33|34|35|36|37|38|39|40|41|42|43|44|45|46|47|48|49|50|51|52|53|54|55|56|57|58|59|60|61|62|63|64|65|66|67|68|69|70|71|72|73|74|75|76|77|78|79|80|81|82|83|84|85|86|87|88|89|90|91|92|93|94|95|96|97|98|99|100|101|102|103|104|105|106|107|108|109|110|111|112|113|114|115|116|117|118|119|120|121|122|123|124|125|126|127|128|129|130|131|132|133|134|135|136|137|138|139|140|141|142|143|144|145|146|147|148|149|150|151|152|153|154|155|156|157|158|159|160|161|162|163|164|165|166|167|168|169|170|171|172|173|174|175|176|177|178|179|180|181|182|183|184|185|186|187|188|189|190')
 GO
+-- requests_main: the entity tree (branches and their clients), the back-office ledger and the users' remarks on clients,
+-- read by the client reports (mdlReq_xHawkEye) and by other families' SQL (clsLimit, frmDisplayData, ClientRemarks).
+IF OBJECT_ID('dbo.EntityMaster') IS NOT NULL DROP TABLE dbo.EntityMaster
+GO
+-- One row per entity of the hierarchy: Depth 0 the head office (ParentId ''), then zones, branches and clients; Lineage the
+-- path of ids from the top ('\HO\BR01\'), BackOfficeLogin the logins that see it ('\LOGIN1\LOGIN2\').
+CREATE TABLE dbo.EntityMaster (
+    EntityId varchar(20) NOT NULL PRIMARY KEY,
+    EntityName varchar(100) NULL,
+    ParentId varchar(20) NOT NULL DEFAULT '',
+    BusinessType varchar(10) NULL,
+    Lineage varchar(500) NULL,
+    Depth int NOT NULL DEFAULT 0,
+    BackOfficeLogin varchar(500) NULL
+)
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('HO', 'Head Office', '', 'HO', '\HO\', 0, '\CLIENT1\')
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('BR01', 'Mumbai Branch', 'HO', 'BRANCH', '\HO\BR01\', 1, '\CLIENT1\')
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('BR02', 'Delhi Branch', 'HO', 'BRANCH', '\HO\BR02\', 1, '\CLIENT1\')
+GO
+IF OBJECT_ID('dbo.Ledger') IS NOT NULL DROP TABLE dbo.Ledger
+GO
+-- The back-office ledger: one row per voucher; DrCr D debit, C credit; Segment EQUITY or COMMODITY, Exchange NSE/BSE/MCX/...
+CREATE TABLE dbo.Ledger (
+    ClientCode varchar(20) NOT NULL,
+    Exchange varchar(10) NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    VoucherDate datetime NULL,
+    Amount float NOT NULL,
+    DrCr char(1) NOT NULL,
+    Narration varchar(200) NULL
+)
+GO
+IF OBJECT_ID('dbo.ClientRemarks') IS NOT NULL DROP TABLE dbo.ClientRemarks
+GO
+-- Remarks a user puts on a client of a segment (clsBusLogic.ClientRemarks, PROC_UpdateRemarks).
+CREATE TABLE dbo.ClientRemarks (
+    ClientCode varchar(20) NOT NULL,
+    Remark varchar(500) NULL,
+    LoginID varchar(20) NULL,
+    Segment varchar(10) NULL,
+    EntryTime datetime NULL
+)
+GO

@@ -1,0 +1,369 @@
+-- The client program's main reports over the socket (004 mdlReq_xHawkEye*.vb through 005 clsBusLogic.N.vb): the tables
+-- only these requests use, then their procedures. Positions, trades, margins and turnover are computed from the core
+-- tables of db/001_tables.sql (trades, client master, BOD positions, scrip masters, SPAN and exposure margins).
+-- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
+
+IF OBJECT_ID('dbo.ContextMenuRights') IS NOT NULL DROP TABLE dbo.ContextMenuRights
+GO
+-- The client's report grids and the context-menu items each offers (Rights, items separated by "|").
+CREATE TABLE dbo.ContextMenuRights (
+    ReportName varchar(100) NOT NULL PRIMARY KEY,
+    Rights varchar(500) NULL
+)
+GO
+INSERT INTO dbo.ContextMenuRights (ReportName, Rights) VALUES ('ClientPosition', 'Trades|Remarks|Ledger')
+GO
+INSERT INTO dbo.ContextMenuRights (ReportName, Rights) VALUES ('TradeBook', 'Remarks')
+GO
+IF OBJECT_ID('dbo.RiskAlerts') IS NOT NULL DROP TABLE dbo.RiskAlerts
+GO
+-- The alert levels the client's users keep (PROC_AmdAlerts): Seg an ExchSegment, percentages of margin use.
+CREATE TABLE dbo.RiskAlerts (
+    Srno int NOT NULL PRIMARY KEY,
+    Alert varchar(100) NULL,
+    Type varchar(100) NULL,
+    BasePerc varchar(20) NULL,
+    IncPerc varchar(20) NULL,
+    EmailPerc varchar(20) NULL,
+    TickerText varchar(500) NULL,
+    PopupText varchar(500) NULL,
+    SoundText varchar(500) NULL,
+    EmailFile varchar(500) NULL,
+    Ticker int NOT NULL DEFAULT 0,
+    Popup int NOT NULL DEFAULT 0,
+    Sound int NOT NULL DEFAULT 0,
+    Email int NOT NULL DEFAULT 0,
+    Seg int NOT NULL DEFAULT 0
+)
+GO
+
+IF OBJECT_ID('dbo.fn_MainSeg') IS NOT NULL DROP FUNCTION dbo.fn_MainSeg
+GO
+-- 1 when a row of segment @Seg (ExchSegment), exchange @Exch and type @ExchType is of the segment a request names: ''
+-- or ALL for every segment, else the ExchSegment number, Exch + ExchType ('NC', 'ND', ...) or the name (NSECASH, FO, ...).
+CREATE FUNCTION dbo.fn_MainSeg (@Segment varchar(20), @Seg int, @Exch varchar(2), @ExchType varchar(2))
+RETURNS int
+AS
+BEGIN
+    IF @Segment IS NULL OR @Segment = '' OR UPPER(@Segment) = 'ALL' RETURN 1
+    IF @Segment = CONVERT(varchar(5), @Seg) OR UPPER(@Segment) = @Exch + '' + @ExchType RETURN 1
+    IF UPPER(@Segment) IN ('CASH', 'CM', 'EQ') AND @ExchType = 'C' RETURN 1
+    IF UPPER(@Segment) IN ('FO', 'FNO', 'F&O', 'DERIVATIVES') AND @ExchType = 'D' RETURN 1
+    IF UPPER(@Segment) IN ('CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
+    IF UPPER(@Segment) IN ('COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
+    IF UPPER(@Segment) = 'NSECASH' AND @Seg = 0 RETURN 1
+    IF UPPER(@Segment) = 'BSECASH' AND @Seg = 1 RETURN 1
+    IF UPPER(@Segment) IN ('NSEFO', 'NSEFNO') AND @Seg = 2 RETURN 1
+    IF UPPER(@Segment) IN ('BSEFO', 'BSEFNO') AND @Seg = 8 RETURN 1
+    IF UPPER(@Segment) = 'MCX' AND @Seg = 4 RETURN 1
+    IF UPPER(@Segment) = 'NCDEX' AND @Seg = 6 RETURN 1
+    RETURN 0
+END
+GO
+IF OBJECT_ID('dbo.vwMainLoginClients') IS NOT NULL DROP VIEW dbo.vwMainLoginClients
+GO
+-- The clients each login of the client program sees: all of them for a head-office login, else its branch's (LoginMaster).
+CREATE VIEW dbo.vwMainLoginClients AS
+SELECT L.LoginID, C.ClientCode FROM dbo.LoginMaster L JOIN dbo.CUSTOMERMASTER C ON L.ISHO = 1 OR C.BranchID = L.BranchID OR C.BranchID = L.LoginID
+GO
+IF OBJECT_ID('dbo.vwMainClients') IS NOT NULL DROP VIEW dbo.vwMainClients
+GO
+-- The client master with its branch's name (EntityMaster) and its ledger balance (credit positive) per segment.
+CREATE VIEW dbo.vwMainClients AS
+SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(E.EntityName, ISNULL(C.BranchID, '')) AS BranchName,
+       ISNULL(C.GroupCode, '') AS GroupCode, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(C.DealerCode, '') AS DealerCode,
+       ISNULL(C.SubBrokerCode, '') AS SubBrokerCode, ISNULL(C.ProductCode, 1) AS ProductCode, ISNULL(C.ExposureLimit, 0) AS ExposureLimit,
+       ISNULL(C.MarginLimit, 0) AS MarginLimit,
+       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'), 0) AS LedgerBal,
+       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'COMMODITY'), 0) AS CommLedgerBal
+FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
+GO
+IF OBJECT_ID('dbo.vwMainTrades') IS NOT NULL DROP VIEW dbo.vwMainTrades
+GO
+-- Every trade with the names the trade reports read: Expiry as text ('' for cash), the NSE symbol as ScripCodeNse.
+CREATE VIEW dbo.vwMainTrades AS
+SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(T.BranchID, '') AS BranchID, ISNULL(T.ScripCode, '') AS ScripCode,
+       ISNULL(T.Symbol, '') AS ScripCodeNse, ISNULL(T.Symbol, '') + '' + ISNULL(T.Series, '') AS SymbolSeries, ISNULL(T.Series, '') AS Series,
+       ISNULL(T.InstType, '') AS Inst, T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue,
+       ISNULL(T.OrderNo, '0') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, ISNULL(T.TradeNo, '0') AS TradeNo,
+       ISNULL(T.TerminalID, '0') AS TerminalID, ISNULL(T.DealerID, '') AS DealerID, T.StrikePrice, T.OptionType, T.Expiry AS ExpiryN,
+       CASE WHEN T.Expiry = 0 THEN '' ELSE CONVERT(varchar(20), dbo.ntod(T.Expiry), 120) END AS Expiry,
+       ISNULL(T.TradeTime, T.TradeDate) AS Tradetime, T.TradeDate,
+       CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exchange
+FROM dbo.Trades T
+GO
+IF OBJECT_ID('dbo.vwMainPosnSum') IS NOT NULL DROP VIEW dbo.vwMainPosnSum
+GO
+-- Each client's position per contract: the BOD (ClientPositionDaily) and the day's buys and sells (Trades).
+CREATE VIEW dbo.vwMainPosnSum AS
+SELECT P.ClientCode, P.Seg, P.Exch, P.ExchType, P.ScripCode, MAX(P.Symbol) AS Symbol, MAX(P.Series) AS Series, MAX(P.Inst) AS Inst,
+       P.Expiry, P.StrikePrice, P.OptionType, SUM(P.BOD) AS BOD, SUM(P.BODValue) AS BODValue, SUM(P.BuyQty) AS BuyQty,
+       SUM(P.BuyValue) AS BuyValue, SUM(P.SellQty) AS SellQty, SUM(P.SellValue) AS SellValue, MAX(P.TerminalID) AS TerminalID
+FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS ExchType, ISNULL(ScripCode, '') AS ScripCode,
+             ISNULL(ScripCodeNse, '') AS Symbol, ISNULL(Series, '') AS Series, '' AS Inst, ISNULL(Expiry, 0) AS Expiry,
+             ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, ISNULL(NetQty, 0) AS BOD,
+             ISNULL(NetQty, 0) * ISNULL(Rate, 0) AS BODValue, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty, 0 AS SellValue, '' AS TerminalID
+      FROM dbo.ClientPositionDaily
+      UNION ALL
+      SELECT ClientCode, Seg, Exch, ExchType, ISNULL(ScripCode, ''), ISNULL(Symbol, ''), ISNULL(Series, ''), ISNULL(InstType, ''), Expiry,
+             StrikePrice, OptionType, 0, 0, CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
+             CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, ISNULL(TerminalID, '')
+      FROM dbo.Trades) P
+GROUP BY P.ClientCode, P.Seg, P.Exch, P.ExchType, P.ScripCode, P.Expiry, P.StrikePrice, P.OptionType
+GO
+IF OBJECT_ID('dbo.vwMainPosition') IS NOT NULL DROP VIEW dbo.vwMainPosition
+GO
+-- The positions with the columns the position reports read: averages, net quantity and value at the last rate
+-- (ScripMaster's, else the BOD rate), M2M = sells - buys - BOD value + net x last rate, the client's SPAN and exposure
+-- margin of the underlying (SPANExposureMgn) on derivative rows and the exposure (VaR) rate of ExposureMargin on cash rows.
+CREATE VIEW dbo.vwMainPosition AS
+SELECT P.*, P.BOD + P.BuyQty - P.SellQty AS NetQty, P.BuyQty - P.SellQty AS DayNetQty,
+       CASE WHEN P.BOD = 0 THEN 0 ELSE P.BODValue / P.BOD END AS Rate,
+       CASE WHEN P.BuyQty = 0 THEN 0 ELSE P.BuyValue / P.BuyQty END AS BuyAvgRate,
+       CASE WHEN P.SellQty = 0 THEN 0 ELSE P.SellValue / P.SellQty END AS SellAvgRate,
+       (P.BOD + P.BuyQty - P.SellQty) * P.LastRate AS NetValue,
+       P.SellValue - P.BuyValue - P.BODValue + (P.BOD + P.BuyQty - P.SellQty) * P.LastRate AS M2M,
+       P.SellValue - P.BuyValue + (P.BuyQty - P.SellQty) * P.LastRate AS DayM2M,
+       CASE WHEN P.ExchType = 'C' THEN 0 ELSE ISNULL((SELECT SUM(M.SpanMgn) FROM dbo.SPANExposureMgn M WHERE M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS SPANMgn,
+       CASE WHEN P.ExchType = 'C' THEN ABS(P.BOD + P.BuyQty - P.SellQty) * P.LastRate * ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) / 100
+            ELSE ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.SPANExposureMgn M WHERE M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS ExposureMgn
+FROM (SELECT S.*, C.ClientName, C.BranchID, C.BranchName, C.GroupCode AS Category, C.FamilyCode,
+             CASE S.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE S.Exch END AS Exchange,
+             S.Symbol AS ScripCodeNSE, S.Symbol + '' + S.Series AS SymbolSeries,
+             CASE WHEN S.Expiry = 0 THEN NULL ELSE dbo.ntod(S.Expiry) END AS ExpiryDt,
+             ISNULL(M.MktLot, 1) AS MktLot, ISNULL(D.GrpName, '') AS AZCat,
+             COALESCE(NULLIF(M.LastRate, 0), NULLIF(M.PreviousClose, 0), CASE WHEN S.BOD = 0 THEN NULL ELSE S.BODValue / S.BOD END,
+                      CASE WHEN S.BuyQty + S.SellQty = 0 THEN 0 ELSE (S.BuyValue + S.SellValue) / (S.BuyQty + S.SellQty) END) AS LastRate
+      FROM dbo.vwMainPosnSum S
+      JOIN dbo.vwMainClients C ON C.ClientCode = S.ClientCode
+      LEFT JOIN dbo.ScripMaster M ON M.Exch = S.Exch AND M.ExchType = S.ExchType AND CONVERT(varchar(20), M.ScripCode) = S.ScripCode
+      LEFT JOIN dbo.ScripMasterDetails D ON D.Exch = S.Exch AND D.ExchType = S.ExchType AND CONVERT(varchar(20), D.ScripCode) = S.ScripCode) P
+GO
+
+IF OBJECT_ID('dbo.vwMainPosnReport') IS NOT NULL DROP VIEW dbo.vwMainPosnReport
+GO
+-- The position row of the position reports (ConvertDtSttoStru*, the TM, SLBM, all-segment and commodity position
+-- handlers) under every name they read: booked P&L on the day's squared-off quantity, total margin, liquidation value.
+CREATE VIEW dbo.vwMainPosnReport AS
+SELECT P.BranchID, P.BranchName, P.ClientCode, P.ClientName, P.Category, P.FamilyCode AS Family, P.Seg, P.Exch, P.ExchType, P.Exchange,
+       P.ScripCode, P.ScripCodeNSE, CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END AS ScripCodeBSE, P.ScripCode AS Token,
+       P.SymbolSeries, P.Series, P.Inst, P.Inst AS Instrument, P.ExpiryDt AS Expiry, P.StrikePrice, P.OptionType AS OptType,
+       P.BOD, P.Rate, P.BODValue, P.BuyQty, P.BuyAvgRate, P.BuyValue, P.SellQty, P.SellAvgRate, P.SellValue, P.NetQty, P.DayNetQty,
+       P.LastRate, P.LastRate AS LTP, P.NetValue, P.NetValue AS LiqValue, P.NetValue AS AHCValue, 0 AS HairCut, P.MktLot, P.MktLot AS Multiplier,
+       1 AS PriceDe, 1 AS GeneralDe, 1 AS PDE, 1 AS GND, 1 AS Price_Numerator, 1 AS Price_Denominator, 1 AS General_Numerator, 1 AS General_Denominator,
+       P.AZCat, P.SPANMgn, P.ExposureMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn, P.M2M, P.DayM2M,
+       CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
+       CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdPL,
+       P.M2M - CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdM2M,
+       P.TerminalID, P.TerminalID AS DealerID, 'N' AS offlinestatus
+FROM dbo.vwMainPosition P
+GO
+
+IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
+GO
+-- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.28 ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
+CREATE PROCEDURE dbo.PROC_GetContextMenuRights
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ReportName, Rights FROM dbo.ContextMenuRights WITH (NOLOCK) ORDER BY ReportName
+END
+GO
+IF OBJECT_ID('dbo.PROC_UpdateRemarks') IS NOT NULL DROP PROCEDURE dbo.PROC_UpdateRemarks
+GO
+-- clsBusLogic.31 UpdateRemarks (mdlReq_xHawkEye.31 ProcessUpdateRemarks): adds a remark on a client.
+CREATE PROCEDURE dbo.PROC_UpdateRemarks
+    @ClientCode varchar(20),
+    @Remarks varchar(500),
+    @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO dbo.ClientRemarks (ClientCode, Remark, LoginID, Segment, EntryTime) VALUES (@ClientCode, @Remarks, @LoginID, '', GETDATE())
+END
+GO
+IF OBJECT_ID('dbo.PROC_AmdAlerts') IS NOT NULL DROP PROCEDURE dbo.PROC_AmdAlerts
+GO
+-- clsBusLogic.46 amdAlerts (mdlReq_xHawkEye.46 ProcessAmdAlerts): @amdflag 1 adds, 2 modifies, 3 deletes an alert and
+-- answers a Msg; any other flag (10 IPO, 11 Levis) lists the alerts of segment @Seg.
+CREATE PROCEDURE dbo.PROC_AmdAlerts
+    @Srno int, @Alert varchar(100), @Type varchar(100), @BasePerc varchar(20), @IncPerc varchar(20), @EmailPerc varchar(20),
+    @TickerText varchar(500), @PopupText varchar(500), @SoundText varchar(500), @EmailFile varchar(500),
+    @Ticker int, @Popup int, @Sound int, @Email int, @amdflag int, @Seg int
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @amdflag = 1
+    BEGIN
+        INSERT INTO dbo.RiskAlerts (Srno, Alert, Type, BasePerc, IncPerc, EmailPerc, TickerText, PopupText, SoundText, EmailFile, Ticker, Popup, Sound, Email, Seg)
+        VALUES ((SELECT ISNULL(MAX(Srno), 0) + 1 FROM dbo.RiskAlerts), @Alert, @Type, @BasePerc, @IncPerc, @EmailPerc, @TickerText, @PopupText, @SoundText, @EmailFile, @Ticker, @Popup, @Sound, @Email, @Seg)
+        SELECT 'Alert Added' AS Msg
+        RETURN
+    END
+    IF @amdflag = 2
+    BEGIN
+        UPDATE dbo.RiskAlerts SET Alert = @Alert, Type = @Type, BasePerc = @BasePerc, IncPerc = @IncPerc, EmailPerc = @EmailPerc,
+            TickerText = @TickerText, PopupText = @PopupText, SoundText = @SoundText, EmailFile = @EmailFile,
+            Ticker = @Ticker, Popup = @Popup, Sound = @Sound, Email = @Email WHERE Srno = @Srno
+        SELECT 'Alert Modified' AS Msg
+        RETURN
+    END
+    IF @amdflag = 3
+    BEGIN
+        DELETE FROM dbo.RiskAlerts WHERE Srno = @Srno
+        SELECT 'Alert Deleted' AS Msg
+        RETURN
+    END
+    SELECT Srno, Alert, Type, BasePerc, IncPerc, EmailPerc, TickerText, PopupText, SoundText, EmailFile, Ticker, Popup, Sound, Email, Seg
+    FROM dbo.RiskAlerts WITH (NOLOCK) WHERE Seg = @Seg ORDER BY Srno
+END
+GO
+
+-- ---------------------------------------------------------------- client positions
+IF OBJECT_ID('dbo.PROC_MainPosnRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainPosnRows
+GO
+-- The position rows the position procedures below answer: the clients @LoginID sees (one client when @ClientCode is
+-- given), of segment @Segment (dbo.fn_MainSeg); with @IsBOD 0 only the contracts traded today.
+CREATE PROCEDURE dbo.PROC_MainPosnRows
+    @ClientCode varchar(20),
+    @LoginID varchar(20),
+    @Segment varchar(20),
+    @IsBOD smallint = 1
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport
+    WHERE (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+      AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND (@IsBOD <> 0 OR BuyQty + SellQty > 0)
+    ORDER BY ClientCode, Exch, SymbolSeries, Expiry, StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionBodBseNse') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodBseNse
+GO
+-- clsBusLogic.3 getClientPositionII (mdlReq_xHawkEye.41 ProcessCRTIIRequest, CRTIIReports): the client's NSE and BSE cash positions.
+CREATE PROCEDURE dbo.Proc_ClientPositionBodBseNse @ClientCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, 'CASH', 1
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionBodBseNseforho') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodBseNseforho
+GO
+-- clsBusLogic.4 getClientPositionIIforho (mdlReq_xHawkEye.41 ProcessCRTIIRequestHo): as Proc_ClientPositionBodBseNse.
+CREATE PROCEDURE dbo.Proc_ClientPositionBodBseNseforho @ClientCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.Proc_ClientPositionBodBseNse @ClientCode, @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionMCXComm') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionMCXComm
+GO
+-- clsBusLogic.3 getClientPositionMCXComm (mdlReq_xHawkEye.40 ProcessCRTMCXCommRequest, code 18017): the client's MCX positions.
+CREATE PROCEDURE dbo.Proc_ClientPositionMCXComm @ClientCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, 'MCX', 1
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionNCDEXComm') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionNCDEXComm
+GO
+-- clsBusLogic.3 getClientPositionNCDEXComm (mdlReq_xHawkEye.41 ProcessCRTNCDEXCommRequest, code 18021): the client's NCDEX positions.
+CREATE PROCEDURE dbo.Proc_ClientPositionNCDEXComm @ClientCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, 'NCDEX', 1
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodMCXSXCF
+GO
+-- clsBusLogic.3 getClientPositionCFMCXSX (mdlReq_xHawkEye.40 ProcessCRTMCXSXRequest, code 18039; the intraday dashboard's
+-- real-time request): the client's positions of @Segment.
+CREATE PROCEDURE dbo.Proc_ClientPositionBodMCXSXCF @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionSLBM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionSLBM
+GO
+-- clsBusLogic.2 GetClientPositionSLBM (mdlReq_xHawkEye.31 ProcessClientPositionSLBMRequest): the client's positions of @Segment.
+CREATE PROCEDURE dbo.Proc_ClientPositionSLBM @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, @IsBOD
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionFenlario') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionFenlario
+GO
+-- clsBusLogic.10 GetDtClientPositionData (mdlReq_xHawkEye.47 ProcessClientPositionFenlarioRequest, sent as a table).
+CREATE PROCEDURE dbo.Proc_ClientPositionFenlario @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, @IsBOD
+GO
+IF OBJECT_ID('dbo.Proc_NseCommClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_NseCommClientPosition
+GO
+-- clsBusLogic.2 GetNseCommClientPosition (mdlReq_xHawkEye.30 ProcessNseCommClientPositionDataRequest): NSE commodity
+-- (ExchSegment 17) positions; @Filter names one symbol ('' all).
+CREATE PROCEDURE dbo.Proc_NseCommClientPosition @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20), @Filter varchar(50) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport
+    WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Seg = 17 AND (@Filter = '' OR ScripCodeNSE = @Filter)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (@IsBOD <> 0 OR BuyQty + SellQty > 0)
+    ORDER BY ClientCode, SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.Proc_BseCommClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_BseCommClientPosition
+GO
+-- clsBusLogic.2 GetBseCommClientPosition (mdlReq_xHawkEye.30 ProcessBseCommClientPositionDataRequest): BSE commodity
+-- (ExchSegment 18) positions; @Filter names one symbol ('' all).
+CREATE PROCEDURE dbo.Proc_BseCommClientPosition @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20), @Filter varchar(50) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport
+    WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Seg = 18 AND (@Filter = '' OR ScripCodeNSE = @Filter)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (@IsBOD <> 0 OR BuyQty + SellQty > 0)
+    ORDER BY ClientCode, SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionDataTM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataTM
+GO
+-- clsbuslogic.40 GetCLPosnTMData, GetTMClientPositionData (mdlReq_xHawkEye.37, CLPosnBODTMNew, CLPosnTMBOD): positions of @Segment.
+CREATE PROCEDURE dbo.Proc_ClientPositionDataTM @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionDataCommTM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataCommTM
+GO
+-- clsbuslogic.40 GetTMClientPositionData for commodity segments (mdlReq_xHawkEye.37): as Proc_ClientPositionDataTM.
+CREATE PROCEDURE dbo.Proc_ClientPositionDataCommTM @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.Proc_ClientPositionDataTM @ClientCode, @Segment, @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionDataCurrTM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataCurrTM
+GO
+-- clsbuslogic.40 GetTMClientPositionData for currency segments (mdlReq_xHawkEye.37): as Proc_ClientPositionDataTM.
+CREATE PROCEDURE dbo.Proc_ClientPositionDataCurrTM @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.Proc_ClientPositionDataTM @ClientCode, @Segment, @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_ClientPositionDataAllSegments') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataAllSegments
+GO
+-- clsBusLogic.39 GetClientPositionDataAllSegments (mdlReq_xHawkEye.31, ClientPositionWithBODAllSegments): positions of @Segment.
+CREATE PROCEDURE dbo.Proc_ClientPositionDataAllSegments @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
+GO
+IF OBJECT_ID('dbo.PROC_AllSegmentClientPosn') IS NOT NULL DROP PROCEDURE dbo.PROC_AllSegmentClientPosn
+GO
+-- clsBusLogic.28 GetAllSegClientPosnData (mdlReq_xHawkEye.28 ProcessAllSegClientPosnRequest, AllSegmentClientPosition).
+CREATE PROCEDURE dbo.PROC_AllSegmentClientPosn @LoginID varchar(20), @ClientCode varchar(20), @Segment varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
+GO
+IF OBJECT_ID('dbo.Proc_AllClientPositionBodCF1') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCF1
+GO
+-- clsBusLogic.4 getAllClientPositionCF1 (mdlReq_xHawkEye.30 ProcessAllClientsCRTNewRequest1): every client's positions of @Segment.
+CREATE PROCEDURE dbo.Proc_AllClientPositionBodCF1 @Segment varchar(20), @IsBOD smallint, @LoginID varchar(20), @ClientCode varchar(20) = ''
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, @IsBOD
+GO
+IF OBJECT_ID('dbo.Proc_NBFCAllClientPositionBodCF') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCAllClientPositionBodCF
+GO
+-- clsBusLogic.4 getNBFCAllClientPositionCF (mdlReq_xHawkEye.31 ProcessNBFCAllClientsCRTRequest): as Proc_AllClientPositionBodCF1.
+CREATE PROCEDURE dbo.Proc_NBFCAllClientPositionBodCF @Segment varchar(20), @IsBOD smallint, @LoginID varchar(20), @ClientCode varchar(20) = ''
+AS
+    EXEC dbo.Proc_AllClientPositionBodCF1 @Segment, @IsBOD, @LoginID, @ClientCode
+GO
