@@ -89,8 +89,10 @@ SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(T.BranchID, ''
        ISNULL(T.TerminalID, '0') AS TerminalID, ISNULL(T.DealerID, '') AS DealerID, T.StrikePrice, T.OptionType, T.Expiry AS ExpiryN,
        CASE WHEN T.Expiry = 0 THEN '' ELSE CONVERT(varchar(20), dbo.ntod(T.Expiry), 120) END AS Expiry,
        ISNULL(T.TradeTime, T.TradeDate) AS Tradetime, T.TradeDate,
-       CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exchange
-FROM dbo.Trades T
+       CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exchange,
+       T.Exch + '' + T.ExchType AS Segment, ISNULL(T.TradeTime, T.TradeDate) AS TradedTime, ISNULL(C.ClientName, '') AS ClientName,
+       ISNULL(C.BranchName, '') AS BranchName, ISNULL(C.BranchID, '') AS Branch, ISNULL(C.FamilyCode, '') AS FamilyCode
+FROM dbo.Trades T LEFT JOIN dbo.vwMainClients C ON C.ClientCode = T.ClientCode
 GO
 IF OBJECT_ID('dbo.vwMainPosnSum') IS NOT NULL DROP VIEW dbo.vwMainPosnSum
 GO
@@ -157,6 +159,54 @@ SELECT P.BranchID, P.BranchName, P.ClientCode, P.ClientName, P.Category, P.Famil
        P.M2M - CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdM2M,
        P.TerminalID, P.TerminalID AS DealerID, 'N' AS offlinestatus
 FROM dbo.vwMainPosition P
+GO
+
+IF OBJECT_ID('dbo.vwMainClientSumm') IS NOT NULL DROP VIEW dbo.vwMainClientSumm
+GO
+-- Each client's day in one row, from its positions: buy and sell values, turnover, BOD holding value, M2M by kind
+-- (cash, F&O, currency, commodity), SPAN and exposure margins, and what is left of the ledger after them.
+CREATE VIEW dbo.vwMainClientSumm AS
+SELECT C.ClientCode, C.ClientName, C.BranchID, C.BranchName, C.GroupCode, C.FamilyCode, C.DealerCode, C.SubBrokerCode, C.ProductCode,
+       C.LedgerBal, C.CommLedgerBal, C.ExposureLimit, C.MarginLimit,
+       ISNULL(SUM(P.BuyValue), 0) AS BuyAmt, ISNULL(SUM(P.SellValue), 0) AS SellAmt, ISNULL(SUM(P.BuyValue + P.SellValue), 0) AS TurnOver,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.BuyValue + P.SellValue ELSE 0 END), 0) AS CashTurnOver,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'D' THEN P.BuyValue + P.SellValue ELSE 0 END), 0) AS FNOTurnOver,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.BODValue ELSE 0 END), 0) AS Holding,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.NetValue ELSE 0 END), 0) AS CashValue,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'D' THEN ABS(P.NetValue) ELSE 0 END), 0) AS FNOPosition,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'U' THEN ABS(P.NetValue) ELSE 0 END), 0) AS CURRPosition,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'C' AND P.NetQty < 0 THEN -P.NetValue ELSE 0 END), 0) AS ShortSell,
+       ISNULL(SUM(P.M2M), 0) AS M2M,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.M2M ELSE 0 END), 0) AS CashM2M,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'D' THEN P.M2M ELSE 0 END), 0) AS FNOMTM,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'D' AND P.OptionType <> '' THEN P.M2M ELSE 0 END), 0) AS OptMTM,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'D' AND P.OptionType <> '' THEN P.BuyValue ELSE 0 END), 0) AS OptBuyPrem,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'D' AND P.OptionType <> '' THEN P.SellValue ELSE 0 END), 0) AS OptSellPrem,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'U' THEN P.M2M ELSE 0 END), 0) AS CURRMTM,
+       ISNULL(SUM(CASE WHEN P.ExchType IN ('M', 'X') THEN P.M2M ELSE 0 END), 0) AS CommM2M,
+       ISNULL(SUM(CASE WHEN P.ExchType IN ('M', 'X') THEN P.SPANMgn + P.ExposureMgn ELSE 0 END), 0) AS CommMgn,
+       ISNULL(SUM(P.SPANMgn), 0) AS SPANMgn, ISNULL(SUM(P.ExposureMgn), 0) AS ExposureMgn,
+       ISNULL(SUM(P.SPANMgn + P.ExposureMgn), 0) AS TotalMgn,
+       C.LedgerBal + ISNULL(SUM(P.M2M), 0) - ISNULL(SUM(P.SPANMgn + P.ExposureMgn), 0) AS NetMargin,
+       COUNT(P.ClientCode) AS NoOfScrips
+FROM dbo.vwMainClients C LEFT JOIN dbo.vwMainPosition P ON P.ClientCode = C.ClientCode
+GROUP BY C.ClientCode, C.ClientName, C.BranchID, C.BranchName, C.GroupCode, C.FamilyCode, C.DealerCode, C.SubBrokerCode, C.ProductCode,
+         C.LedgerBal, C.CommLedgerBal, C.ExposureLimit, C.MarginLimit
+GO
+
+IF OBJECT_ID('dbo.vwMainMarginReport') IS NOT NULL DROP VIEW dbo.vwMainMarginReport
+GO
+-- The client summary under the names of the net margin, day-end margin and risk summary reports (mdlReq_xHawkEye.5, .6,
+-- .29): MA (margin account) is the client's group, RM its dealer; A-category value the cash position at the last rate;
+-- PerC the day's M2M loss as a part of the ledger balance (1 with no credit balance).
+CREATE VIEW dbo.vwMainMarginReport AS
+SELECT S.*, S.BranchID AS BranchCode, S.GroupCode AS MACode, S.GroupCode AS MAName, S.DealerCode AS RMName,
+       S.LedgerBal AS LedBal, S.LedgerBal AS Ledger, S.FNOPosition AS FNO, S.CashM2M AS SHORTMTM, S.ShortSell AS Short,
+       S.TotalMgn AS GrossMargin, S.CashValue AS ACat, S.CashValue AS ACatAHC, 0 AS ZCat, 0 AS VCat, 0 AS XCat,
+       0 AS Released, 0 AS ChequesRecd, 0 AS Cheques, S.CashValue AS LiqValue, S.CashValue AS LiquidateValue,
+       CASE WHEN S.NetMargin < 0 THEN -S.NetMargin ELSE 0 END AS Amount,
+       CASE WHEN S.LedgerBal <= 0 THEN 1 ELSE -S.M2M / S.LedgerBal END AS PerC
+FROM dbo.vwMainClientSumm S
 GO
 
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
@@ -366,4 +416,198 @@ GO
 CREATE PROCEDURE dbo.Proc_NBFCAllClientPositionBodCF @Segment varchar(20), @IsBOD smallint, @LoginID varchar(20), @ClientCode varchar(20) = ''
 AS
     EXEC dbo.Proc_AllClientPositionBodCF1 @Segment, @IsBOD, @LoginID, @ClientCode
+GO
+
+-- ---------------------------------------------------------------- trades
+IF OBJECT_ID('dbo.PROC_AllTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesData
+GO
+-- clsBusLogic.6 GetTradesData, GetTradesDataNew (mdlReq_xHawkEye.6 ProcessTradesData: mcReqTradeBoard TB, mcReqTradeNBoard
+-- TN, mcReqTradeDelvBoard TD, mcReqTradeBlkDealBoard BD; mdlReq_xHawkEye.7 ProcessTradesDataNew): the trades of the
+-- clients login @BranchCode sees; @Type TB buys, TN sells, BD block deals (5 crore and more), else all; @scripname one
+-- symbol, @ClientCode one client.
+CREATE PROCEDURE dbo.PROC_AllTradesData
+    @BranchCode varchar(20),
+    @Type varchar(10),
+    @scripname varchar(50) = NULL,
+    @ClientCode varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainTrades
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S') AND (@Type <> 'BD' OR TradeValue >= 50000000)
+      AND (ISNULL(@scripname, '') = '' OR ScripCodeNse = @scripname) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
+    ORDER BY Tradetime, TradeID
+END
+GO
+IF OBJECT_ID('dbo.PROC_SLBMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_SLBMTradesData
+GO
+-- clsBusLogic.7 GetTradesSLBMData (mdlReq_xHawkEye.7 ProcessSLBMTradesData, mcReqSLBMTradeBoard with @Type TL): the
+-- securities lending trades (instrument type SLB) of the clients login @BranchCode sees.
+CREATE PROCEDURE dbo.PROC_SLBMTradesData @BranchCode varchar(20), @Type varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainTrades
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode) AND Inst LIKE 'SLB%'
+    ORDER BY Tradetime, TradeID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CustomerTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerTrades
+GO
+-- clsBusLogic.7 GetCustTradesData (mdlReq_xHawkEye.8 ProcessCustTradesRequest: ClBuyTrades TB, ClSellTrades TN,
+-- ClAllTrades TD, ClBSExposureReq BD): one client's trades, as PROC_AllTradesData.
+CREATE PROCEDURE dbo.PROC_CustomerTrades @ClientCode varchar(20), @BranchCode varchar(20), @Type varchar(10)
+AS
+    EXEC dbo.PROC_AllTradesData @BranchCode, @Type, NULL, @ClientCode
+GO
+IF OBJECT_ID('dbo.PROC_AllDealerTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_AllDealerTradesData
+GO
+-- clsBusLogic.6 GetDealerTradesData (mdlReq_xHawkEye.7 ProcessDealerTradesData, mcReqDealerTradesData): the trades that
+-- no dealer is set on yet (@Filter 0) or all of them (@Filter 1), of the clients login @BranchCode sees.
+CREATE PROCEDURE dbo.PROC_AllDealerTradesData @BranchCode varchar(20), @Filter varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainTrades
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode) AND (@Filter <> '0' OR DealerID = '')
+    ORDER BY Tradetime, TradeID
+END
+GO
+IF OBJECT_ID('dbo.PROC_AllTradesDataUpdate') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataUpdate
+GO
+-- clsBusLogic.7 GetTradesDataUpdate (mdlReq_xHawkEye.7 ProcessDealerTradesUpdateData): sets the dealer of the trades of
+-- order or trade number @OrdTrdNo of segment @Segment.
+CREATE PROCEDURE dbo.PROC_AllTradesDataUpdate @LoginId varchar(20), @OrdTrdNo varchar(30), @DealerId varchar(20), @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE dbo.Trades SET DealerID = @DealerId
+    WHERE (OrderNo = @OrdTrdNo OR TradeNo = @OrdTrdNo) AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+END
+GO
+IF OBJECT_ID('dbo.PROC_AllTradesDataUpdateNew') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataUpdateNew
+GO
+-- clsBusLogic.7 GetTradesDataUpdateNew (mdlReq_xHawkEye.7 ProcessDealerTradesUpdateDataNew): sets the client's dealer.
+CREATE PROCEDURE dbo.PROC_AllTradesDataUpdateNew @ClientCode varchar(20), @DealerId varchar(20), @SalesPerson varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE dbo.CUSTOMERMASTER SET DealerCode = @DealerId WHERE ClientCode = @ClientCode
+    UPDATE dbo.Trades SET DealerID = @DealerId WHERE ClientCode = @ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ClientScripWiseDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientScripWiseDetails
+GO
+-- clsBusLogic.5 GetClientTrades4Scrip (mdlReq_xHawkEye.4 ProcessTradeRequest): one client's trades in one contract
+-- (@SymbolSeries); @PrevLedgerBal gets the client's ledger balance. @Type as in PROC_AllTradesData.
+CREATE PROCEDURE dbo.Proc_ClientScripWiseDetails
+    @ClientCode varchar(20),
+    @SymbolSeries varchar(60),
+    @PrevLedgerBal int OUTPUT,
+    @Type varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT @PrevLedgerBal = LedgerBal FROM dbo.vwMainClients WHERE ClientCode = @ClientCode
+    SELECT * FROM dbo.vwMainTrades
+    WHERE ClientCode = @ClientCode AND (SymbolSeries = @SymbolSeries OR ScripCodeNse = @SymbolSeries)
+      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S')
+    ORDER BY Tradetime, TradeID
+END
+GO
+IF OBJECT_ID('dbo.Proc_ClientScripHistoryWiseDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientScripHistoryWiseDetails
+GO
+-- clsBusLogic.5 GetHistoryClientTrades4Scrip (mdlReq_xHawkEye.4 ProcessTradeRequest): as Proc_ClientScripWiseDetails,
+-- the trades of day @DataDt.
+CREATE PROCEDURE dbo.Proc_ClientScripHistoryWiseDetails
+    @ClientCode varchar(20),
+    @SymbolSeries varchar(60),
+    @PrevLedgerBal int OUTPUT,
+    @Type varchar(10) = '',
+    @DataDt datetime = NULL
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT @PrevLedgerBal = LedgerBal FROM dbo.vwMainClients WHERE ClientCode = @ClientCode
+    SELECT * FROM dbo.vwMainTrades
+    WHERE ClientCode = @ClientCode AND (SymbolSeries = @SymbolSeries OR ScripCodeNse = @SymbolSeries)
+      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S')
+      AND (@DataDt IS NULL OR DATEDIFF(day, TradeDate, @DataDt) = 0)
+    ORDER BY Tradetime, TradeID
+END
+GO
+
+-- ---------------------------------------------------------------- net margin, day-end margin and risk summaries
+IF OBJECT_ID('dbo.Proc_AllClients') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClients
+GO
+-- clsBusLogic.5 GetAllBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginAllBrWiseRequest, code 206): the net margin of
+-- every client login @USERCODE sees.
+CREATE PROCEDURE dbo.Proc_AllClients @USERCODE varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainMarginReport WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @USERCODE)
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_AllClientsRM') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientsRM
+GO
+-- clsBusLogic.5 GetAllBranchNetMargin for an RM login: the clients whose dealer (RM) is @USERCODE, else as Proc_AllClients.
+CREATE PROCEDURE dbo.Proc_AllClientsRM @USERCODE varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainMarginReport
+    WHERE RMName = @USERCODE OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @USERCODE)
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_NetMarginTemp') IS NOT NULL DROP PROCEDURE dbo.Proc_NetMarginTemp
+GO
+-- clsBusLogic.5 GetBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginBrWiseRequest, code 204): the net margin of the
+-- clients of branch @BrCode ('' every branch) that login @UserCode sees.
+CREATE PROCEDURE dbo.Proc_NetMarginTemp @BrCode varchar(20), @UserCode varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainMarginReport
+    WHERE (@BrCode = '' OR BranchID = @BrCode)
+      AND (@UserCode = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @UserCode))
+    ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_NetMarginTempRMNEW') IS NOT NULL DROP PROCEDURE dbo.Proc_NetMarginTempRMNEW
+GO
+-- clsBusLogic.5 GetBranchNetMargin for an RM login: as Proc_NetMarginTemp.
+CREATE PROCEDURE dbo.Proc_NetMarginTempRMNEW @BrCode varchar(20), @UserCode varchar(20) = ''
+AS
+    EXEC dbo.Proc_NetMarginTemp @BrCode, @UserCode
+GO
+IF OBJECT_ID('dbo.Proc_GetSummaryReportNew') IS NOT NULL DROP PROCEDURE dbo.Proc_GetSummaryReportNew
+GO
+-- clsbusLogic.8 GetSummaryReport (mdlReq_xHawkEye.6 ProcessSummaryReport 191, ProcessSummaryReportPer 192): the clients
+-- (of RM @RMCode when given) whose day's M2M loss is @RiskPer (a fraction) of their ledger balance or more.
+CREATE PROCEDURE dbo.Proc_GetSummaryReportNew @RiskPer float, @RMCode varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainMarginReport WHERE PerC >= @RiskPer AND (@RMCode = '' OR RMName = @RMCode OR BranchID = @RMCode)
+    ORDER BY PerC DESC, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetSummaryReportNEWRm') IS NOT NULL DROP PROCEDURE dbo.Proc_GetSummaryReportNEWRm
+GO
+-- clsbusLogic.8 GetSummaryReport for an RM login: as Proc_GetSummaryReportNew.
+CREATE PROCEDURE dbo.Proc_GetSummaryReportNEWRm @RMCode varchar(20), @RiskPer float
+AS
+    EXEC dbo.Proc_GetSummaryReportNew @RiskPer, @RMCode
+GO
+IF OBJECT_ID('dbo.Proc_DayEndReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DayEndReport
+GO
+-- clsBusLogic.31 GetDEMReport (mdlReq_xHawkEye.29 ProcessDayEndMgnReportRequest, DayEndMgnReport): the day-end margin
+-- of every client login @Loginid sees.
+CREATE PROCEDURE dbo.Proc_DayEndReport @Loginid varchar(20)
+AS
+    EXEC dbo.Proc_AllClients @Loginid
 GO
