@@ -51,8 +51,10 @@ BEGIN
     IF UPPER(@Segment) IN ('FO', 'FNO', 'F&O', 'DERIVATIVES') AND @ExchType = 'D' RETURN 1
     IF UPPER(@Segment) IN ('CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
     IF UPPER(@Segment) IN ('COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
-    IF UPPER(@Segment) = 'NSECASH' AND @Seg = 0 RETURN 1
-    IF UPPER(@Segment) = 'BSECASH' AND @Seg = 1 RETURN 1
+    IF UPPER(@Segment) IN ('NSECASH', 'N') AND @Seg = 0 RETURN 1
+    IF UPPER(@Segment) IN ('BSECASH', 'B') AND @Seg = 1 RETURN 1
+    IF UPPER(@Segment) = 'NB' AND @Seg IN (0, 1) RETURN 1
+    IF UPPER(@Segment) IN ('F', 'CFN') AND @ExchType = 'D' RETURN 1
     IF UPPER(@Segment) IN ('NSEFO', 'NSEFNO') AND @Seg = 2 RETURN 1
     IF UPPER(@Segment) IN ('BSEFO', 'BSEFNO') AND @Seg = 8 RETURN 1
     IF UPPER(@Segment) = 'MCX' AND @Seg = 4 RETURN 1
@@ -610,4 +612,163 @@ GO
 CREATE PROCEDURE dbo.Proc_DayEndReport @Loginid varchar(20)
 AS
     EXEC dbo.Proc_AllClients @Loginid
+GO
+
+-- ---------------------------------------------------------------- client and branch summaries, turnover
+IF OBJECT_ID('dbo.PROC_MainClientSummRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainClientSummRows
+GO
+-- Each client's day in segment @Segment (dbo.fn_MainSeg) for the clients login @LoginID sees, of branch @BranchCode and
+-- under entity path @Lineage ('' all): buy and sell values, turnover and its share of all (PerCen), trades, BOD holding,
+-- P&L (M2M), margins, ledger, the cash squared off in the day (Intraday) and taken to delivery. @Level 1 sums them per branch.
+CREATE PROCEDURE dbo.PROC_MainClientSummRows
+    @LoginID varchar(20), @Segment varchar(20), @BranchCode varchar(20) = '', @Lineage varchar(500) = '', @Level int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Total float
+    SELECT @Total = SUM(TradeValue) FROM dbo.vwMainTrades
+    WHERE dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    SELECT C.BranchID AS BranchId, C.BranchName, C.ClientCode, C.ClientName, C.GroupCode, C.FamilyCode, C.DealerCode, C.LedgerBal,
+           SUM(P.BuyValue) AS BuyAmt, SUM(P.SellValue) AS SellAmt, SUM(P.BuyQty) AS BuyQty, SUM(P.SellQty) AS SellQty,
+           SUM(P.BuyValue + P.SellValue) AS TurnOver, SUM(P.BuyValue + P.SellValue) AS TOver,
+           CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(P.BuyValue + P.SellValue) * 100 / @Total END AS PerCen,
+           (SELECT COUNT(*) FROM dbo.vwMainTrades T WHERE T.ClientCode = C.ClientCode AND dbo.fn_MainSeg(@Segment, T.Seg, T.Exch, T.ExchType) = 1) AS TotalTrades,
+           SUM(CASE WHEN P.ExchType = 'C' THEN P.BODValue ELSE 0 END) AS Holding, SUM(P.M2M) AS ProfitLoss, SUM(P.SellValue - P.BuyValue) AS NetAmt,
+           C.LedgerBal + SUM(P.SellValue - P.BuyValue) AS NetLedger, SUM(P.SPANMgn) AS SPAN, SUM(P.ExposureMgn) AS Exposure,
+           SUM(CASE WHEN P.ExchType <> 'C' THEN 0 WHEN P.BuyQty > P.SellQty THEN P.SellQty * P.LastRate ELSE P.BuyQty * P.LastRate END) AS Intraday,
+           SUM(CASE WHEN P.ExchType <> 'C' THEN 0 ELSE ABS(P.BuyQty - P.SellQty) * P.LastRate END) AS Delivery,
+           SUM(CASE WHEN P.Seg <> 0 THEN 0 WHEN P.BuyQty > P.SellQty THEN P.SellQty * P.LastRate ELSE P.BuyQty * P.LastRate END) AS NSEIntraday,
+           SUM(CASE WHEN P.Seg <> 1 THEN 0 WHEN P.BuyQty > P.SellQty THEN P.SellQty * P.LastRate ELSE P.BuyQty * P.LastRate END) AS BSEIntraday,
+           SUM(CASE WHEN P.Seg <> 0 THEN 0 ELSE ABS(P.BuyQty - P.SellQty) * P.LastRate END) AS NSEDelivery,
+           SUM(CASE WHEN P.Seg <> 1 THEN 0 ELSE ABS(P.BuyQty - P.SellQty) * P.LastRate END) AS BSEDelivery
+    INTO #Cl
+    FROM dbo.vwMainClients C JOIN dbo.vwMainPosition P ON P.ClientCode = C.ClientCode LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
+    WHERE dbo.fn_MainSeg(@Segment, P.Seg, P.Exch, P.ExchType) = 1 AND (ISNULL(@BranchCode, '') = '' OR C.BranchID = @BranchCode)
+      AND (ISNULL(@Lineage, '') = '' OR E.Lineage LIKE @Lineage + '%')
+      AND C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY C.BranchID, C.BranchName, C.ClientCode, C.ClientName, C.GroupCode, C.FamilyCode, C.DealerCode, C.LedgerBal
+    IF @Level = 1
+        SELECT BranchId, BranchId AS BranchCode, MAX(BranchName) AS BranchName, SUM(BuyAmt) AS BuyAmt, SUM(SellAmt) AS SellAmt,
+               SUM(BuyQty) AS BuyQty, SUM(SellQty) AS SellQty, SUM(LedgerBal) AS LedgerBal, SUM(Holding) AS Holding,
+               SUM(ProfitLoss) AS ProfitLoss, SUM(NetAmt) AS NetAmt, SUM(TurnOver) AS TurnOver, SUM(TOver) AS TOver, SUM(PerCen) AS PerCen,
+               SUM(NetLedger) AS NetLedger, COUNT(*) AS NoOfClients, SUM(TotalTrades) AS TotalTrades
+        FROM #Cl GROUP BY BranchId ORDER BY BranchId
+    ELSE
+        SELECT L.*, CASE WHEN L.LedgerBal = 0 THEN 0 ELSE L.NetLedger / L.LedgerBal END AS NetSummPerc, S.FNOPosition AS FNOGrossExpo,
+               L.Holding - L.SPAN - L.Exposure AS CoveredUnCovered, L.DealerCode AS RM, L.BranchName AS Region, S.ProductCode AS Product,
+               L.LedgerBal AS ColLedBal, L.Holding AS BenHolding, L.Delivery AS StkInTransit, S.ShortSell, S.M2M AS MTM,
+               S.OptBuyPrem - S.OptSellPrem AS OptionPremium
+        FROM #Cl L JOIN dbo.vwMainClientSumm S ON S.ClientCode = L.ClientCode ORDER BY L.BranchId, L.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_CustTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOver
+GO
+-- clsbusLogic.8 GetCustWiseTOver (mdlReq_xHawkEye.8 ProcessCustTOverRequest: ClBuyTOver, ClSellTOver, ClFNOTOver,
+-- ClCashTOver): each client's turnover in @Segment, its trades and share of the whole; of branch @BranchCode ('' all).
+CREATE PROCEDURE dbo.PROC_CustTOver @LoginID varchar(20), @Segment varchar(20), @StrikePriceOpt smallint = 0, @BranchCode varchar(20) = ''
+AS
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode
+GO
+IF OBJECT_ID('dbo.PROC_CustTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverCommodity
+GO
+-- clsBusLogic.9 GetCustWiseCommTOver (mdlReq_xHawkEye.8 ProcessCustCommTOverRequest): as PROC_CustTOver.
+CREATE PROCEDURE dbo.PROC_CustTOverCommodity @LoginID varchar(20), @Segment varchar(20), @BranchCode varchar(20) = ''
+AS
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode
+GO
+IF OBJECT_ID('dbo.PROC_CustTOverCurrency') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverCurrency
+GO
+-- clsBusLogic.9 GetCustWiseCurrTOver (mdlReq_xHawkEye.8 ProcessCustCurrTOverRequest): as PROC_CustTOver.
+CREATE PROCEDURE dbo.PROC_CustTOverCurrency @LoginID varchar(20), @Segment varchar(20), @StrikePrice smallint = 0, @BranchCode varchar(20) = ''
+AS
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode
+GO
+IF OBJECT_ID('dbo.PROC_GroupWiseTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_GroupWiseTOver
+GO
+-- clsBusLogic.9 GetGrpWiseTOver (mdlReq_xHawkEye.9 ProcessGrpWiseTOver: GrpBuyTOver, GrpSellTOver, GrpFNOTOver,
+-- GrpCashTOver): the turnover of @Segment per branch.
+CREATE PROCEDURE dbo.PROC_GroupWiseTOver @LoginID varchar(20), @Segment varchar(20), @StrikePriceOpt smallint = 0
+AS
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, '', '', 1
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseTOver
+GO
+-- clsBusLogic.9 GetBranchWiseTOver (mdlReq_xHawkEye.9 ProcessBranchWiseTOver): the turnover of @Segment per branch.
+CREATE PROCEDURE dbo.PROC_BranchWiseTOver @LoginID varchar(20), @Segment varchar(20)
+AS
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, '', '', 1
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummary
+GO
+-- clsBusLogic.10 GetBranchWiseSummary (mdlReq_xHawkEye.11 ProcessBrWiseSummaryRequest: BrWiseClSummary, BrWiseFnfSummary):
+-- per branch the day's buys, sells, ledger, P&L and turnover of segment @Segment (exchange @Exch narrows it: N, B, M...).
+CREATE PROCEDURE dbo.PROC_BranchWiseSummary @Segment varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Seg varchar(20)
+    SET @Seg = @Segment
+    IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + @Segment
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, '', '', 1
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetail
+GO
+-- clsBusLogic.12 GetBranchWiseSummaryDetail (mdlReq_xHawkEye.17 ProcessBrWiseSummaryDetailsRequest: BrWiseClSummaryDetails,
+-- BrWiseFNFSummaryDetails): the clients of branch @BranchCode behind one row of PROC_BranchWiseSummary.
+CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetail @Segment varchar(20), @BranchCode varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Seg varchar(20)
+    SET @Seg = @Segment
+    IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + @Segment
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, @BranchCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_EntityWiseBranchSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_EntityWiseBranchSummary
+GO
+-- clsBusLogic.38 GetEntityWiseBranchSummary (mdlReq_xHawkEye.36 ProcessBranchWiseSummaryRequest): per branch under
+-- entity path @Lineage (EntityMaster) the day's summary of segment @Segment.
+CREATE PROCEDURE dbo.PROC_EntityWiseBranchSummary @usERiD varchar(20), @Segment varchar(20), @Lineage varchar(500)
+AS
+    EXEC dbo.PROC_MainClientSummRows @usERiD, @Segment, '', @Lineage, 1
+GO
+IF OBJECT_ID('dbo.PROC_EntityWiseBranchSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_EntityWiseBranchSummaryDetail
+GO
+-- clsBusLogic.38 GetEntityWiseBranchSummary for the last level: the clients of the branches under @Lineage.
+CREATE PROCEDURE dbo.PROC_EntityWiseBranchSummaryDetail @usERiD varchar(20), @Segment varchar(20), @Lineage varchar(500)
+AS
+    EXEC dbo.PROC_MainClientSummRows @usERiD, @Segment, '', @Lineage, 0
+GO
+IF OBJECT_ID('dbo.PROC_CashClientSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CashClientSummary
+GO
+-- clsBusLogic.9 GetClientSummary (mdlReq_xHawkEye.9 ProcessClientSummaryRequest: ClBuyTopTenSummary, ClSellTopTenSummary,
+-- ClFNOSummary, ...; @Segment N, B, NB, F, CFN): each client's day in the segment with its net as a part of its ledger
+-- (NetSummPerc), F&O gross exposure, holding and the stock still to come (delivery bought today).
+CREATE PROCEDURE dbo.PROC_CashClientSummary @Segment varchar(20), @BranchCode varchar(20)
+AS
+    EXEC dbo.PROC_MainClientSummRows @BranchCode, @Segment, '', '', 0
+GO
+IF OBJECT_ID('dbo.PROC_CashClientSummaryJM') IS NOT NULL DROP PROCEDURE dbo.PROC_CashClientSummaryJM
+GO
+-- clsBusLogic.9 GetClientSummary for client type JMF: as PROC_CashClientSummary.
+CREATE PROCEDURE dbo.PROC_CashClientSummaryJM @Segment varchar(20), @BranchCode varchar(20)
+AS
+    EXEC dbo.PROC_CashClientSummary @Segment, @BranchCode
+GO
+IF OBJECT_ID('dbo.PROC_CashClientSummaryUNI') IS NOT NULL DROP PROCEDURE dbo.PROC_CashClientSummaryUNI
+GO
+-- clsBusLogic.9 GetClientSummary for client type UNI: as PROC_CashClientSummary.
+CREATE PROCEDURE dbo.PROC_CashClientSummaryUNI @Segment varchar(20), @BranchCode varchar(20)
+AS
+    EXEC dbo.PROC_CashClientSummary @Segment, @BranchCode
+GO
+IF OBJECT_ID('dbo.PROC_DeliveryIntraday') IS NOT NULL DROP PROCEDURE dbo.PROC_DeliveryIntraday
+GO
+-- clsBusLogic.12 GetDeliveryIntradayTurnoverData (mdlReq_xHawkEye.18, ClientDeliveryVsIntradayTurnover): each client's
+-- cash value squared off in the day (Intraday) and taken to delivery, on NSE and BSE.
+CREATE PROCEDURE dbo.PROC_DeliveryIntraday @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainClientSummRows @LoginID, 'CASH', '', '', 0
 GO
