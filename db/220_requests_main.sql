@@ -115,11 +115,21 @@ FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS 
       FROM dbo.Trades) P
 GROUP BY P.ClientCode, P.Seg, P.Exch, P.ExchType, P.ScripCode, P.Expiry, P.StrikePrice, P.OptionType
 GO
+IF OBJECT_ID('dbo.vwMainClientMgn') IS NOT NULL DROP VIEW dbo.vwMainClientMgn
+GO
+-- The margins xSPAN keeps per client and underlying for each segment (SPANExposureMgn*), with the segment (ExchSegment).
+CREATE VIEW dbo.vwMainClientMgn AS
+SELECT 2 AS Seg, M.* FROM dbo.SPANExposureMgn M
+UNION ALL SELECT 8, B.* FROM dbo.SPANExposureMgnBSE B
+UNION ALL SELECT 4, X.* FROM dbo.SPANExposureMgnMCX X
+UNION ALL SELECT 5, C.* FROM dbo.SPANExposureMgnMCXCurr C
+UNION ALL SELECT 6, N.* FROM dbo.SPANExposureMgnNCDEX N
+GO
 IF OBJECT_ID('dbo.vwMainPosition') IS NOT NULL DROP VIEW dbo.vwMainPosition
 GO
 -- The positions with the columns the position reports read: averages, net quantity and value at the last rate
 -- (ScripMaster's, else the BOD rate), M2M = sells - buys - BOD value + net x last rate, the client's SPAN and exposure
--- margin of the underlying (SPANExposureMgn) on derivative rows and the exposure (VaR) rate of ExposureMargin on cash rows.
+-- margin of the underlying (vwMainClientMgn) on derivative rows and the exposure (VaR) rate of ExposureMargin on cash rows.
 CREATE VIEW dbo.vwMainPosition AS
 SELECT P.*, P.BOD + P.BuyQty - P.SellQty AS NetQty, P.BuyQty - P.SellQty AS DayNetQty,
        CASE WHEN P.BOD = 0 THEN 0 ELSE P.BODValue / P.BOD END AS Rate,
@@ -128,9 +138,9 @@ SELECT P.*, P.BOD + P.BuyQty - P.SellQty AS NetQty, P.BuyQty - P.SellQty AS DayN
        (P.BOD + P.BuyQty - P.SellQty) * P.LastRate AS NetValue,
        P.SellValue - P.BuyValue - P.BODValue + (P.BOD + P.BuyQty - P.SellQty) * P.LastRate AS M2M,
        P.SellValue - P.BuyValue + (P.BuyQty - P.SellQty) * P.LastRate AS DayM2M,
-       CASE WHEN P.ExchType = 'C' THEN 0 ELSE ISNULL((SELECT SUM(M.SpanMgn) FROM dbo.SPANExposureMgn M WHERE M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS SPANMgn,
+       CASE WHEN P.ExchType = 'C' THEN 0 ELSE ISNULL((SELECT SUM(M.SpanMgn) FROM dbo.vwMainClientMgn M WHERE M.Seg = P.Seg AND M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS SPANMgn,
        CASE WHEN P.ExchType = 'C' THEN ABS(P.BOD + P.BuyQty - P.SellQty) * P.LastRate * ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) / 100
-            ELSE ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.SPANExposureMgn M WHERE M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS ExposureMgn
+            ELSE ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.vwMainClientMgn M WHERE M.Seg = P.Seg AND M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS ExposureMgn
 FROM (SELECT S.*, C.ClientName, C.BranchID, C.BranchName, C.GroupCode AS Category, C.FamilyCode,
              CASE S.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE S.Exch END AS Exchange,
              S.Symbol AS ScripCodeNSE, S.Symbol + '' + S.Series AS SymbolSeries,
@@ -771,4 +781,161 @@ GO
 CREATE PROCEDURE dbo.PROC_DeliveryIntraday @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainClientSummRows @LoginID, 'CASH', '', '', 0
+GO
+
+-- ---------------------------------------------------------------- margins
+IF OBJECT_ID('dbo.PROC_LatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_LatestSPAN
+GO
+-- clsBusLogic.15 GetLatestSPAN (mdlReq_xHawkEye.20 ProcessLatestSPAN, code 182): the NSE F&O SPAN file's margins per
+-- contract, per lot, per share and as a percent of the close price; Expiry a D2N time. @Expirydt (D2N, 0 all) picks one
+-- expiry; @Option 1 the options only, 2 the futures only.
+CREATE PROCEDURE dbo.PROC_LatestSPAN @Expirydt int, @Option int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ScripName, DATEDIFF(second, '1980-01-01', S.Expirydt) AS Expiry, S.LotSize, S.ClosePrice AS MktRate,
+           S.SPANMgnPerLot AS SPANMgnByLot, ISNULL(S.ExpMgnPerLot, 0) AS ExpMgnByLot, ISNULL(S.AddExpMgnPerLot, 0) AS AddExpMgnByLot,
+           S.SPANMgnPerLot + ISNULL(S.ExpMgnPerLot, 0) AS TotalMgnByLot,
+           S.SPANMgnPerLot / S.LotSize AS SPANMgnByShare, ISNULL(S.ExpMgnPerLot, 0) / S.LotSize AS ExpMgnByShare,
+           ISNULL(S.AddExpMgnPerLot, 0) / S.LotSize AS AddExpMgnByShare, (S.SPANMgnPerLot + ISNULL(S.ExpMgnPerLot, 0)) / S.LotSize AS TotalMgnByShare,
+           S.SPANMgnPerLot * 100 / (S.LotSize * S.ClosePrice) AS SPANMgnPerc, ISNULL(S.ExpMgnPerLot, 0) * 100 / (S.LotSize * S.ClosePrice) AS ExpMgnPerc,
+           ISNULL(S.AddExpMgnPerLot, 0) * 100 / (S.LotSize * S.ClosePrice) AS AddExpMgnPerc,
+           (S.SPANMgnPerLot + ISNULL(S.ExpMgnPerLot, 0)) * 100 / (S.LotSize * S.ClosePrice) AS TotalMgnPerc,
+           S.SPANMgnPerLot / (S.LotSize * S.ClosePrice) AS MarketMovement
+    FROM dbo.SPAN S
+    WHERE S.LotSize > 0 AND S.ClosePrice > 0 AND (@Expirydt = 0 OR DATEDIFF(second, '1980-01-01', S.Expirydt) = @Expirydt)
+      AND (@Option <> 1 OR S.ScripName LIKE '%CE%' OR S.ScripName LIKE '%PE%') AND (@Option <> 2 OR S.ScripName LIKE '%FUT%')
+    ORDER BY S.ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_LatestSPANBSEFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_LatestSPANBSEFNO
+GO
+-- clsBusLogic.15 GetBSEFNOLatestSPAN (mdlReq_xHawkEye.21 ProcessBSEFNOLatestSPAN, code 19084): as PROC_LatestSPAN from the
+-- BSE F&O SPAN file (SPANBSE) with the BSE exposure rate (ExposureMarginBSE, percent of the contract value).
+CREATE PROCEDURE dbo.PROC_LatestSPANBSEFNO @Expirydt int, @Option int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ScripName, DATEDIFF(second, '1980-01-01', S.Expirydt) AS Expiry, S.LotSize, S.ClosePrice AS MktRate,
+           S.SPANMgnPerLot AS SPANMgnByLot, S.LotSize * S.ClosePrice * ISNULL(X.ExposureMgn, 0) / 100 AS ExpMgnByLot,
+           S.SPANMgnPerLot + S.LotSize * S.ClosePrice * ISNULL(X.ExposureMgn, 0) / 100 AS TotalMgnByLot,
+           S.SPANMgnPerLot / S.LotSize AS SPANMgnByShare, S.ClosePrice * ISNULL(X.ExposureMgn, 0) / 100 AS ExpMgnByShare,
+           S.SPANMgnPerLot / S.LotSize + S.ClosePrice * ISNULL(X.ExposureMgn, 0) / 100 AS TotalMgnByShare,
+           S.SPANMgnPerLot * 100 / (S.LotSize * S.ClosePrice) AS SPANMgnPerc, ISNULL(X.ExposureMgn, 0) AS ExpMgnPerc,
+           S.SPANMgnPerLot * 100 / (S.LotSize * S.ClosePrice) + ISNULL(X.ExposureMgn, 0) AS TotalMgnPerc,
+           S.SPANMgnPerLot / (S.LotSize * S.ClosePrice) AS MarketMovement
+    FROM dbo.SPANBSE S LEFT JOIN dbo.ExposureMarginBSE X ON S.ScripName LIKE X.ScripName + '%'
+    WHERE S.LotSize > 0 AND S.ClosePrice > 0 AND (@Expirydt = 0 OR DATEDIFF(second, '1980-01-01', S.Expirydt) = @Expirydt)
+      AND (@Option <> 1 OR S.ScripName LIKE '%CE%' OR S.ScripName LIKE '%PE%') AND (@Option <> 2 OR S.ScripName LIKE '%FUT%')
+    ORDER BY S.ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientWiseScripMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseScripMargin
+GO
+-- clsBusLogic.14 GetClientWiseScripMargin (mdlReq_xHawkEye.20 ProcessClientWiseScripMarginRequest, code 198): a client's
+-- margins per underlying now and at the start of the day.
+CREATE PROCEDURE dbo.PROC_ClientWiseScripMargin @ClientCode varchar(20), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT M.ClientCode, M.ScripName, M.Seg, M.SpanMgn AS SPANMgn, M.ExposureMgn, ISNULL(M.initspanmgn, 0) AS InitSPANMgn,
+           ISNULL(M.initexpmgn, 0) AS InitExposureMgn
+    FROM dbo.vwMainClientMgn M
+    WHERE M.ClientCode = @ClientCode AND M.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY M.Seg, M.ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_ScripWiseClientMgn') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseClientMgn
+GO
+-- clsBusLogic.14 GetScripClientMargin (mdlReq_xHawkEye.20 ProcessScripClientMarginRequest, codes 183 and 176): the
+-- clients' margins on one underlying; High and Low the larger and smaller of the margin now and at the start of the day.
+CREATE PROCEDURE dbo.PROC_ScripWiseClientMgn @sScripName varchar(50), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT M.ClientCode, C.ClientName, C.BranchID AS Branch, C.LedgerBal AS LedBal, M.SpanMgn AS SPANMgn, M.ExposureMgn,
+           CASE WHEN M.SpanMgn > ISNULL(M.initspanmgn, 0) THEN M.SpanMgn ELSE ISNULL(M.initspanmgn, 0) END AS SPANHigh,
+           CASE WHEN M.SpanMgn < ISNULL(M.initspanmgn, 0) THEN M.SpanMgn ELSE ISNULL(M.initspanmgn, 0) END AS SPANLow,
+           CASE WHEN M.ExposureMgn > ISNULL(M.initexpmgn, 0) THEN M.ExposureMgn ELSE ISNULL(M.initexpmgn, 0) END AS ExposureHigh,
+           CASE WHEN M.ExposureMgn < ISNULL(M.initexpmgn, 0) THEN M.ExposureMgn ELSE ISNULL(M.initexpmgn, 0) END AS ExposureLow,
+           ISNULL(M.initspanmgn, 0) AS BODSpan, ISNULL(M.initexpmgn, 0) AS BODExp
+    FROM dbo.vwMainClientMgn M JOIN dbo.vwMainClients C ON C.ClientCode = M.ClientCode
+    WHERE M.ScripName = @sScripName AND M.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY M.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ScripWiseMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseMargin
+GO
+-- clsBusLogic.14 GetScripMargin (mdlReq_xHawkEye.19 ProcessScripMarginRequest, code 184): the margins per underlying
+-- summed over the clients login @sLoginID sees, with the highest and lowest of a client.
+CREATE PROCEDURE dbo.PROC_ScripWiseMargin @sLoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT M.ScripName, SUM(M.SpanMgn) AS SPANMgn, SUM(M.ExposureMgn) AS ExposureMgn, MAX(M.SpanMgn) AS SPANHigh, MIN(M.SpanMgn) AS SPANLow,
+           MAX(M.ExposureMgn) AS ExposureHigh, MIN(M.ExposureMgn) AS ExposureLow
+    FROM dbo.vwMainClientMgn M
+    WHERE M.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @sLoginID)
+    GROUP BY M.ScripName ORDER BY M.ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientMgnHistory') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientMgnHistory
+GO
+-- clsBusLogic.14 GetClientMarginHistoryData (mdlReq_xHawkEye.20 ProcessClMgnHistoryRequest, code 193): each client's
+-- margins at the start of the day (DataDt the day before, yyyymmdd) and now (DataDt today).
+CREATE PROCEDURE dbo.PROC_ClientMgnHistory @BranchCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT M.ClientCode, SUM(ISNULL(M.initspanmgn, 0)) AS SPANMgn, SUM(ISNULL(M.initexpmgn, 0)) AS ExposureMgn,
+           CONVERT(int, CONVERT(varchar(8), DATEADD(day, -1, GETDATE()), 112)) AS DataDt
+    FROM dbo.vwMainClientMgn M WHERE M.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    GROUP BY M.ClientCode
+    UNION ALL
+    SELECT M.ClientCode, SUM(M.SpanMgn), SUM(M.ExposureMgn), CONVERT(int, CONVERT(varchar(8), GETDATE(), 112))
+    FROM dbo.vwMainClientMgn M WHERE M.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    GROUP BY M.ClientCode
+    ORDER BY 1, 4
+END
+GO
+IF OBJECT_ID('dbo.PROC_LiveMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMargin
+GO
+-- clsBusLogic.6 getLiveMargin (mdlReq_xHawkEye.41 ProcessLiveMarginRequest, LiveMargin): each client's NSE F&O ledger,
+-- M2M, margins, option premiums and the change of its margin since the start of the day.
+CREATE PROCEDURE dbo.PROC_LiveMargin @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.LedgerBal AS LedBalFNO, S.FNOMTM, S.LedgerBal AS LedBalMCX, S.CommM2M AS MCXMTM, S.LedgerBal AS LedBalNCDEX,
+           S.CommM2M AS NCDEXMTM, S.SPANMgn, S.ExposureMgn, S.OptBuyPrem, S.OptSellPrem,
+           S.SPANMgn + S.ExposureMgn - ISNULL((SELECT SUM(ISNULL(M.initspanmgn, 0) + ISNULL(M.initexpmgn, 0)) FROM dbo.vwMainClientMgn M WHERE M.ClientCode = S.ClientCode), 0) AS IncDecTotalMgn
+    FROM dbo.vwMainClientSumm S
+    WHERE S.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND S.NoOfScrips > 0
+    ORDER BY S.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_LiveMarginMCX') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarginMCX
+GO
+-- clsBusLogic.6 getMCXLiveMargin (mdlReq_xHawkEye.41 ProcessMCXLiveMarginRequest): as PROC_LiveMargin (LedBalMCX, MCXMTM).
+CREATE PROCEDURE dbo.PROC_LiveMarginMCX @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_LiveMargin @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_LiveMarginNCDEX') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarginNCDEX
+GO
+-- clsBusLogic.6 getNCDEXLiveMargin (mdlReq_xHawkEye.42 ProcessNCDEXLiveMarginRequest): as PROC_LiveMargin (LedBalNCDEX, NCDEXMTM).
+CREATE PROCEDURE dbo.PROC_LiveMarginNCDEX @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_LiveMargin @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_GetSPANFileName') IS NOT NULL DROP PROCEDURE dbo.PROC_GetSPANFileName
+GO
+-- clsbuslogic.16 GetSPANFileName (mdlReq_xHawkEye.19 ProcessSPANFileDisplay): the SPAN files uploaded for segment
+-- @Segment (UploadFileName.FType), newest first.
+CREATE PROCEDURE dbo.PROC_GetSPANFileName @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT FName, DataDt FROM dbo.UploadFileName WHERE ISNULL(@Segment, '') = '' OR CONVERT(varchar(20), FType) = @Segment ORDER BY DataDt DESC
+END
 GO
