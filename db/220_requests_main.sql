@@ -165,7 +165,7 @@ SELECT P.BranchID, P.BranchName, P.ClientCode, P.ClientName, P.Category, P.Famil
        P.BOD, P.Rate, P.BODValue, P.BuyQty, P.BuyAvgRate, P.BuyValue, P.SellQty, P.SellAvgRate, P.SellValue, P.NetQty, P.DayNetQty,
        P.LastRate, P.LastRate AS LTP, P.NetValue, P.NetValue AS LiqValue, P.NetValue AS AHCValue, 0 AS HairCut, P.MktLot, P.MktLot AS Multiplier,
        1 AS PriceDe, 1 AS GeneralDe, 1 AS PDE, 1 AS GND, 1 AS Price_Numerator, 1 AS Price_Denominator, 1 AS General_Numerator, 1 AS General_Denominator,
-       P.AZCat, P.SPANMgn, P.ExposureMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn, P.M2M, P.DayM2M,
+       P.AZCat, P.SPANMgn, P.ExposureMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn, P.M2M, P.M2M AS MTM, P.DayM2M,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdPL,
        P.M2M - CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdM2M,
