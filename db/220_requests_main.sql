@@ -221,6 +221,40 @@ SELECT S.*, S.BranchID AS BranchCode, S.GroupCode AS MACode, S.GroupCode AS MANa
 FROM dbo.vwMainClientSumm S
 GO
 
+IF OBJECT_ID('dbo.vwMainRiskReport') IS NOT NULL DROP VIEW dbo.vwMainRiskReport
+GO
+-- The client summary under the names of the F&O M2M, margin monitor, shortfall, commodity risk and control statement
+-- reports: margins now and at the start of the day (vwMainClientMgn init*), obligations (sells - buys), premiums, the
+-- shortfall of the ledger plus M2M against the margins and the parts of the ledger they use (percent).
+CREATE VIEW dbo.vwMainRiskReport AS
+SELECT R.*, R.LedgerBal AS LedBalFNO, R.ClientCode AS AccountCode, R.ClientName AS AccountName, R.BranchID AS ZoneCode,
+       R.ProductCode AS ClientType, R.GroupCode AS clientcategory, R.FamilyCode AS FamilyName, R.ClientCode AS CpCode,
+       R.InitSPANMgn + R.InitExpMgn AS TotalInitMgn, R.OptBuyPrem - R.OptSellPrem AS OptBSPrem, R.SellAmt - R.BuyAmt AS Obligation,
+       R.SPANMgn AS CurrSPANMgn, R.ExposureMgn AS CurrExpMgn, R.TotalMgn AS TotalCurrMgn, R.SPANMgn - R.InitSPANMgn AS IncDecSPANMgn,
+       R.ExposureMgn - R.InitExpMgn AS IncDecExpMgn, R.TotalMgn - R.InitSPANMgn - R.InitExpMgn AS TotalIncDecMgn,
+       R.SellAmt - R.BuyAmt + R.FNOMTM AS NetObligation, R.CashValue AS StockValue, R.FNOMTM AS FNOM2M,
+       R.OptSellPrem - R.OptBuyPrem AS OptionObligation, R.OptSellPrem - R.OptBuyPrem AS FNOOptionObligation,
+       R.OptBuyPrem AS OptionBuyPremium, R.OptSellPrem AS OptionSellPremium, R.OptBuyPrem - R.OptSellPrem AS OptionBSPremium,
+       R.OptMTM AS OptionLiquidValue, R.SPANMgn AS CurrSpanMgn, R.LedgerBal AS Cash, R.CashValue AS NonCash, R.ExposureMgn AS VARMgn,
+       R.TotalMgn - R.InitSPANMgn - R.InitExpMgn AS DiffMgn, R.LedgerBal + R.CashValue + R.M2M AS TotalAvailMgn,
+       R.OptBuyPrem - R.OptSellPrem AS OptBuySellPrem, R.OptMTM AS OptionM2M, R.ShortFall AS MgnShortFall,
+       CASE WHEN R.LedgerBal + R.CashValue + R.M2M <= 0 THEN 100 ELSE R.TotalMgn * 100 / (R.LedgerBal + R.CashValue + R.M2M) END AS UtilPerc,
+       CASE WHEN R.LedgerBal <= 0 THEN 100 ELSE -R.M2M * 100 / R.LedgerBal END AS M2MUtilPerC,
+       CASE WHEN R.LedgerBal <= 0 THEN 100 ELSE -R.M2M * 100 / R.LedgerBal END AS MTMPerc,
+       CASE WHEN R.LedgerBal <= 0 THEN 100 ELSE R.TotalMgn * 100 / R.LedgerBal END AS MarginPerc,
+       R.LedgerBal - R.TotalMgn AS LedgerWOSPNMGN, 0 AS UnclearCheques, 0 AS UnClear, 0 AS UnclearChq,
+       R.CommMgn AS MCXMargin, 0 AS NCDEXMargin, R.CommMgn AS MarginMCX, 0 AS MarginNCDEX, 0 AS AdditionalMCXMgn, 0 AS AdditionalNCDEXMgn,
+       R.CommM2M AS MCXMTM, 0 AS NCDEXMTM, R.M2M AS TotalMTM, R.M2M AS CombinedM2M, R.LedgerBal + R.M2M AS LedgerAfterMTM,
+       R.CashValue AS SharesColl, R.CashValue AS Collateral, R.CashValue AS CollateralAHC, R.CashValue AS StockBHC, R.CashValue AS StockAHC,
+       R.LedgerBal + R.CashValue + R.M2M - R.TotalMgn AS NETAVailMGN, R.LedgerBal + R.CashValue + R.M2M - R.TotalMgn AS NetFund,
+       CASE WHEN R.LedgerBal < 0 THEN -R.LedgerBal ELSE 0 END AS Debit, R.TotalMgn AS TOTALMARGIN, R.TotalMgn AS MgnTotal,
+       CASE WHEN R.TotalMgn = 0 THEN 0 ELSE (R.LedgerBal + R.CashValue) / R.TotalMgn END AS ExpNoOfTimes
+FROM (SELECT M.*, CASE WHEN M.TotalMgn - M.LedgerBal - M.CashValue - M.M2M > 0 THEN M.TotalMgn - M.LedgerBal - M.CashValue - M.M2M ELSE 0 END AS ShortFall,
+             ISNULL((SELECT SUM(ISNULL(G.initspanmgn, 0)) FROM dbo.vwMainClientMgn G WHERE G.ClientCode = M.ClientCode), 0) AS InitSPANMgn,
+             ISNULL((SELECT SUM(ISNULL(G.initexpmgn, 0)) FROM dbo.vwMainClientMgn G WHERE G.ClientCode = M.ClientCode), 0) AS InitExpMgn
+      FROM dbo.vwMainMarginReport M) R
+GO
+
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
 GO
 -- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.28 ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
@@ -937,5 +971,158 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT FName, DataDt FROM dbo.UploadFileName WHERE ISNULL(@Segment, '') = '' OR CONVERT(varchar(20), FType) = @Segment ORDER BY DataDt DESC
+END
+GO
+
+-- ---------------------------------------------------------------- risk views per client
+IF OBJECT_ID('dbo.PROC_MainRiskRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainRiskRows
+GO
+-- The risk row (vwMainRiskReport) of each client login @LoginID sees that has a ledger or a position, of branch
+-- @BranchCode and client @ClientCode ('' all).
+CREATE PROCEDURE dbo.PROC_MainRiskRows @LoginID varchar(20), @BranchCode varchar(20) = '', @ClientCode varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND (ISNULL(@BranchCode, '') = '' OR BranchID = @BranchCode) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_BrWiseFNOM2MSummaryDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_BrWiseFNOM2MSummaryDetails
+GO
+-- clsBusLogic.12 GetBrWiseFNOM2MSummaryDetails (mdlReq_xHawkEye.17, BrWiseFNOM2MSummaryDetails): the F&O M2M, margins now
+-- and at the start of the day, premiums and obligation of each client of branch @BranchCode.
+CREATE PROCEDURE dbo.PROC_BrWiseFNOM2MSummaryDetails @BranchCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainRiskRows @LoginID, @BranchCode, ''
+GO
+IF OBJECT_ID('dbo.PROC_BrWiseFNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BrWiseFNOM2MSummary
+GO
+-- clsBusLogic.12 GetBrWiseFNOM2MSummary (mdlReq_xHawkEye.17, BrWiseFNOM2MSummary): PROC_BrWiseFNOM2MSummaryDetails summed per branch.
+CREATE PROCEDURE dbo.PROC_BrWiseFNOM2MSummary @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT BranchID, MAX(BranchName) AS BranchName, SUM(LedBalFNO) AS LedBalFNO, SUM(InitSPANMgn) AS InitSPANMgn, SUM(InitExpMgn) AS InitExpMgn,
+           SUM(TotalInitMgn) AS TotalInitMgn, SUM(FNOMTM) AS FNOMTM, SUM(OptBuyPrem) AS OptBuyPrem, SUM(OptSellPrem) AS OptSellPrem,
+           SUM(OptBSPrem) AS OptBSPrem, SUM(OptMTM) AS OptMTM, SUM(Obligation) AS Obligation, SUM(CurrSPANMgn) AS CurrSPANMgn,
+           SUM(CurrExpMgn) AS CurrExpMgn, SUM(TotalCurrMgn) AS TotalCurrMgn, SUM(IncDecSPANMgn) AS IncDecSPANMgn, SUM(IncDecExpMgn) AS IncDecExpMgn,
+           SUM(TotalIncDecMgn) AS TotalIncDecMgn, SUM(NetObligation) AS NetObligation, SUM(StockValue) AS StockValue
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    GROUP BY BranchID ORDER BY BranchID
+END
+GO
+IF OBJECT_ID('dbo.PROC_FOSUMMARY') IS NOT NULL DROP PROCEDURE dbo.PROC_FOSUMMARY
+GO
+-- clsBusLogic.38 GetFOSummary (mdlReq_xHawkEye.33 ProcessFOSummary, FOSummary): a client's (or every client's) F&O summary.
+CREATE PROCEDURE dbo.PROC_FOSUMMARY @LoginID varchar(20), @ClientCode varchar(20)
+AS
+    EXEC dbo.PROC_MainRiskRows @LoginID, '', @ClientCode
+GO
+IF OBJECT_ID('dbo.PROC_CombinedMarginMonitor') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedMarginMonitor
+GO
+-- clsbuslogic.16 GetCombinedMgnMonitorData (mdlReq_xHawkEye.22, CombMgnMonitor): each client's funds (ledger, stock),
+-- margins, M2M and the part of its funds the margins use; @FilterType 1 the clients of family @FilterOption, 2 of branch
+-- @FilterOption; @SegType 1 only the clients traded today.
+CREATE PROCEDURE dbo.PROC_CombinedMarginMonitor @LoginID varchar(20), @FilterOption varchar(20), @FilterType int, @SegType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND (@FilterType <> 1 OR FamilyCode = @FilterOption) AND (@FilterType <> 2 OR BranchID = @FilterOption) AND (@SegType <> 1 OR TurnOver > 0)
+    ORDER BY UtilPerc DESC, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_FamilyWiseMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_FamilyWiseMarginShortFall
+GO
+-- clsbuslogic.16 GetFamilyWiseMarginShortfallData (mdlReq_xHawkEye.22, code 912): per family the SPAN (with the option
+-- premium bought) and exposure margins, what its ledgers hold against them (SPANRecd) and the shortfall in percent.
+CREATE PROCEDURE dbo.PROC_FamilyWiseMarginShortFall @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT FamilyCode, MAX(FamilyCode) AS FamilyName, MAX(BranchID) AS BranchCode, SUM(SPANMgn) AS SpanMgn, SUM(OptBuyPrem) AS OptBuyPrem,
+           SUM(SPANMgn + OptBuyPrem) AS TotalSpanMgn, SUM(ExposureMgn) AS ExposureMgn, SUM(LedgerBal) AS SPANRecd,
+           CONVERT(int, CONVERT(varchar(8), GETDATE(), 112)) AS Datadt, SUM(TotalMgn + OptBuyPrem) AS TotalSPAN, SUM(M2M) AS MTM,
+           CASE WHEN SUM(TotalMgn + OptBuyPrem) = 0 THEN 0 ELSE (SUM(TotalMgn + OptBuyPrem) - SUM(LedgerBal)) * 100 / SUM(TotalMgn + OptBuyPrem) END AS MgnShortfallPer
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    GROUP BY FamilyCode ORDER BY FamilyCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarginShortFallCurrFO') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFallCurrFO
+GO
+-- clsBusLogic.39 getMarginShortFallCurrFO (mdlReq_xHawkEye.36, MarginShortFallCurrFO): each client's F&O and currency
+-- margins, premiums and M2M losses against its ledger, and the shortage.
+CREATE PROCEDURE dbo.PROC_MarginShortFallCurrFO @Loginid varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT BranchID AS BranchId, BranchName, ClientCode, ClientName, RMName AS RmName, LedgerBal AS Ledger, LedgerBal + SellAmt - BuyAmt AS DAYLEDGER,
+           CashValue AS CONFIRMCOLLTRAL, CURRPosition AS CURRENCYTOTALMARGIN, CASE WHEN CURRMTM < 0 THEN -CURRMTM ELSE 0 END AS CURRENCYMTMLOSS,
+           SPANMgn AS FUTUREMARGIN, OptSellPrem AS PREMIUMRECEIVED, OptBuyPrem AS PREMIUMPAID,
+           CASE WHEN FNOMTM - OptMTM < 0 THEN OptMTM - FNOMTM ELSE 0 END AS FUTUREMTMLOSS, CASE WHEN OptMTM < 0 THEN -OptMTM ELSE 0 END AS OPTIONMTMLOSS,
+           ShortFall AS MARGINSHORTAGE, ShortFall AS DAYMARGINSHORTAGE, MarginPerc AS SPANPER, MTMPerc AS MTMPER, ExposureMgn AS FOExposureMgn,
+           ShortFall + CASE WHEN M2M < 0 THEN -M2M ELSE 0 END AS MarginShrotfallMTMLoss, 'ON' AS ONOFFLINE
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @Loginid) AND (FNOPosition > 0 OR CURRPosition > 0)
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_NETMARGINCOMM') IS NOT NULL DROP PROCEDURE dbo.PROC_NETMARGINCOMM
+GO
+-- clsBusLogic.38 getMargin_CommRequest (mdlReq_xHawkEye.36 ProcessMargin_CommRequest, margin_comm): each client's
+-- commodity margins and M2M against its ledger and stock.
+CREATE PROCEDURE dbo.PROC_NETMARGINCOMM @Loginid varchar(20)
+AS
+    EXEC dbo.PROC_MainRiskRows @Loginid, '', ''
+GO
+IF OBJECT_ID('dbo.PROC_CommodityRiskReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityRiskReport
+GO
+-- clsBusLogic.39 GetCommodityRiskReport (mdlReq_xHawkEye.38, CommodityRiskReport): each client's commodity margins and
+-- M2M, the ledger after them and the parts of the ledger they use; @IsBranch 1 of the login's own branch only.
+CREATE PROCEDURE dbo.PROC_CommodityRiskReport @LoginID varchar(20), @IsBranch int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Branch varchar(20)
+    SET @Branch = ''
+    IF @IsBranch = 1 SELECT @Branch = BranchID FROM dbo.LoginMaster WHERE LoginID = @LoginID AND ISHO = 0
+    EXEC dbo.PROC_MainRiskRows @LoginID, @Branch, ''
+END
+GO
+IF OBJECT_ID('dbo.PROC_CommRMSReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CommRMSReport
+GO
+-- clsBusLogic.6 GetCommRMSReportData (mdlReq_xHawkEye.7, mcReqCommRMSReportData): the clients whose commodity margin
+-- and M2M loss use @Percent percent of their ledger or more (RMSPerc); @Filter 1 only those with a shortfall.
+CREATE PROCEDURE dbo.PROC_CommRMSReport @LoginId varchar(20), @Filter varchar(10), @Percent varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT *, CASE WHEN LedgerBal <= 0 THEN 100 ELSE (CommMgn - CommM2M) * 100 / LedgerBal END AS RMSPerc, CommM2M AS MTM
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND CASE WHEN LedgerBal <= 0 THEN 100 ELSE (CommMgn - CommM2M) * 100 / LedgerBal END >= CONVERT(float, ISNULL(NULLIF(@Percent, ''), '0'))
+      AND (@Filter <> '1' OR ShortFall > 0)
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_NseBseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseSummary
+GO
+-- clsBusLogic.21 GetNSEBSESummary (mdlReq_xHawkEye.25 ProcessNSEBSESummary): each client's NSE and BSE dues (sells -
+-- buys), ledger, collateral, margins, combined M2M, shortfall and the funds left.
+CREATE PROCEDURE dbo.Proc_NseBseSummary @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.*, ISNULL((SELECT SUM(T.TradeValue * CASE T.Buysell WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'B'), 0) AS BSESXDrCr,
+           ISNULL((SELECT SUM(T.TradeValue * CASE T.Buysell WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'N'), 0) AS NSESXDrCr,
+           R.LedgerBal + R.SellAmt - R.BuyAmt AS FinalDrCr, R.MTMPerc AS M2MPerC
+    FROM dbo.vwMainRiskReport R
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (R.NoOfScrips > 0 OR R.LedgerBal <> 0)
+    ORDER BY R.BranchID, R.ClientCode
 END
 GO
