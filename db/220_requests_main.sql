@@ -1126,3 +1126,107 @@ BEGIN
     ORDER BY R.BranchID, R.ClientCode
 END
 GO
+
+-- ---------------------------------------------------------------- per exchange and segment
+IF OBJECT_ID('dbo.PROC_MainSegSummRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainSegSummRows
+GO
+-- The positions of the clients login @LoginID sees summed per segment (Exch + ExchType, e.g. NC, ND, MM) of kind
+-- @ExchType ('' all): quantities, values, pay-in (buys) and pay-out (sells) and their net, margins, M2M, option premium,
+-- trades and the last trade's time; the margins as a part of the ledgers and stock (Utilization, percent).
+CREATE PROCEDURE dbo.PROC_MainSegSummRows @LoginID varchar(20), @ExchType varchar(2) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Funds float
+    SELECT @Funds = SUM(LedgerBal) FROM dbo.vwMainClients WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    SELECT P.Exch + '' + P.ExchType AS Segment, MAX(P.Exchange) AS Exchange, SUM(P.BuyQty) AS BuyQuantity, SUM(P.BuyValue) AS BuyValue,
+           SUM(P.SellQty) AS SellQty, SUM(P.SellValue) AS SellValue, SUM(P.BuyValue + P.SellValue) AS Total, SUM(P.NetQty) AS NetQty,
+           SUM(P.NetQty) AS NetQtyAfterDelta, SUM(P.NetValue) AS NetValue, SUM(P.BuyValue) AS T2TBuy, SUM(P.SellValue) AS T2TSell,
+           SUM(P.BuyValue + P.SellValue) AS T2TTotal, 0 AS EarlyPayIn, SUM(P.SPANMgn) AS SpanMGN, SUM(P.ExposureMgn) AS ExposureMGN,
+           SUM(P.SPANMgn + P.ExposureMgn) AS TotalMGN, SUM(P.M2M) AS M2M, SUM(P.M2M) AS MTM,
+           SUM(CASE WHEN P.OptionType = '' THEN 0 ELSE P.SellValue - P.BuyValue END) AS OptionPremium, SUM(P.SellValue - P.BuyValue) AS PayInPayOut,
+           SUM(P.SellValue - P.BuyValue) AS PayIO, SUM(P.BuyValue + P.SellValue) AS TotalTurnOver, ISNULL(@Funds, 0) AS TotCollateral,
+           SUM(P.SPANMgn) AS InitMgn, SUM(P.ExposureMgn) AS AddHocMgn, 0 AS OtherMgn, SUM(P.SPANMgn + P.ExposureMgn) AS TotMgn,
+           CASE WHEN ISNULL(@Funds, 0) <= 0 THEN 100 ELSE SUM(P.SPANMgn) * 100 / @Funds END AS IMUtilization,
+           CASE WHEN ISNULL(@Funds, 0) <= 0 THEN 100 ELSE SUM(P.ExposureMgn) * 100 / @Funds END AS OtherUtilization,
+           CASE WHEN ISNULL(@Funds, 0) <= 0 THEN 100 ELSE SUM(P.SPANMgn + P.ExposureMgn) * 100 / @Funds END AS TotUtilization,
+           ISNULL(@Funds, 0) - SUM(P.SPANMgn + P.ExposureMgn) AS Differences,
+           CASE WHEN ISNULL(@Funds, 0) < SUM(P.SPANMgn + P.ExposureMgn) THEN 'Y' ELSE 'N' END AS Alert,
+           (SELECT COUNT(*) FROM dbo.vwMainTrades T WHERE T.Exch = P.Exch AND T.ExchType = P.ExchType
+              AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)) AS TotalTrades,
+           (SELECT MAX(T.Tradetime) FROM dbo.vwMainTrades T WHERE T.Exch = P.Exch AND T.ExchType = P.ExchType
+              AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)) AS LastTradeTime
+    FROM dbo.vwMainPosition P
+    WHERE P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (ISNULL(@ExchType, '') = '' OR P.ExchType = @ExchType)
+    GROUP BY P.Exch, P.ExchType ORDER BY P.Exch, P.ExchType
+END
+GO
+IF OBJECT_ID('dbo.PROC_ExchWisePayInPayout') IS NOT NULL DROP PROCEDURE dbo.PROC_ExchWisePayInPayout
+GO
+-- clsBusLogic.38 GetExchangeWisePayInPayout (mdlReq_xHawkEye.32, ExchangeWisePayInPayout): the cash segments' buys,
+-- sells and net per exchange.
+CREATE PROCEDURE dbo.PROC_ExchWisePayInPayout @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainSegSummRows @LoginID, 'C'
+GO
+IF OBJECT_ID('dbo.Proc_ExchangePayInPayOutDerivativeSegment') IS NOT NULL DROP PROCEDURE dbo.Proc_ExchangePayInPayOutDerivativeSegment
+GO
+-- clsBusLogic.38 GetExchangeWisePayInPayoutDerivativeSegment (mdlReq_xHawkEye.32, ExchangeWisePayDerivativeSegment): the
+-- derivative segments' margins, M2M, option premium and pay-in/pay-out.
+CREATE PROCEDURE dbo.Proc_ExchangePayInPayOutDerivativeSegment @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainSegSummRows @LoginID, 'D'
+GO
+IF OBJECT_ID('dbo.PROC_NetPositionSymbolWise') IS NOT NULL DROP PROCEDURE dbo.PROC_NetPositionSymbolWise
+GO
+-- clsbuslogic.40 GetNetPositionSymbolWise (mdlReq_xHawkEye.38, NetPositionSymbolWise): quantities and values per segment.
+CREATE PROCEDURE dbo.PROC_NetPositionSymbolWise @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainSegSummRows @LoginID, ''
+GO
+IF OBJECT_ID('dbo.PROC_CommTotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CommTotalTurnOver
+GO
+-- clsBusLogic.7 GetCommTurnOver (mdlReq_xHawkEye.39 ProcessCommTurnOverRequest, CommTurnOver): the commodity segments'
+-- turnover, trades and last trade time.
+CREATE PROCEDURE dbo.PROC_CommTotalTurnOver @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainSegSummRows @LoginID, 'M'
+GO
+IF OBJECT_ID('dbo.PROC_MgnMonitorClient') IS NOT NULL DROP PROCEDURE dbo.PROC_MgnMonitorClient
+GO
+-- clsBusLogic.23 GetMgnMonitorClientDetails (mdlReq_xHawkEye.39 ProcessMgnMonitorClientRequest, MgnMonitorClient): per
+-- segment the funds (ledgers), margins, M2M, the part of the funds used and an alert when the margins exceed them.
+CREATE PROCEDURE dbo.PROC_MgnMonitorClient @LoginId varchar(20)
+AS
+    EXEC dbo.PROC_MainSegSummRows @LoginId, ''
+GO
+IF OBJECT_ID('dbo.PROC_ClientExchSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientExchSummary
+GO
+-- clsBusLogic.12 GetClientExchangeSummary (mdlReq_xHawkEye.18, clientexchsummaryzue): each client's turnover per
+-- exchange segment (BSE and NSE cash and F&O, MCX, NCDEX, currency).
+CREATE PROCEDURE dbo.PROC_ClientExchSummary @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.BranchID, C.ClientCode, C.ClientName,
+           SUM(CASE WHEN P.Seg = 1 THEN P.BuyValue + P.SellValue ELSE 0 END) AS BCash, SUM(CASE WHEN P.Seg = 8 THEN P.BuyValue + P.SellValue ELSE 0 END) AS BFNO,
+           SUM(CASE WHEN P.Seg = 0 THEN P.BuyValue + P.SellValue ELSE 0 END) AS NCash, SUM(CASE WHEN P.Seg = 2 THEN P.BuyValue + P.SellValue ELSE 0 END) AS NFNO,
+           SUM(CASE WHEN P.Seg = 4 THEN P.BuyValue + P.SellValue ELSE 0 END) AS MCX, SUM(CASE WHEN P.Seg = 6 THEN P.BuyValue + P.SellValue ELSE 0 END) AS NCDEX,
+           SUM(CASE WHEN P.Seg = 3 THEN P.BuyValue + P.SellValue ELSE 0 END) AS NSECurr, SUM(CASE WHEN P.Seg = 5 THEN P.BuyValue + P.SellValue ELSE 0 END) AS MCXCurr
+    FROM dbo.vwMainClients C JOIN dbo.vwMainPosition P ON P.ClientCode = C.ClientCode
+    WHERE C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY C.BranchID, C.ClientCode, C.ClientName ORDER BY C.BranchID, C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientExchSummaryDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientExchSummaryDetails
+GO
+-- clsBusLogic.12 GetClientExchangeSummaryDetails (mdlReq_xHawkEye.18, ClientExchSummaryDetails): the client's positions
+-- in segment @Segment behind one cell of PROC_ClientExchSummary.
+CREATE PROCEDURE dbo.PROC_ClientExchSummaryDetails @ClientCode varchar(20), @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+    ORDER BY Exch, SymbolSeries
+END
+GO
