@@ -169,7 +169,9 @@ SELECT P.BranchID, P.BranchName, P.ClientCode, P.ClientName, P.Category, P.Famil
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdPL,
        P.M2M - CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdM2M,
-       P.TerminalID, P.TerminalID AS DealerID, 'N' AS offlinestatus
+       P.TerminalID, P.TerminalID AS DealerID, 'N' AS offlinestatus, CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END AS BSECode,
+       P.ScripCodeNSE AS NSECode, P.NetQty AS NetPosn, P.NetQty AS NetPosnQty, P.NetValue AS CashPosnAmt, P.ExposureMgn AS ExpMgn,
+       CASE WHEN P.NetQty < 0 AND P.ExchType = 'C' THEN -P.NetQty ELSE 0 END AS AShort, P.ScripCodeNSE AS ScripName
 FROM dbo.vwMainPosition P
 GO
 
@@ -1228,5 +1230,211 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
     ORDER BY Exch, SymbolSeries
+END
+GO
+
+-- ---------------------------------------------------------------- per scrip and per terminal
+IF OBJECT_ID('dbo.PROC_MainScripRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainScripRows
+GO
+-- The positions in one symbol (@ScripCode: the NSE symbol, symbol and series or the scrip code; '' all) of segment
+-- @Segment of the clients login @LoginID sees, one row per client and contract, with the client's trade quantities on
+-- BSE and on NSE and the number of clients holding the contract.
+CREATE PROCEDURE dbo.PROC_MainScripRows @Segment varchar(20), @ScripCode varchar(50), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.*, CASE WHEN R.Exch = 'B' THEN 'BSE' ELSE '' END AS BSE, CASE WHEN R.Exch = 'N' THEN 'NSE' ELSE '' END AS NSE,
+           R.ClientCode AS ClientCode1, CASE WHEN R.Exch = 'B' THEN R.BuyQty + R.SellQty ELSE 0 END AS TradeQtyBSE,
+           CASE WHEN R.Exch = 'N' THEN R.BuyQty + R.SellQty ELSE 0 END AS TradeQtyNSE, R.ExposureMgn AS NSEVAR, R.ExposureMgn AS BSEVAR,
+           (SELECT COUNT(DISTINCT X.ClientCode) FROM dbo.vwMainPosition X WHERE X.Symbol = R.ScripCodeNSE AND X.Seg = R.Seg) AS NoOfClients
+    FROM dbo.vwMainPosnReport R
+    WHERE (ISNULL(@ScripCode, '') = '' OR R.ScripCodeNSE = @ScripCode OR R.SymbolSeries = @ScripCode OR R.ScripCode = @ScripCode)
+      AND dbo.fn_MainSeg(@Segment, R.Seg, R.Exch, R.ExchType) = 1 AND R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY R.SymbolSeries, R.Expiry, R.StrikePrice, R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_IntScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_IntScripWiseQty
+GO
+-- clsBusLogic.27 GetCashScripQty, GetScripAnalysis, getFNOScripQty (mdlReq_xHawkEye.26, .27: ScripAnalysis and the
+-- combined cash and F&O scrip requests): the clients' positions and trades in one scrip.
+CREATE PROCEDURE dbo.PROC_IntScripWiseQty @Segment varchar(20), @ScripCode varchar(50), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainScripRows @Segment, @ScripCode, @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_IntScripWiseQtyNSEBSE') IS NOT NULL DROP PROCEDURE dbo.PROC_IntScripWiseQtyNSEBSE
+GO
+-- clsBusLogic.27 GetCashScripQty for NSE and BSE together: as PROC_IntScripWiseQty.
+CREATE PROCEDURE dbo.PROC_IntScripWiseQtyNSEBSE @Segment varchar(20), @ScripCode varchar(50), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainScripRows @Segment, @ScripCode, @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_ScripAnalysis') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripAnalysis
+GO
+-- clsBusLogic.27 GetScripAnalysis (mdlReq_xHawkEye.26 ProcessScripAnalysisRequest): as PROC_IntScripWiseQty.
+CREATE PROCEDURE dbo.PROC_ScripAnalysis @Segment varchar(20), @ScripCode varchar(50), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainScripRows @Segment, @ScripCode, @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_ScripwiseCashSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripwiseCashSummary
+GO
+-- clsBusLogic.9 GetScripwiseCashSummary (mdlReq_xHawkEye.42, ClScripWiseSummary): the positions in @ScripName of the
+-- clients login @BranchCode sees, segment @Segment.
+CREATE PROCEDURE dbo.PROC_ScripwiseCashSummary @ScripName varchar(50), @Segment varchar(20), @BranchCode varchar(20)
+AS
+    EXEC dbo.PROC_MainScripRows @Segment, @ScripName, @BranchCode
+GO
+IF OBJECT_ID('dbo.PROC_DerivativeScripMktPosnDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativeScripMktPosnDetails
+GO
+-- clsBusLogic.27 GetFNOScripMktPosnDetails (mdlReq_xHawkEye.27, FNOScripWiseMktPosnDetails): the clients' F&O positions
+-- in underlying @ScripName, of expiry @Expiry (D2N, 0 all); @ContractType 1 futures, 2 options, else both; @ShowAll 0
+-- only the open positions.
+CREATE PROCEDURE dbo.PROC_DerivativeScripMktPosnDetails @ScripName varchar(50), @LoginID varchar(20), @Expiry bigint, @ContractType int, @ShowAll bit
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.* FROM dbo.vwMainPosnReport R JOIN dbo.vwMainPosnSum S ON S.ClientCode = R.ClientCode AND S.Seg = R.Seg AND S.ScripCode = R.ScripCode
+         AND S.Expiry = CASE WHEN R.Expiry IS NULL THEN 0 ELSE DATEDIFF(second, '1980-01-01', R.Expiry) END AND S.StrikePrice = R.StrikePrice AND S.OptionType = R.OptType
+    WHERE R.ExchType = 'D' AND R.ScripCodeNSE = @ScripName AND (@Expiry = 0 OR S.Expiry = @Expiry)
+      AND (@ContractType <> 1 OR R.OptType = '') AND (@ContractType <> 2 OR R.OptType <> '') AND (@ShowAll = 1 OR R.NetQty <> 0)
+      AND R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY R.ClientCode, R.Expiry, R.StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.PROC_DerivativeScripMktPosn') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativeScripMktPosn
+GO
+-- clsBusLogic.27 GetFNOScripMktPosn (mdlReq_xHawkEye.27, FNOScripWiseMktPosn): per underlying the clients' open F&O
+-- quantity (OurQty), the open quantity of every client in the database (ExchQty), our part of it and the clients holding it.
+CREATE PROCEDURE dbo.PROC_DerivativeScripMktPosn @LoginID varchar(20), @Expiry bigint, @ContractType int, @ShowAll bit
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.Symbol AS ScripName, SUM(ABS(P.NetQty)) AS OurQty, COUNT(DISTINCT P.ClientCode) AS NoOfClients,
+           (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.Symbol = P.Symbol AND A.ExchType = 'D') AS ExchQty,
+           SUM(ABS(P.NetQty)) * 100 / (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.Symbol = P.Symbol AND A.ExchType = 'D') AS QtyPerC
+    FROM dbo.vwMainPosition P
+    WHERE P.ExchType = 'D' AND (@Expiry = 0 OR P.Expiry = @Expiry) AND (@ContractType <> 1 OR P.OptionType = '') AND (@ContractType <> 2 OR P.OptionType <> '')
+      AND (@ShowAll = 1 OR P.NetQty <> 0) AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY P.Symbol HAVING SUM(ABS(P.NetQty)) > 0 ORDER BY P.Symbol
+END
+GO
+IF OBJECT_ID('dbo.PROC_CommPositionDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommPositionDetails
+GO
+-- clsBusLogic.38 CommPositionDetails (mdlReq_xHawkEye.32, CommPosnDetails): the clients' positions in commodity
+-- @ScripName ('' all) of segment @Segment summed per contract; @ShowAll 0 only the open ones.
+CREATE PROCEDURE dbo.PROC_CommPositionDetails @LoginID varchar(20), @ScripName varchar(50), @ShowAll int, @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(Exchange) AS Exchange, ScripCodeNSE AS ScripName, Expiry, SUM(BOD) AS BOD, MAX(Rate) AS Rate, SUM(BuyQty) AS BuyQty,
+           CASE WHEN SUM(BuyQty) = 0 THEN 0 ELSE SUM(BuyValue) / SUM(BuyQty) END AS BuyAvgRate, SUM(SellQty) AS SellQty,
+           CASE WHEN SUM(SellQty) = 0 THEN 0 ELSE SUM(SellValue) / SUM(SellQty) END AS SellAvgRate, SUM(NetQty) AS NetQty,
+           MAX(LastRate) AS lastRate, MAX(MktLot) AS MktLot
+    FROM dbo.vwMainPosnReport
+    WHERE (ISNULL(@ScripName, '') = '' OR ScripCodeNSE = @ScripName) AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY ScripCodeNSE, Expiry HAVING @ShowAll = 1 OR SUM(NetQty) <> 0 ORDER BY ScripCodeNSE, Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_NetPositionAZCat') IS NOT NULL DROP PROCEDURE dbo.Proc_NetPositionAZCat
+GO
+-- clsBusLogic.5 GetAZCat (mdlReq_xHawkEye.5 ProcessAZCatRequest, AZCatRequest): a client's cash positions with the
+-- scrip's group (A..Z), the short quantity and the value at the last rate.
+CREATE PROCEDURE dbo.Proc_NetPositionAZCat @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode AND ExchType = 'C' ORDER BY Exch, SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradesBookData') IS NOT NULL DROP PROCEDURE dbo.Proc_TradesBookData
+GO
+-- clsBusLogic.5 getTradeBookData (mdlReq_xHawkEye.4 ProcessTradeBookRequest, TradeBook): a client's net quantity per
+-- scrip and product (the instrument type; CNC for cash).
+CREATE PROCEDURE dbo.Proc_TradesBookData @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ScripCode, CASE WHEN ExchType = 'C' THEN 'CNC' ELSE Inst END AS Product, NetQty, SymbolSeries, Exchange
+    FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode ORDER BY Exch, SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.Proc_ProfitLoss') IS NOT NULL DROP PROCEDURE dbo.Proc_ProfitLoss
+GO
+-- clsBusLogic.10 GetCLWiseProfitLoss (mdlReq_xHawkEye.10 ProcessCLWiseProfitLossRequest: ClClientWiseProfitLoss, ...):
+-- each client's booked P&L and M2M in segment @Segment; @Holding 0 leaves out the BOD-only positions.
+CREATE PROCEDURE dbo.Proc_ProfitLoss @Segment varchar(20), @LoginID varchar(20), @Holding int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchID, MAX(BranchName) AS BranchName, SUM(Booked) AS Booked,
+           SUM(M2M) AS M2M, SUM(M2M) AS Total
+    FROM dbo.vwMainPosnReport
+    WHERE dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1 AND (@Holding <> 0 OR BuyQty + SellQty > 0)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY ClientCode ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_TerminalSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalSummary
+GO
+-- clsBusLogic.9 GetTerminalSummary (mdlReq_xHawkEye.10 ProcessTerminalSummayRequest: ClTerminalBuySummary, ...): per
+-- dealing terminal of segment @Segment the buys, sells, turnover, M2M of its trades' contracts and its clients.
+CREATE PROCEDURE dbo.PROC_TerminalSummary @Segment varchar(20), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TerminalID AS TerminalId, MAX(Exch + '' + ExchType) AS Type, SUM(BuyValue) AS BuyValue, SUM(SellValue) AS SellValue,
+           SUM(SellValue - BuyValue) AS NetTurnOver, SUM(BuyValue + SellValue) AS TotalTurnOver, SUM(DayM2M) AS M2M,
+           COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches, SUM(SPANMgn) AS SpanMgn, SUM(ExposureMgn) AS ExpMgn
+    FROM dbo.vwMainPosnReport
+    WHERE TerminalID <> '' AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY TerminalID ORDER BY TerminalID
+END
+GO
+IF OBJECT_ID('dbo.PROC_TerminalClientSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalClientSummary
+GO
+-- clsBusLogic.10 GetCLWiseTerminal (mdlReq_xHawkEye.10 ProcessCLWiseTerminal): the clients of terminal @TerminalID with
+-- their buys, sells, turnover and M2M in segment @Segment.
+CREATE PROCEDURE dbo.PROC_TerminalClientSummary @Segment varchar(20), @TerminalID varchar(20), @BranchCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode, MAX(BranchName) AS BranchName, SUM(BuyValue) AS BuyValue,
+           SUM(SellValue) AS SellValue, SUM(SellValue - BuyValue) AS NetTurnOver, SUM(BuyValue + SellValue) AS TotalTurnOver, SUM(DayM2M) AS M2M
+    FROM dbo.vwMainPosnReport
+    WHERE TerminalID = @TerminalID AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    GROUP BY ClientCode ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_TerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_TerminalWiseSummary
+GO
+-- clsBusLogic.28 GetTerminalWiseDealerSummary (mdlReq_xHawkEye.28, CFTermWiseDealerSummary, ...): the contracts traded
+-- from terminal @TerminalID ('' all) in segment @Segment, summed over the clients login @BranchCode sees.
+CREATE PROCEDURE dbo.Proc_TerminalWiseSummary @TerminalID varchar(20), @BranchCode varchar(20), @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(ScripCode) AS ScripCode, ScripCodeNSE, SymbolSeries, MAX(Series) AS Series, Expiry, StrikePrice, SUM(BOD) AS BOD, MAX(Rate) AS Rate,
+           SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue, SUM(NetQty) AS NetQty,
+           MAX(LastRate) AS LastRate, SUM(LiqValue) AS LiqValue, SUM(SPANMgn) AS SPANMgn, SUM(ExposureMgn) AS ExpMgn
+    FROM dbo.vwMainPosnReport
+    WHERE (ISNULL(@TerminalID, '') = '' OR TerminalID = @TerminalID) AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    GROUP BY ScripCodeNSE, SymbolSeries, Expiry, StrikePrice ORDER BY SymbolSeries, Expiry, StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.Proc_ClientIntradayTerminal') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientIntradayTerminal
+GO
+-- clsBusLogic.27 GetClIntraTerminalPosn (mdlReq_xHawkEye.27 ProcessClIntraDealerRequest: FOClientIntraDayPosition,
+-- CFClientDealerPositionRequest): the day's positions traded from terminal @DealerID ('' all) in segment @Segment.
+CREATE PROCEDURE dbo.Proc_ClientIntradayTerminal @DealerID varchar(20), @BranchCode varchar(20), @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport
+    WHERE BuyQty + SellQty > 0 AND (ISNULL(@DealerID, '') = '' OR TerminalID = @DealerID) AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    ORDER BY ClientCode, SymbolSeries
 END
 GO
