@@ -257,6 +257,45 @@ FROM (SELECT M.*, CASE WHEN M.TotalMgn - M.LedgerBal - M.CashValue - M.M2M > 0 T
       FROM dbo.vwMainMarginReport M) R
 GO
 
+IF OBJECT_ID('dbo.vwMainRiskReport2') IS NOT NULL DROP VIEW dbo.vwMainRiskReport2
+GO
+-- vwMainRiskReport under the further names of the X-M2M, risk (FUTCAP), control statement, exposure/uncovered, online
+-- margin and M2M reports: the ledger per exchange (Ledger.Exchange), stock at the last rate as cover, the client's
+-- latest remark (ClientRemarks), the cover as a part of the margins (percent).
+CREATE VIEW dbo.vwMainRiskReport2 AS
+SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS Region, 0 AS ChequeRecd, 0 AS ChequeRec,
+       R.CashTurnOver AS CashBuyValue, R.SellAmt AS CashSellValue, R.TotalMgn AS FNOMargin, R.M2M AS TotalM2M, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedBal,
+       R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedgerBal, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedgerBalance,
+       R.CashValue + R.LedgerBal AS Cover, R.CashValue AS RealTimeTotalStock, R.ExposureMgn AS ExpMgn, R.OptMTM AS OptLiqValue, R.OptMTM AS OptM2M,
+       R.Holding AS HoldingValue, R.Holding AS HoldValue, R.CashM2M AS CMMTM, R.CashM2M AS CMBPL, R.FNOMTM - R.OptMTM AS FUTMTM,
+       R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, 0 AS NBFCLedBal, R.LedgerBal + R.CommLedgerBal AS TotalLedBal, R.BuyAmt AS TodayBuying,
+       R.SellAmt AS TodaySelling, R.CashValue AS OSStkVal, CASE WHEN R.LedgerBal < 0 THEN R.CashValue ELSE 0 END AS DebitStkVal, 0 AS POADpVal,
+       0 AS NBFCStk, R.CashValue AS FNOCollVal, R.CashValue AS TotalStkVal, R.CashValue AS TotalStkAHC, R.CashValue AS TotalStock,
+       R.LedgerBal + R.CashValue + R.M2M AS SafetyCover, R.MTMPerc AS RiskPerc, R.ExposureMgn AS BuyCMVar, 0 AS SellCMVar, R.SPANMgn AS FNOSpnMgn,
+       R.ExposureMgn AS FNOExpMgn, CASE WHEN R.SPANMgn = 0 THEN 0 ELSE (R.LedgerBal + R.CashValue) * 100 / R.SPANMgn END AS FNOSpnCoverPerc,
+       R.OptBuyPrem - R.OptSellPrem AS OptPrem, R.OptMTM AS OptValue, R.TotalIncDecMgn AS IncDec, R.CashValue AS BenStocks,
+       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'BSE'), 0) AS BSEDrCr,
+       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'NSE'), 0) AS NSEDrCr,
+       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'MCX'), 0) AS MCXDrCr,
+       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'NCDEX'), 0) AS NCDXDrCr,
+       0 AS NSECDrCr, 0 AS NSEFDrCr, 0 AS DGCXDrCr, 0 AS MarginAc, 0 AS OthersDrCr, R.LedgerBal + R.CommLedgerBal AS OverallDrCr, R.CashValue AS Collaterals,
+       0 AS PoaStocks, R.TotalMgn AS SpanReq, R.LedgerBal + R.CommLedgerBal - R.TotalMgn AS FinalDrCr, R.CashValue AS StockVal1AHC, R.CashValue AS StockVal2AHC,
+       CASE WHEN R.LedgerBal < 0 THEN -R.LedgerBal ELSE 0 END AS BalanceDebit, R.TotalMgn AS ExposureVal, R.CashValue + R.LedgerBal AS CoverValBHC,
+       R.CashValue + R.LedgerBal AS CoverValueBHC, R.CashValue + R.LedgerBal AS CoverValAHC,
+       CASE WHEN R.TotalMgn = 0 THEN 100 ELSE (R.CashValue + R.LedgerBal) * 100 / R.TotalMgn END AS CoverBHCPerc,
+       CASE WHEN R.TotalMgn = 0 THEN 100 ELSE (R.CashValue + R.LedgerBal) * 100 / R.TotalMgn END AS CoverAHCPerc,
+       R.NoOfScrips AS ScripCount, R.TotalMgn AS SpanExpMgnApp, R.LedgerBal AS SBNetBalAmt, R.RMName AS ContactPerson, 0 AS Ageing, R.FNOPosition AS ExpUnderlying,
+       ISNULL((SELECT MAX(K.Remark) FROM dbo.ClientRemarks K WHERE K.ClientCode = R.ClientCode AND K.EntryTime = (SELECT MAX(K2.EntryTime) FROM dbo.ClientRemarks K2 WHERE K2.ClientCode = R.ClientCode)), '') AS Remarks,
+       '' AS ZoneRemarks, 0 AS RemarksAmt, R.LedgerBal + R.CashValue + R.M2M - R.TotalMgn AS AvlNetMargin, R.TotalMgn AS MarginReq, 0 AS AdHoc, R.BuyAmt AS PayIn,
+       R.SellAmt - R.BuyAmt AS NetDayBuySell, R.OptSellPrem - R.OptBuyPrem AS NetPremium, R.CashM2M AS RealizedMTM, R.FNOMTM AS UnRealizedMTM, R.CashValue AS GrossColl,
+       R.CashValue AS NetColl, R.CURRMTM AS CurrMTM, R.ExposureLimit AS AddLimit, R.SPANMgn AS Span, R.ExposureMgn AS Exposure, R.TotalMgn AS TotalReq,
+       R.FNOMTM - R.OptMTM AS FutureMTM, R.OptMTM AS OptMTMonLtp, R.OptMTM + R.OptSellPrem - R.OptBuyPrem AS OptValuePlusPrem, R.OptSellPrem AS PremtoRecv,
+       R.OptBuyPrem AS PremtoPay, R.InitSPANMgn AS PSpan, R.InitExpMgn AS PExposure, R.TotalInitMgn AS PTotalReq, R.SellAmt - R.BuyAmt AS DayNetvalue,
+       R.CashValue AS NetValue, R.ExposureMgn AS Cashmargin, 0 AS Splmargin, R.CashM2M AS CashMTM, R.CashM2M AS HoldMTM, R.FNOTurnOver AS FOTurnOver, 0 AS Naked,
+       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc
+FROM dbo.vwMainRiskReport R
+GO
+
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
 GO
 -- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.28 ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
@@ -979,13 +1018,13 @@ GO
 -- ---------------------------------------------------------------- risk views per client
 IF OBJECT_ID('dbo.PROC_MainRiskRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainRiskRows
 GO
--- The risk row (vwMainRiskReport) of each client login @LoginID sees that has a ledger or a position, of branch
+-- The risk row (vwMainRiskReport2) of each client login @LoginID sees that has a ledger or a position, of branch
 -- @BranchCode and client @ClientCode ('' all).
 CREATE PROCEDURE dbo.PROC_MainRiskRows @LoginID varchar(20), @BranchCode varchar(20) = '', @ClientCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT * FROM dbo.vwMainRiskReport
+    SELECT * FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
       AND (ISNULL(@BranchCode, '') = '' OR BranchID = @BranchCode) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
     ORDER BY BranchID, ClientCode
@@ -1436,5 +1475,155 @@ BEGIN
     WHERE BuyQty + SellQty > 0 AND (ISNULL(@DealerID, '') = '' OR TerminalID = @DealerID) AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
       AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
     ORDER BY ClientCode, SymbolSeries
+END
+GO
+
+-- ---------------------------------------------------------------- risk, M2M, exposure and control reports per client
+IF OBJECT_ID('dbo.PROC_FUTCAP_RiskReport') IS NOT NULL DROP PROCEDURE dbo.PROC_FUTCAP_RiskReport
+GO
+-- clsBusLogic.39 GetRiskReport (mdlReq_xHawkEye.38 ProcessRiskReport, RiskReport): each client's M2M by kind, ledgers,
+-- day's buys and sells, stock, margins and the cover they leave.
+CREATE PROCEDURE dbo.PROC_FUTCAP_RiskReport @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainRiskRows @LoginID, '', ''
+GO
+IF OBJECT_ID('dbo.PROC_XTREM_M2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_XTREM_M2MReport
+GO
+-- clsBusLogic.12 GetXM2MReportData (mdlReq_xHawkEye.19 ProcessXM2MReportRequest, codes 207 and 725): each client's cash
+-- and F&O M2M, margins and cover, of client @ClientCode, branch @BranchID and family @Family ('' all); @Filter1 1 only
+-- the clients in loss.
+CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20), @Filter1 int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @sLoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode) AND (ISNULL(@BranchID, '') = '' OR BranchID = @BranchID)
+      AND (ISNULL(@Family, '') = '' OR FamilyCode = @Family) AND (@Filter1 <> 1 OR M2M < 0)
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetControlStatementExchWise') IS NOT NULL DROP PROCEDURE dbo.PROC_GetControlStatementExchWise
+GO
+-- clsBusLogic.38 GetControlStatement (mdlReq_xHawkEye.35 ProcessControlStatement): each client's dues per exchange (its
+-- ledger there), stock, margin and the final balance; @Exch names one exchange whose clients it lists ('' all).
+CREATE PROCEDURE dbo.PROC_GetControlStatementExchWise @LoginID varchar(20), @Exch varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND (ISNULL(@Exch, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Exchange = @Exch))
+    ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ClientExposureReport') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientExposureReport
+GO
+-- clsBusLogic.38 GetClientExposureReport (mdlReq_xHawkEye.35, ClientExposureReport): each client's ledger, stock,
+-- exposure (margins) and how much of it they cover.
+CREATE PROCEDURE dbo.Proc_ClientExposureReport @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainRiskRows @LoginID, '', ''
+GO
+IF OBJECT_ID('dbo.PROC_ClientWiseUncoveredReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseUncoveredReport
+GO
+-- clsBusLogic.38 GetClientWiseUncoveredReport (mdlReq_xHawkEye.34, ClientWiseUncoveredReport): the clients whose ledger
+-- and stock do not cover their margins.
+CREATE PROCEDURE dbo.PROC_ClientWiseUncoveredReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND CoverBHCPerc < 100
+    ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchOrZoneWiseUncoveredReport') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchOrZoneWiseUncoveredReport
+GO
+-- clsBusLogic.38 GetBranchOrZoneWiseUncoveredReport (mdlReq_xHawkEye.34): PROC_ClientWiseUncoveredReport summed per
+-- branch (@BranchOrZone 1) or per zone (the branch's parent entity, else).
+CREATE PROCEDURE dbo.PROC_BranchOrZoneWiseUncoveredReport @LoginID varchar(20), @BranchOrZone int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CASE WHEN @BranchOrZone = 1 THEN R.BranchID ELSE ISNULL(E.ParentId, '') END AS BranchID, ISNULL(E.ParentId, '') AS ZoneCode,
+           SUM(R.CoverValueBHC) AS CoverValueBHC, CASE WHEN SUM(R.TotalMgn) = 0 THEN 100 ELSE SUM(R.CoverValueBHC) * 100 / SUM(R.TotalMgn) END AS CoverBHCPerc,
+           CASE WHEN SUM(R.TotalMgn) = 0 THEN 100 ELSE SUM(R.CoverValueBHC) * 100 / SUM(R.TotalMgn) END AS CoverAHCPerc,
+           SUM(R.RealTimeLedgerBalance) AS RealTimeLedgerBalance, SUM(R.TotalMgn) AS SpanExpMgnApp, MAX(R.RMName) AS ContactPerson,
+           SUM(R.LedgerBal) AS SBNetBalAmt, '' AS ZoneRemarks
+    FROM dbo.vwMainRiskReport2 R LEFT JOIN dbo.EntityMaster E ON E.EntityId = R.BranchID
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND R.CoverBHCPerc < 100
+    GROUP BY CASE WHEN @BranchOrZone = 1 THEN R.BranchID ELSE ISNULL(E.ParentId, '') END, ISNULL(E.ParentId, '')
+    ORDER BY 1
+END
+GO
+IF OBJECT_ID('dbo.Proc_XtremOnlineReport') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnlineReport
+GO
+-- clsBusLogic.44 GetCombineMargin (mdlReq_xHawkEye.14, .15: CombineMarginReport, CombineMargin2): each client's margin
+-- required, funds and the net margin left (AvlNetMargin); @Filter 1 only the clients short of margin.
+CREATE PROCEDURE dbo.Proc_XtremOnlineReport @LoginID varchar(20), @Filter int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND (@Filter <> 1 OR AvlNetMargin < 0)
+    ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_AllSegmentM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_AllSegmentM2MReport
+GO
+-- clsBusLogic.38 GetAllsegmentM2M (mdlReq_xHawkEye.33 ProcessAllsegmentM2MReport, AllSegmentM2MReport): a client's (or
+-- every client's) M2M in each segment with its ledger and margins.
+CREATE PROCEDURE dbo.PROC_AllSegmentM2MReport @LoginID varchar(20), @ClientCode varchar(20)
+AS
+    EXEC dbo.PROC_MainRiskRows @LoginID, '', @ClientCode
+GO
+IF OBJECT_ID('dbo.PROC_ALTADOR_M2MReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_ALTADOR_M2MReport1
+GO
+-- clsBusLogic.45 GetNewM2MReport (mdlReq_xHawkEye.45 ProcessNewMTMReport, NewMTMReport): every client's ledger, margins
+-- now and at the start of the day, M2M by kind, premiums, holdings and turnover.
+CREATE PROCEDURE dbo.PROC_ALTADOR_M2MReport1
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainRiskReport2 WHERE NoOfScrips > 0 OR LedgerBal <> 0 ORDER BY BranchID, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientSummaryNew') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientSummaryNew
+GO
+-- clsBusLogic.44 GetClientSummaryNew (mdlReq_xHawkEye.44: CMAllClientFutures, CMAllClientCash): each client's ledger,
+-- holding, day's buys, sells and M2M; @filter F the clients with F&O positions, C with cash ones ('' all).
+CREATE PROCEDURE dbo.PROC_ClientSummaryNew @LoginID varchar(20), @filter varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT *, ClientCode AS CPCode, BuyAmt AS DayBuyValue, SellAmt AS DaySellValue, M2M AS DayMTM, M2M AS TotalMTM, CashValue AS NetOnlineValue,
+           CashM2M AS DayBookedMTM, FNOMTM AS DayUnBookedMTM, CashM2M AS BookedMTM, FNOMTM AS UnBookedMTM, GroupCode AS ClientGroup
+    FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND NoOfScrips > 0
+      AND (ISNULL(@filter, '') NOT IN ('F', 'FO') OR FNOPosition > 0) AND (ISNULL(@filter, '') NOT IN ('C', 'CASH') OR CashTurnOver + Holding > 0)
+    ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_CapitalManagement') IS NOT NULL DROP PROCEDURE dbo.Proc_CapitalManagement
+GO
+-- clsBusLogic.39 GetCapitalManagement (mdlReq_xHawkEye.36, CapitalManagement): the clients' capital in one row: the
+-- ledgers and stock (effective capital), net option premium bought, what is left for margin, turnover, the SPAN and
+-- exposure margins against the clients' limits (CUSTOMERMASTER) and their parts of the capital.
+CREATE PROCEDURE dbo.Proc_CapitalManagement @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SUM(LedgerBal + CashValue) AS EffectiveCapital, SUM(CashValue) AS MinimumLiquidNetWorth, SUM(OptBuyPrem - OptSellPrem) AS NetBuyPremium,
+           SUM(LedgerBal + CashValue) - SUM(OptBuyPrem - OptSellPrem) AS AmountAvailableforMargin, SUM(CashValue) AS Collateral, SUM(LedgerBal) AS Ledger,
+           SUM(NetValue) AS ClientValue, SUM(TurnOver) AS TurnOver, SUM(MarginLimit) AS SpanLimit, SUM(SPANMgn) AS Span,
+           CASE WHEN SUM(LedgerBal + CashValue) = 0 THEN 0 ELSE SUM(SPANMgn) * 100 / SUM(LedgerBal + CashValue) END AS SpanPercent,
+           SUM(ExposureLimit) AS ExposureLimit, SUM(ExposureMgn) AS Exposure,
+           CASE WHEN SUM(LedgerBal + CashValue) = 0 THEN 0 ELSE SUM(ExposureMgn) * 100 / SUM(LedgerBal + CashValue) END AS ExposurePercent,
+           SUM(TotalMgn) AS TotalMargin, CASE WHEN SUM(LedgerBal + CashValue) = 0 THEN 0 ELSE SUM(TotalMgn) * 100 / SUM(LedgerBal + CashValue) END AS TotalMarginPercent,
+           SUM(LedgerBal + CashValue - TotalMgn) AS AvailableMargin,
+           CASE WHEN SUM(LedgerBal + CashValue) = 0 THEN 0 ELSE SUM(LedgerBal + CashValue - TotalMgn) * 100 / SUM(LedgerBal + CashValue) END AS AvailableMarginPercent
+    FROM dbo.vwMainRiskReport2 WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
 END
 GO
