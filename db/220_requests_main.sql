@@ -1627,3 +1627,258 @@ BEGIN
     FROM dbo.vwMainRiskReport2 WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
 END
 GO
+
+-- ---------------------------------------------------------------- client lists, entities, remarks
+IF OBJECT_ID('dbo.PROC_ClientsData') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientsData
+GO
+-- clsBusLogic.10 GetClientData (mdlReq_xHawkEye.10 ProcessClientDataRequest, clientdata): the active clients login
+-- @sLoginID sees.
+CREATE PROCEDURE dbo.PROC_ClientsData @sLoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.ClientCode, C.ClientName, C.BranchID, C.FamilyCode, C.DealerCode AS DealerID FROM dbo.CUSTOMERMASTER C
+    WHERE ISNULL(C.Active, 'Y') = 'Y' AND C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @sLoginID)
+    ORDER BY C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetMappedClientsDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_GetMappedClientsDetails
+GO
+-- clsBusLogic.10 GetMappedData (mdlReq_xHawkEye.10 ProcessMappedDataRequest, MappedData): every client mapped to login
+-- @LoginID (its branch's, all for a head-office login).
+CREATE PROCEDURE dbo.PROC_GetMappedClientsDetails @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_NewClients') IS NOT NULL DROP PROCEDURE dbo.PROC_NewClients
+GO
+-- clsbusLogic.8 GetNewClient (mdlReq_xHawkEye.10 ProcessNewClientRequest): the clients login @sLoginID sees that traded
+-- today with nothing carried forward and no ledger yet, with the dealer of their first trade.
+CREATE PROCEDURE dbo.PROC_NewClients @sLoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.ClientCode, C.ClientName, ISNULL((SELECT MIN(T.DealerID) FROM dbo.Trades T WHERE T.ClientCode = C.ClientCode), '') AS DealerID
+    FROM dbo.CUSTOMERMASTER C
+    WHERE C.ClientCode IN (SELECT ClientCode FROM dbo.Trades) AND C.ClientCode NOT IN (SELECT ClientCode FROM dbo.ClientPositionDaily)
+      AND C.ClientCode NOT IN (SELECT ClientCode FROM dbo.Ledger) AND C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @sLoginID)
+    ORDER BY C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetEntityMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_GetEntityMaster
+GO
+-- clsBusLogic.38 GetBranchIds, GetEntityIds (mdlReq_xHawkEye.35 ProcessGetBranchIds, GetBranchID; MDIRiskPert ReloadEntityID):
+-- the entity tree, top down.
+CREATE PROCEDURE dbo.Proc_GetEntityMaster
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT EntityId, ISNULL(EntityName, '') AS EntityName, ParentId, ISNULL(BusinessType, '') AS BusinessType, ISNULL(Lineage, '') AS Lineage, Depth,
+           ISNULL(BackOfficeLogin, '') AS BackOfficeLogin
+    FROM dbo.EntityMaster ORDER BY Depth, EntityId
+END
+GO
+IF OBJECT_ID('dbo.Proc_DispClientRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_DispClientRemarks
+GO
+-- clsBusLogic.11 GetClientRemark, GetClientRemarks (mdlReq_xHawkEye.13 ProcessClientRemark): the remarks on client
+-- @ClientCode ('' every client login @LoginID sees), newest first.
+CREATE PROCEDURE dbo.Proc_DispClientRemarks @LoginID varchar(20), @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT K.ClientCode, ISNULL(C.ClientName, '') AS Name, K.EntryTime AS Time, K.Remark AS Remarks, K.LoginID
+    FROM dbo.ClientRemarks K LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = K.ClientCode
+    WHERE (ISNULL(@ClientCode, '') = '' OR K.ClientCode = @ClientCode) AND K.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY K.EntryTime DESC
+END
+GO
+
+-- ---------------------------------------------------------------- commodity margin and position requests, online monitors
+IF OBJECT_ID('dbo.Proc_DispCommMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommMargin
+GO
+-- clsBusLogic.48 GetCommMarginReq (mdlReq_xHawkEye.47 ProcessCommodityMarginReq, sent as a table): a client's margins per
+-- underlying in segment @seg (ExchSegment) now and at the start of the day.
+CREATE PROCEDURE dbo.Proc_DispCommMargin @ClientCode varchar(20), @seg int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Seg, ScripName, SpanMgn, ExposureMgn, AddExpMgn, TendMgn, AddMgn, SpecialMgn, ISNULL(initspanmgn, 0) AS InitSpanMgn,
+           ISNULL(initexpmgn, 0) AS InitExpMgn, SpanMgn + ExposureMgn + AddExpMgn + TendMgn + AddMgn + SpecialMgn AS TotalMgn
+    FROM dbo.vwMainClientMgn WHERE ClientCode = @ClientCode AND Seg = @seg ORDER BY ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_DispCommMarginApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommMarginApproval
+GO
+-- clsBusLogic.48 GetCommMarginApprovalReq (mdlReq_xHawkEye.47 ProcessCommodityMarginApprovalReq): a client's margin in each
+-- segment against its margin limit (CUSTOMERMASTER) and the ledger, and whether it needs approval (over either).
+CREATE PROCEDURE dbo.Proc_DispCommMarginApproval @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT M.ClientCode, M.Seg, SUM(M.SpanMgn + M.ExposureMgn) AS TotalMgn, MAX(C.MarginLimit) AS MarginLimit, MAX(C.LedgerBal) AS LedgerBal,
+           CASE WHEN SUM(M.SpanMgn + M.ExposureMgn) > MAX(C.MarginLimit) + MAX(C.LedgerBal) THEN 'Y' ELSE 'N' END AS NeedsApproval
+    FROM dbo.vwMainClientMgn M JOIN dbo.vwMainClients C ON C.ClientCode = M.ClientCode
+    WHERE M.ClientCode = @ClientCode GROUP BY M.ClientCode, M.Seg ORDER BY M.Seg
+END
+GO
+IF OBJECT_ID('dbo.Proc_DispCommPosn') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommPosn
+GO
+-- clsBusLogic.48 GetCommPosnReq (mdlReq_xHawkEye.46 ProcessCommodityPosnReq, sent as a table): a client's positions in
+-- segment @seg (ExchSegment).
+CREATE PROCEDURE dbo.Proc_DispCommPosn @ClientCode varchar(20), @seg int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Exchange, ScripCode, SymbolSeries, Expiry, StrikePrice, OptType, BOD, BuyQty, BuyAvgRate, SellQty, SellAvgRate, NetQty, LastRate,
+           NetValue, M2M, MktLot
+    FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode AND Seg = @seg ORDER BY SymbolSeries, Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_DispCommPosnApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommPosnApproval
+GO
+-- clsBusLogic.48 GetCommPosnApprovalReq (mdlReq_xHawkEye.47 ProcessCommodityPosnApprovalReq): a client's open value in
+-- each segment against its exposure limit (CUSTOMERMASTER), and whether it needs approval.
+CREATE PROCEDURE dbo.Proc_DispCommPosnApproval @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, P.Seg, SUM(ABS(P.NetValue)) AS OpenValue, MAX(C.ExposureLimit) AS ExposureLimit,
+           CASE WHEN SUM(ABS(P.NetValue)) > MAX(C.ExposureLimit) THEN 'Y' ELSE 'N' END AS NeedsApproval
+    FROM dbo.vwMainPosition P JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode
+    WHERE P.ClientCode = @ClientCode GROUP BY P.ClientCode, P.Seg ORDER BY P.Seg
+END
+GO
+IF OBJECT_ID('dbo.PROC_MainSegClientRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainSegClientRows
+GO
+-- Each client's day in segment @Seg (ExchSegment) for the clients login @LoginId sees: buys, sells, open quantity and
+-- value (OI), M2M, margins, ledger and the margin's part of it; the online monitors send it as a table.
+CREATE PROCEDURE dbo.PROC_MainSegClientRows @LoginId varchar(20), @Seg int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, MAX(P.ClientName) AS ClientName, MAX(P.BranchID) AS BranchID, SUM(P.BuyQty) AS BuyQty, SUM(P.BuyValue) AS BuyValue,
+           SUM(P.SellQty) AS SellQty, SUM(P.SellValue) AS SellValue, SUM(ABS(P.NetQty)) AS OI, SUM(P.NetValue) AS OIValue, SUM(P.M2M) AS M2M,
+           SUM(P.SPANMgn) AS SpanMgn, SUM(P.ExposureMgn) AS ExposureMgn, MAX(C.LedgerBal) AS LedgerBal,
+           CASE WHEN MAX(C.LedgerBal) <= 0 THEN 100 ELSE SUM(P.SPANMgn + P.ExposureMgn) * 100 / MAX(C.LedgerBal) END AS MarginPerc
+    FROM dbo.vwMainPosition P JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode
+    WHERE P.Seg = @Seg AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    GROUP BY P.ClientCode ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_OnlineMonitorNEW') IS NOT NULL DROP PROCEDURE dbo.Proc_OnlineMonitorNEW
+GO
+-- clsBusLogic.46 GetOnlineMonitor (mdlReq_xHawkEye.46 ProcessOnlineMonitor: REQ_ONLINEMONITOR_MCXCUR, _MCXSX, _MCXSX_COMM).
+CREATE PROCEDURE dbo.Proc_OnlineMonitorNEW @LoginId varchar(20), @Seg int
+AS
+    EXEC dbo.PROC_MainSegClientRows @LoginId, @Seg
+GO
+IF OBJECT_ID('dbo.Proc_OnlineMonitorNEW_BSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OnlineMonitorNEW_BSEComm
+GO
+-- clsBusLogic.46 GetOnlineMonitor_BSEComm (mdlReq_xHawkEye.46 ProcessOnlineMonitor_BSEComm, OnlineMonitor_BSEComm).
+CREATE PROCEDURE dbo.Proc_OnlineMonitorNEW_BSEComm @LoginId varchar(20), @Seg int
+AS
+    EXEC dbo.PROC_MainSegClientRows @LoginId, @Seg
+GO
+IF OBJECT_ID('dbo.Proc_OnlineMonitorNEW_NSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OnlineMonitorNEW_NSEComm
+GO
+-- clsBusLogic.46 GetOnlineMonitor_NSEComm (mdlReq_xHawkEye.46 ProcessOnlineMonitor_NSEComm, OnlineMonitor_NSEComm).
+CREATE PROCEDURE dbo.Proc_OnlineMonitorNEW_NSEComm @LoginId varchar(20), @Seg int
+AS
+    EXEC dbo.PROC_MainSegClientRows @LoginId, @Seg
+GO
+IF OBJECT_ID('dbo.Proc_OMMOIClientWise') IS NOT NULL DROP PROCEDURE dbo.Proc_OMMOIClientWise
+GO
+-- clsBusLogic.47 GetOmmOIClientWise (mdlReq_xHawkEye.46 ProcessOmmOIClientWise: REQ_OMM_OI_CLIENTWISE_MCXCOMM, ...): each
+-- client's open interest in segment @seg.
+CREATE PROCEDURE dbo.Proc_OMMOIClientWise @LoginId varchar(20), @seg int
+AS
+    EXEC dbo.PROC_MainSegClientRows @LoginId, @seg
+GO
+IF OBJECT_ID('dbo.Proc_OMMOIClientWise_BSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OMMOIClientWise_BSEComm
+GO
+-- clsBusLogic.47 GetOmmOIClientWise_BSEComm (mdlReq_xHawkEye.46, OmmOIClientWise_BSEComm): BSE commodity (ExchSegment 18).
+CREATE PROCEDURE dbo.Proc_OMMOIClientWise_BSEComm @LoginId varchar(20)
+AS
+    EXEC dbo.PROC_MainSegClientRows @LoginId, 18
+GO
+IF OBJECT_ID('dbo.Proc_OMMOIClientWise_NSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OMMOIClientWise_NSEComm
+GO
+-- clsBusLogic.47 GetOmmOIClientWise_NSEComm (mdlReq_xHawkEye.46, OmmOIClientWise_NSEComm): NSE commodity (ExchSegment 17).
+CREATE PROCEDURE dbo.Proc_OMMOIClientWise_NSEComm @LoginId varchar(20)
+AS
+    EXEC dbo.PROC_MainSegClientRows @LoginId, 17
+GO
+IF OBJECT_ID('dbo.Proc_OmmOITMOIV') IS NOT NULL DROP PROCEDURE dbo.Proc_OmmOITMOIV
+GO
+-- clsBusLogic.46 GetOmmOITMOIV (mdlReq_xHawkEye.46 ProcessOmmOITMOIV: REQ_OMM_OITM_OIV_MCXCOMM, ...): per contract of
+-- segment @seg the open interest and its value over the clients login @LoginId sees.
+CREATE PROCEDURE dbo.Proc_OmmOITMOIV @LoginId varchar(20), @seg int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SymbolSeries, Expiry, SUM(BOD) AS BOD, SUM(BuyQty) AS BuyQty, SUM(SellQty) AS SellQty, SUM(ABS(NetQty)) AS OI, SUM(ABS(NetValue)) AS OIV,
+           MAX(LastRate) AS LastRate, COUNT(DISTINCT ClientCode) AS NoOfClients
+    FROM dbo.vwMainPosnReport WHERE Seg = @seg AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    GROUP BY SymbolSeries, Expiry ORDER BY SymbolSeries, Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_OmmOITMOIV_BSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OmmOITMOIV_BSEComm
+GO
+-- clsBusLogic.46 GetOmmOITMOIV_BSEComm (mdlReq_xHawkEye.46, OmmOITMOIV_BSEComm): as Proc_OmmOITMOIV.
+CREATE PROCEDURE dbo.Proc_OmmOITMOIV_BSEComm @LoginId varchar(20), @seg int
+AS
+    EXEC dbo.Proc_OmmOITMOIV @LoginId, @seg
+GO
+IF OBJECT_ID('dbo.Proc_OmmOITMOIV_NSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OmmOITMOIV_NSEComm
+GO
+-- clsBusLogic.46 GetOmmOITMOIV_NSEComm (mdlReq_xHawkEye.46, OmmOITMOIV_NSEComm): as Proc_OmmOITMOIV.
+CREATE PROCEDURE dbo.Proc_OmmOITMOIV_NSEComm @LoginId varchar(20), @seg int
+AS
+    EXEC dbo.Proc_OmmOITMOIV @LoginId, @seg
+GO
+IF OBJECT_ID('dbo.PROC_OnlineRiskMonitor') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineRiskMonitor
+GO
+-- clsBusLogic.48 GetOnlineRiskMonitor (mdlReq_xHawkEye.47, REQ_ONLINERISKMONITOR, sent as a table): the risk row of each
+-- client of family @Family ('' all) login @LoginID sees.
+CREATE PROCEDURE dbo.PROC_OnlineRiskMonitor @LoginID varchar(20), @Family varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, FamilyCode, LedgerBal, CashValue AS Collateral, M2M, SPANMgn, ExposureMgn, TotalMgn, ShortFall, UtilPerc, MTMPerc
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+      AND (ISNULL(@Family, '') = '' OR FamilyCode = @Family)
+    ORDER BY UtilPerc DESC, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_OnlineRiskMonitorFamily') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineRiskMonitorFamily
+GO
+-- clsBusLogic.48 GetOnlineRiskMonitorFamily (mdlReq_xHawkEye.47, REQ_ONLINERISKMONITOR_FAMILY): PROC_OnlineRiskMonitor
+-- summed per family.
+CREATE PROCEDURE dbo.PROC_OnlineRiskMonitorFamily @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT FamilyCode, COUNT(*) AS NoOfClients, SUM(LedgerBal) AS LedgerBal, SUM(CashValue) AS Collateral, SUM(M2M) AS M2M, SUM(TotalMgn) AS TotalMgn,
+           SUM(ShortFall) AS ShortFall
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    GROUP BY FamilyCode ORDER BY FamilyCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_OnlineRiskMonitorDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineRiskMonitorDetails
+GO
+-- clsBusLogic.49 GetOnlineRiskMonitorDetails (mdlReq_xHawkEye.48, REQ_ONLINERISKMONITOR_DETAILSREQUEST): the positions of
+-- the clients of family @Family.
+CREATE PROCEDURE dbo.PROC_OnlineRiskMonitorDetails @LoginID varchar(20), @Family varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport
+    WHERE Family = @Family AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, SymbolSeries
+END
+GO
