@@ -296,6 +296,28 @@ SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS R
 FROM dbo.vwMainRiskReport R
 GO
 
+IF OBJECT_ID('dbo.vwMainScripDay') IS NOT NULL DROP VIEW dbo.vwMainScripDay
+GO
+-- Each cash scrip of the scrip master with its day from the trades: the first, highest, lowest and last trade price,
+-- trades, volume and value, and the change of the last rate (ScripMaster's) from the previous close.
+CREATE VIEW dbo.vwMainScripDay AS
+SELECT D.*, D.LastRate - D.PreviousClose AS Changed,
+       CASE WHEN D.PreviousClose = 0 THEN 0 ELSE (D.LastRate - D.PreviousClose) * 100 / D.PreviousClose END AS ChangePerc
+FROM (SELECT CONVERT(varchar(20), S.ScripCode) AS ScripCode, S.Exch, CASE S.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' ELSE S.Exch END AS Exchange,
+       ISNULL(S.Name, '') AS ScripName, ISNULL(S.Series, '') AS GroupSeries, COALESCE(NULLIF(S.LastRate, 0), (SELECT MAX(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)
+           AND T.TradeID = (SELECT MAX(L.TradeID) FROM dbo.Trades L WHERE L.Exch = S.Exch AND L.ExchType = S.ExchType AND L.ScripCode = CONVERT(varchar(20), S.ScripCode))),
+           S.PreviousClose, 0) AS LastRate, ISNULL(S.PreviousClose, 0) AS PreviousClose,
+       ISNULL(S.LowerCIR, 0) AS LowerCIR, ISNULL(S.UpperCIR, 0) AS UpperCIR,
+       ISNULL((SELECT MIN(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS Low,
+       ISNULL((SELECT MAX(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS High,
+       ISNULL((SELECT COUNT(*) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS Trades,
+       ISNULL((SELECT SUM(T.Qty) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS Volume,
+       ISNULL((SELECT SUM(T.Value) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS TradeValue,
+       ISNULL((SELECT MIN(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)
+               AND T.TradeID = (SELECT MIN(F.TradeID) FROM dbo.Trades F WHERE F.Exch = S.Exch AND F.ExchType = S.ExchType AND F.ScripCode = CONVERT(varchar(20), S.ScripCode))), 0) AS OpenRate
+      FROM dbo.ScripMaster S WHERE S.ExchType = 'C') D
+GO
+
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
 GO
 -- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.28 ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
@@ -1880,5 +1902,247 @@ BEGIN
     SELECT * FROM dbo.vwMainPosnReport
     WHERE Family = @Family AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
     ORDER BY ClientCode, SymbolSeries
+END
+GO
+
+-- ---------------------------------------------------------------- market statistics from the scrip master and the trades
+IF OBJECT_ID('dbo.PROC_MarketGainersLosers') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketGainersLosers
+GO
+-- clsBusLogic.21 GetMarketGainersLosers (mdlReq_xHawkEye.23, MarketGainersLosers): the @NoOfRecords scrips of exchange
+-- @Exchange (NSE/BSE, '' both) and series @Series ('' all) that rose most since the previous close.
+CREATE PROCEDURE dbo.PROC_MarketGainersLosers @Exchange varchar(10), @Series varchar(10), @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) ScripCode, ScripName AS Company, GroupSeries AS Grp, LastRate AS LTP, Changed, ChangePerc AS ChangedPercent
+    FROM dbo.vwMainScripDay
+    WHERE (ISNULL(@Exchange, '') = '' OR Exchange = @Exchange OR Exch = @Exchange) AND (ISNULL(@Series, '') = '' OR GroupSeries = @Series) AND PreviousClose > 0
+    ORDER BY ChangePerc DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_StocksHighLow') IS NOT NULL DROP PROCEDURE dbo.PROC_StocksHighLow
+GO
+-- clsBusLogic.21 GetStocksHighLowData (mdlReq_xHawkEye.23, StockHighLow): the day's open, high, low, trades, volume and
+-- value (lakh) of the @NoOfRecords most traded scrips of @Exchange and series @GrpSeries.
+CREATE PROCEDURE dbo.PROC_StocksHighLow @Exchange varchar(10), @GrpSeries varchar(10), @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) ScripCode, ScripName, GroupSeries, LastRate, PreviousClose, OpenRate, LastRate AS CloseRate, High, Low, Trades, Volume,
+           TradeValue / 100000 AS ValueInLacs
+    FROM dbo.vwMainScripDay
+    WHERE (ISNULL(@Exchange, '') = '' OR Exchange = @Exchange OR Exch = @Exchange) AND (ISNULL(@GrpSeries, '') = '' OR GroupSeries = @GrpSeries) AND Trades > 0
+    ORDER BY TradeValue DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_StockTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_StockTrends
+GO
+-- clsBusLogic.21 GetStockTrendsData (mdlReq_xHawkEye.23, StockTrends): the @NoOfRecords scrips that rose (@Trends 1) or
+-- fell most since the previous close, with the day's high and low (the 52-week ones as far as the data reach).
+CREATE PROCEDURE dbo.PROC_StockTrends @Exchange varchar(10), @GrpSeries varchar(10), @Trends bigint, @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) ScripCode, ScripName, GroupSeries, LastRate, High AS High52Week, Low AS Low52Week, High, Low, ChangePerc
+    FROM dbo.vwMainScripDay
+    WHERE (ISNULL(@Exchange, '') = '' OR Exchange = @Exchange OR Exch = @Exchange) AND (ISNULL(@GrpSeries, '') = '' OR GroupSeries = @GrpSeries) AND PreviousClose > 0
+    ORDER BY CASE WHEN @Trends = 1 THEN -ChangePerc ELSE ChangePerc END
+END
+GO
+IF OBJECT_ID('dbo.PROC_UnusualVolumeStocks') IS NOT NULL DROP PROCEDURE dbo.PROC_UnusualVolumeStocks
+GO
+-- clsBusLogic.20 GetUnusualVolumeStocksData (mdlReq_xHawkEye.23, UnusualVolumeStocks): the scrips traded @Volume shares
+-- or more today, the @NoOfRecords largest; PrevVolume what the clients carried in (BOD), VolumePerc today's against it.
+CREATE PROCEDURE dbo.PROC_UnusualVolumeStocks @Exchange varchar(10), @GrpSeries varchar(10), @Volume bigint, @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) D.ScripCode, D.ScripName, D.GroupSeries, D.Volume, D.LastRate, D.PreviousClose, D.OpenRate, D.High, D.Low, D.ChangePerc,
+           ISNULL((SELECT SUM(ABS(B.NetQty)) FROM dbo.ClientPositionDaily B WHERE B.Exch = D.Exch AND B.ScripCode = D.ScripCode), 0) AS PrevVolume,
+           CASE WHEN ISNULL((SELECT SUM(ABS(B.NetQty)) FROM dbo.ClientPositionDaily B WHERE B.Exch = D.Exch AND B.ScripCode = D.ScripCode), 0) = 0 THEN 0
+                ELSE D.Volume * 100 / (SELECT SUM(ABS(B.NetQty)) FROM dbo.ClientPositionDaily B WHERE B.Exch = D.Exch AND B.ScripCode = D.ScripCode) END AS VolumePerc
+    FROM dbo.vwMainScripDay D
+    WHERE (ISNULL(@Exchange, '') = '' OR D.Exchange = @Exchange OR D.Exch = @Exchange) AND (ISNULL(@GrpSeries, '') = '' OR D.GroupSeries = @GrpSeries)
+      AND D.Volume >= @Volume AND D.Volume > 0
+    ORDER BY D.Volume DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_CircuitFilterSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CircuitFilterSummary
+GO
+-- clsBusLogic.21 GetCircuitFilterSummary (mdlReq_xHawkEye.23, CircuitFilterSummary): per series the scrips whose last
+-- rate stands at the upper or lower circuit of the scrip master.
+CREATE PROCEDURE dbo.PROC_CircuitFilterSummary
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT GroupSeries AS ScripGroup, SUM(CASE WHEN UpperCIR > 0 AND LastRate >= UpperCIR THEN 1 ELSE 0 END) AS UpperCircuit,
+           SUM(CASE WHEN LowerCIR > 0 AND LastRate > 0 AND LastRate <= LowerCIR THEN 1 ELSE 0 END) AS LowerCircuit,
+           SUM(CASE WHEN (UpperCIR > 0 AND LastRate >= UpperCIR) OR (LowerCIR > 0 AND LastRate > 0 AND LastRate <= LowerCIR) THEN 1 ELSE 0 END) AS Total
+    FROM dbo.vwMainScripDay GROUP BY GroupSeries ORDER BY GroupSeries
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketBulkDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketBulkDeals
+GO
+-- clsBusLogic.21 GetMarketBulkDeals (mdlReq_xHawkEye.25, MarketBulkDeals): a client's buys or sells in a scrip summed over
+-- the day when they reach one crore.
+CREATE PROCEDURE dbo.PROC_MarketBulkDeals
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(T.TradeDate) AS Date, MAX(T.Exchange) AS Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientCode,
+           MAX(T.ClientName) AS ClientName, T.Buysell AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
+           SUM(T.TradeValue) AS DealValue, 'Bulk' AS Remarks
+    FROM dbo.vwMainTrades T WHERE T.ExchType = 'C'
+    GROUP BY T.ClientCode, T.ScripCodeNse, T.Buysell HAVING SUM(T.TradeValue) >= 10000000
+    ORDER BY SUM(T.TradeValue) DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketBlockDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketBlockDeals
+GO
+-- clsBusLogic.21 GetMarketBlockDeals (mdlReq_xHawkEye.25, MarketBlockDeals): the single cash trades of five crore or more.
+CREATE PROCEDURE dbo.PROC_MarketBlockDeals
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.TradeDate AS Date, T.Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientName, T.Buysell AS BuySell,
+           T.TradeQty AS QuantityTraded, T.TrdPrice AS TradePrice
+    FROM dbo.vwMainTrades T WHERE T.ExchType = 'C' AND T.TradeValue >= 50000000 ORDER BY T.TradeValue DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_LiveMarketBulkDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarketBulkDeals
+GO
+-- clsBusLogic.21 GetLiveMarketBulkDeals (mdlReq_xHawkEye.25, LiveMarketBulkDeals): PROC_MarketBulkDeals of the clients login
+-- @LoginID sees, on BSE (@BSE 1) and NSE (@NSE 1); @Filter 1 the buys only, 2 the sells only.
+CREATE PROCEDURE dbo.PROC_LiveMarketBulkDeals @LoginID varchar(20), @BSE smallint, @NSE smallint, @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(T.TradeDate) AS Date, T.Exchange, MAX(T.ScripCode) AS ScripCode, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientCode,
+           MAX(T.ClientName) AS ClientName, T.Buysell AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
+           SUM(T.TradeValue) AS DealValue, 'Bulk' AS Remarks
+    FROM dbo.vwMainTrades T
+    WHERE T.ExchType = 'C' AND ((@BSE = 1 AND T.Exch = 'B') OR (@NSE = 1 AND T.Exch = 'N')) AND (@Filter <> 1 OR T.Buysell = 'B') AND (@Filter <> 2 OR T.Buysell = 'S')
+      AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.Exchange, T.ClientCode, T.ScripCodeNse, T.Buysell HAVING SUM(T.TradeValue) >= 10000000
+    ORDER BY SUM(T.TradeValue) DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_InvestorCategorywiseTurnover') IS NOT NULL DROP PROCEDURE dbo.PROC_InvestorCategorywiseTurnover
+GO
+-- clsBusLogic.21 GetInvestorCategorywiseTurnover (mdlReq_xHawkEye.25, InvestorCategorywiseTurnover): per day the buys and
+-- sells of the clients (codes of the client master) and the proprietary ones (any other code), and both.
+CREATE PROCEDURE dbo.PROC_InvestorCategorywiseTurnover
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.TradeDate, SUM(CASE WHEN C.ClientCode IS NOT NULL AND T.BuySell = 'B' THEN T.Value ELSE 0 END) AS ClientBuy,
+           SUM(CASE WHEN C.ClientCode IS NOT NULL AND T.BuySell = 'S' THEN T.Value ELSE 0 END) AS ClientSell,
+           SUM(CASE WHEN C.ClientCode IS NOT NULL THEN T.Value ELSE 0 END) AS ClientTotal,
+           SUM(CASE WHEN C.ClientCode IS NULL AND T.BuySell = 'B' THEN T.Value ELSE 0 END) AS ProprietaryBuy,
+           SUM(CASE WHEN C.ClientCode IS NULL AND T.BuySell = 'S' THEN T.Value ELSE 0 END) AS ProprietarySell,
+           SUM(CASE WHEN C.ClientCode IS NULL THEN T.Value ELSE 0 END) AS ProprietaryTotal,
+           SUM(CASE WHEN T.BuySell = 'B' THEN T.Value ELSE 0 END) AS TOTALBuy, SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE 0 END) AS TOTALSell,
+           SUM(T.Value) AS TOTALTotal
+    FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+    GROUP BY T.TradeDate ORDER BY T.TradeDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_TradingHighlights') IS NOT NULL DROP PROCEDURE dbo.PROC_TradingHighlights
+GO
+-- clsBusLogic.21 GetTradingHighlights (mdlReq_xHawkEye.25, TradingHighlights): per segment the scrips traded, the shares
+-- (crore) and the turnover (crore) and its part of the whole.
+CREATE PROCEDURE dbo.PROC_TradingHighlights
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Total float
+    SELECT @Total = SUM(Value) FROM dbo.Trades
+    SELECT Exch + '' + ExchType AS Details, COUNT(DISTINCT ScripCode) AS NoofScrips, SUM(Qty) / 10000000.0 AS TotalNoofSharesCrore,
+           SUM(Value) / 10000000.0 AS TotalTurnovercrore, CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(Value) * 100 / @Total END AS PercnofTotalTurnover
+    FROM dbo.Trades GROUP BY Exch, ExchType ORDER BY Exch, ExchType
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketTurnOver
+GO
+-- clsBusLogic.20 GetMarketTurnOverData (mdlReq_xHawkEye.22, MarketTurnOver): the derivative trades per instrument type:
+-- quantity (lakh), contracts, value (crore) and the put/call ratio of the option quantities.
+CREATE PROCEDURE dbo.PROC_MarketTurnOver @LoginId varchar(20), @Filter varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT InstType AS InstrumentName, SUM(Qty) / 100000.0 AS TradedQtyInLacs, COUNT(*) AS ContractTraded, SUM(Value) / 10000000.0 AS TradedvalueInCrs,
+           CASE WHEN SUM(CASE WHEN OptionType IN ('CE', 'CA') THEN Qty ELSE 0 END) = 0 THEN 0
+                ELSE SUM(CASE WHEN OptionType IN ('PE', 'PA') THEN Qty ELSE 0 END) * 1.0 / SUM(CASE WHEN OptionType IN ('CE', 'CA') THEN Qty ELSE 0 END) END AS PCRatio
+    FROM dbo.Trades WHERE ExchType = 'D' GROUP BY InstType ORDER BY InstType
+END
+GO
+IF OBJECT_ID('dbo.PROC_DerivativesTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativesTrends
+GO
+-- clsBusLogic.20 GetDerivativeTrendsData (mdlReq_xHawkEye.23, DerivativesTrends): the @NoOfRecords contracts of instrument
+-- @Instrument ('' all) and expiry @Expiry (D2N, 0 all) whose open interest (the clients' open quantity) grew most
+-- (@Trends 1) or shrank most since the start of the day (BOD), with the change of the price.
+CREATE PROCEDURE dbo.PROC_DerivativesTrends @Instrument varchar(20), @Expiry bigint, @Trends tinyint, @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) MAX(Inst) AS InstrumentName, Symbol AS ScripName, Symbol + '' + MAX(OptionType) AS Description, MAX(ExpiryDt) AS Expiry,
+           StrikePrice AS StrikeRate, OptionType AS OptType, MAX(LastRate) AS LastRate, SUM(ABS(BOD)) AS PreviousOI, SUM(ABS(NetQty)) AS CurrentOI,
+           SUM(BuyQty + SellQty) AS Volume, CASE WHEN MAX(Rate) = 0 THEN 0 ELSE (MAX(LastRate) - MAX(Rate)) * 100 / MAX(Rate) END AS ChangePerc,
+           CASE WHEN SUM(ABS(BOD)) = 0 THEN 100 ELSE (SUM(ABS(NetQty)) - SUM(ABS(BOD))) * 100.0 / SUM(ABS(BOD)) END AS ChangeOIPerc,
+           MAX(LastRate) AS UnderLyingvalue
+    FROM dbo.vwMainPosition
+    WHERE ExchType = 'D' AND (ISNULL(@Instrument, '') = '' OR Inst = @Instrument) AND (@Expiry = 0 OR Expiry = @Expiry)
+    GROUP BY Symbol, Expiry, StrikePrice, OptionType
+    ORDER BY CASE WHEN @Trends = 1 THEN -(SUM(ABS(NetQty)) - SUM(ABS(BOD))) ELSE SUM(ABS(NetQty)) - SUM(ABS(BOD)) END
+END
+GO
+IF OBJECT_ID('dbo.PROC_CustomerLastTrade') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerLastTrade
+GO
+-- clsBusLogic.6 getCustomerLastTrade (mdlReq_xHawkEye.44 ProcessCustomerLastTradeRequest, CustomerLastTrade): each client's
+-- last trade day per segment (NSE/BSE cash and F&O, MCX and NCDEX commodity, NSE and MCX currency), of symbol @ScripName
+-- ('' all).
+CREATE PROCEDURE dbo.PROC_CustomerLastTrade @LoginID varchar(20), @ScripName varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode AS Clientcode, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 0 THEN T.TradeDate END), 106), '') AS NCashDT, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 1 THEN T.TradeDate END), 106), '') AS BcashDT,
+           ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 2 THEN T.TradeDate END), 106), '') AS NFnoDt, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 8 THEN T.TradeDate END), 106), '') AS BFNODt,
+           ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 4 THEN T.TradeDate END), 106), '') AS MComDt, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 6 THEN T.TradeDate END), 106), '') AS NComDt,
+           ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 3 THEN T.TradeDate END), 106), '') AS NCurDt, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 5 THEN T.TradeDate END), 106), '') AS MCurDt
+    FROM dbo.Trades T
+    WHERE (ISNULL(@ScripName, '') = '' OR T.Symbol = @ScripName) AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.ClientCode ORDER BY T.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_AML_Trades') IS NOT NULL DROP PROCEDURE dbo.PROC_AML_Trades
+GO
+-- clsBusLogic.6 getCustomerLastTradeAnalysis (mdlReq_xHawkEye.44, CustomerLastTrade1): each client's last trade in segment
+-- @Segment and the days since; Color Red past 180 days, Yellow past 30, else Green; @Filter > 0 only those idle that many
+-- days or more.
+CREATE PROCEDURE dbo.PROC_AML_Trades @LoginID varchar(20), @ClientCode varchar(20), @Filter int, @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode AS Clientcode, MAX(T.Exch + '' + T.ExchType) AS Segment, MAX(T.TradeDate) AS LastTrade,
+           DATEDIFF(day, MAX(T.TradeDate), GETDATE()) AS DaysSinceLastTrade,
+           CASE WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 180 THEN 'Red' WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 30 THEN 'Yellow' ELSE 'Green' END AS Color
+    FROM dbo.Trades T
+    WHERE (ISNULL(@ClientCode, '') = '' OR T.ClientCode = @ClientCode) AND dbo.fn_MainSeg(@Segment, T.Seg, T.Exch, T.ExchType) = 1
+      AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.ClientCode HAVING DATEDIFF(day, MAX(T.TradeDate), GETDATE()) >= @Filter
+    ORDER BY T.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_MCXNSESummary') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXNSESummary
+GO
+-- clsBusLogic.21 GetNSEMCXSummaryDetails (mdlReq_xHawkEye.24 ProcessNSEMCXSummary): each client's NSE and MCX dues (its
+-- ledger there), collateral, margins, combined M2M, shortfall and the funds left.
+CREATE PROCEDURE dbo.PROC_MCXNSESummary @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT *, MCXDrCr AS MCXSXDrCr, NSEDrCr AS NSESXDrCr, MTMPerc AS M2MPerC FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    ORDER BY BranchID, ClientCode
 END
 GO
