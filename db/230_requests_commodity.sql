@@ -116,7 +116,7 @@ SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(C.ClientName, 
        ISNULL(T.Symbol, '') AS ScripCodeNse, ISNULL(T.Symbol, '') AS ScripName, ISNULL(T.Symbol, '') + ' ' + ISNULL(T.Series, '') AS SymbolSeries,
        ISNULL(T.Series, '') AS Series, ISNULL(T.InstType, '') AS Inst, CASE WHEN T.BuySell = 'B' THEN 1 ELSE 2 END AS Buysell,
        T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue, ISNULL(T.OrderNo, '0') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS Ordertime,
-       ISNULL(T.TradeTime, T.TradeDate) AS Tradetime, ISNULL(T.TradeNo, '0') AS TradeNo,
+       ISNULL(T.TradeTime, T.TradeDate) AS Tradetime, ISNULL(T.TradeTime, T.TradeDate) AS TradedTime, ISNULL(T.TradeNo, '0') AS TradeNo,
        CASE WHEN ISNUMERIC(T.TerminalID) = 1 THEN CONVERT(bigint, T.TerminalID) ELSE 0 END AS TerminalID, ISNULL(T.DealerID, '') AS DealerID,
        dbo.ntod(T.Expiry) AS Expiry, T.StrikePrice, T.OptionType, T.TradeDate, dbo.fn_CommExchange(T.Seg) AS Exchange
 FROM dbo.Trades T LEFT JOIN dbo.vwCommClients C ON C.ClientCode = T.ClientCode
@@ -150,9 +150,12 @@ SELECT P.*, P.NetQty * P.LastRate AS NetValue, P.NetQty * P.LastRate AS LiqValue
        P.SellValue - P.BuyValue - P.BODValue + P.NetQty * P.LastRate AS M2M,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        ABS(P.NetQty) * P.SPANMgnPerLot / P.LotSize AS SPANMgn,
-       ABS(P.NetQty) * P.ExpMgnPerLot / P.LotSize + ABS(P.NetQty) * P.LastRate * P.ExpRate / 100 AS ExposureMgn
+       ABS(P.NetQty) * P.ExpMgnPerLot / P.LotSize + ABS(P.NetQty) * P.LastRate * P.ExpRate / 100 AS ExposureMgn,
+       ABS(P.BOD) * P.SPANMgnPerLot / P.LotSize AS InitSPANMgn, ABS(P.BOD) * P.ExpMgnPerLot / P.LotSize + ABS(P.BOD) * P.Rate * P.ExpRate / 100 AS InitExpMgn,
+       CASE WHEN P.OptionType = '' THEN 0 ELSE P.BuyValue END AS OptBuyPrem, CASE WHEN P.OptionType = '' THEN 0 ELSE P.SellValue END AS OptSellPrem,
+       CASE WHEN P.OptionType = '' THEN 0 ELSE P.NetQty * P.LastRate END AS OptLiqValue
 FROM (SELECT S.Seg, S.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.BranchName, '') AS BranchName,
-             ISNULL(C.Category, '') AS Category, ISNULL(C.FamilyCode, '') AS FamilyCode, S.ScripCode, S.Symbol AS ScripCodeNSE, S.Symbol AS ScripName,
+             ISNULL(C.Category, '') AS Category, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(C.DealerCode, '') AS DealerCode, S.ScripCode, S.Symbol AS ScripCodeNSE, S.Symbol AS ScripName,
              S.Symbol + ' ' + S.Series AS SymbolSeries, S.Series, S.Series AS Inst, S.OptionType, S.StrikePrice, dbo.ntod(S.Expiry) AS Expiry,
              CASE WHEN S.Expiry = 0 THEN 0 ELSE DATEDIFF(day, GETDATE(), dbo.ntod(S.Expiry)) END AS DaysLeft,
              dbo.fn_CommExchange(S.Seg) AS Exchange,
@@ -173,10 +176,13 @@ GO
 -- balance on the segment's exchange.
 CREATE VIEW dbo.vwCommClientSumm AS
 SELECT P.Seg, P.ClientCode, MAX(P.ClientName) AS ClientName, MAX(P.BranchID) AS BranchID, MAX(P.BranchName) AS BranchName,
-       MAX(P.Category) AS Category, MAX(P.FamilyCode) AS FamilyCode, MAX(P.Exchange) AS Exchange, SUM(P.BOD) AS BOD, SUM(P.BuyQty) AS BuyQty,
+       MAX(P.Category) AS Category, MAX(P.FamilyCode) AS FamilyCode, MAX(P.DealerCode) AS DealerCode, MAX(P.Exchange) AS Exchange, SUM(P.BOD) AS BOD, SUM(P.BuyQty) AS BuyQty,
        SUM(P.SellQty) AS SellQty, SUM(P.BuyValue) AS BuyValue, SUM(P.SellValue) AS SellValue, SUM(P.BuyValue + P.SellValue) AS TotalTurnOver,
        ABS(SUM(P.BuyValue - P.SellValue)) AS NetTurnOver, SUM(P.M2M) AS M2M, SUM(P.Booked) AS Booked, SUM(P.SPANMgn) AS SPANMgn,
        SUM(P.ExposureMgn) AS ExposureMgn, SUM(P.SPANMgn + P.ExposureMgn) AS TotalMgn, SUM(P.NetValue) AS NetValue,
+       SUM(P.InitSPANMgn) AS InitSPANMgn, SUM(P.InitExpMgn) AS InitExpMgn, SUM(P.OptBuyPrem) AS OptBuyPrem, SUM(P.OptSellPrem) AS OptSellPrem,
+       SUM(P.OptLiqValue) AS OptLiqValue, SUM(CASE WHEN P.OptionType = '' THEN 0 ELSE P.M2M END) AS OptMTM,
+       SUM(CASE WHEN P.OptionType = '' THEN P.M2M ELSE 0 END) AS FutMTM,
        ISNULL(MAX(L.LedBal), 0) AS LedBal, ISNULL(MAX(L.ChequeRecd), 0) AS ChequeRecd
 FROM dbo.vwCommPosition P
 LEFT JOIN dbo.vwCommLedger L ON L.ClientCode = P.ClientCode AND L.Exchange = P.Exchange
@@ -186,7 +192,8 @@ GO
 IF OBJECT_ID('dbo.Proc_CommPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CommPosition
 GO
 -- The position rows of the segments @Segs ('4' or '4,6') the login sees, under every name the position replies read;
--- @ClientCode '' for every client, else a client code (@By 'C'), a family code ('F') or a branch or client code ('B').
+-- @ClientCode '' for every client, else a client code (@By 'C'), a family code ('F'), a branch or client code ('B') or a
+-- dealer code ('D').
 -- Shared by the per-exchange position procedures below.
 CREATE PROCEDURE dbo.Proc_CommPosition
     @Segs varchar(60),
@@ -206,7 +213,7 @@ BEGIN
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@ClientCode = '' OR (@By = 'C' AND P.ClientCode = @ClientCode) OR (@By = 'F' AND P.FamilyCode = @ClientCode)
-           OR (@By = 'B' AND (P.BranchID = @ClientCode OR P.ClientCode = @ClientCode)))
+           OR (@By = 'B' AND (P.BranchID = @ClientCode OR P.ClientCode = @ClientCode)) OR (@By = 'D' AND P.DealerCode = @ClientCode))
     ORDER BY P.ClientCode, P.ScripName, P.Expiry
 END
 GO
@@ -980,5 +987,1725 @@ BEGIN
     DECLARE @Seg int
     SET @Seg = CASE WHEN @Segment IN (3, 5, 16) THEN @Segment ELSE 3 END
     EXEC dbo.Proc_CommLatestSpan @Seg, @ExpiryDt, 0
+END
+GO
+
+IF OBJECT_ID('dbo.fn_CommSegs') IS NOT NULL DROP FUNCTION dbo.fn_CommSegs
+GO
+-- The segments (a list for Proc_CommPosition and the others) a request's segment text names: the exchange's name or the
+-- codes the requests send (MXU, DG, CU, ...), an ExchSegment number as text, or '' / ALL for every commodity and currency
+-- segment.
+CREATE FUNCTION dbo.fn_CommSegs (@Segment varchar(20))
+RETURNS varchar(60)
+AS
+BEGIN
+    DECLARE @s varchar(20)
+    SET @s = UPPER(LTRIM(RTRIM(ISNULL(@Segment, ''))))
+    IF @s = '' OR @s = 'ALL' RETURN '3,4,5,6,7,9,10,11,12,13,14,15,16,17,18,20'
+    IF ISNUMERIC(@s) = 1 RETURN @s
+    IF @s IN ('MCX', 'MCXBR', 'M') RETURN '4'
+    IF @s IN ('NCDEX', 'NX', 'X') RETURN '6'
+    IF @s IN ('MXU', 'MCXCURR', 'MCX-SX', 'MCXSX', 'MCXCUR') RETURN '5'
+    IF @s = 'ICEX' RETURN '7'
+    IF @s = 'ACE' RETURN '9'
+    IF @s IN ('SPOT', 'NSEL') RETURN '10'
+    IF @s IN ('NCMB', 'NCME') RETURN '11'
+    IF @s = 'UCX' RETURN '12'
+    IF @s IN ('DGCX', 'DG') RETURN '15'
+    IF @s IN ('CU', 'NSECURR', 'NSE-SX', 'CURR', 'CURRENCY') RETURN '3'
+    IF @s IN ('BSESX', 'BSECURR', 'BSE-SX') RETURN '16'
+    IF @s IN ('NCOMM', 'NSECOMM') RETURN '17'
+    IF @s IN ('BCOMM', 'BSECOMM') RETURN '18'
+    IF @s = 'IPSTA' RETURN '20'
+    IF @s IN ('COMM', 'COMMODITY') RETURN '4,6,7,9,10,11,12,15,17,18,20'
+    IF @s IN ('C', 'N', 'TN', 'CM', 'CASH') RETURN '0,1,13'
+    IF @s IN ('F', 'FQ', 'BD', 'TD', 'FNO', 'FO') RETURN '2,8,14'
+    RETURN @s
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommClientRisk') IS NOT NULL DROP PROCEDURE dbo.Proc_CommClientRisk
+GO
+-- Each client's risk over the segments @Segs the login sees, under every name the margin, M2M and risk reports read: ledger
+-- (LedBal, per exchange MCXDrCr, NCDEXDrCr, ...), M2M, SPAN and exposure margin at the start of the day (Init*, the BOD
+-- positions) and now (Todays*), option premiums, the balance after M2M (TDayBal), what is left after the margin and the
+-- shortfall, in amounts and percent. @ClientCode '' for every client; @Filter 1 keeps the clients short of margin, 2 those
+-- with an M2M loss. Shared by the report procedures below.
+CREATE PROCEDURE dbo.Proc_CommClientRisk
+    @Segs varchar(60),
+    @LoginID varchar(20) = '',
+    @ClientCode varchar(30) = '',
+    @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, MAX(S.ClientName) AS ClientName, MAX(S.BranchID) AS BranchID, MAX(S.BranchName) AS BranchName, MAX(S.FamilyCode) AS FamilyCode,
+           MAX(S.Category) AS Category, MAX(S.DealerCode) AS DealerCode, SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue,
+           SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver, SUM(S.M2M) AS M2M, SUM(S.Booked) AS Booked,
+           SUM(S.SPANMgn) AS SPANMgn, SUM(S.ExposureMgn) AS ExposureMgn, SUM(S.TotalMgn) AS TotalMgn, SUM(S.InitSPANMgn) AS InitSPANMgn,
+           SUM(S.InitExpMgn) AS InitExpMgn, SUM(S.OptBuyPrem) AS OptBuyPrem, SUM(S.OptSellPrem) AS OptSellPrem, SUM(S.OptLiqValue) AS OptLiqValue,
+           SUM(S.OptMTM) AS OptMTM, SUM(S.FutMTM) AS FutMTM, SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd,
+           SUM(CASE WHEN S.Seg = 4 THEN S.M2M ELSE 0 END) AS MCXMTM, SUM(CASE WHEN S.Seg = 6 THEN S.M2M ELSE 0 END) AS NCDEXMTM,
+           SUM(CASE WHEN S.Seg = 9 THEN S.M2M ELSE 0 END) AS ACEMTM, SUM(CASE WHEN S.Seg = 4 THEN S.TotalMgn ELSE 0 END) AS MCXMGN,
+           SUM(CASE WHEN S.Seg = 6 THEN S.TotalMgn ELSE 0 END) AS NCDEXMGN, SUM(CASE WHEN S.Seg = 9 THEN S.TotalMgn ELSE 0 END) AS ACEMargin,
+           SUM(CASE WHEN S.Seg = 4 THEN S.SPANMgn ELSE 0 END) AS MCXSPANMgn, SUM(CASE WHEN S.Seg = 6 THEN S.SPANMgn ELSE 0 END) AS NCDEXSPANMgn,
+           SUM(CASE WHEN S.Seg = 4 THEN S.ExposureMgn ELSE 0 END) AS MCXExpMgn, SUM(CASE WHEN S.Seg = 6 THEN S.ExposureMgn ELSE 0 END) AS NCDEXExpMgn,
+           SUM(CASE WHEN S.Seg = 4 THEN S.LedBal ELSE 0 END) AS MCXDrCr, SUM(CASE WHEN S.Seg = 6 THEN S.LedBal ELSE 0 END) AS NCDEXDrCr,
+           SUM(CASE WHEN S.Seg = 9 THEN S.LedBal ELSE 0 END) AS ACEDrCr
+    INTO #R
+    FROM dbo.vwCommClientSumm S
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ClientCode = '' OR S.ClientCode = @ClientCode)
+    GROUP BY S.ClientCode
+    SELECT R.*, R.LedBal + R.M2M AS TDayBal, R.LedBal + R.M2M - R.TotalMgn AS NetAvailable,
+           CASE WHEN R.LedBal + R.M2M < R.TotalMgn THEN R.TotalMgn - R.LedBal - R.M2M ELSE 0 END AS MgnShortfall,
+           CASE WHEN R.LedBal <= 0 THEN 0 ELSE R.TotalMgn * 100 / R.LedBal END AS MarginPerc,
+           CASE WHEN R.LedBal <= 0 OR R.M2M >= 0 THEN 0 ELSE -R.M2M * 100 / R.LedBal END AS M2MPerc,
+           R.InitSPANMgn + R.InitExpMgn AS InitTotMgn, R.SellValue - R.BuyValue AS DayObligation, R.LedBal + R.SellValue - R.BuyValue AS NetObligation
+    INTO #X
+    FROM #R R
+    SELECT X.*, X.ClientCode AS CustCode, X.BranchID AS BranchCode, X.BranchID AS ZoneCode, X.FamilyCode AS Family, X.Category AS SubFamily,
+           X.M2M AS ProfitLoss, X.M2M AS MTM, X.M2M AS TotalMTM, X.M2M AS TotalM2m, X.M2M AS CommodityMTM, X.M2M AS CurrencyMTM, X.M2M AS FNOMTM,
+           X.OptMTM AS OptM2M, X.OptMTM AS OptMTMAHC, X.OptMTM AS OptMTMBHC, X.Booked AS BKDPL, X.SPANMgn AS SpanMgn, X.SPANMgn AS TodaysSPANMgn,
+           X.SPANMgn AS SPANReq, X.SPANMgn AS TotalSpanMgn, X.SPANMgn AS TotalSPAN, X.SPANMgn AS SPANMGNMCX, X.ExposureMgn AS ExpMgn,
+           X.ExposureMgn AS TodaysExpMgn, X.ExposureMgn AS ExposureReq, X.TotalMgn AS TodaysTotMgn, X.TotalMgn AS TotalMgnReq, X.TotalMgn AS TotalMargin,
+           X.TotalMgn AS MgnBlocked, X.InitSPANMgn + X.InitExpMgn AS InitTotalMgn, X.SPANMgn - X.InitSPANMgn AS IncDecSPANMgn,
+           X.ExposureMgn - X.InitExpMgn AS IncDecExpMargin, X.TotalMgn - X.InitTotMgn AS IncDecTotMargin, X.TotalMgn - X.InitTotMgn AS IncDecMgn,
+           X.MCXMGN AS MCXMargin, X.MCXMGN AS MCXTotMgn, X.NCDEXMGN AS NCDEXMargin, X.NCDEXMGN AS NCDEXTotMgn, X.MCXExpMgn AS EXPMGNMCX,
+           X.NCDEXExpMgn AS EXPMGNNCDEX, X.NCDEXSPANMgn AS SPANMGNNCDEX, X.MCXExpMgn AS MCXAddnlMgn, X.NCDEXExpMgn AS NCDEXAddnlMgn,
+           X.MCXDrCr AS MCXCL, X.NCDEXDrCr AS NCDEXCL, X.MCXDrCr + X.MCXMTM AS MCXTDAY, X.NCDEXDrCr + X.NCDEXMTM AS NCDEXTDAY,
+           CASE WHEN X.MCXDrCr + X.MCXMTM < X.MCXMGN THEN X.MCXMGN - X.MCXDrCr - X.MCXMTM ELSE 0 END AS MGNSHORTFALLMCX,
+           CASE WHEN X.NCDEXDrCr + X.NCDEXMTM < X.NCDEXMGN THEN X.NCDEXMGN - X.NCDEXDrCr - X.NCDEXMTM ELSE 0 END AS MGNSHORTFALLNCDEX,
+           X.LedBal AS LedgerBal, X.MCXDrCr AS BOMCX, X.NCDEXDrCr AS BONCDEX, X.LedBal AS CULedBal, X.LedBal AS LedBalFNO, X.LedBal AS BODOpeningBal, X.LedBal AS OverallDrCr,
+           X.LedBal AS NetFundBOD, X.LedBal AS Deposit, X.LedBal AS NetDeposit, X.LedBal AS HoldingVal, X.LedBal AS HoldingValAHC,
+           X.TDayBal AS UpdatedLedBal, X.TDayBal AS LedgerAfterMTM, X.TDayBal AS FinalDrCr, X.TDayBal AS FinalDrCrColl, X.TDayBal AS NetFund,
+           X.TDayBal AS ComNetFund, X.TDayBal AS CurNetFund, X.TDayBal AS EqNetFund, X.TDayBal AS EqNetFundMgn, X.TDayBal AS FundSTRF,
+           X.LedBal - X.SPANMgn AS LedgerWOSPNMGN, X.NetAvailable AS netAvlb, X.NetAvailable AS NetCoverAHC, X.NetAvailable AS NetCoverBHC,
+           X.NetAvailable AS BalanceMargin, X.NetAvailable AS SafetyCover, X.NetAvailable AS NetLedBal, X.MgnShortfall AS SHORTAGE,
+           X.MgnShortfall AS Shortfall, X.MgnShortfall AS ShortMargin, X.MgnShortfall AS SPANShortFall, X.MgnShortfall AS SHORTAGEEXCLUDINGCOLLATERAL,
+           X.MgnShortfall AS MgnShortFall, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossAHC, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossBHC,
+           X.MarginPerc AS MgnPerc, X.MarginPerc AS RiskPerc, X.MarginPerc AS CoverPerc, X.MarginPerc AS MarginPercWOPending, X.M2MPerc AS M2MPerC,
+           X.M2MPerc AS MTMPerc, X.M2MPerc AS PendingM2MPerc, CASE WHEN X.LedBal <= 0 THEN 0 ELSE X.NetAvailable * 100 / X.LedBal END AS AvailableBalPerc,
+           CASE WHEN X.TotalMgn <= 0 THEN 0 ELSE X.LedBal / X.TotalMgn END AS ExpNoOfTimes, CASE WHEN X.TotalMgn <= 0 THEN 0 ELSE X.LedBal / X.TotalMgn END AS NoofTimes,
+           X.LedBal - X.TotalMgn AS ExpAllowed, X.OptSellPrem - X.OptBuyPrem AS OptBSPrem, X.OptBuyPrem AS OptionBuyPremium,
+           X.OptSellPrem AS OptionSellPremium, X.OptLiqValue AS OptLiqVal, X.OptLiqValue AS OptionLiqVal, X.ChequeRecd AS ChequeReceived,
+           X.ChequeRecd AS ChequesRecd, X.ChequeRecd AS ChequeAmount, X.SPANMgn AS SPANRecd, X.M2M AS M2MIntraday,
+           0 AS Collateral, 0 AS CollateralAHC, 0 AS CollAHC, 0 AS CollateralValue, 0 AS CollateralValueAHC, 0 AS COLLATERALMCX,
+           0 AS COLLATERALNCDEX, 0 AS TOTALCOLLATERAL, 0 AS NSELStock, 0 AS UncLear, 0 AS Unclearchq, 0 AS UnclearCheques, 0 AS UnClearChq,
+           0 AS NetPending, 0 AS ADDMGN, 0 AS TenderMGN, 0 AS TendMgn, 0 AS SpecialMGN, 0 AS ELMMgn, 0 AS OptBrokerage, 0 AS Expense,
+           0 AS CTTChrgs, 0 AS TransactionChrgs, CONVERT(bigint, DATEDIFF(second, '1980-01-01', GETDATE())) AS Datadt,
+           CASE WHEN X.MgnShortfall > 0 THEN 'Margin Shortfall' WHEN X.M2M < 0 THEN 'M2M Loss' ELSE '' END AS Remarks
+    FROM #X X
+    WHERE @Filter = 0 OR (@Filter = 1 AND X.MgnShortfall > 0) OR (@Filter = 2 AND X.M2M < 0)
+    ORDER BY X.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommScripQty') IS NOT NULL DROP PROCEDURE dbo.Proc_CommScripQty
+GO
+-- The positions of the segments @Segs the login sees summed per contract (@ScripName '' for every underlying): BOD, buys,
+-- sells, averages, net quantity, turnover, intraday (squared) quantity and M2M at the last rate. Shared by the scrip-wise
+-- quantity and turnover procedures below.
+CREATE PROCEDURE dbo.Proc_CommScripQty
+    @Segs varchar(60),
+    @ScripName varchar(50) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.Seg, MAX(P.Exchange) AS Exchange, P.ScripCode, MAX(P.ScripCode) AS ScripCodeBSE, MAX(P.ScripCodeNSE) AS ScripCodeNSE,
+           MAX(P.ScripName) AS ScripName, MAX(P.SymbolSeries) AS SymbolSeries, MAX(P.Inst) AS Inst, MAX(P.OptionType) AS OptType, P.StrikePrice,
+           P.Expiry, SUM(P.BOD) AS BOD, CASE WHEN SUM(P.BOD) = 0 THEN 0 ELSE SUM(P.BODValue) / SUM(P.BOD) END AS Rate, SUM(P.BuyQty) AS BuyQty,
+           CASE WHEN SUM(P.BuyQty) = 0 THEN 0 ELSE SUM(P.BuyValue) / SUM(P.BuyQty) END AS BuyAvgRate, SUM(P.SellQty) AS SellQty,
+           CASE WHEN SUM(P.SellQty) = 0 THEN 0 ELSE SUM(P.SellValue) / SUM(P.SellQty) END AS SellAvgRate, SUM(P.NetQty) AS NetQty,
+           MAX(P.LastRate) AS LastRate, SUM(P.M2M) AS M2M, SUM(P.Booked) AS Booked, SUM(P.BuyValue) AS BuyTurnOver, SUM(P.SellValue) AS SellTurnOver,
+           SUM(P.BuyValue + P.SellValue) AS TotalTurnOver, SUM(P.BuyValue - P.SellValue) AS NetTurnOver,
+           SUM(CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END) AS IntraDayQty, COUNT(*) AS NoOfClients
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ScripName = '' OR P.ScripName = @ScripName OR P.ScripCode = @ScripName)
+    GROUP BY P.Seg, P.ScripCode, P.Expiry, P.StrikePrice
+    ORDER BY MAX(P.ScripName), P.Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommScripClients') IS NOT NULL DROP PROCEDURE dbo.Proc_CommScripClients
+GO
+-- The clients' positions in one underlying or contract (@ScripName: symbol, symbol and series, or scrip code; '' all) of the
+-- segments @Segs the login sees, of one expiry (@Expiry a D2N time, 0 all). Shared by the scrip details procedures.
+CREATE PROCEDURE dbo.Proc_CommScripClients
+    @Segs varchar(60),
+    @ScripName varchar(60) = '',
+    @LoginID varchar(20) = '',
+    @Expiry bigint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
+           P.BranchID AS BranchCode, P.Category AS AZCat
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+      AND (@ScripName = '' OR P.ScripName = @ScripName OR P.SymbolSeries = @ScripName OR P.ScripCode = @ScripName)
+      AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+    ORDER BY P.ClientCode, P.Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommBranchSumm') IS NOT NULL DROP PROCEDURE dbo.Proc_CommBranchSumm
+GO
+-- The day of the segments @Segs per branch (@BranchCode '') or, for one branch, per client of it: clients, buy and sell
+-- values, turnover, M2M (ProfitLoss), margins and the ledger, under the names the branch-wise summaries read.
+CREATE PROCEDURE dbo.Proc_CommBranchSumm
+    @Segs varchar(60),
+    @BranchCode varchar(30) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CASE WHEN @BranchCode = '' THEN S.BranchID ELSE S.ClientCode END AS GroupKey, S.ClientCode, S.ClientName, S.BranchID, S.BranchName,
+           S.BuyValue, S.SellValue, S.TotalTurnOver, S.M2M, S.SPANMgn, S.ExposureMgn, S.TotalMgn, S.LedBal, S.NetValue
+    INTO #B
+    FROM dbo.vwCommClientSumm S
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0 AND (@BranchCode = '' OR S.BranchID = @BranchCode)
+    SELECT MAX(BranchID) AS BranchId, MAX(BranchName) AS BranchName, CASE WHEN @BranchCode = '' THEN '' ELSE MAX(ClientCode) END AS ClientCode,
+           CASE WHEN @BranchCode = '' THEN '' ELSE MAX(ClientName) END AS ClientName, COUNT(DISTINCT ClientCode) AS NoOfClients,
+           SUM(BuyValue) AS BuyValue, SUM(BuyValue) AS BuyAmt, SUM(SellValue) AS SellValue, SUM(SellValue) AS SellAmt,
+           SUM(SellValue - BuyValue) AS NetAmt, SUM(TotalTurnOver) AS TurnOver, SUM(M2M) AS ProfitLoss, SUM(SPANMgn) AS SpanMgn,
+           SUM(ExposureMgn) AS OtherMgn, SUM(TotalMgn) AS TotalMgn, SUM(LedBal) AS LedgerBal, SUM(LedBal + M2M) AS NetLedger, SUM(NetValue) AS Holding
+    FROM #B
+    GROUP BY GroupKey
+    ORDER BY GroupKey
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommTurnOver') IS NOT NULL DROP PROCEDURE dbo.Proc_CommTurnOver
+GO
+-- The day's turnover of the segments @Segs the login sees per client (@By 'C'), branch ('B'), terminal ('T') or segment
+-- ('S'): trades, turnover and its share of the whole; @StrikePriceOpt 1 counts an option at its strike plus premium.
+CREATE PROCEDURE dbo.Proc_CommTurnOver
+    @Segs varchar(60),
+    @LoginID varchar(20) = '',
+    @By char(1) = 'C',
+    @StrikePriceOpt int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CASE @By WHEN 'B' THEN T.BranchID WHEN 'T' THEN CONVERT(varchar(30), T.TerminalID) WHEN 'S' THEN T.Exchange ELSE T.ClientCode END AS GroupKey,
+           T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.TerminalID, T.Exchange, T.Tradetime,
+           CASE WHEN @StrikePriceOpt = 1 AND T.OptionType <> '' THEN (T.TrdPrice + T.StrikePrice) * T.TradeQty ELSE T.TradeValue END AS TOver
+    INTO #O
+    FROM dbo.vwCommTrades T
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
+    DECLARE @Total float
+    SELECT @Total = SUM(TOver) FROM #O
+    SELECT GroupKey, MAX(ClientCode) AS ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode, MAX(BranchID) AS BranchID,
+           MAX(BranchName) AS BranchName, MAX(BranchID) AS ZoneCode, MAX(CONVERT(varchar(30), TerminalID)) AS TMCode,
+           MAX(CONVERT(varchar(30), TerminalID)) AS TMName, MAX(Exchange) AS Segment, COUNT(*) AS TotalTrades, SUM(TOver) AS TOver,
+           SUM(TOver) AS TotalTurnOver, SUM(TOver) * 100 / @Total AS PerCen, COUNT(DISTINCT ClientCode) AS NoOfClients,
+           MAX(Tradetime) AS LastTradeTime
+    FROM #O
+    GROUP BY GroupKey
+    ORDER BY SUM(TOver) DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommShort') IS NOT NULL DROP PROCEDURE dbo.Proc_CommShort
+GO
+-- The open positions of the segments @Segs the login sees of one underlying (@ScripName '' all) and expiry (@Expiry a D2N
+-- time, 0 all): @LongShort 1 the short ones, 2 the long ones, 0 both; with the client's margins and ledger.
+CREATE PROCEDURE dbo.Proc_CommShort
+    @Segs varchar(60),
+    @LoginID varchar(20) = '',
+    @ScripName varchar(50) = '',
+    @Expiry bigint = 0,
+    @LongShort int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.*, P.ExposureMgn AS ExpMgn, P.Category AS clientcategory, P.Booked AS BookedM2M, P.NetQty AS AllowQty, P.BranchName AS BranchNm,
+           ISNULL(G.LedBal, 0) AS LedBal, 0 AS AddMgn, 0 AS SpecialMgn, 0 AS TendMgn, 0 AS GND, 0 AS PDE
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    LEFT JOIN dbo.vwCommLedger G ON G.ClientCode = P.ClientCode AND G.Exchange = P.Exchange
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
+      AND (@ScripName = '' OR P.ScripName = @ScripName) AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+      AND (@LongShort = 0 OR (@LongShort = 1 AND P.NetQty < 0) OR (@LongShort = 2 AND P.NetQty > 0))
+    ORDER BY P.ClientCode, P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommPosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommPosnLimit
+GO
+-- The open positions of the segments @Segs against the exchanges' limits (CommPositionLimits) per client and contract
+-- (@ByClient 1) or for the member per contract (0): long, short and net quantity, what the limit allows, the market's
+-- open interest, the shares in percent and what is left.
+CREATE PROCEDURE dbo.Proc_CommPosnLimit
+    @Segs varchar(60),
+    @LoginID varchar(20) = '',
+    @ByClient int = 1
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CASE WHEN @ByClient = 1 THEN P.ClientCode ELSE '' END AS ClientCode, P.Seg, MAX(P.Exchange) AS Exch, P.ScripName, MAX(P.ScripCodeNSE) AS ScripCodeNse,
+           P.Expiry, SUM(CASE WHEN P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongQty, SUM(CASE WHEN P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortQty,
+           SUM(P.NetQty) AS NetQty, MAX(CASE WHEN @ByClient = 1 THEN ISNULL(M.QtyAllowed, 0) ELSE ISNULL(M.MemberQtyAllowed, 0) END) AS QtyAllowed,
+           MAX(ISNULL(M.OIAllowed, 0)) AS OIAllowed, MAX(ISNULL(M.OpenInterest, 0)) AS OpenInterest
+    INTO #M
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
+    GROUP BY CASE WHEN @ByClient = 1 THEN P.ClientCode ELSE '' END, P.Seg, P.ScripName, P.Expiry
+    SELECT M.*, M.NetQty AS NetPosnQty, M.LongQty AS LongOI, M.ShortQty AS ShortOI,
+           CASE WHEN M.QtyAllowed = 0 THEN 0 ELSE M.LongQty * 100 / M.QtyAllowed END AS LongQtyPerC,
+           CASE WHEN M.QtyAllowed = 0 THEN 0 ELSE M.ShortQty * 100 / M.QtyAllowed END AS ShortQtyPerC,
+           CASE WHEN M.QtyAllowed = 0 THEN 0 ELSE ABS(M.NetQty) * 100 / M.QtyAllowed END AS NetQtyPerc,
+           CASE WHEN M.QtyAllowed = 0 THEN 0 ELSE ABS(M.NetQty) * 100 / M.QtyAllowed END AS Percentage,
+           CASE WHEN M.OpenInterest = 0 THEN 0 ELSE (M.LongQty + M.ShortQty) * 100 / M.OpenInterest END AS OpenInterestPerc,
+           M.QtyAllowed - M.LongQty AS LongAvail, M.QtyAllowed - M.ShortQty AS ShortAvail, M.QtyAllowed - ABS(M.NetQty) AS NetAvail
+    FROM #M M
+    ORDER BY M.ClientCode, M.ScripName, M.Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommMktPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CommMktPosition
+GO
+-- Our position in the market per underlying of the segments @Segs the login sees: bought, sold, our open quantity, its
+-- share of the market's open interest (CommPositionLimits), exposure and M2M.
+CREATE PROCEDURE dbo.Proc_CommMktPosition
+    @Segs varchar(60),
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(P.Exchange) AS Exchange, P.ScripName AS SymbolSeries, MAX(P.ScripCodeNSE) AS ScripCodeNSE, MAX(P.ScripCode) AS ScripCode,
+           SUM(P.BuyQty) AS Bought, SUM(P.SellQty) AS Sold, SUM(ABS(P.NetQty)) AS OurQty, SUM(P.BuyQty + P.SellQty) AS Gross,
+           MAX(ISNULL(M.OpenInterest, 0)) AS ExchQty, CASE WHEN MAX(ISNULL(M.OpenInterest, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.OpenInterest) END AS PerCen,
+           SUM(ABS(P.NetValue)) AS Exposure, SUM(P.M2M) AS M2MPl, SUM(P.Booked) AS Booked,
+           CASE WHEN MAX(ISNULL(M.MWPL, 0)) > 0 AND SUM(ABS(P.NetQty)) > MAX(M.MWPL) THEN 'Y' ELSE 'N' END AS Atchk
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+    GROUP BY P.Seg, P.ScripName
+    ORDER BY P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommDealerPosn') IS NOT NULL DROP PROCEDURE dbo.Proc_CommDealerPosn
+GO
+-- The positions of the segments @Segs summed per dealer (the client's dealer, @DealerID '') or, for one dealer, per
+-- contract: BOD, buys, sells, averages, net position, M2M, booked and margins (the arbitrage reports).
+CREATE PROCEDURE dbo.Proc_CommDealerPosn
+    @Segs varchar(60),
+    @DealerID varchar(30) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CASE WHEN @DealerID = '' THEN P.DealerCode ELSE P.ScripCode + '|' + CONVERT(varchar(20), P.Expiry, 112) END AS GroupKey, P.*
+    INTO #D
+    FROM dbo.vwCommPosition P
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND (@DealerID = '' OR P.DealerCode = @DealerID)
+    SELECT MAX(DealerCode) AS DealerID, MAX(DealerCode) AS CTCLLoginId, MAX(ClientCode) AS ClientCode, MAX(ScripName) AS ScripName,
+           MAX(SymbolSeries) AS SymbolSeries, MAX(Exchange) AS ExchType, SUM(BOD) AS BOD, CASE WHEN SUM(BOD) = 0 THEN 0 ELSE SUM(BODValue) / SUM(BOD) END AS RATE,
+           SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS Buyvalue, CASE WHEN SUM(BuyQty) = 0 THEN 0 ELSE SUM(BuyValue) / SUM(BuyQty) END AS BuyAvgRate,
+           SUM(SellQty) AS SellQty, SUM(SellValue) AS Sellvalue, CASE WHEN SUM(SellQty) = 0 THEN 0 ELSE SUM(SellValue) / SUM(SellQty) END AS SellAvgRate,
+           SUM(NetQty) AS NetPosition, MAX(LastRate) AS LTP, MAX(MktLot) AS MKTLOT, SUM(M2M) AS M2M, SUM(Booked) AS Booked, SUM(Booked) AS BkdM2M,
+           SUM(M2M) AS NetM2M, SUM(SPANMgn) AS SPANMgn, SUM(ExposureMgn) AS ExpMgn, SUM(SPANMgn + ExposureMgn) AS TotalMgn, SUM(LiqValue) AS LiqValue,
+           0 AS Expences, 0 AS Expenses, 0 AS GND, 0 AS PDE
+    FROM #D
+    GROUP BY GroupKey
+    ORDER BY GroupKey
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommRCM') IS NOT NULL DROP PROCEDURE dbo.Proc_CommRCM
+GO
+-- The day's trades of the segments @Segs the login sees for the RCM (risk) check: with their original client (OrgClCd, the
+-- first client of a modified NSE trade in TradeNseFNOOrder, else the trade's own); @Filter 1 keeps the trades whose client
+-- is not in the client master.
+CREATE PROCEDURE dbo.Proc_CommRCM
+    @Segs varchar(60),
+    @LoginID varchar(20) = '',
+    @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.BranchID AS BranchCode, T.BranchName, T.ClientCode, T.ClientName, ISNULL(O.OrgClCd, T.ClientCode) AS OrgClCd,
+           ISNULL(OC.ClientName, T.ClientName) AS OrgClName, ISNULL(OC.BranchID, T.BranchID) AS OrgBrCd, ISNULL(OC.BranchName, T.BranchName) AS OrgBrName,
+           T.ScripCode AS ScripID, T.SymbolSeries, T.Series, T.Buysell, T.TradeQty, T.TrdPrice, T.OrderNo, T.Ordertime AS OrderTime, T.TradeNo,
+           T.TerminalID, T.DealerID
+    FROM dbo.vwCommTrades T
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
+    LEFT JOIN dbo.TradeNseFNOOrder O ON O.TradeNo = T.TradeNo AND O.TradeStatus = '12'
+    LEFT JOIN dbo.vwCommClients OC ON OC.ClientCode = O.OrgClCd
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
+      AND (@Filter <> 1 OR NOT EXISTS (SELECT 1 FROM dbo.CUSTOMERMASTER C WHERE C.ClientCode = T.ClientCode))
+    ORDER BY T.Tradetime
+END
+GO
+IF OBJECT_ID('dbo.PROC_AllCommodityRiskReport') IS NOT NULL DROP PROCEDURE dbo.PROC_AllCommodityRiskReport
+GO
+-- MCX, NCDEX and ACE risk per client: clsBusLogic.39 GetAllCommodityRiskReport (mdlReq_AllCommodity).
+CREATE PROCEDURE dbo.PROC_AllCommodityRiskReport
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6,9', @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_All_CommoditySummary') IS NOT NULL DROP PROCEDURE dbo.PROC_All_CommoditySummary
+GO
+-- The commodity summary of every exchange per client: clsBusLogic.36 GetAllCommoditySummary (mdlReq_AllCommodity).
+CREATE PROCEDURE dbo.PROC_All_CommoditySummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6,9', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_KNAMCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_KNAMCXSummary
+GO
+-- MCX summary with the balance left after margin: clsBusLogic.36 GetKNAMCXSummary (mdlReq_MCXNCDEX.9).
+CREATE PROCEDURE dbo.Proc_KNAMCXSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4', @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_ElmeVex_CommoditySummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CommoditySummary
+GO
+-- MCX and NCDEX combined summary: clsBusLogic.36 GetElmeVexCommoditySummary (mdlReq_MCXNCDEX.8); @Filter 1 short of margin, 2 in loss.
+CREATE PROCEDURE dbo.PROC_ElmeVex_CommoditySummary
+    @LoginID varchar(20) = '',
+    @Filter varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID, '', @Filter
+GO
+IF OBJECT_ID('dbo.PROC_ElmeVex_CommoditySummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CommoditySummaryII
+GO
+-- MCX and NCDEX combined summary II: clsBusLogic.36 GetElmeVexCommoditySummaryII (mdlReq_MCXNCDEX.9).
+CREATE PROCEDURE dbo.PROC_ElmeVex_CommoditySummaryII
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_NseBseCommSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseCommSummary
+GO
+-- NSE and BSE commodity combined summary: clsBusLogic.36 GetNseBseCommSummary (mdlReq_MCXNCDEX.9).
+CREATE PROCEDURE dbo.Proc_NseBseCommSummary
+    @LoginID varchar(20) = '',
+    @Filter varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '17,18', @LoginID, '', @Filter
+GO
+IF OBJECT_ID('dbo.PROC_CON_CommodityMarginSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CON_CommodityMarginSummary
+GO
+-- Commodity margin summary: clsBusLogic.36 GetCONCommodityMarginSummaryData (mdlReq_MCXNCDEX.10).
+CREATE PROCEDURE dbo.PROC_CON_CommodityMarginSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_CON_CurrencyMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CON_CurrencyMarginReport
+GO
+-- Currency margin report: clsBusLogic.35 GetCONCurrencyMarginReportData (mdlReq_Currency.7).
+CREATE PROCEDURE dbo.PROC_CON_CurrencyMarginReport
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '3,5,16', @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_MINEZO_CommodityMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_CommodityMarginReport
+GO
+-- Commodity margin report: clsBusLogic.36 GetMINEZOCommodityMarginReportData (mdlReq_MCXNCDEX.10).
+CREATE PROCEDURE dbo.PROC_MINEZO_CommodityMarginReport
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CommodityM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityM2MReport
+GO
+-- Commodity M2M report: clsBusLogic.36 GetGlobeCommodityM2MReportData (mdlReq_MCXNCDEX.12); @FilterType 1 short of margin, 2 in loss.
+CREATE PROCEDURE dbo.PROC_Globe_CommodityM2MReport
+    @LoginID varchar(20) = '',
+    @FilterType varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID, '', @FilterType
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport
+GO
+-- Commodity turnover-margin report: clsBusLogic.36 GetCommodityTMReportData (mdlReq_MCXNCDEX.16).
+CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport
+    @LoginID varchar(20) = '',
+    @FilterType varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID, '', @FilterType
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport1
+GO
+-- Commodity turnover-margin report (new): clsBusLogic.36 GetCommodityTMReportDataNew, clsBusLogic.45 GetCombinedTMLimit (mdlReq_MCXNCDEX.17, mdlReq_xHawkEye.46).
+CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport1
+    @LoginID varchar(20) = '',
+    @FilterType varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID, '', @FilterType
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CurrencyTMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CurrencyTMReport
+GO
+-- Currency turnover-margin report: clsBusLogic.29 GetCurrencyTMReportData (mdlReq_Currency.8).
+CREATE PROCEDURE dbo.PROC_Globe_CurrencyTMReport
+    @LoginID varchar(20) = '',
+    @FilterType varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '3,5,16', @LoginID, '', @FilterType
+GO
+IF OBJECT_ID('dbo.PROC_CurrencyM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyM2MReport
+GO
+-- Currency M2M report: clsBusLogic.29 GetCurrencyM2MReportData (mdlReq_Currency.5).
+CREATE PROCEDURE dbo.PROC_CurrencyM2MReport
+    @LoginID varchar(20) = '',
+    @FilterType varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommClientRisk '3,5,16', @LoginID, '', @FilterType
+GO
+IF OBJECT_ID('dbo.PROC_MCXMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXMarginShortFall
+GO
+-- MCX clients short of margin: clsBusLogic.35 GetMCXMarginShortfallData (mdlReq_MCXNCDEX.7).
+CREATE PROCEDURE dbo.PROC_MCXMarginShortFall
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4', @LoginID, '', 1
+GO
+IF OBJECT_ID('dbo.PROC_NCDEXMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXMarginShortFall
+GO
+-- NCDEX clients short of margin: clsBusLogic.35 GetNCDEXMarginShortfallData (mdlReq_MCXNCDEX.15).
+CREATE PROCEDURE dbo.PROC_NCDEXMarginShortFall
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '6', @LoginID, '', 1
+GO
+IF OBJECT_ID('dbo.PROC_COMMODITYMARGINSHORTREPORT') IS NOT NULL DROP PROCEDURE dbo.PROC_COMMODITYMARGINSHORTREPORT
+GO
+-- MCX and NCDEX clients short of margin: clsBusLogic.22 GetMgnShortFallData (mdlReq_MCXNCDEX.13).
+CREATE PROCEDURE dbo.PROC_COMMODITYMARGINSHORTREPORT
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @LoginID, '', 1
+GO
+IF OBJECT_ID('dbo.Proc_CUNSECurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUNSECurrM2MSummary
+GO
+-- NSE currency M2M summary: clsBusLogic.29 GetCurrM2MSummary (mdlReq_Currency.4).
+CREATE PROCEDURE dbo.Proc_CUNSECurrM2MSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '3', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_CUMCXCurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUMCXCurrM2MSummary
+GO
+-- MCX currency M2M summary: clsBusLogic.29 GetMCXCurrM2MSummary (mdlReq_Currency.5).
+CREATE PROCEDURE dbo.Proc_CUMCXCurrM2MSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '5', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_CUBSECurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUBSECurrM2MSummary
+GO
+-- BSE currency M2M summary: clsBusLogic.29 GetBSESXM2MSummary (mdlReq_Currency.4).
+CREATE PROCEDURE dbo.Proc_CUBSECurrM2MSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '16', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_MCXCOMM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCOMM2MSummary
+GO
+-- MCX commodity M2M summary: clsBusLogic.39 GetCommMCXM2MSummary (mdlReq_MCXNCDEX.15).
+CREATE PROCEDURE dbo.Proc_MCXCOMM2MSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_NCDEXCOMM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXCOMM2MSummary
+GO
+-- NCDEX commodity M2M summary: clsBusLogic.39 GetCommNCDEXM2MSummary (mdlReq_MCXNCDEX.16).
+CREATE PROCEDURE dbo.Proc_NCDEXCOMM2MSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '6', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_DGCXM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXM2MSummary
+GO
+-- DGCX M2M summary: clsBusLogic.39 GetCommDGCXM2MSummary (mdlReq_MCXNCDEX.16).
+CREATE PROCEDURE dbo.Proc_DGCXM2MSummary
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '15', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_M2MFNOBSESummaryAnt') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MFNOBSESummaryAnt
+GO
+-- BSE F&O M2M and SPAN statement: clsBusLogic.14 GetFNOBSEM2MSummaryIII (mdlReq_MCXSX, mdlReq_MarginData, mdlReq_mYReports).
+CREATE PROCEDURE dbo.Proc_M2MFNOBSESummaryAnt
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '8', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_M2MMCXSXFNOSummaryAnt') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MMCXSXFNOSummaryAnt
+GO
+-- MCX-SX F&O M2M and SPAN statement: clsBusLogic.14 GetMCXSXFNOM2MSummaryIII (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_M2MMCXSXFNOSummaryAnt
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '14', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_AllExchSummaryReport') IS NOT NULL DROP PROCEDURE dbo.Proc_AllExchSummaryReport
+GO
+-- Every commodity exchange per client: clsBusLogic.33 GetAllDGCXEXCHSegment (mdlReq_DGCX).
+CREATE PROCEDURE dbo.Proc_AllExchSummaryReport
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,5,6,7,9,10,11,12,15,17,18,20', @LoginID
+GO
+IF OBJECT_ID('dbo.Proc_OptionMTMReport') IS NOT NULL DROP PROCEDURE dbo.Proc_OptionMTMReport
+GO
+-- Option MTM per client of the currency and equity derivatives: clsBusLogic.23 GetOptionMTMReport (mdlReq_CDEq).
+CREATE PROCEDURE dbo.Proc_OptionMTMReport
+    @LoginId varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '2,3,5,16', @LoginId
+GO
+IF OBJECT_ID('dbo.Proc_DealMoneyReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealMoneyReport
+GO
+-- MCX deal money report (ledger, M2M and margin per client): clsBusLogic.49 GetDealMoneyReport (mdlReq_MCXNCDEX.17).
+CREATE PROCEDURE dbo.Proc_DealMoneyReport
+    @Loginid varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4', @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_sp1') IS NOT NULL DROP PROCEDURE dbo.Proc_sp1
+GO
+-- MCX and NCDEX report 1 (risk per client): clsBusLogic.49 Getsp1 (mdlReq_MCXNCDEX.17).
+CREATE PROCEDURE dbo.Proc_sp1
+    @Loginid varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_Quavetixreport') IS NOT NULL DROP PROCEDURE dbo.Proc_Quavetixreport
+GO
+-- Commodity client report of the AFCL type: clsBusLogic.49 GetQuavetixreport (mdlReq_MCXNCDEX.18).
+CREATE PROCEDURE dbo.Proc_Quavetixreport
+    @Loginid varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommClientRisk '4,6', @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_sp2') IS NOT NULL DROP PROCEDURE dbo.Proc_sp2
+GO
+-- MCX and NCDEX report 2 (positions per contract): clsBusLogic.49 Getsp2 (mdlReq_MCXNCDEX.17).
+CREATE PROCEDURE dbo.Proc_sp2
+    @Loginid varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommScripQty '4,6', '', @Loginid
+GO
+IF OBJECT_ID('dbo.PROC_CommodityScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQty
+GO
+-- Commodity quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCommodityQty (mdlReq_MCXNCDEX.7).
+CREATE PROCEDURE dbo.PROC_CommodityScripWiseQty
+    @ScripName varchar(50) = '',
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommScripQty '4,6', @ScripName, @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_CurrencyScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyScripWiseQty
+GO
+-- Currency quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCurrQty (mdlReq_MCXNCDEX.8).
+CREATE PROCEDURE dbo.PROC_CurrencyScripWiseQty
+    @ScripName varchar(50) = '',
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommScripQty '3,5,16', @ScripName, @LoginID
+GO
+IF OBJECT_ID('dbo.proc_ScripwiseClientPosition') IS NOT NULL DROP PROCEDURE dbo.proc_ScripwiseClientPosition
+GO
+-- Commodity positions scrip by scrip: clsBusLogic.50 getScripwiseClientPosition (mdlReq_MCXNCDEX.18).
+CREATE PROCEDURE dbo.proc_ScripwiseClientPosition
+    @Loginid varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommScripClients '4,5,6,7,9,10,11,12,15,17,18,20', '', @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_sp5') IS NOT NULL DROP PROCEDURE dbo.Proc_sp5
+GO
+-- MCX and NCDEX report 5 (a client's positions): clsBusLogic.49 Getsp5 (mdlReq_MCXNCDEX.17).
+CREATE PROCEDURE dbo.Proc_sp5
+    @Loginid varchar(20) = '',
+    @ClientCode varchar(30) = ''
+AS
+    EXEC dbo.Proc_CommPosition '4,6', @ClientCode, @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_sp6') IS NOT NULL DROP PROCEDURE dbo.Proc_sp6
+GO
+-- MCX and NCDEX report 6 (a client's trades): clsBusLogic.49 Getsp6 (mdlReq_MCXNCDEX.18).
+CREATE PROCEDURE dbo.Proc_sp6
+    @Loginid varchar(20) = '',
+    @ClientCode varchar(30) = ''
+AS
+    EXEC dbo.Proc_CommTrades '4,6', @ClientCode, @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_DealerWiseIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseIntradayCombined
+GO
+-- MCX and NCDEX positions of a dealer's clients: clsBusLogic.29 GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.2); @Flag is the grid's view.
+CREATE PROCEDURE dbo.Proc_DealerWiseIntradayCombined
+    @DealerID varchar(30) = '',
+    @Loginid varchar(20) = '',
+    @Flag int = 0
+AS
+    EXEC dbo.Proc_CommPosition '4,6', @DealerID, @Loginid, 'D'
+GO
+IF OBJECT_ID('dbo.Proc_CLCommIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_CLCommIntradayCombined
+GO
+-- MCX and NCDEX intraday positions of a dealer's clients (@BranchCode the login): clsBusLogic.29 GetCLCommIntradayCombined (mdlReq_MCXNCDEX.3).
+CREATE PROCEDURE dbo.Proc_CLCommIntradayCombined
+    @DealerID varchar(30) = '',
+    @BranchCode varchar(30) = ''
+AS
+    EXEC dbo.Proc_CommPosition '4,6', @DealerID, @BranchCode, 'D'
+GO
+IF OBJECT_ID('dbo.Proc_CSSRM_CommodityTradesDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CSSRM_CommodityTradesDetails
+GO
+-- A client's commodity trades of every exchange (@Segment the report type): clsDashBoard GetCommodityTrades (mdlReq_DashBoardNew).
+CREATE PROCEDURE dbo.Proc_CSSRM_CommodityTradesDetails
+    @ClientCode varchar(30) = '',
+    @LoginID varchar(20) = '',
+    @Segment varchar(10) = ''
+AS
+    EXEC dbo.Proc_CommTrades '4,5,6,7,9,10,11,12,15,17,18,20', @ClientCode, @LoginID
+GO
+IF OBJECT_ID('dbo.PROC_CommBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummary
+GO
+-- Commodity summary per branch: clsBusLogic.30 GetCommBranchWiseSummary (mdlReq_MCXNCDEX.11).
+CREATE PROCEDURE dbo.PROC_CommBranchWiseSummary
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = dbo.fn_CommSegs(@Segment)
+    EXEC dbo.Proc_CommBranchSumm @Segs, '', @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CommBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
+GO
+-- Commodity summary per client of a branch (@ClientCode the branch): clsBusLogic.30 GetCommBranchWiseSummaryDetails (mdlReq_MCXNCDEX.11).
+CREATE PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
+    @Segment varchar(10) = '',
+    @ClientCode varchar(30) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = dbo.fn_CommSegs(@Segment)
+    EXEC dbo.Proc_CommBranchSumm @Segs, @ClientCode, @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
+GO
+-- Currency summary per branch: clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9); @Filter 1 the branches with an open position.
+CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = '',
+    @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.PROC_CommBranchWiseSummary @Segment, @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
+GO
+-- Currency summary per client of a branch: clsBusLogic.30 GetCurrBranchWiseSummaryDetails (mdlReq_Currency.9).
+CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
+    @Segment varchar(10) = '',
+    @ClientCode varchar(30) = '',
+    @LoginID varchar(20) = '',
+    @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.PROC_CommBranchWiseSummaryDetail @Segment, @ClientCode, @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
+GO
+-- MCX-SX summary per branch (@Segment F F&O, else cash): clsBusLogic.10 GetBranchWiseMCXSXSummary (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
+    @Segment varchar(10) = '',
+    @Exch varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommBranchSumm @Segs, '', @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetailMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
+GO
+-- MCX-SX summary per client of a branch: clsBusLogic.12 GetMCXSXBranchWiseSummaryDetail (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
+    @Segment varchar(10) = '',
+    @BranchCode varchar(30) = '',
+    @Exch varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommBranchSumm @Segs, @BranchCode, @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CustTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverMCXSX
+GO
+-- MCX-SX turnover per client: clsBusLogic.9 GetMCXSXCustWiseTOver (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_CustTOverMCXSX
+    @LoginID varchar(20) = '',
+    @Segment varchar(10) = '',
+    @StrikePriceOpt smallint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTurnOver @Segs, @LoginID, 'C', @StrikePriceOpt
+END
+GO
+IF OBJECT_ID('dbo.PROC_GroupWiseTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_GroupWiseTOverMCXSX
+GO
+-- MCX-SX turnover per branch: clsBusLogic.9 GetGrpWiseMCXSXTOver (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_GroupWiseTOverMCXSX
+    @LoginID varchar(20) = '',
+    @Segment varchar(10) = '',
+    @StrikePriceOpt smallint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTurnOver @Segs, @LoginID, 'B', @StrikePriceOpt
+END
+GO
+IF OBJECT_ID('dbo.Proc_TMTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_TMTOverMCXSX
+GO
+-- MCX-SX turnover per terminal: clsBusLogic.9 GetTMMCXSXTOver (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_TMTOverMCXSX
+    @LoginID varchar(20) = '',
+    @Segment varchar(10) = '',
+    @StrikePriceOpt smallint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTurnOver @Segs, @LoginID, 'T', @StrikePriceOpt
+END
+GO
+IF OBJECT_ID('dbo.Proc_UCXClwiseTO') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClwiseTO
+GO
+-- UCX turnover per client: clsBusLogic.9 GetUCXClwiseTO (mdlReq_UCX).
+CREATE PROCEDURE dbo.Proc_UCXClwiseTO
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommTurnOver '12', @LoginID, 'C'
+GO
+IF OBJECT_ID('dbo.PROC_CurrTotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrTotalTurnOver
+GO
+-- Currency turnover per exchange: clsBusLogic.7 GetCurrTurnOver (mdlReq_Currency.9).
+CREATE PROCEDURE dbo.PROC_CurrTotalTurnOver
+    @LoginID varchar(20) = '',
+    @StrikePriceOpt smallint = 0
+AS
+    EXEC dbo.Proc_CommTurnOver '3,5,16', @LoginID, 'S', @StrikePriceOpt
+GO
+IF OBJECT_ID('dbo.PROC_TurnOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TurnOverMCXSX
+GO
+-- MCX-SX turnover per contract: clsBusLogic.7 GetTurnOverMCXSXData (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_TurnOverMCXSX
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = '',
+    @StrikePriceOpt smallint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommScripQty @Segs, '', @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_TerminalSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalSummaryMCXSX
+GO
+-- MCX-SX terminal summary: clsBusLogic.9 GetMCXSXTerminalSummary (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_TerminalSummaryMCXSX
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTerminal @Segs, '', @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_TerminalClientSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalClientSummaryMCXSX
+GO
+-- MCX-SX clients of one terminal (@BranchCode the login): clsBusLogic.10 GetMCXSXCLWiseTerminal (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_TerminalClientSummaryMCXSX
+    @Segment varchar(10) = '',
+    @TerminalID varchar(30) = '',
+    @BranchCode varchar(30) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTerminal @Segs, @TerminalID, @BranchCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_AllTradesDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataMCXSX
+GO
+-- MCX-SX trades of every client (@BranchCode the login; @Type TN cash, else F&O): clsBusLogic.7 GetMCXSXTradesData (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_AllTradesDataMCXSX
+    @BranchCode varchar(30) = '',
+    @Type varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Type IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTrades @Segs, '', @BranchCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_CustomerTradesMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerTradesMCXSX
+GO
+-- MCX-SX trades of one client: clsBusLogic.7 GetMCXSXCustTradesData (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_CustomerTradesMCXSX
+    @ClientCode varchar(30) = '',
+    @BranchCode varchar(30) = '',
+    @Type varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Type IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommTrades @Segs, @ClientCode, @BranchCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_CombinedCommShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCommShort
+GO
+-- MCX and NCDEX open positions (@Exchange 0 both, else the ExchSegment): clsBusLogic.22 GetNakedShortMCXData (mdlReq_MCXNCDEX.13).
+CREATE PROCEDURE dbo.PROC_CombinedCommShort
+    @LoginID varchar(20) = '',
+    @ScripName varchar(50) = '',
+    @Expiry bigint = 0,
+    @ContractType int = 0,
+    @LongShort int = 0,
+    @Exchange int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Exchange = 0 THEN '4,6' ELSE CONVERT(varchar(5), @Exchange) END
+    EXEC dbo.Proc_CommShort @Segs, @LoginID, @ScripName, @Expiry, @LongShort
+END
+GO
+IF OBJECT_ID('dbo.PROC_CombinedCurrShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCurrShort
+GO
+-- Currency open positions (@Exchange 0 every currency segment): clsBusLogic.22 GetCombinedCurrenyShort (mdlReq_Currency.5).
+CREATE PROCEDURE dbo.PROC_CombinedCurrShort
+    @LoginID varchar(20) = '',
+    @ScripName varchar(50) = '',
+    @Expiry bigint = 0,
+    @ContractType int = 0,
+    @LongShort int = 0,
+    @Exchange int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Exchange = 0 THEN '3,5,16' ELSE CONVERT(varchar(5), @Exchange) END
+    EXEC dbo.Proc_CommShort @Segs, @LoginID, @ScripName, @Expiry, @LongShort
+END
+GO
+IF OBJECT_ID('dbo.PROC_NakedshortMCXSXFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortMCXSXFNO
+GO
+-- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
+    @LoginID varchar(20) = '',
+    @ScripName varchar(50) = '',
+    @Expiry bigint = 0,
+    @ContractType int = 0,
+    @LongShort int = 0,
+    @ExpiryOption int = 0
+AS
+    EXEC dbo.Proc_CommShort '14', @LoginID, @ScripName, @Expiry, @LongShort
+GO
+IF OBJECT_ID('dbo.Proc_CommodityClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
+GO
+-- Commodity positions against the client limits: clsBusLogic.24 GetClientWisePositionLimit (mdlReq_MCXNCDEX.13).
+CREATE PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommPosnLimit '4,6', @LoginID, 1
+GO
+IF OBJECT_ID('dbo.Proc_CommodityContractWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityContractWisePosnLimit
+GO
+-- Commodity positions against the limits per contract (@ClientMember 1 per client, else the member): clsBusLogic.24 GetContractWisePositionLimit (mdlReq_MCXNCDEX.13).
+CREATE PROCEDURE dbo.Proc_CommodityContractWisePosnLimit
+    @LoginID varchar(20) = '',
+    @ClientMember smallint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @ByClient int
+    SET @ByClient = CASE WHEN @ClientMember = 1 THEN 1 ELSE 0 END
+    EXEC dbo.Proc_CommPosnLimit '4,6', @LoginID, @ByClient
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommodityMemberWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityMemberWisePosnLimit
+GO
+-- Commodity positions against the member limits: clsBusLogic.25 GetTMemberWisePositionLimit (mdlReq_MCXNCDEX.14).
+CREATE PROCEDURE dbo.Proc_CommodityMemberWisePosnLimit
+    @LoginID varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommPosnLimit '4,6', @LoginID, 0
+GO
+IF OBJECT_ID('dbo.Proc_CurrencyContractWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrencyContractWisePosnLimit
+GO
+-- Currency positions against the limits per contract: clsBusLogic.25 CurrGetContractWisePositionLimit (mdlReq_MCXNCDEX.14).
+CREATE PROCEDURE dbo.Proc_CurrencyContractWisePosnLimit
+    @LoginID varchar(20) = '',
+    @ClientMember smallint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @ByClient int
+    SET @ByClient = CASE WHEN @ClientMember = 1 THEN 1 ELSE 0 END
+    EXEC dbo.Proc_CommPosnLimit '3,5,16', @LoginID, @ByClient
+END
+GO
+IF OBJECT_ID('dbo.Proc_OurMktPositionMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_OurMktPositionMCXSX
+GO
+-- Our MCX-SX position in the market (@sType C currency, else F&O; @BranchCode the login): clsBusLogic.17 GetOurMktPositionMCXSX (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_OurMktPositionMCXSX
+    @sType varchar(10) = '',
+    @BranchCode varchar(30) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @sType = 'C' THEN '5' ELSE '14' END
+    EXEC dbo.Proc_CommMktPosition @Segs, @BranchCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_OurMktPositionUCX') IS NOT NULL DROP PROCEDURE dbo.PROC_OurMktPositionUCX
+GO
+-- Our UCX position in the market: clsBusLogic.17 GetOurMktPositionUCX (mdlReq_UCX).
+CREATE PROCEDURE dbo.PROC_OurMktPositionUCX
+    @Loginid varchar(20) = ''
+AS
+    EXEC dbo.Proc_CommMktPosition '12', @Loginid
+GO
+IF OBJECT_ID('dbo.Proc_CommArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbritageI
+GO
+-- Commodity positions per dealer (@MyClients 1 the dealers with clients only): clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11).
+CREATE PROCEDURE dbo.Proc_CommArbritageI
+    @Segment varchar(10) = '',
+    @MyClients int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '4,6' ELSE dbo.fn_CommSegs(@Segment) END
+    EXEC dbo.Proc_CommDealerPosn @Segs, ''
+END
+GO
+IF OBJECT_ID('dbo.PRoc_CommArbritageIDetails') IS NOT NULL DROP PROCEDURE dbo.PRoc_CommArbritageIDetails
+GO
+-- A dealer's commodity positions per contract: clsBusLogic.29 GetCommArbitrageRepIDetData (mdlReq_MCXNCDEX.11).
+CREATE PROCEDURE dbo.PRoc_CommArbritageIDetails
+    @Segment varchar(10) = '',
+    @DealerID varchar(30) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '4,6' ELSE dbo.fn_CommSegs(@Segment) END
+    EXEC dbo.Proc_CommDealerPosn @Segs, @DealerID
+END
+GO
+IF OBJECT_ID('dbo.Proc_CurrArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrArbritageI
+GO
+-- Currency positions per dealer: clsBusLogic.29 GetCurrArbitrageRepIData (mdlReq_Currency).
+CREATE PROCEDURE dbo.Proc_CurrArbritageI
+    @Segment varchar(10) = '',
+    @MyClients int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '3,5,16' ELSE dbo.fn_CommSegs(@Segment) END
+    EXEC dbo.Proc_CommDealerPosn @Segs, ''
+END
+GO
+IF OBJECT_ID('dbo.PRoc_CurrArbritageIDetails') IS NOT NULL DROP PROCEDURE dbo.PRoc_CurrArbritageIDetails
+GO
+-- A dealer's currency positions per contract: clsBusLogic.29 GetCurrArbitrageRepIDetData (mdlReq_Currency).
+CREATE PROCEDURE dbo.PRoc_CurrArbritageIDetails
+    @Segment varchar(10) = '',
+    @DealerID varchar(30) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '3,5,16' ELSE dbo.fn_CommSegs(@Segment) END
+    EXEC dbo.Proc_CommDealerPosn @Segs, @DealerID
+END
+GO
+IF OBJECT_ID('dbo.PROC_MCXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXRCMTradesData
+GO
+-- MCX trades for the RCM check: clsbuslogic.40 GetMCXRCMTrds (mdlReq_MCXNCDEX.16).
+CREATE PROCEDURE dbo.PROC_MCXRCMTradesData
+    @LoginID varchar(20) = '',
+    @Filter varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommRCM '4', @LoginID, @Filter
+GO
+IF OBJECT_ID('dbo.PROC_NCDEXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXRCMTradesData
+GO
+-- NCDEX trades for the RCM check: clsbuslogic.40 GetNCDEXRCMTrds (mdlReq_MCXNCDEX.16).
+CREATE PROCEDURE dbo.PROC_NCDEXRCMTradesData
+    @LoginID varchar(20) = '',
+    @Filter varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommRCM '6', @LoginID, @Filter
+GO
+IF OBJECT_ID('dbo.PROC_MCXSXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXSXRCMTradesData
+GO
+-- MCX-SX currency trades for the RCM check: clsBusLogic.39 GetMCXSXRCMTrds (mdlReq_Currency.8).
+CREATE PROCEDURE dbo.PROC_MCXSXRCMTradesData
+    @LoginID varchar(20) = '',
+    @Filter varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommRCM '5', @LoginID, @Filter
+GO
+IF OBJECT_ID('dbo.PROC_NSESXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_NSESXRCMTradesData
+GO
+-- NSE currency trades for the RCM check: clsBusLogic.39 GetNSESXRCMTrds (mdlReq_Currency.8).
+CREATE PROCEDURE dbo.PROC_NSESXRCMTradesData
+    @LoginID varchar(20) = '',
+    @Filter varchar(10) = '0'
+AS
+    EXEC dbo.Proc_CommRCM '3', @LoginID, @Filter
+GO
+IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
+GO
+-- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
+-- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current 1 today's only, as the trades table holds.
+CREATE PROCEDURE dbo.PROC_RCMTradesData
+    @LoginID varchar(20) = '',
+    @Type varchar(10) = '',
+    @Current varchar(10) = '',
+    @History varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = dbo.fn_CommSegs(@Type)
+    EXEC dbo.Proc_CommRCM @Segs, @LoginID, 0
+END
+GO
+IF OBJECT_ID('dbo.Proc_AllClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
+GO
+-- MCX-SX positions of the clients the login sees (@LoginID, or @USERCODE from the universal request): @Segment F cash,
+-- FQ F&O; one client or ''; the universal request also names the underlying, option type, strike and expiry (D2N, 0 all);
+-- @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.4 getAllClientPositionMCXSXCF,
+-- getAllClientPositionCFMCXSXUni (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
+    @Segment varchar(10) = '',
+    @IsBOD smallint = 1,
+    @LoginID varchar(20) = '',
+    @ClientCode varchar(30) = '',
+    @USERCODE varchar(20) = '',
+    @ScripName varchar(50) = '',
+    @OptionType varchar(5) = '',
+    @StrikePrice bigint = 0,
+    @Expiry bigint = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Seg int
+    SET @Seg = CASE WHEN @Segment = 'FQ' THEN 14 ELSE 13 END
+    IF @LoginID = '' SET @LoginID = @USERCODE
+    SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE P.Seg = @Seg AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@ScripName = '' OR P.ScripName = @ScripName)
+      AND (@OptionType = '' OR P.OptionType = @OptionType) AND (@StrikePrice = 0 OR P.StrikePrice = @StrikePrice)
+      AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry) AND (@IsBOD = 1 OR P.NetQty <> 0)
+    ORDER BY P.ClientCode, P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_AllClientPositionIntCFQTYMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionIntCFQTYMCXSX
+GO
+-- MCX-SX cash positions of every client in one scrip (@ScripName; @Segment F F&O): clsBusLogic.5 GetAllClScripWiseMCXSXQtyData (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_AllClientPositionIntCFQTYMCXSX
+    @Segment varchar(10) = '',
+    @ScripName varchar(50) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommScripClients @Segs, @ScripName, @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_IntScripWiseQtyMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_IntScripWiseQtyMCXSX
+GO
+-- MCX-SX quantities per contract of one scrip (@ScripCode; @Segment C cash, F F&O): clsBusLogic.27 GetMCXSXCashScripQty,
+-- getMCXSXFNOScripQty (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_IntScripWiseQtyMCXSX
+    @Segment varchar(10) = '',
+    @ScripCode varchar(50) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
+    EXEC dbo.Proc_CommScripQty @Segs, @ScripCode, @LoginID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CommodityScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
+GO
+-- The clients' commodity positions in one contract (@ScripName, @Expiry a D2N time; @Segment the exchange, '' MCX and
+-- NCDEX): clsBusLogic.35 GetCombinedScripWiseCommodityQtyDetails (mdlReq_MCXNCDEX.8).
+CREATE PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
+    @ScripName varchar(50) = '',
+    @Expiry varchar(20) = '0',
+    @LoginID varchar(20) = '',
+    @Segment varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    DECLARE @Exp bigint
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '4,6' ELSE dbo.fn_CommSegs(@Segment) END
+    SET @Exp = CONVERT(bigint, ISNULL(NULLIF(@Expiry, ''), '0'))
+    EXEC dbo.Proc_CommScripClients @Segs, @ScripName, @LoginID, @Exp
+END
+GO
+IF OBJECT_ID('dbo.PROC_CurrencyScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyScripWiseQtyDetails
+GO
+-- The clients' currency positions in one contract (@Segment '' every currency segment): clsBusLogic.35
+-- GetCombinedScripWiseCurrQtyDetails (mdlReq_MCXNCDEX.8).
+CREATE PROCEDURE dbo.PROC_CurrencyScripWiseQtyDetails
+    @ScripName varchar(50) = '',
+    @Expiry varchar(20) = '0',
+    @LoginID varchar(20) = '',
+    @Segment varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    DECLARE @Exp bigint
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '3,5,16' ELSE dbo.fn_CommSegs(@Segment) END
+    SET @Exp = CONVERT(bigint, ISNULL(NULLIF(@Expiry, ''), '0'))
+    EXEC dbo.Proc_CommScripClients @Segs, @ScripName, @LoginID, @Exp
+END
+GO
+IF OBJECT_ID('dbo.Proc_ScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripDetails
+GO
+-- The clients' positions in one scrip (@SymbolSeries) of the cash (@Segment C) or F&O (F) segments, of one option type
+-- (@OptType, blank all): clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26).
+CREATE PROCEDURE dbo.Proc_ScripDetails
+    @OptType varchar(5) = '',
+    @SymbolSeries varchar(60) = '',
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = dbo.fn_CommSegs(@Segment)
+    SELECT P.*, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+      AND (P.ScripName = @SymbolSeries OR P.SymbolSeries = @SymbolSeries OR P.ScripCode = @SymbolSeries)
+      AND (LTRIM(RTRIM(ISNULL(@OptType, ''))) = '' OR P.OptionType = LTRIM(RTRIM(@OptType)))
+    ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ScripDetailsNSEBSE') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripDetailsNSEBSE
+GO
+-- The clients' positions in one scrip (@SymbolSeries) of the segment @Segment names, of one series (@Series, blank all):
+-- clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail, GetScripAnalysisDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26, .27).
+CREATE PROCEDURE dbo.Proc_ScripDetailsNSEBSE
+    @Series varchar(5) = '',
+    @SymbolSeries varchar(60) = '',
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Segs varchar(60)
+    SET @Segs = dbo.fn_CommSegs(@Segment)
+    SELECT P.*, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+      AND (P.ScripName = @SymbolSeries OR P.SymbolSeries = @SymbolSeries OR P.ScripCode = @SymbolSeries)
+      AND (LTRIM(RTRIM(ISNULL(@Series, ''))) = '' OR P.Series = LTRIM(RTRIM(@Series)))
+    ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ScripWiseFNOQtyMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripWiseFNOQtyMCXSX
+GO
+-- MCX-SX F&O positions of one underlying (@SN) per client, filtered by the caller's SQL: @JOINSQL a join of EntityMaster
+-- and the WHERE that opens the filter ('... AND ' or ' WHERE '), @whrClause the series, strike and expiry test on C.
+-- clsBusLogic.5 getScripWiseMCXSXFNOQty (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_ScripWiseFNOQtyMCXSX
+    @SN varchar(50) = '',
+    @whrClause varchar(1000) = '',
+    @JOINSQL varchar(1000) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @sql varchar(4000)
+    SET @sql = 'SELECT C.ClientCode, C.ClientName, C.BranchID, C.ScripName, C.SymbolSeries, C.Series, C.StrikePrice, C.Expiry, C.BOD, C.BuyQty, '
+             + 'C.BuyAvgRate, C.SellQty, C.SellAvgRate, C.NetQty, C.LastRate, C.M2M FROM (SELECT * FROM dbo.vwCommPosition WHERE Seg = 14 AND ScripName = '''
+             + REPLACE(@SN, '''', '''''') + ''') C ' + @JOINSQL + ' ' + @whrClause + ' ORDER BY C.ClientCode'
+    EXEC (@sql)
+END
+GO
+IF OBJECT_ID('dbo.PROC_ScripWiseMarginMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseMarginMCXSX
+GO
+-- MCX-SX F&O margins per underlying: the total SPAN and exposure margin of its positions and the highest and lowest of one
+-- client. clsBusLogic.14 GetScripMarginMCXSX (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_ScripWiseMarginMCXSX
+    @sLoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ScripName, P.ClientCode, SUM(P.SPANMgn) AS SPANMgn, SUM(P.ExposureMgn) AS ExposureMgn
+    INTO #C
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @sLoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE P.Seg = 14
+    GROUP BY P.ScripName, P.ClientCode
+    SELECT ScripName, SUM(SPANMgn) AS SPANMgn, MAX(SPANMgn) AS SPANHigh, MIN(SPANMgn) AS SPANLow, SUM(ExposureMgn) AS ExposureMgn,
+           MAX(ExposureMgn) AS ExposureHigh, MIN(ExposureMgn) AS ExposureLow
+    FROM #C GROUP BY ScripName ORDER BY ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_ScripWiseClientMgnMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseClientMgnMCXSX
+GO
+-- MCX-SX F&O margins of one underlying (@sScripName) per client, its highest and lowest contract's: clsBusLogic.14
+-- GetScripClientMarginMCXSX (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_ScripWiseClientMgnMCXSX
+    @sScripName varchar(50) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, SUM(P.SPANMgn) AS SPANMgn, MAX(P.SPANMgn) AS SPANHigh, MIN(P.SPANMgn) AS SPANLow, SUM(P.ExposureMgn) AS ExposureMgn,
+           MAX(P.ExposureMgn) AS ExposureHigh, MIN(P.ExposureMgn) AS ExposureLow
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE P.Seg = 14 AND P.ScripName = @sScripName
+    GROUP BY P.ClientCode
+    ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_BanscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsMCXSX
+GO
+-- MCX-SX F&O scrips in the ban period (CommBanScrips): @Segment All every one, Trd those the login's clients traded today.
+-- clsBusLogic.18 GetBanScripsMCXSX (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_BanscripsMCXSX
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT B.ScripCode, B.ScripName
+    FROM dbo.CommBanScrips B
+    WHERE B.Segment = 'FNO' AND B.Illiquid = 'N'
+      AND (@Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
+                                        WHERE T.Seg = 14 AND T.ScripName = B.ScripName))
+    ORDER BY B.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_IlliquidscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_IlliquidscripsMCXSX
+GO
+-- MCX-SX scrips flagged illiquid (CommBanScrips Illiquid Y) of the cash (@Segment TN) or F&O segment that the login's
+-- clients hold or traded: clsBusLogic.18 GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
+CREATE PROCEDURE dbo.Proc_IlliquidscripsMCXSX
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT B.ScripCode, B.ScripName
+    FROM dbo.CommBanScrips B
+    WHERE B.Illiquid = 'Y' AND B.Segment = CASE WHEN @Segment IN ('TN', 'N', 'C', 'CM') THEN 'CM' ELSE 'FNO' END
+      AND EXISTS (SELECT 1 FROM dbo.vwCommPosition P JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+                  WHERE P.Seg IN (13, 14) AND P.ScripName = B.ScripName)
+    ORDER BY B.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_BanscripsTradesMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsTradesMCXSX
+GO
+-- Today's MCX-SX F&O trades in scrips in the ban period: clsBusLogic.18 GetMCXSXBanScripsTrades (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_BanscripsTradesMCXSX
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.*
+    FROM dbo.vwCommTrades T
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
+    WHERE T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.CommBanScrips B WHERE B.Segment = 'FNO' AND B.Illiquid = 'N' AND B.ScripName = T.ScripName)
+    ORDER BY T.Tradetime
+END
+GO
+IF OBJECT_ID('dbo.PROC_BanscripsummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BanscripsummaryMCXSX
+GO
+-- The clients' MCX-SX F&O positions in scrips in the ban period with the market's open interest (ExchQty) and their share
+-- of it; @Holding 1 keeps the open ones. clsBusLogic.18 MCXSXBanScripsummary (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.PROC_BanscripsummaryMCXSX
+    @LoginID varchar(20) = '',
+    @Holding int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, P.ScripCode, P.ScripCodeNSE AS ScripCodeNse, P.SymbolSeries, P.Exchange AS Exch, P.TerminalID, P.BOD, P.BuyQty,
+           P.BuyAvgRate AS BuyPrice, P.SellQty, P.SellAvgRate AS Sellprice, P.NetQty, P.SellValue - P.BuyValue AS NetAmt, ISNULL(M.OpenInterest, 0) AS ExchQty,
+           CASE WHEN ISNULL(M.OpenInterest, 0) = 0 THEN 0 ELSE ABS(P.NetQty) * 100 / M.OpenInterest END AS Perc
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    JOIN dbo.CommBanScrips B ON B.Segment = 'FNO' AND B.Illiquid = 'N' AND B.ScripName = P.ScripName
+    LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
+    WHERE P.Seg = 14 AND (@Holding <> 1 OR P.NetQty <> 0)
+    ORDER BY P.ClientCode, P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_LongShortMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShortMCXSX
+GO
+-- MCX-SX F&O open positions per client (@BranchCode the login) split into long and short futures, calls and puts, in
+-- quantity and value; @Expiry a D2N time or 0; @ContractType FUT or OPT (blank both). clsBusLogic.17 GetMCXSXLongShortReport (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_LongShortMCXSX
+    @BranchCode varchar(20) = '',
+    @Expiry bigint = 0,
+    @ContractWise int = 0,
+    @ContractType varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode,
+           SUM(CASE WHEN P.OptionType = '' AND P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongFutures,
+           SUM(CASE WHEN P.OptionType = '' AND P.NetQty > 0 THEN P.NetValue ELSE 0 END) AS LongFuturesAmt,
+           SUM(CASE WHEN P.OptionType = '' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortFutures,
+           SUM(CASE WHEN P.OptionType = '' AND P.NetQty < 0 THEN -P.NetValue ELSE 0 END) AS ShortFuturesAmt,
+           SUM(CASE WHEN P.OptionType LIKE 'C%' AND P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongCall,
+           SUM(CASE WHEN P.OptionType LIKE 'C%' AND P.NetQty > 0 THEN P.NetValue ELSE 0 END) AS LongCall1,
+           SUM(CASE WHEN P.OptionType LIKE 'C%' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortCall,
+           SUM(CASE WHEN P.OptionType LIKE 'C%' AND P.NetQty < 0 THEN -P.NetValue ELSE 0 END) AS ShortCall1,
+           SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongPut,
+           SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty > 0 THEN P.NetValue ELSE 0 END) AS LongPutAmt,
+           SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortPut,
+           SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty < 0 THEN -P.NetValue ELSE 0 END) AS ShortPutAmt,
+           SUM(P.NetQty) AS Net, SUM(P.NetValue) AS NetAmt
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @BranchCode AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+      AND (@ContractType = '' OR (@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))
+    GROUP BY P.ClientCode
+    ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_LongShortScripMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShortScripMCXSX
+GO
+-- MCX-SX F&O open positions per underlying split into long and short futures, calls and puts: clsBusLogic.17
+-- GetLongShortScripMCXSXReport (mdlReq_MCXSX).
+CREATE PROCEDURE dbo.Proc_LongShortScripMCXSX
+    @LoginID varchar(20) = '',
+    @Expiry bigint = 0,
+    @ContractWise int = 0,
+    @ContractType varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ScripName AS ScripCodeNse,
+           SUM(CASE WHEN P.OptionType = '' AND P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongFutures,
+           SUM(CASE WHEN P.OptionType = '' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortFutures,
+           SUM(CASE WHEN P.OptionType LIKE 'C%' AND P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongCall,
+           SUM(CASE WHEN P.OptionType LIKE 'C%' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortCall,
+           SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongPut,
+           SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortPut,
+           SUM(P.NetQty) AS Net
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    WHERE P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+      AND (@ContractType = '' OR (@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))
+    GROUP BY P.ScripName
+    ORDER BY P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketWidePositionCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketWidePositionCurr
+GO
+-- Currency open positions per underlying against the market-wide position limit (CommPositionLimits MWPL) and the
+-- market's open interest: clsBusLogic.22 GetCurrMktWidePosnLimit (mdlReq_Currency.6).
+CREATE PROCEDURE dbo.PROC_MarketWidePositionCurr
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ScripName AS Symbol, SUM(ABS(P.NetQty)) AS TradeQty, SUM(ABS(P.NetValue)) AS TradeValue, MAX(ISNULL(M.OpenInterest, 0)) AS MWQty,
+           MAX(ISNULL(M.MWPL, 0)) AS MWPL, CASE WHEN MAX(ISNULL(M.MWPL, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.MWPL) END AS MWPLPerC
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
+    WHERE P.Seg IN (3, 5, 16) AND P.NetQty <> 0
+    GROUP BY P.ScripName
+    ORDER BY P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClWiseMarketWidePositionCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_ClWiseMarketWidePositionCurr
+GO
+-- Each client's currency open positions per underlying against the market-wide position limit: clsBusLogic.22
+-- GetClWiseCurrMktWidePosnLimit (mdlReq_Currency.6).
+CREATE PROCEDURE dbo.PROC_ClWiseMarketWidePositionCurr
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, P.ScripName AS Symbol, SUM(ABS(P.NetQty)) AS TradeQty, SUM(ABS(P.NetValue)) AS TradeValue, MAX(ISNULL(M.OpenInterest, 0)) AS MWQty,
+           MAX(ISNULL(M.MWPL, 0)) AS MWPL, CASE WHEN MAX(ISNULL(M.MWPL, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.MWPL) END AS MWPLPerC
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
+    WHERE P.Seg IN (3, 5, 16) AND P.NetQty <> 0
+    GROUP BY P.ClientCode, P.ScripName
+    ORDER BY P.ClientCode, P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommArbriTage3') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbriTage3
+GO
+-- Each client's commodity positions of an underlying on both exchanges (MCX near and far expiries, NCDEX) with the margins
+-- and booked M2M of each (@iView 1 the clients holding both sides): clsBusLogic.29 GetCommArbitrageRep3Data (mdlReq_MCXNCDEX.10).
+CREATE PROCEDURE dbo.Proc_CommArbriTage3
+    @iView varchar(10) = '0'
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, MAX(P.DealerCode) AS DealerName, P.ScripName AS SymbolSeries, MAX(P.ScripCodeNSE) AS ScripCodeNSE, SUM(P.BOD) AS BOD,
+           SUM(CASE WHEN P.Seg = 4 AND P.Expiry = (SELECT MIN(X.Expiry) FROM dbo.vwCommPosition X WHERE X.Seg = 4 AND X.ScripName = P.ScripName) THEN P.NetQty ELSE 0 END) AS NearFNO,
+           SUM(CASE WHEN P.Seg = 4 AND P.Expiry > (SELECT MIN(X.Expiry) FROM dbo.vwCommPosition X WHERE X.Seg = 4 AND X.ScripName = P.ScripName) THEN P.NetQty ELSE 0 END) AS FarFNO,
+           SUM(CASE WHEN P.Seg = 6 THEN P.NetQty ELSE 0 END) AS BSEQty, 0 AS CurrFNO, SUM(P.NetQty) AS NetQty,
+           SUM(CASE WHEN P.Seg = 4 THEN P.SPANMgn + P.ExposureMgn ELSE 0 END) AS MCXMgn, SUM(CASE WHEN P.Seg = 6 THEN P.SPANMgn + P.ExposureMgn ELSE 0 END) AS NCDEXMgn,
+           SUM(P.Booked) AS BkdM2M, SUM(P.Booked) AS Booked, SUM(P.M2M) AS M2M, SUM(P.Booked) AS BKDM2MExpense, SUM(P.M2M) AS PNLExpense,
+           SUM(P.M2M) AS TotalExpense, 0 AS Expense, 0 AS Latency
+    FROM dbo.vwCommPosition P
+    WHERE P.Seg IN (4, 6)
+    GROUP BY P.ClientCode, P.ScripName
+    HAVING @iView <> '1' OR (SUM(CASE WHEN P.Seg = 4 THEN 1 ELSE 0 END) > 0 AND SUM(CASE WHEN P.Seg = 6 THEN 1 ELSE 0 END) > 0)
+    ORDER BY P.ClientCode, P.ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommArbitage3Details') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbitage3Details
+GO
+-- The arbitrage report 3 of the clients of one dealer (@DealerID): clsBusLogic.29 GetCommArbitrageRep3Details (mdlReq_MCXNCDEX.10).
+CREATE PROCEDURE dbo.Proc_CommArbitage3Details
+    @DealerID varchar(30) = '',
+    @iView varchar(10) = '0'
+AS
+BEGIN
+    SET NOCOUNT ON
+    CREATE TABLE #A (ClientCode varchar(20), DealerName varchar(20), SymbolSeries varchar(60), ScripCodeNSE varchar(50), BOD float, NearFNO float,
+                     FarFNO float, BSEQty float, CurrFNO float, NetQty float, MCXMgn float, NCDEXMgn float, BkdM2M float, Booked float, M2M float,
+                     BKDM2MExpense float, PNLExpense float, TotalExpense float, Expense float, Latency float)
+    INSERT INTO #A EXEC dbo.Proc_CommArbriTage3 @iView
+    SELECT * FROM #A WHERE @DealerID = '' OR DealerName = @DealerID ORDER BY ClientCode, SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.PROC_CommodityITMOTM') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityITMOTM
+GO
+-- Commodity option positions with the underlying's price (its future's close in the SPAN file), in or out of the money and
+-- by how many ticks (@TickValue the tick, 0 one rupee); @Option 1 in the money only, 2 out only; @ExpiryOption 1 one expiry
+-- (@Expiry D2N); @Exchange the exchange ('' all). clsBusLogic.49 GetCommITMOTM (mdlReq_MCXNCDEX.14).
+CREATE PROCEDURE dbo.PROC_CommodityITMOTM
+    @LoginID varchar(20) = '',
+    @TickValue int = 0,
+    @Option int = 0,
+    @ExpiryOption int = 0,
+    @Expiry int = 0,
+    @Exchange varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode, P.ClientName, P.BranchID, P.Exchange, P.ScripName, P.SymbolSeries, P.OptionType, P.StrikePrice, P.Expiry, P.NetQty,
+           P.LastRate AS Premium, ISNULL(U.ClosePrice, 0) AS UnderlyingPrice,
+           CASE WHEN (P.OptionType LIKE 'C%' AND ISNULL(U.ClosePrice, 0) > P.StrikePrice) OR (P.OptionType LIKE 'P%' AND ISNULL(U.ClosePrice, 0) < P.StrikePrice)
+                THEN 'ITM' ELSE 'OTM' END AS Moneyness,
+           ABS(ISNULL(U.ClosePrice, 0) - P.StrikePrice) / CASE WHEN @TickValue > 0 THEN @TickValue ELSE 1 END AS Ticks
+    INTO #I
+    FROM dbo.vwCommPosition P
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
+    LEFT JOIN (SELECT Seg, ScripName, MAX(ClosePrice) AS ClosePrice FROM dbo.vwCommSpan GROUP BY Seg, ScripName) U ON U.Seg = P.Seg AND U.ScripName = P.ScripName
+    WHERE P.Seg IN (4, 6, 12, 15) AND P.OptionType <> '' AND P.NetQty <> 0 AND (ISNULL(@Exchange, '') = '' OR P.Exchange = @Exchange)
+      AND (@ExpiryOption <> 1 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+    SELECT * FROM #I WHERE @Option = 0 OR (@Option = 1 AND Moneyness = 'ITM') OR (@Option = 2 AND Moneyness = 'OTM') ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_AllSegmentCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_AllSegmentCombined
+GO
+-- Each client's day over every segment (one client or ''): ledger per exchange (BO*), M2M and SPAN, exposure and total
+-- margin now and at the start of the day per segment (NSE cash 0, F&O 2, currency 3, MCX 4, MCX currency 5, NCDEX 6).
+-- clsBusLogic.34 GetAllSegmentCombined (mdlReq_MCXNCDEX.3).
+CREATE PROCEDURE dbo.Proc_AllSegmentCombined
+    @ClientCode varchar(30) = '',
+    @LoginID varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, MAX(S.BranchID) AS BranchCode, MAX(S.BranchName) AS BranchName, MAX(ISNULL(C.SubBrokerCode, '')) AS SubBrkrcode,
+           MAX(S.FamilyCode) AS FamilyCode, MAX(S.FamilyCode) AS FamilyName,
+           SUM(CASE WHEN S.Seg = 0 THEN S.LedBal ELSE 0 END) AS BOCash, SUM(CASE WHEN S.Seg = 2 THEN S.LedBal ELSE 0 END) AS BOfno,
+           SUM(CASE WHEN S.Seg = 3 THEN S.LedBal ELSE 0 END) AS BOCurrency, SUM(CASE WHEN S.Seg = 4 THEN S.LedBal ELSE 0 END) AS BOMCX,
+           SUM(CASE WHEN S.Seg = 6 THEN S.LedBal ELSE 0 END) AS BONCDEX, SUM(CASE WHEN S.Seg = 5 THEN S.LedBal ELSE 0 END) AS BOMCXCurr,
+           SUM(CASE WHEN S.Seg = 0 THEN S.BuyValue ELSE 0 END) AS BuyValueCash, SUM(CASE WHEN S.Seg = 0 THEN S.SellValue ELSE 0 END) AS SellValueCash,
+           SUM(CASE WHEN S.Seg = 0 THEN S.M2M ELSE 0 END) AS NSECASHM2MBKD, SUM(CASE WHEN S.Seg = 2 THEN S.M2M ELSE 0 END) AS NSEFNOM2MBKD,
+           SUM(CASE WHEN S.Seg = 3 THEN S.M2M ELSE 0 END) AS NSECURRM2MBKD, SUM(CASE WHEN S.Seg = 4 THEN S.M2M ELSE 0 END) AS MCXM2MBKD,
+           SUM(CASE WHEN S.Seg = 5 THEN S.M2M ELSE 0 END) AS MCXCURRM2MBKD, SUM(CASE WHEN S.Seg = 6 THEN S.M2M ELSE 0 END) AS NCDEXM2MBKD,
+           SUM(CASE WHEN S.Seg = 2 THEN S.SPANMgn ELSE 0 END) AS SPNMgnFNO, SUM(CASE WHEN S.Seg = 3 THEN S.SPANMgn ELSE 0 END) AS SPNMgnNSECurr,
+           SUM(CASE WHEN S.Seg = 4 THEN S.SPANMgn ELSE 0 END) AS SPNMgnMCX, SUM(CASE WHEN S.Seg = 5 THEN S.SPANMgn ELSE 0 END) AS SPNMgnMCXCurr,
+           SUM(CASE WHEN S.Seg = 6 THEN S.SPANMgn ELSE 0 END) AS SPNMgnNCDEX, SUM(CASE WHEN S.Seg = 2 THEN S.ExposureMgn ELSE 0 END) AS ExpMgnFNO,
+           SUM(CASE WHEN S.Seg = 3 THEN S.ExposureMgn ELSE 0 END) AS ExpMgnNSECurr, SUM(CASE WHEN S.Seg = 4 THEN S.ExposureMgn ELSE 0 END) AS ExpMgnMCX,
+           SUM(CASE WHEN S.Seg = 5 THEN S.ExposureMgn ELSE 0 END) AS ExpMgnMCXCurr, SUM(CASE WHEN S.Seg = 6 THEN S.ExposureMgn ELSE 0 END) AS ExpMgnNCDEX,
+           SUM(CASE WHEN S.Seg = 2 THEN S.TotalMgn ELSE 0 END) AS TotalMgnFNO, SUM(CASE WHEN S.Seg = 3 THEN S.TotalMgn ELSE 0 END) AS TotalMgnNSECurr,
+           SUM(CASE WHEN S.Seg = 4 THEN S.TotalMgn ELSE 0 END) AS TotalMgnMCX, SUM(CASE WHEN S.Seg = 5 THEN S.TotalMgn ELSE 0 END) AS TotalMgnMCXCurr,
+           SUM(CASE WHEN S.Seg = 6 THEN S.TotalMgn ELSE 0 END) AS TotalMgnNCDEX, SUM(CASE WHEN S.Seg = 2 THEN S.InitSPANMgn ELSE 0 END) AS InitSpnMgnFNO,
+           SUM(CASE WHEN S.Seg = 4 THEN S.InitSPANMgn ELSE 0 END) AS InitSpnMgnMCX, SUM(CASE WHEN S.Seg = 6 THEN S.InitSPANMgn ELSE 0 END) AS InitSpnMgnNCDEX,
+           SUM(CASE WHEN S.Seg = 2 THEN S.OptBuyPrem ELSE 0 END) AS OptBuyPremFNO, SUM(CASE WHEN S.Seg = 2 THEN S.OptSellPrem ELSE 0 END) AS OptShortPremFNO,
+           SUM(CASE WHEN S.Seg = 2 THEN S.OptMTM ELSE 0 END) AS OptMTMFNO, SUM(CASE WHEN S.Seg = 3 THEN S.OptMTM ELSE 0 END) AS OptMTMCurr,
+           SUM(S.ChequeRecd) AS ChequeReceived
+    FROM dbo.vwCommClientSumm S
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
+    LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.ClientCode
+    WHERE @ClientCode = '' OR S.ClientCode = @ClientCode
+    GROUP BY S.ClientCode
+    ORDER BY S.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommBackOffice') IS NOT NULL DROP PROCEDURE dbo.Proc_CommBackOffice
+GO
+-- A client's back-office ledger (Ledger) of one segment (EQUITY, COMMODITY; '' every one) and exchange (@Exchange, '' all):
+-- one row per voucher with its debit, credit and running balance. Shared by the three back-office detail procedures.
+CREATE PROCEDURE dbo.Proc_CommBackOffice
+    @Segment varchar(10) = '',
+    @LoginID varchar(20) = '',
+    @ClientCode varchar(30) = '',
+    @Exchange varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT G.ClientCode, ISNULL(G.Exchange, '') AS Exchange, G.VoucherDate AS Datadt, CASE WHEN G.DrCr = 'D' THEN G.Amount ELSE 0 END AS DrAmount,
+           CASE WHEN G.DrCr = 'C' THEN G.Amount ELSE 0 END AS CrAmount, G.DrCr,
+           (SELECT SUM(CASE WHEN X.DrCr = 'C' THEN X.Amount ELSE -X.Amount END) FROM dbo.Ledger X
+            WHERE X.ClientCode = G.ClientCode AND X.Segment = G.Segment AND ISNULL(X.Exchange, '') = ISNULL(G.Exchange, '') AND X.VoucherDate <= G.VoucherDate) AS NetAmount,
+           G.Segment AS LedgerNo, ISNULL(G.Narration, '') AS Remarks, '' AS Filler1, '' AS Filler2
+    FROM dbo.Ledger G
+    JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = G.ClientCode
+    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = C.BranchID)
+    WHERE G.ClientCode = @ClientCode AND (@Segment = '' OR G.Segment = @Segment) AND (ISNULL(@Exchange, '') = '' OR G.Exchange = @Exchange)
+    ORDER BY G.VoucherDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientBackOFFICEDetails
+GO
+-- A client's equity ledger: clsBusLogic.12 GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+CREATE PROCEDURE dbo.PROC_ClientBackOFFICEDetails
+    @LoginID varchar(20) = '',
+    @ClienTCode varchar(30) = '',
+    @Exchange varchar(10) = ''
+AS
+    EXEC dbo.Proc_CommBackOffice 'EQUITY', @LoginID, @ClienTCode, @Exchange
+GO
+IF OBJECT_ID('dbo.PROC_CommodityClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
+GO
+-- A client's commodity ledger: clsBusLogic.12 GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+CREATE PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
+    @LoginID varchar(20) = '',
+    @ClienTCode varchar(30) = '',
+    @Exchange varchar(10) = ''
+AS
+    EXEC dbo.Proc_CommBackOffice 'COMMODITY', @LoginID, @ClienTCode, @Exchange
+GO
+IF OBJECT_ID('dbo.PROC_NDFCClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
+GO
+-- A client's ledger of every segment (NDFC): clsBusLogic.12 GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+CREATE PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
+    @LoginID varchar(20) = '',
+    @ClienTCode varchar(30) = '',
+    @Exchange varchar(10) = ''
+AS
+    EXEC dbo.Proc_CommBackOffice '', @LoginID, @ClienTCode, @Exchange
+GO
+IF OBJECT_ID('dbo.PROC_NCDEXDELIVERYLIST') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXDELIVERYLIST
+GO
+-- The NCDEX contracts in their delivery intention period (the five days up to expiry) from the NCDEX scrip master, Expiry
+-- and the intention dates as D2N times: clsBusLogic.36 GetNCDEXDeliveryList (mdlReq_MCXNCDEX.12).
+CREATE PROCEDURE dbo.PROC_NCDEXDELIVERYLIST
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ScripCode, ISNULL(S.Name, '') AS ScripName, CASE WHEN ISNULL(S.CPType, '') = '' THEN 'FUT' ELSE 'OPT' END AS TypeOfContract,
+           S.Expiry, S.Expiry - 5 * 86400 AS IntentionStartDt, S.Expiry AS IntentionEndDt
+    FROM dbo.ScripMasterNCDEX S
+    WHERE S.Expiry > 0 AND dbo.ntod(S.Expiry) >= CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 112), 112)
+      AND DATEADD(day, -5, dbo.ntod(S.Expiry)) <= GETDATE()
+    ORDER BY S.Expiry, S.Name
+END
+GO
+IF OBJECT_ID('dbo.Proc_getLatestSpan') IS NOT NULL DROP PROCEDURE dbo.Proc_getLatestSpan
+GO
+-- The last SPAN file uploaded of a segment (UploadFileName; @Seg 6 NCDEX, 4 MCX, 5 MCX currency, 3 NSE currency, else the
+-- NCDEX one): FName and DataDt. clsbuslogic.16 GetNCDEXSPANFileName (mdlReq_MCXNCDEX.15).
+CREATE PROCEDURE dbo.Proc_getLatestSpan
+    @Seg int = 6
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP 1 FType, FName, DataDt FROM dbo.UploadFileName
+    WHERE FType = CASE @Seg WHEN 4 THEN 'SPANMCX' WHEN 5 THEN 'SPANMCXCurr' WHEN 3 THEN 'SPANNSECurr' ELSE 'SPANNCDEX' END
+    ORDER BY DataDt DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_PERCENTAGE') IS NOT NULL DROP PROCEDURE dbo.PROC_PERCENTAGE
+GO
+-- The last NSE F&O percentage file uploaded (UploadFileName FType PERCENTAGE); its name is read as FType.
+-- clsbuslogic.16 GetPercentage (mdlReq_MCXNCDEX.15).
+CREATE PROCEDURE dbo.PROC_PERCENTAGE
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP 1 FName AS FType, DataDt FROM dbo.UploadFileName WHERE FType = 'PERCENTAGE' ORDER BY DataDt DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_GETFileImportRights') IS NOT NULL DROP PROCEDURE dbo.Proc_GETFileImportRights
+GO
+-- The files of one group (@FileGroup) a server user may import (FileImport; any user of ServerUsers), of one segment
+-- (@Segment an ExchSegment as text, '' all), in their order: frmFileImport PopulateGrid, PopulateGridNew.
+CREATE PROCEDURE dbo.Proc_GETFileImportRights
+    @Loginid varchar(20) = '',
+    @FileGroup varchar(50) = '',
+    @Segment varchar(10) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT F.FileType, F.Extensions, F.FileName, F.TableName, F.Description, F.IgnoreFirstLine, F.Separator, F.Segment, F.PreSP, F.PostSP,
+           F.IgnoreFooter, F.Fields, F.DBName
+    FROM dbo.FileImport F
+    WHERE F.FileGroup = @FileGroup AND (ISNULL(@Segment, '') = '' OR CONVERT(varchar(10), F.Segment) = @Segment)
+      AND EXISTS (SELECT 1 FROM dbo.ServerUsers U WHERE U.LoginID = @Loginid)
+    ORDER BY F.sequence, F.FileType
 END
 GO
