@@ -189,6 +189,39 @@ LEFT JOIN dbo.vwCommLedger L ON L.ClientCode = P.ClientCode AND L.Exchange = P.E
 GROUP BY P.Seg, P.ClientCode
 GO
 
+IF OBJECT_ID('dbo.fn_CommSegs') IS NOT NULL DROP FUNCTION dbo.fn_CommSegs
+GO
+-- The segments (a list for Proc_CommPosition and the others) a request's segment text names: the exchange's name or the
+-- codes the requests send (MXU, DG, CU, ...; the MCX-SX requests' C, N, TN cash and F, FQ, BD, TD F&O), ExchSegment
+-- numbers as text ('4' or '4,6', kept as they are), or '' / ALL for every commodity and currency segment.
+CREATE FUNCTION dbo.fn_CommSegs (@Segment varchar(20))
+RETURNS varchar(60)
+AS
+BEGIN
+    DECLARE @s varchar(20)
+    SET @s = UPPER(LTRIM(RTRIM(ISNULL(@Segment, ''))))
+    IF @s = '' OR @s = 'ALL' RETURN '3,4,5,6,7,9,10,11,12,13,14,15,16,17,18,20'
+    IF ISNUMERIC(REPLACE(@s, ',', '')) = 1 RETURN @s
+    IF @s IN ('MCX', 'MCXBR', 'M') RETURN '4'
+    IF @s IN ('NCDEX', 'NX', 'X') RETURN '6'
+    IF @s IN ('MXU', 'MCXCURR', 'MCX-SX', 'MCXSX', 'MCXCUR') RETURN '5'
+    IF @s = 'ICEX' RETURN '7'
+    IF @s = 'ACE' RETURN '9'
+    IF @s IN ('SPOT', 'NSEL') RETURN '10'
+    IF @s IN ('NCMB', 'NCME') RETURN '11'
+    IF @s = 'UCX' RETURN '12'
+    IF @s IN ('DGCX', 'DG') RETURN '15'
+    IF @s IN ('CU', 'NSECURR', 'NSE-SX', 'CURR', 'CURRENCY') RETURN '3'
+    IF @s IN ('BSESX', 'BSECURR', 'BSE-SX') RETURN '16'
+    IF @s IN ('NCOMM', 'NSECOMM') RETURN '17'
+    IF @s IN ('BCOMM', 'BSECOMM') RETURN '18'
+    IF @s = 'IPSTA' RETURN '20'
+    IF @s IN ('COMM', 'COMMODITY') RETURN '4,6,7,9,10,11,12,15,17,18,20'
+    IF @s IN ('C', 'N', 'TN', 'CM') RETURN '13'
+    IF @s IN ('F', 'FQ', 'BD', 'TD') RETURN '14'
+    RETURN @s
+END
+GO
 IF OBJECT_ID('dbo.Proc_CommPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CommPosition
 GO
 -- The position rows of the segments @Segs ('4' or '4,6') the login sees, under every name the position replies read;
@@ -203,6 +236,7 @@ CREATE PROCEDURE dbo.Proc_CommPosition
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.Booked AS BookedM2M, P.Booked AS BkdPL,
            P.LastRate AS LTP, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
            P.ScripCode AS Token, P.ScripCode AS ScripCodeBSE, P.Category AS AZCat, P.BranchID AS BranchCode, P.Exchange AS Exch,
@@ -228,6 +262,7 @@ CREATE PROCEDURE dbo.Proc_CommTrades
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT T.*
     FROM dbo.vwCommTrades T
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
@@ -246,6 +281,7 @@ CREATE PROCEDURE dbo.Proc_CommTerminal
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT T.TerminalID, T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.Buysell, T.TradeValue,
            CASE WHEN T.Buysell = 1 THEN 1 ELSE -1 END * T.TradeQty * (ISNULL(S.ClosePrice, T.TrdPrice) - T.TrdPrice) AS M2M
     INTO #T
@@ -278,6 +314,7 @@ CREATE PROCEDURE dbo.Proc_CommSummary
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT S.ClientCode, MAX(S.ClientName) AS ClientName, MAX(S.BranchID) AS BranchId, MAX(S.BranchName) AS BranchName,
            MAX(S.FamilyCode) AS Family, MAX(S.Category) AS SubFamily, SUM(S.BOD) AS Bod, SUM(S.BuyQty) AS BuyQty, SUM(S.SellQty) AS SellQty,
            SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue, SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver,
@@ -990,39 +1027,6 @@ BEGIN
 END
 GO
 
-IF OBJECT_ID('dbo.fn_CommSegs') IS NOT NULL DROP FUNCTION dbo.fn_CommSegs
-GO
--- The segments (a list for Proc_CommPosition and the others) a request's segment text names: the exchange's name or the
--- codes the requests send (MXU, DG, CU, ...), an ExchSegment number as text, or '' / ALL for every commodity and currency
--- segment.
-CREATE FUNCTION dbo.fn_CommSegs (@Segment varchar(20))
-RETURNS varchar(60)
-AS
-BEGIN
-    DECLARE @s varchar(20)
-    SET @s = UPPER(LTRIM(RTRIM(ISNULL(@Segment, ''))))
-    IF @s = '' OR @s = 'ALL' RETURN '3,4,5,6,7,9,10,11,12,13,14,15,16,17,18,20'
-    IF ISNUMERIC(@s) = 1 RETURN @s
-    IF @s IN ('MCX', 'MCXBR', 'M') RETURN '4'
-    IF @s IN ('NCDEX', 'NX', 'X') RETURN '6'
-    IF @s IN ('MXU', 'MCXCURR', 'MCX-SX', 'MCXSX', 'MCXCUR') RETURN '5'
-    IF @s = 'ICEX' RETURN '7'
-    IF @s = 'ACE' RETURN '9'
-    IF @s IN ('SPOT', 'NSEL') RETURN '10'
-    IF @s IN ('NCMB', 'NCME') RETURN '11'
-    IF @s = 'UCX' RETURN '12'
-    IF @s IN ('DGCX', 'DG') RETURN '15'
-    IF @s IN ('CU', 'NSECURR', 'NSE-SX', 'CURR', 'CURRENCY') RETURN '3'
-    IF @s IN ('BSESX', 'BSECURR', 'BSE-SX') RETURN '16'
-    IF @s IN ('NCOMM', 'NSECOMM') RETURN '17'
-    IF @s IN ('BCOMM', 'BSECOMM') RETURN '18'
-    IF @s = 'IPSTA' RETURN '20'
-    IF @s IN ('COMM', 'COMMODITY') RETURN '4,6,7,9,10,11,12,15,17,18,20'
-    IF @s IN ('C', 'N', 'TN', 'CM', 'CASH') RETURN '0,1,13'
-    IF @s IN ('F', 'FQ', 'BD', 'TD', 'FNO', 'FO') RETURN '2,8,14'
-    RETURN @s
-END
-GO
 IF OBJECT_ID('dbo.Proc_CommClientRisk') IS NOT NULL DROP PROCEDURE dbo.Proc_CommClientRisk
 GO
 -- Each client's risk over the segments @Segs the login sees, under every name the margin, M2M and risk reports read: ledger
@@ -1038,6 +1042,7 @@ CREATE PROCEDURE dbo.Proc_CommClientRisk
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT S.ClientCode, MAX(S.ClientName) AS ClientName, MAX(S.BranchID) AS BranchID, MAX(S.BranchName) AS BranchName, MAX(S.FamilyCode) AS FamilyCode,
            MAX(S.Category) AS Category, MAX(S.DealerCode) AS DealerCode, SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue,
            SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver, SUM(S.M2M) AS M2M, SUM(S.Booked) AS Booked,
@@ -1111,6 +1116,7 @@ CREATE PROCEDURE dbo.Proc_CommScripQty
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.Seg, MAX(P.Exchange) AS Exchange, P.ScripCode, MAX(P.ScripCode) AS ScripCodeBSE, MAX(P.ScripCodeNSE) AS ScripCodeNSE,
            MAX(P.ScripName) AS ScripName, MAX(P.SymbolSeries) AS SymbolSeries, MAX(P.Inst) AS Inst, MAX(P.OptionType) AS OptType, P.StrikePrice,
            P.Expiry, SUM(P.BOD) AS BOD, CASE WHEN SUM(P.BOD) = 0 THEN 0 ELSE SUM(P.BODValue) / SUM(P.BOD) END AS Rate, SUM(P.BuyQty) AS BuyQty,
@@ -1138,6 +1144,7 @@ CREATE PROCEDURE dbo.Proc_CommScripClients
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
            P.BranchID AS BranchCode, P.Category AS AZCat
     FROM dbo.vwCommPosition P
@@ -1159,6 +1166,7 @@ CREATE PROCEDURE dbo.Proc_CommBranchSumm
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT CASE WHEN @BranchCode = '' THEN S.BranchID ELSE S.ClientCode END AS GroupKey, S.ClientCode, S.ClientName, S.BranchID, S.BranchName,
            S.BuyValue, S.SellValue, S.TotalTurnOver, S.M2M, S.SPANMgn, S.ExposureMgn, S.TotalMgn, S.LedBal, S.NetValue
     INTO #B
@@ -1187,6 +1195,7 @@ CREATE PROCEDURE dbo.Proc_CommTurnOver
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT CASE @By WHEN 'B' THEN T.BranchID WHEN 'T' THEN CONVERT(varchar(30), T.TerminalID) WHEN 'S' THEN T.Exchange ELSE T.ClientCode END AS GroupKey,
            T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.TerminalID, T.Exchange, T.Tradetime,
            CASE WHEN @StrikePriceOpt = 1 AND T.OptionType <> '' THEN (T.TrdPrice + T.StrikePrice) * T.TradeQty ELSE T.TradeValue END AS TOver
@@ -1219,6 +1228,7 @@ CREATE PROCEDURE dbo.Proc_CommShort
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.ExposureMgn AS ExpMgn, P.Category AS clientcategory, P.Booked AS BookedM2M, P.NetQty AS AllowQty, P.BranchName AS BranchNm,
            ISNULL(G.LedBal, 0) AS LedBal, 0 AS AddMgn, 0 AS SpecialMgn, 0 AS TendMgn, 0 AS GND, 0 AS PDE
     FROM dbo.vwCommPosition P
@@ -1242,6 +1252,7 @@ CREATE PROCEDURE dbo.Proc_CommPosnLimit
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT CASE WHEN @ByClient = 1 THEN P.ClientCode ELSE '' END AS ClientCode, P.Seg, MAX(P.Exchange) AS Exch, P.ScripName, MAX(P.ScripCodeNSE) AS ScripCodeNse,
            P.Expiry, SUM(CASE WHEN P.NetQty > 0 THEN P.NetQty ELSE 0 END) AS LongQty, SUM(CASE WHEN P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortQty,
            SUM(P.NetQty) AS NetQty, MAX(CASE WHEN @ByClient = 1 THEN ISNULL(M.QtyAllowed, 0) ELSE ISNULL(M.MemberQtyAllowed, 0) END) AS QtyAllowed,
@@ -1273,6 +1284,7 @@ CREATE PROCEDURE dbo.Proc_CommMktPosition
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT MAX(P.Exchange) AS Exchange, P.ScripName AS SymbolSeries, MAX(P.ScripCodeNSE) AS ScripCodeNSE, MAX(P.ScripCode) AS ScripCode,
            SUM(P.BuyQty) AS Bought, SUM(P.SellQty) AS Sold, SUM(ABS(P.NetQty)) AS OurQty, SUM(P.BuyQty + P.SellQty) AS Gross,
            MAX(ISNULL(M.OpenInterest, 0)) AS ExchQty, CASE WHEN MAX(ISNULL(M.OpenInterest, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.OpenInterest) END AS PerCen,
@@ -1296,6 +1308,7 @@ CREATE PROCEDURE dbo.Proc_CommDealerPosn
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT CASE WHEN @DealerID = '' THEN P.DealerCode ELSE P.ScripCode + '|' + CONVERT(varchar(20), P.Expiry, 112) END AS GroupKey, P.*
     INTO #D
     FROM dbo.vwCommPosition P
@@ -1324,6 +1337,7 @@ CREATE PROCEDURE dbo.Proc_CommRCM
 AS
 BEGIN
     SET NOCOUNT ON
+    SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT T.BranchID AS BranchCode, T.BranchName, T.ClientCode, T.ClientName, ISNULL(O.OrgClCd, T.ClientCode) AS OrgClCd,
            ISNULL(OC.ClientName, T.ClientName) AS OrgClName, ISNULL(OC.BranchID, T.BranchID) AS OrgBrCd, ISNULL(OC.BranchName, T.BranchName) AS OrgBrName,
            T.ScripCode AS ScripID, T.SymbolSeries, T.Series, T.Buysell, T.TradeQty, T.TrdPrice, T.OrderNo, T.Ordertime AS OrderTime, T.TradeNo,
@@ -1672,12 +1686,7 @@ CREATE PROCEDURE dbo.PROC_CommBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = dbo.fn_CommSegs(@Segment)
-    EXEC dbo.Proc_CommBranchSumm @Segs, '', @LoginID
-END
+    EXEC dbo.Proc_CommBranchSumm @Segment, '', @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_CommBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
 GO
@@ -1687,12 +1696,7 @@ CREATE PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = dbo.fn_CommSegs(@Segment)
-    EXEC dbo.Proc_CommBranchSumm @Segs, @ClientCode, @LoginID
-END
+    EXEC dbo.Proc_CommBranchSumm @Segment, @ClientCode, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
 GO
@@ -1702,10 +1706,7 @@ CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
     @LoginID varchar(20) = '',
     @Filter int = 0
 AS
-BEGIN
-    SET NOCOUNT ON
-    EXEC dbo.PROC_CommBranchWiseSummary @Segment, @LoginID
-END
+    EXEC dbo.Proc_CommBranchSumm @Segment, '', @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
 GO
@@ -1716,10 +1717,7 @@ CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
     @LoginID varchar(20) = '',
     @Filter int = 0
 AS
-BEGIN
-    SET NOCOUNT ON
-    EXEC dbo.PROC_CommBranchWiseSummaryDetail @Segment, @ClientCode, @LoginID
-END
+    EXEC dbo.Proc_CommBranchSumm @Segment, @ClientCode, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
 GO
@@ -1729,12 +1727,7 @@ CREATE PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
     @Exch varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommBranchSumm @Segs, '', @LoginID
-END
+    EXEC dbo.Proc_CommBranchSumm @Segment, '', @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetailMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
 GO
@@ -1745,12 +1738,7 @@ CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
     @Exch varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommBranchSumm @Segs, @BranchCode, @LoginID
-END
+    EXEC dbo.Proc_CommBranchSumm @Segment, @BranchCode, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverMCXSX
 GO
@@ -1760,12 +1748,7 @@ CREATE PROCEDURE dbo.PROC_CustTOverMCXSX
     @Segment varchar(10) = '',
     @StrikePriceOpt smallint = 0
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTurnOver @Segs, @LoginID, 'C', @StrikePriceOpt
-END
+    EXEC dbo.Proc_CommTurnOver @Segment, @LoginID, 'C', @StrikePriceOpt
 GO
 IF OBJECT_ID('dbo.PROC_GroupWiseTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_GroupWiseTOverMCXSX
 GO
@@ -1775,12 +1758,7 @@ CREATE PROCEDURE dbo.PROC_GroupWiseTOverMCXSX
     @Segment varchar(10) = '',
     @StrikePriceOpt smallint = 0
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTurnOver @Segs, @LoginID, 'B', @StrikePriceOpt
-END
+    EXEC dbo.Proc_CommTurnOver @Segment, @LoginID, 'B', @StrikePriceOpt
 GO
 IF OBJECT_ID('dbo.Proc_TMTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_TMTOverMCXSX
 GO
@@ -1790,12 +1768,7 @@ CREATE PROCEDURE dbo.Proc_TMTOverMCXSX
     @Segment varchar(10) = '',
     @StrikePriceOpt smallint = 0
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTurnOver @Segs, @LoginID, 'T', @StrikePriceOpt
-END
+    EXEC dbo.Proc_CommTurnOver @Segment, @LoginID, 'T', @StrikePriceOpt
 GO
 IF OBJECT_ID('dbo.Proc_UCXClwiseTO') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClwiseTO
 GO
@@ -1822,12 +1795,7 @@ CREATE PROCEDURE dbo.PROC_TurnOverMCXSX
     @LoginID varchar(20) = '',
     @StrikePriceOpt smallint = 0
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommScripQty @Segs, '', @LoginID
-END
+    EXEC dbo.Proc_CommScripQty @Segment, '', @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_TerminalSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalSummaryMCXSX
 GO
@@ -1836,12 +1804,7 @@ CREATE PROCEDURE dbo.PROC_TerminalSummaryMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTerminal @Segs, '', @LoginID
-END
+    EXEC dbo.Proc_CommTerminal @Segment, '', @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_TerminalClientSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalClientSummaryMCXSX
 GO
@@ -1851,12 +1814,7 @@ CREATE PROCEDURE dbo.PROC_TerminalClientSummaryMCXSX
     @TerminalID varchar(30) = '',
     @BranchCode varchar(30) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTerminal @Segs, @TerminalID, @BranchCode
-END
+    EXEC dbo.Proc_CommTerminal @Segment, @TerminalID, @BranchCode
 GO
 IF OBJECT_ID('dbo.PROC_AllTradesDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataMCXSX
 GO
@@ -1865,12 +1823,7 @@ CREATE PROCEDURE dbo.PROC_AllTradesDataMCXSX
     @BranchCode varchar(30) = '',
     @Type varchar(10) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Type IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTrades @Segs, '', @BranchCode
-END
+    EXEC dbo.Proc_CommTrades @Type, '', @BranchCode
 GO
 IF OBJECT_ID('dbo.PROC_CustomerTradesMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerTradesMCXSX
 GO
@@ -1880,12 +1833,7 @@ CREATE PROCEDURE dbo.PROC_CustomerTradesMCXSX
     @BranchCode varchar(30) = '',
     @Type varchar(10) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Type IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommTrades @Segs, @ClientCode, @BranchCode
-END
+    EXEC dbo.Proc_CommTrades @Type, @ClientCode, @BranchCode
 GO
 IF OBJECT_ID('dbo.PROC_CombinedCommShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCommShort
 GO
@@ -2104,12 +2052,7 @@ CREATE PROCEDURE dbo.PROC_RCMTradesData
     @Current varchar(10) = '',
     @History varchar(10) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = dbo.fn_CommSegs(@Type)
-    EXEC dbo.Proc_CommRCM @Segs, @LoginID, 0
-END
+    EXEC dbo.Proc_CommRCM @Type, @LoginID, 0
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
 GO
@@ -2150,12 +2093,7 @@ CREATE PROCEDURE dbo.Proc_AllClientPositionIntCFQTYMCXSX
     @ScripName varchar(50) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommScripClients @Segs, @ScripName, @LoginID
-END
+    EXEC dbo.Proc_CommScripClients @Segment, @ScripName, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_IntScripWiseQtyMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_IntScripWiseQtyMCXSX
 GO
@@ -2166,12 +2104,7 @@ CREATE PROCEDURE dbo.PROC_IntScripWiseQtyMCXSX
     @ScripCode varchar(50) = '',
     @LoginID varchar(20) = ''
 AS
-BEGIN
-    SET NOCOUNT ON
-    DECLARE @Segs varchar(60)
-    SET @Segs = CASE WHEN @Segment IN ('F', 'FQ', 'BD', 'TD') THEN '14' ELSE '13' END
-    EXEC dbo.Proc_CommScripQty @Segs, @ScripCode, @LoginID
-END
+    EXEC dbo.Proc_CommScripQty @Segment, @ScripCode, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_CommodityScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
 GO
@@ -2224,7 +2157,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Segs varchar(60)
-    SET @Segs = dbo.fn_CommSegs(@Segment)
+    SET @Segs = CASE WHEN @Segment = 'F' THEN '2,8,14' ELSE '0,1,13' END
     SELECT P.*, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
