@@ -1,5 +1,27 @@
 -- Schema of the server's start and login (read by 005 clsDAL and 004 frmServerLogin / MDIRiskPert).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
+-- Core tables of the imports (wt-imports), read by every report family:
+--   FileImport, FileImportnew   where each import form finds its file (FileGroup + FileType -> FileName, TableName, ...).
+--   Trade*Upload, Trades*Upload, NCMETradesUpload, MCXOrder, ODINBSETrade, OrderDataUpload
+--                               staging of one pass of a trade file (clsReadTrdFile/clsTrades bulk copy, by position);
+--                               each upload procedure moves its rows into Trades.
+--   Trades                      THE trades table: one row per trade of every exchange and segment; positions come from it
+--                               (with ClientPositionDaily for the carried-forward ones).
+--   TradeNseFNOOrder            NSE F&O trade rows as the file gave them (TradeStatus 12 = modified, OrgClCd = first client).
+--   CUSTOMERMASTER              the client master (code, name, branch, group, family, dealer, limits); CUSTOMERMASTERUPLOAD
+--                               is its file upload's staging.
+--   ClientPositionDaily         BOD / carried-forward positions (the morning file), one row per client and scrip.
+--   ScripMasterNCDEX            NCDEX scrip master (050 ScripMaster holds NSE/BSE, 070 ScripMasterMCX the MCX one).
+--   SPAN, SPANNEW, SPANNSECurr, SPANMCX, SPANMCXCurr, SPANNCDEX, SPANDGCX, SPANBSE, SPANBSECurr
+--                               per contract of the last SPAN file of a segment: close price, SPAN margin per unit, lot.
+--   SPAN_RiskArray, SPAN_Spread (and *Temp)  risk arrays and spread rates of the SPAN files.
+--   ExposureMargin, ExposureMarginBSE, ExposureMarginNSECurr, ExposureMarginMCX, ExposureMarginNCDEX, ExposureMarginnew
+--                               exposure (ELM) and additional margin rates per scrip of each exchange.
+--   SPANExposureMgn*            margins per client and underlying of a segment code (xSPAN writes them after each import).
+-- Dates: Expiry of Trades, ClientPositionDaily and the scrip masters, and RecordUpdatedOn, are D2N times (seconds from 1980-01-01, dbo.ntod gives the datetime);
+-- TradeDate is the trade's day (time 00:00). Seg is an ExchSegment (0 NSE cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency,
+-- 4 MCX, 5 MCX-SX currency, 6 NCDEX, 8 BSE F&O, 16 BSE currency, 17 NSE commodity, 18 BSE commodity, ...);
+-- Exch/ExchType as in ScripMaster (N/B/M..., C cash, D derivatives, U currency, M commodity).
 
 IF OBJECT_ID('dbo.ServerUsers') IS NOT NULL DROP TABLE dbo.ServerUsers
 GO
@@ -47,4 +69,296 @@ GO
 -- The one server user: login ADMIN, password ADMIN123 (the login form upper-cases both; its password box takes letters and
 -- digits only). Rights: every menu tag but 9 (File > Database Process), so one tagged menu stays hidden.
 INSERT INTO dbo.ServerUsers (LoginID, Pwd, UserName, Rights) VALUES ('ADMIN', 'ADMIN123', 'Administrator', '1|2|3|4|5|6|7|8|10|11|12|13|14|15|16|17|18|19|20|21|22|23|24|25|26|27|28|29|30|31|32|33|34|35|36|37|38|39|40|41|42|43|44|45|46|47|48|49|50|51|52|53|54|55|56|57|58|59|60|61|62|63|64|65|66|67|68|69|70|71|72|73|74|75|76|77|78|79|80|81|82|83|84|85|86|87|88|89|90|91|92|93|94|95|96|97|98|99|100|101|102|103|104|105|106|107|108|109|110|111|112|113|114|115|116|117|118|119|120|121|122|123|124|125|126|127|128|129|130|131|132|133|134|135|136|137|138|139|140|141|142|143|144|145|146|147|148|149|150|151|152|153|154|155|156|157|158|159|160|161|162|163|164|165|166|167|168|169|170|171|172|173|174|175|176|177|178|179|180|181|182|183|184|185|186|187|188|189|190')
+GO
+
+-- imports: the core tables (see the list at the top).
+IF OBJECT_ID('dbo.CreateTables') IS NOT NULL DROP PROCEDURE dbo.CreateTables
+GO
+-- This script's helper: creates afresh each table of the comma-separated @Names with the same columns, @Cols or, with
+-- @ColCount, Col0..Col(@ColCount - 1) varchar(100) (the trade readers' DataTable columns, bulk copied by position).
+CREATE PROCEDURE dbo.CreateTables
+    @Names varchar(4000),
+    @Cols varchar(4000) = '',
+    @ColCount int = 0
+AS
+BEGIN
+    DECLARE @i int, @n varchar(100), @sql varchar(8000)
+    SET @i = 0
+    WHILE @i < @ColCount
+    BEGIN
+        SET @Cols = @Cols + CASE WHEN @i > 0 THEN ', ' ELSE '' END + 'Col' + CAST(@i AS varchar(10)) + ' varchar(100) NULL'
+        SET @i = @i + 1
+    END
+    SET @Names = @Names + ','
+    WHILE CHARINDEX(',', @Names) > 0
+    BEGIN
+        SET @n = LTRIM(RTRIM(LEFT(@Names, CHARINDEX(',', @Names) - 1)))
+        SET @Names = SUBSTRING(@Names, CHARINDEX(',', @Names) + 1, 8000)
+        SET @sql = 'IF OBJECT_ID(''dbo.' + @n + ''') IS NOT NULL DROP TABLE dbo.' + @n
+        EXEC (@sql)
+        SET @sql = 'CREATE TABLE dbo.' + @n + ' (' + @Cols + ')'
+        EXEC (@sql)
+    END
+END
+GO
+-- One row per importable file: FileGroup (Trades, SPAN type, CustMast, ...) and FileType (the eUploadType name for
+-- trades) find it; FileName is the last file chosen; TableName the staging table a configured upload loads; PreSP/PostSP
+-- run before/after it; IgnoreFirstLine counts header lines to skip; Segment is an ExchSegment.
+-- FileImportnew: the same files for the newer upload screens (frmFileImport1 keeps FileName equal in both).
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'FileGroup varchar(50) NOT NULL, FileType varchar(50) NOT NULL, FileName varchar(300) NULL DEFAULT '''', ' +
+    'TableName varchar(100) NULL, Description varchar(200) NULL, IgnoreFirstLine int NOT NULL DEFAULT 0, ' +
+    'Extensions varchar(100) NULL DEFAULT ''*.*'', sequence int NOT NULL DEFAULT 0, Separator varchar(5) NULL DEFAULT '','', ' +
+    'Segment int NOT NULL DEFAULT 0, PreSP varchar(100) NULL DEFAULT '''', PostSP varchar(100) NULL DEFAULT '''', ' +
+    'IgnoreFooter bit NOT NULL DEFAULT 0, Fields varchar(1000) NULL DEFAULT ''*'', DBName varchar(50) NULL DEFAULT '''''
+EXEC dbo.CreateTables 'FileImport, FileImportnew', @Cols
+GO
+IF OBJECT_ID('dbo.Trades') IS NOT NULL DROP TABLE dbo.Trades
+GO
+-- Every trade of every segment, filled by the Proc_Trade*Upload procedures from the staging tables. BuySell 'B'/'S',
+-- Qty in units (lots x lot size where the file counts lots), Value = Qty x Rate. ScripCode is the exchange's code or token
+-- (ScripMaster.ScripCode as text) where the file or the scrip master gives one, else the symbol. Expiry is a D2N time
+-- (0 for cash), OptionType CE/PE/CA/PA ('' for futures and cash). TerminalID is the exchange user id, DealerID the
+-- CTCL/dealer id, BranchID the client's branch (CUSTOMERMASTER) at upload. UploadType is the eUploadType of the file.
+CREATE TABLE dbo.Trades (
+    TradeID int IDENTITY(1,1) PRIMARY KEY,
+    Seg int NOT NULL, Exch varchar(2) NOT NULL, ExchType varchar(2) NOT NULL,
+    TradeDate datetime NOT NULL, TradeTime datetime NULL,
+    ClientCode varchar(20) NOT NULL, BranchID varchar(20) NULL,
+    ScripCode varchar(20) NULL, Symbol varchar(50) NULL, Series varchar(10) NULL DEFAULT '', InstType varchar(10) NULL DEFAULT '',
+    Expiry int NOT NULL DEFAULT 0, StrikePrice float NOT NULL DEFAULT 0, OptionType varchar(2) NOT NULL DEFAULT '',
+    BuySell char(1) NOT NULL, Qty int NOT NULL, Rate float NOT NULL, Value float NOT NULL,
+    TradeNo varchar(30) NULL, OrderNo varchar(30) NULL, TerminalID varchar(20) NULL, DealerID varchar(20) NULL,
+    UploadType int NULL, UploadedOn datetime NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.TradeNseFNOOrder') IS NOT NULL DROP TABLE dbo.TradeNseFNOOrder
+GO
+-- NSE F&O trade rows as the file gave them (Proc_TradeNSEFNOUpload): TradeStatus 11 new, 12 modified; OrgClCd is the
+-- client of the trade's first row (clsReadTrdFile recalculates the margins of both clients of a modified trade).
+CREATE TABLE dbo.TradeNseFNOOrder (
+    TradeNo varchar(50) NULL, TradeStatus varchar(50) NULL, ScripID varchar(50) NULL, TradersAccNo varchar(50) NULL,
+    OrgClCd varchar(50) NULL, TradeTime varchar(50) NULL
+)
+GO
+IF OBJECT_ID('dbo.CUSTOMERMASTER') IS NOT NULL DROP TABLE dbo.CUSTOMERMASTER
+GO
+-- The client master: branch, group, family, sub-broker and dealer the client belongs to, ProductCode (2 = commodity in
+-- frmProcess), BusinessType ('E' equity), the limits (exposure and margin allowed) and Active 'Y'/'N'.
+CREATE TABLE dbo.CUSTOMERMASTER (
+    ClientCode varchar(20) NOT NULL PRIMARY KEY, ClientName varchar(100) NULL, BranchID varchar(20) NULL,
+    GroupCode varchar(20) NULL, FamilyCode varchar(20) NULL, SubBrokerCode varchar(20) NULL, DealerCode varchar(20) NULL,
+    ProductCode int NULL DEFAULT 1, BusinessType char(1) NULL DEFAULT 'E', ExposureLimit float NULL DEFAULT 0,
+    MarginLimit float NULL DEFAULT 0, Active char(1) NULL DEFAULT 'Y', Mobile varchar(20) NULL, Email varchar(100) NULL,
+    PAN varchar(20) NULL
+)
+GO
+IF OBJECT_ID('dbo.CUSTOMERMASTERUPLOAD') IS NOT NULL DROP TABLE dbo.CUSTOMERMASTERUPLOAD
+GO
+-- The client master file (group CustMast) as read, CUSTOMERMASTER's columns in its order.
+CREATE TABLE dbo.CUSTOMERMASTERUPLOAD (
+    ClientCode varchar(20) NULL, ClientName varchar(100) NULL, BranchID varchar(20) NULL, GroupCode varchar(20) NULL,
+    FamilyCode varchar(20) NULL, SubBrokerCode varchar(20) NULL, DealerCode varchar(20) NULL, ProductCode varchar(10) NULL,
+    BusinessType varchar(5) NULL, ExposureLimit varchar(20) NULL, MarginLimit varchar(20) NULL, Active varchar(5) NULL,
+    Mobile varchar(20) NULL, Email varchar(100) NULL, PAN varchar(20) NULL
+)
+GO
+IF OBJECT_ID('dbo.ClientPositionDaily') IS NOT NULL DROP TABLE dbo.ClientPositionDaily
+GO
+-- BOD positions carried forward, one row per client and scrip (the morning position file; columns in its order). Type is
+-- the back office's segment code (A/B NSE/BSE cash, TN/TB, F NSE F&O, TD, ...); ScripCode the BSE code or token,
+-- ScripCodeNse the NSE symbol, SymbolSeries symbol and series (cash) or the F&O contract name. NetQty = BuyQty - SellQty,
+-- Rate the carried price, Value NetQty x Rate. Seg/Exch/ExchType as in Trades; Expiry a D2N time.
+CREATE TABLE dbo.ClientPositionDaily (
+    TradeDate datetime NULL, ClientCode varchar(20) NOT NULL, Type varchar(4) NULL, Seg int NOT NULL DEFAULT 0,
+    Exch varchar(2) NULL, ExchType varchar(2) NULL, ScripCode varchar(20) NULL, ScripCodeNse varchar(50) NULL,
+    SymbolSeries varchar(60) NULL, Series varchar(10) NULL, Expiry int NULL DEFAULT 0, StrikePrice float NULL DEFAULT 0,
+    OptionType varchar(2) NULL DEFAULT '', BuyQty int NULL DEFAULT 0, SellQty int NULL DEFAULT 0, NetQty int NULL DEFAULT 0,
+    Rate float NULL DEFAULT 0, Value float NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ScripMasterNCDEX') IS NOT NULL DROP TABLE dbo.ScripMasterNCDEX
+GO
+-- The NCDEX scrip master (Exch 'N', ExchType 'X'), as 070's ScripMasterMCX, with the price quotation (SPAN.vb
+-- getAllContractInfo reads Price_Numerator/Price_Denominator).
+CREATE TABLE dbo.ScripMasterNCDEX (
+    Exch varchar(2) NOT NULL, ExchType varchar(2) NOT NULL, ScripCode int NOT NULL, Name varchar(50) NULL,
+    Underlying varchar(50) NULL, Series varchar(10) NULL, MktLot int NULL, Expiry int NULL DEFAULT 0,
+    CPType varchar(2) NULL DEFAULT '', StrikeRate float NULL DEFAULT 0, LastRate float NULL DEFAULT 0,
+    LastTradeTime int NULL DEFAULT 0, PreviousClose float NULL DEFAULT 0, TickSize float NULL,
+    RecordUpdatedOn int NULL DEFAULT 0, AllowedToTrade char(1) NULL, AllowedInMaster char(1) NULL,
+    Price_Numerator float NULL DEFAULT 1, Price_Denominator float NULL DEFAULT 1,
+    PRIMARY KEY (Exch, ExchType, ScripCode)
+)
+GO
+IF OBJECT_ID('dbo.SPAN') IS NOT NULL DROP TABLE dbo.SPAN
+GO
+-- The NSE F&O SPAN file per contract (SPAN.vb SN: the first seven columns by position). SPANMgnPerLot is one long unit's
+-- worst scenario; Proc_SPANImportNew fills LotSize, the exposure rates and the shown columns (frmDisplayData).
+CREATE TABLE dbo.SPAN (
+    ScripName varchar(50) NULL, LotSize int NULL, ClosePrice float NULL, SPANMgnPerLot float NULL, ExpMgnPerLot float NULL,
+    AddExpMgnPerLot float NULL, Expirydt varchar(20) NULL, seg int NULL DEFAULT 2, NonSpreadMarginShare float NULL,
+    NonSpreadMarginLot float NULL, NonSpreadPercentMargin float NULL, ExpMargin float NULL, Total float NULL
+)
+GO
+-- The last SPAN file of one segment per contract (SPAN.vb UpdateDt, by position; Seg only for some files).
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'ScripName varchar(50) NULL, LotSize int NULL, ClosePrice float NULL, SPANMgnPerLot float NULL, ExpMgnPerLot float NULL, ' +
+    'Expirydt varchar(20) NULL, Seg int NULL'
+EXEC dbo.CreateTables 'SPANNEW, SPANNSECurr, SPANMCX, SPANMCXCurr, SPANNCDEX, SPANDGCX, SPANBSE, SPANBSECurr', @Cols
+GO
+-- Risk arrays of the SPAN files (SPAN.vb UpdateRiskArray): Expiry a D2N time, a1..a16 one long unit's scenario values.
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'UnderLying varchar(50) NULL, Expiry int NULL, CPType varchar(2) NULL, StrikePrice float NULL, ' +
+    'a1 float NULL, a2 float NULL, a3 float NULL, a4 float NULL, a5 float NULL, a6 float NULL, a7 float NULL, a8 float NULL, ' +
+    'a9 float NULL, a10 float NULL, a11 float NULL, a12 float NULL, a13 float NULL, a14 float NULL, a15 float NULL, ' +
+    'a16 float NULL, ANOV float NULL, delta float NULL, price float NULL, segment int NULL'
+EXEC dbo.CreateTables 'SPAN_RiskArray, SPAN_RiskArrayTemp', @Cols
+GO
+-- Calendar spread rates and short option minimum per underlying (SPAN.vb UpdateDtSpreads).
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'UnderLying varchar(50) NULL, Leg1Exp varchar(20) NULL, Leg2Exp varchar(20) NULL, IntraSpreads float NULL, SOM float NULL, ' +
+    'IMSpreadVl float NULL, IMSpreads float NULL, Price float NULL, Segment int NULL'
+EXEC dbo.CreateTables 'SPAN_Spread, SPAN_SpreadTemp', @Cols
+GO
+IF OBJECT_ID('dbo.SpanHolidayDate') IS NOT NULL DROP TABLE dbo.SpanHolidayDate
+GO
+-- Expiry dates moved by a holiday: the SPAN readers put NewExpDate where a file gives OldExpDate (text as in the file).
+CREATE TABLE dbo.SpanHolidayDate (
+    OldExpDate varchar(20) NOT NULL PRIMARY KEY, NewExpDate varchar(20) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.ExposureMargin') IS NOT NULL DROP TABLE dbo.ExposureMargin
+GO
+-- NSE F&O exposure (ELM) and additional exposure margin per underlying, percent of the contract value (clsDAL getExpMgn).
+CREATE TABLE dbo.ExposureMargin (
+    ScripName varchar(50) NOT NULL, ExposureMgn float NULL DEFAULT 0, AddExpMgn float NULL DEFAULT 0
+)
+GO
+-- BSE F&O (clsDAL getExpMgnBSE) and NSE currency (SpanFile.vb) exposure margin per underlying, percent.
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'ScripName varchar(50) NOT NULL, ExposureMgn float NULL DEFAULT 0'
+EXEC dbo.CreateTables 'ExposureMarginBSE, ExposureMarginNSECurr', @Cols
+GO
+IF OBJECT_ID('dbo.ExposureMarginMCX') IS NOT NULL DROP TABLE dbo.ExposureMarginMCX
+GO
+-- MCX margin rates per contract (SpanFile.vb UpdateExposureMarginMCX*), percent; Expiry as the exchange file gives it.
+CREATE TABLE dbo.ExposureMarginMCX (
+    ScripName varchar(50) NOT NULL, Expiry varchar(20) NULL, InitialMargin float NULL DEFAULT 0,
+    ExposureMgn float NULL DEFAULT 0, AddLong float NULL DEFAULT 0, AddShort float NULL DEFAULT 0,
+    AddPreExpiryMargin float NULL DEFAULT 0, TenderMgn float NULL DEFAULT 0, SpCashMarginLong float NULL DEFAULT 0,
+    SpCashMarginShort float NULL DEFAULT 0, ELMLongMargin float NULL DEFAULT 0, ELMShortMargin float NULL DEFAULT 0,
+    DeliveryMargin float NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ExposureMarginNCDEX') IS NOT NULL DROP TABLE dbo.ExposureMarginNCDEX
+GO
+-- NCDEX margin rates per contract, percent (SpanFile.vb; ActualExposure is the rate applied).
+CREATE TABLE dbo.ExposureMarginNCDEX (
+    ScripName varchar(50) NOT NULL, Expiry varchar(20) NULL, ExposureMgn float NULL DEFAULT 0,
+    ActualExposure float NULL DEFAULT 0, AddLong float NULL DEFAULT 0, AddShort float NULL DEFAULT 0,
+    AddPreExpiryMargin float NULL DEFAULT 0, TenderMgn float NULL DEFAULT 0, SpCashMarginLong float NULL DEFAULT 0,
+    SpCashMarginShort float NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ExposureMarginnew') IS NOT NULL DROP TABLE dbo.ExposureMarginnew
+GO
+-- NSE/BSE commodity margin rates per contract and segment (SpanFile.vb), percent.
+CREATE TABLE dbo.ExposureMarginnew (
+    ScripName varchar(50) NOT NULL, Expiry varchar(20) NULL, ExposureMgn float NULL DEFAULT 0, AddLong float NULL DEFAULT 0,
+    AddShort float NULL DEFAULT 0, TenderMgn float NULL DEFAULT 0, SpCashMarginLong float NULL DEFAULT 0,
+    SpCashMarginShort float NULL DEFAULT 0, seg int NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.TradeNSEUpload') IS NOT NULL DROP TABLE dbo.TradeNSEUpload
+GO
+-- NSE cash (eUploadType.NSE): 25 fields by position (clsTrades reads TradersAccNo, scripID, Buysell, Tradeqty, TrdPrice, OrderTime).
+CREATE TABLE dbo.TradeNSEUpload (
+    TradeNo varchar(50) NULL, TradeStatus varchar(50) NULL, ScripID varchar(50) NULL, Series varchar(50) NULL,
+    ScripName varchar(50) NULL, InstType varchar(50) NULL, BookType varchar(50) NULL, MktType varchar(50) NULL,
+    UserId varchar(50) NULL, BranchId varchar(50) NULL, BuySell varchar(50) NULL, TradeQty varchar(50) NULL,
+    TrdPrice varchar(50) NULL, ProClient varchar(50) NULL, TradersAccNo varchar(50) NULL, Participant varchar(50) NULL,
+    AuctionPartType varchar(50) NULL, AuctionNo varchar(50) NULL, SettPeriod varchar(50) NULL,
+    TradeTime varchar(50) NULL, ModifiedTime varchar(50) NULL, OrderNo varchar(50) NULL, OppBroker varchar(50) NULL,
+    OrderTime varchar(50) NULL, CTCLID varchar(50) NULL
+)
+GO
+-- Staging of the NSE F&O (NFO, NSECDSBC; the Pro table is NSECDSBC's second load, its ScripID and UserId read back),
+-- currency (CurrNSE) and commodity (NseComm) trade files: 27 fields by position, the NSE F&O trade file layout.
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'TradeNo varchar(50) NULL, TradeStatus varchar(50) NULL, InstType varchar(50) NULL, ScripID varchar(50) NULL, ' +
+    'Expiry varchar(50) NULL, StrikePrice varchar(50) NULL, OptType varchar(50) NULL, ScripName varchar(50) NULL, ' +
+    'BookType varchar(50) NULL, BookTypeName varchar(50) NULL, MktType varchar(50) NULL, UserId varchar(50) NULL, ' +
+    'BranchId varchar(50) NULL, BuySell varchar(50) NULL, TradeQty varchar(50) NULL, TrdPrice varchar(50) NULL, ' +
+    'ProClient varchar(50) NULL, TradersAccNo varchar(50) NULL, Participant varchar(50) NULL, OpenClose varchar(50) NULL, ' +
+    'CoverUncover varchar(50) NULL, TradeTime varchar(50) NULL, ModifiedTime varchar(50) NULL, OrderNo varchar(50) NULL, ' +
+    'OppBroker varchar(50) NULL, OrderTime varchar(50) NULL, CTCLID varchar(50) NULL'
+EXEC dbo.CreateTables 'TradeNSEFNOUpload, TradeNSEFNOProUpload, TradeNSECurrupload, TradeNseCommUpload', @Cols
+GO
+-- Staging of the other trade files (clsReadTrdFile), Col0.. one column per width of the reader, by position:
+--   TradesMCXUpload: MCX commodity (MCX)
+--   TradesMCXCurrUpload: MCX-SX currency (MCXSXOTCCurr)
+--   TradesNCDEXUpload: NCDEX (split on |)
+--   OrderDataUpload: NSE order log (OrderData)
+--   TradeBSENewUpload: BSE cash (BSE, split on |)
+--   TradeBSEFNOCSVUpload: BSE F&O (BSEFO)
+--   TradeBSECurrCSVUpload: BSE currency (BSECD)
+--   TradesICEXUpload: ICEX
+--   TradesNSELSpotUpload: NSEL spot (NSELSPOT)
+--   NCMETradesUpload: NCME (split on |)
+--   MCXOrder: MCX orders (MCXORDER; never emptied)
+--   ODINBSETrade: ODIN BSE trades (ODINBSE, split on |; never emptied)
+--   TradeMCXSXCashUpload: MCX-SX cash (MCXSXTN)
+--   TRADEMCXSXFOUPLOAD: MCX-SX F&O (MCXSXTD)
+--   TradesDGCXUpload: DGCX
+--   TradesIPSTAUpload: IPSTA
+--   TradeSLBMUpload: NSE SLBM
+--   TradeMCXNewUpload: MCX GURU (MCXGURU)
+--   TradeMCXOIAlertsUpload: MCX open-interest alerts (MCXOIALerts)
+--   TradeMCXMAAlertsUpload: MCX market alerts (MCXMAAlerts)
+--   TradeBseCommUpload: BSE commodity (BseComm)
+EXEC dbo.CreateTables 'TradesMCXUpload', '', 37
+EXEC dbo.CreateTables 'TradesMCXCurrUpload', '', 37
+EXEC dbo.CreateTables 'TradesNCDEXUpload', '', 26
+EXEC dbo.CreateTables 'OrderDataUpload', '', 35
+EXEC dbo.CreateTables 'TradeBSENewUpload', '', 23
+EXEC dbo.CreateTables 'TradeBSEFNOCSVUpload', '', 47
+EXEC dbo.CreateTables 'TradeBSECurrCSVUpload', '', 45
+EXEC dbo.CreateTables 'TradesICEXUpload', '', 24
+EXEC dbo.CreateTables 'TradesNSELSpotUpload', '', 37
+EXEC dbo.CreateTables 'NCMETradesUpload', '', 19
+EXEC dbo.CreateTables 'MCXOrder', '', 40
+EXEC dbo.CreateTables 'ODINBSETrade', '', 24
+EXEC dbo.CreateTables 'TradeMCXSXCashUpload', '', 37
+EXEC dbo.CreateTables 'TRADEMCXSXFOUPLOAD', '', 37
+EXEC dbo.CreateTables 'TradesDGCXUpload', '', 33
+EXEC dbo.CreateTables 'TradesIPSTAUpload', '', 26
+EXEC dbo.CreateTables 'TradeSLBMUpload', '', 25
+EXEC dbo.CreateTables 'TradeMCXNewUpload', '', 20
+EXEC dbo.CreateTables 'TradeMCXOIAlertsUpload', '', 16
+EXEC dbo.CreateTables 'TradeMCXMAAlertsUpload', '', 8
+EXEC dbo.CreateTables 'TradeBseCommUpload', '', 37
+GO
+-- Margins of one segment code per client and underlying (xSPAN mdlSPAN MarginTable; init* as at the start of the day).
+DECLARE @Cols varchar(4000)
+SET @Cols =
+    'ClientCode varchar(20) NOT NULL, ScripName varchar(50) NOT NULL, SpanMgn float NULL DEFAULT 0, ' +
+    'ExposureMgn float NULL DEFAULT 0, AddExpMgn float NULL DEFAULT 0, TendMgn float NULL DEFAULT 0, ' +
+    'AddMgn float NULL DEFAULT 0, SpecialMgn float NULL DEFAULT 0, initspanmgn float NULL, initexpmgn float NULL, ' +
+    'initAddexpmgn float NULL'
+DECLARE @Names varchar(4000)
+SET @Names =
+    'SPANExposureMgn, SPANExposureMgnTM, SPANExposureMgnDW, SPANExposureMgnRest, SPANExposureMgnRestTM, ' +
+    'SPANExposureMgnRestDW, SPANExposureMgnMCX, SPANExposureMgnMCXTM, SPANExposureMgnMCXDW, SPANExposureMgnMCXGU, ' +
+    'SPANExposureMgnMCXECO, SPANExposureMgnMCXCurr, SPANExposureMgnMCXCurrTM, SPANExposureMgnMCXCurrDW, ' +
+    'SPANExposureMgnNCDEX, SPANExposureMgnNCDEXTM, SPANExposureMgnNCDEXDW, SPANExposureMgnBSE, ' +
+    'SPANExposureMgnBSECurr, SPANExposureMgnBSECurrTM, SPANExposureMgnDGCX, SPANExposureMgnIPSTA, ' +
+    'SPANExposureMgnNEW'
+EXEC dbo.CreateTables @Names, @Cols
 GO
