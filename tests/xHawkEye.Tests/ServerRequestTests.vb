@@ -15,8 +15,9 @@ Public Class ServerRequestTests
     Private Shared m_iPort As Integer
 
     ''' <summary>
-    ''' What the server's start leaves set before it listens: the connection string, the data layer, the console form the
-    ''' listener reads its settings from, and the allowed client version (ServerConfig.cfg "VerNoAllowed").
+    ''' What the server's start leaves set before it listens: the connection string, the data layer and the console form the
+    ''' listener reads its settings from; once it listens, the allowed client version, that of the client program in
+    ''' RequiredFiles (the start's ReleaseNewVersion, which saves it to the settings and says so in a box).
     ''' </summary>
     Friend Shared Function ServerPort() As Integer
         SyncLock m_oLock
@@ -24,13 +25,20 @@ Public Class ServerRequestTests
                 Dim sConn As String = DatabaseTests.ConnStr()
                 xHawkEyeServer.mdlCommon.g_sConnStr = sConn
                 xHawkEyeServer.mdlCommon.g_oBusLogic.ConnectionString = sConn
-                xHawkEyeServer.mdlCommon.gblVar.VersionAllowed = "1.0.0.1"
                 xHawkEyeServer.mdlCommon.g_oFrmServer = New xHawkEyeServer.frmxHawkEyeServer
                 Dim oProbe As New TcpListener(IPAddress.Loopback, 0)
                 oProbe.Start()
                 Dim iPort As Integer = CType(oProbe.LocalEndpoint, IPEndPoint).Port
                 oProbe.Stop()
                 Assert.True(xHawkEyeServer.mdlServer.StartServer(iPort.ToString))
+                Dim sCfg As String = Path.GetTempFileName
+                xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
+                Using tmrAnswer As New Windows.Forms.Timer With {.Interval = 200}
+                    AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+                    tmrAnswer.Start()
+                    xHawkEyeServer.mdlCommon.ReleaseNewVersion(False)
+                End Using
+                File.Delete(sCfg)
                 m_iPort = iPort
             End If
             Return m_iPort
@@ -69,12 +77,12 @@ Public Class ServerRequestTests
         Loop
     End Function
 
-    Friend Shared Function Connect() As TcpClient
+    Friend Shared Function Connect(Optional ByVal iPort As Integer = 0, Optional ByVal sVersion As String = "1.0.0.5") As TcpClient
         Dim oClient As New TcpClient
-        oClient.Connect(IPAddress.Loopback, ServerPort())
+        oClient.Connect(IPAddress.Loopback, If(iPort = 0, ServerPort(), iPort))
         oClient.ReceiveTimeout = cTimeOut
         ' The version comes first: the server drops every other request of a client whose version it has not seen.
-        SendMsg(oClient.GetStream, MessageCodes.VerNo, Text.Encoding.ASCII.GetBytes("1.0.0.5".PadRight(15, vbNullChar)))
+        SendMsg(oClient.GetStream, MessageCodes.VerNo, Text.Encoding.ASCII.GetBytes(sVersion.PadRight(15, vbNullChar)))
         Return oClient
     End Function
 

@@ -9,7 +9,7 @@ Imports xHawkEyeServer.mdlCommon
 ''' The server's start behind the licence: frmServerLogin.btnLogin_Click goes on, once CheckLogin and isValidLicNew
 ''' have passed, with popGblVar and ShowServerScreen. This test takes that path from there (the licence check itself is
 ''' never called: its stand-in always refuses), with the shipped ServerConfig.cfg and the rows of db/ (user ADMIN, whose
-''' rights leave out menu tag 9). The SQL Server stand-in serves the database, as test.sh starts it.
+''' rights leave out menu tag 9; client user CLIENT1). The SQL Server stand-in serves the database, as test.sh starts it.
 ''' </summary>
 Public Class ServerStartTests
     Private Const cTimeOut As Integer = 20000
@@ -105,6 +105,14 @@ Public Class ServerStartTests
             Assert.True(WaitFor(Function() c1fg.Rows.Count > 1))
             Assert.Equal("127.0.0.1", CStr(c1fg.Item(c1fg.Rows.Count - 1, "IP Address")))
             Assert.Equal(" Connected ", CStr(c1fg.Item(c1fg.Rows.Count - 1, "Last Activity")))
+
+            ' The start made the version of the client program in RequiredFiles the allowed one: a client of it logs in.
+            Assert.Equal("1.0.0.1", gblVar.VersionAllowed)
+            Using oLogin As TcpClient = ServerRequestTests.Connect(iPort, gblVar.VersionAllowed)
+                Dim tLogin = Threading.Tasks.Task.Run(Function() ServerRequestTests.Login(oLogin.GetStream, "CLIENT@123"))
+                Assert.True(WaitFor(Function() tLogin.IsCompleted))
+                Assert.True(tLogin.Result.Success)
+            End Using
         Finally
             If oClient IsNot Nothing Then oClient.Close()
             ' The console's FormClosing asks and, on any answer but No, Ends the process: the windows are disposed, not
