@@ -215,7 +215,7 @@ Partial Public Module mdlStructures
         SegWiseHoliday = HolidayMaster
         HoldayMaster = HolidayMaster
         TenderSymbol = TenderMaster
-        ContractMaster = 7
+        ContractMaster = eClient
         TerminalMaster = 8
         BlackList = 9
         Brokerage = 10

@@ -74,7 +74,7 @@ Public Class ClientUtilTests
     End Sub
 
     <Fact>
-    Public Sub ClientMasterAsksForTheClientListAndShowsItInTheBrowseWindow()
+    Public Sub ClientMasterBrowseShowsTheClientListAndAsksForTheDoubleClickedClient()
         Using frm As New frmClientMaster()
             frm.gblvar = gblVar()
             Dim dtList As New DataTable
@@ -85,14 +85,18 @@ Public Class ClientUtilTests
             dtList.Rows.Add("C002", "Second Client", "NSE Derivatives")
             Dim lstReq As New List(Of ClientMasterRequest)
             Dim iListed As Integer = -1
-            ' The host replies later (from the server); the browse window is modal, so the reply closes it.
+            ' The host replies later (from the server); the browse window is modal, so the reply double-clicks a client in it.
             AddHandler frm.DataReq, Sub(stReq)
                                         lstReq.Add(stReq)
+                                        If stReq.AMDFlag <> eAMDFlag.FillPart1 Then Return
                                         frm.BeginInvoke(New Action(Sub()
                                                                        Dim oBrowse As Form = Application.OpenForms.OfType(Of frmMasterData)().First()
                                                                        Try
                                                                            frm.PopulateData(dtList)
-                                                                           iListed = CType(CType(Find(oBrowse, "GridControl1"), DevExpress.XtraGrid.GridControl).DataSource, DataTable).Rows.Count
+                                                                           Dim oGrid As DevExpress.XtraGrid.GridControl = CType(Find(oBrowse, "GridControl1"), DevExpress.XtraGrid.GridControl)
+                                                                           iListed = CType(oGrid.DataSource, DataTable).Rows.Count
+                                                                           CType(oGrid.MainView, DevExpress.XtraGrid.Views.Grid.GridView).FocusedRowHandle = 1
+                                                                           GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(oGrid.Controls(0), {EventArgs.Empty})
                                                                        Finally
                                                                            oBrowse.Close()
                                                                        End Try
@@ -101,9 +105,12 @@ Public Class ClientUtilTests
             frm.Show()
             CType(Find(frm, "btnBrowse"), Button).PerformClick()
 
-            Assert.Equal(1, lstReq.Count)
+            Assert.Equal(2, lstReq.Count)
             Assert.Equal(eAMDFlag.FillPart1, lstReq(0).AMDFlag)
             Assert.Equal(2, iListed)
+            Assert.Equal(eAMDFlag.FillPart, lstReq(1).AMDFlag)
+            Assert.Equal("C002", lstReq(1).ClientCode)
+            Assert.Equal("NSE Derivatives", lstReq(1).ExchName)
         End Using
     End Sub
 
