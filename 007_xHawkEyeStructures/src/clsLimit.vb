@@ -795,4 +795,38 @@ Public Class clsLimit
         Public Formtype As Integer
         Public ReportType As Integer
     End Structure
+
+    ''' <summary>
+    ''' Clients of a branch, filtered by client code and buy/sell type.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure ReqClients4Branch
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=10)> Private _BranchCode() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _ClientCode() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=5)> Private _BSType() As Byte
+        Public Property BranchCode() As String
+            Get
+                Return Byte2String(_BranchCode)
+            End Get
+            Set(ByVal value As String)
+                _BranchCode = System.Text.Encoding.ASCII.GetBytes(value.PadRight(11).Remove(10))
+            End Set
+        End Property
+        Public Property ClientCode() As String
+            Get
+                Return Byte2String(_ClientCode)
+            End Get
+            Set(ByVal value As String)
+                _ClientCode = System.Text.Encoding.ASCII.GetBytes(value.PadRight(21).Remove(20))
+            End Set
+        End Property
+        Public Property BSType() As String
+            Get
+                Return Byte2String(_BSType)
+            End Get
+            Set(ByVal value As String)
+                _BSType = System.Text.Encoding.ASCII.GetBytes(value.PadRight(6).Remove(5))
+            End Set
+        End Property
+    End Structure
 End Class

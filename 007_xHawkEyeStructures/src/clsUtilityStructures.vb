@@ -520,4 +520,48 @@ Public Class clsUtilityStructures
         Public isLastPacket As Byte
         Public iFormtype As Integer
     End Structure
+
+    ''' <summary>
+    ''' The one report type the client sends: the server names its values rptX (mdlReq_Utilities), the data
+    ''' layer the short names (GetSearchData), in the same order, so each pair carries one value.
+    ''' </summary>
+    Public Enum eUtilReportType As Integer
+        P = 1
+        C = 2
+        JV = 3
+        J = 4
+        A = 5
+        CMS = 6
+        Voucher = 7
+        rptPayment = P
+        rptCir = C
+        rptJV = JV
+        rptJournal = J
+        rptAsset = A
+        rptCMS = CMS
+        rptVoucher = Voucher
+    End Enum
+
+    ''' <summary>
+    ''' Search of a utility report: dtFrom/dtTo are the same numeric dates the tables hold (IsSearchByDate = 1
+    ''' applies them); dtFrom also carries the serial number of a cheque image.
+    ''' </summary>
+    <StructLayout(LayoutKind.Sequential, Pack:=2, CharSet:=CharSet.Ansi)>
+    Public Structure ReportReq
+        Public iReportType As eUtilReportType
+        Public iFormtype As Integer
+        Public iStatus As Integer
+        Public IsSearchByDate As Byte
+        Public dtFrom As Long
+        Public dtTo As Long
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _LoginId() As Byte
+        Public Property LoginId() As String
+            Get
+                Return Byte2String(_LoginId)
+            End Get
+            Set(ByVal value As String)
+                _LoginId = System.Text.Encoding.ASCII.GetBytes(value.PadRight(21).Remove(20))
+            End Set
+        End Property
+    End Structure
 End Class
