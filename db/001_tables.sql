@@ -362,3 +362,49 @@ SET @Names =
     'SPANExposureMgnNEW'
 EXEC dbo.CreateTables @Names, @Cols
 GO
+-- requests_main: the entity tree (branches and their clients), the back-office ledger and the users' remarks on clients,
+-- read by the client reports (mdlReq_xHawkEye) and by other families' SQL (clsLimit, frmDisplayData, ClientRemarks).
+IF OBJECT_ID('dbo.EntityMaster') IS NOT NULL DROP TABLE dbo.EntityMaster
+GO
+-- One row per entity of the hierarchy: Depth 0 the head office (ParentId ''), then zones, branches and clients; Lineage the
+-- path of ids from the top ('\HO\BR01\'), BackOfficeLogin the logins that see it ('\LOGIN1\LOGIN2\').
+CREATE TABLE dbo.EntityMaster (
+    EntityId varchar(20) NOT NULL PRIMARY KEY,
+    EntityName varchar(100) NULL,
+    ParentId varchar(20) NOT NULL DEFAULT '',
+    BusinessType varchar(10) NULL,
+    Lineage varchar(500) NULL,
+    Depth int NOT NULL DEFAULT 0,
+    BackOfficeLogin varchar(500) NULL
+)
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('HO', 'Head Office', '', 'HO', '\HO\', 0, '\CLIENT1\')
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('BR01', 'Mumbai Branch', 'HO', 'BRANCH', '\HO\BR01\', 1, '\CLIENT1\')
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('BR02', 'Delhi Branch', 'HO', 'BRANCH', '\HO\BR02\', 1, '\CLIENT1\')
+GO
+IF OBJECT_ID('dbo.Ledger') IS NOT NULL DROP TABLE dbo.Ledger
+GO
+-- The back-office ledger: one row per voucher; DrCr D debit, C credit; Segment EQUITY or COMMODITY, Exchange NSE/BSE/MCX/...
+CREATE TABLE dbo.Ledger (
+    ClientCode varchar(20) NOT NULL,
+    Exchange varchar(10) NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    VoucherDate datetime NULL,
+    Amount float NOT NULL,
+    DrCr char(1) NOT NULL,
+    Narration varchar(200) NULL
+)
+GO
+IF OBJECT_ID('dbo.ClientRemarks') IS NOT NULL DROP TABLE dbo.ClientRemarks
+GO
+-- Remarks a user puts on a client of a segment (clsBusLogic.ClientRemarks, PROC_UpdateRemarks).
+CREATE TABLE dbo.ClientRemarks (
+    ClientCode varchar(20) NOT NULL,
+    Remark varchar(500) NULL,
+    LoginID varchar(20) NULL,
+    Segment varchar(10) NULL,
+    EntryTime datetime NULL
+)
+GO
