@@ -48,3 +48,42 @@ GO
 -- digits only). Rights: every menu tag but 9 (File > Database Process), so one tagged menu stays hidden.
 INSERT INTO dbo.ServerUsers (LoginID, Pwd, UserName, Rights) VALUES ('ADMIN', 'ADMIN123', 'Administrator', '1|2|3|4|5|6|7|8|10|11|12|13|14|15|16|17|18|19|20|21|22|23|24|25|26|27|28|29|30|31|32|33|34|35|36|37|38|39|40|41|42|43|44|45|46|47|48|49|50|51|52|53|54|55|56|57|58|59|60|61|62|63|64|65|66|67|68|69|70|71|72|73|74|75|76|77|78|79|80|81|82|83|84|85|86|87|88|89|90|91|92|93|94|95|96|97|98|99|100|101|102|103|104|105|106|107|108|109|110|111|112|113|114|115|116|117|118|119|120|121|122|123|124|125|126|127|128|129|130|131|132|133|134|135|136|137|138|139|140|141|142|143|144|145|146|147|148|149|150|151|152|153|154|155|156|157|158|159|160|161|162|163|164|165|166|167|168|169|170|171|172|173|174|175|176|177|178|179|180|181|182|183|184|185|186|187|188|189|190')
 GO
+
+-- requests_reports: tables that the server's forms write and the client's requests read, and the D2N function of the
+-- code's own SQL text (the utility requests' accept/reject updates, among others).
+IF OBJECT_ID('dbo.dton') IS NOT NULL DROP FUNCTION dbo.dton
+GO
+-- A datetime as a D2N number (seconds from 1980-01-01, ClassLibrary D2N); dbo.ntod reads it back.
+CREATE FUNCTION dbo.dton (@d datetime)
+RETURNS bigint
+AS
+BEGIN
+    RETURN DATEDIFF(second, '1980-01-01', @d)
+END
+GO
+IF OBJECT_ID('dbo.ZoneId') IS NOT NULL DROP TABLE dbo.ZoneId
+GO
+-- Logins that may enter zone remarks (frmZoneDALNELIX saves the list; PROC_ZONERMKRGHT reads it).
+CREATE TABLE dbo.ZoneId (
+    LoginID varchar(20) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.ZoneRmrk') IS NOT NULL DROP TABLE dbo.ZoneRmrk
+GO
+-- The remarks a user picks from (frmZoneDALNELIX saves the list; Proc_GetRemarks reads it).
+CREATE TABLE dbo.ZoneRmrk (
+    Remarks varchar(200) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.AUTOSAVETIME') IS NOT NULL DROP TABLE dbo.AUTOSAVETIME
+GO
+-- How often (minutes) the client saves each report (frmAutoSaveUpdate edits Time; PROC_AutoSaveTime sends it at login).
+CREATE TABLE dbo.AUTOSAVETIME (
+    Report varchar(100) NOT NULL PRIMARY KEY,
+    Time int NOT NULL DEFAULT 5
+)
+GO
+INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Client Position', 5)
+GO
+INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Margin', 5)
+GO

@@ -8,7 +8,7 @@ GO
 -- Users of the client program. UserRight is an eUserLevels value, ISHO 1 for a head-office user, IsIDBound 1 when the
 -- login sees only the clients bound to it (RM). The broadcast columns go into the login reply (BroadCastIP, iBCASTPort).
 -- Sent after the login: EmailID, ContactNo, CanCreateMaalFodo (user details), Rights ("|"-separated menus) and EntityType
--- (menu rights); PLM 'Y' once the user set it; ZoneRemarkRight 1 lets the user enter zone remarks.
+-- (menu rights); PLM 'Y' once the user set it.
 CREATE TABLE dbo.LoginMaster (
     LoginID varchar(20) NOT NULL PRIMARY KEY,
     Pwd varchar(40) NOT NULL,
@@ -28,8 +28,7 @@ CREATE TABLE dbo.LoginMaster (
     CanCreateMaalFodo smallint NOT NULL DEFAULT 0,
     Rights varchar(8000) NULL,
     EntityType varchar(25) NULL,
-    PLM char(1) NOT NULL DEFAULT 'N',
-    ZoneRemarkRight int NOT NULL DEFAULT 0
+    PLM char(1) NOT NULL DEFAULT 'N'
 )
 GO
 IF OBJECT_ID('dbo.UserLoginLogs') IS NOT NULL DROP TABLE dbo.UserLoginLogs
@@ -137,6 +136,6 @@ END
 GO
 
 -- The one client user: login CLIENT1, password CLIENT@123.
-INSERT INTO dbo.LoginMaster (LoginID, Pwd, UserName, BranchID, ISHO, IsIDBound, UserRight, Value, BcastIP, BcastPublicIP, BcastPort, SegAllowed, IsActive, EmailID, ContactNo, CanCreateMaalFodo, Rights, EntityType, ZoneRemarkRight)
-VALUES ('CLIENT1', 'CLIENT@123', 'Client One', 'HO', 1, 0, 1, 0, '127.0.0.1', '127.0.0.1', 0, 32767, 'Y', 'client1@example.com', 9800000001, 1, '1|2|3', 'HO', 1)
+INSERT INTO dbo.LoginMaster (LoginID, Pwd, UserName, BranchID, ISHO, IsIDBound, UserRight, Value, BcastIP, BcastPublicIP, BcastPort, SegAllowed, IsActive, EmailID, ContactNo, CanCreateMaalFodo, Rights, EntityType)
+VALUES ('CLIENT1', 'CLIENT@123', 'Client One', 'HO', 1, 0, 1, 0, '127.0.0.1', '127.0.0.1', 0, 32767, 'Y', 'client1@example.com', 9800000001, 1, '1|2|3', 'HO')
 GO

@@ -62,17 +62,6 @@ CREATE TABLE dbo.AlertSettings (
     Email int NOT NULL DEFAULT 0
 )
 GO
-IF OBJECT_ID('dbo.RemarksMaster') IS NOT NULL DROP TABLE dbo.RemarksMaster
-GO
--- The remarks a user picks from (Proc_GetRemarks, REQ_GET_REMARKS).
-CREATE TABLE dbo.RemarksMaster (
-    Remarks varchar(200) NOT NULL PRIMARY KEY
-)
-GO
-INSERT INTO dbo.RemarksMaster (Remarks) VALUES ('Funds awaited')
-GO
-INSERT INTO dbo.RemarksMaster (Remarks) VALUES ('Position squared off')
-GO
 IF OBJECT_ID('dbo.ZoneRemarks') IS NOT NULL DROP TABLE dbo.ZoneRemarks
 GO
 -- Remarks of a zone on a client's amount (mdlReq_MoreReports ProcessZoneRemarks); Amount in rupees.
@@ -220,23 +209,23 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ZONERMKRGHT') IS NOT NULL DROP PROCEDURE dbo.PROC_ZONERMKRGHT
 GO
--- clsBusLogic.ZoneRemarksValidateRequest: ZLOGINID 1 when the login may enter zone remarks.
+-- clsBusLogic.ZoneRemarksValidateRequest: ZLOGINID 1 when the server's zone form lists the login.
 CREATE PROCEDURE dbo.PROC_ZONERMKRGHT
     @LOGINID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT COUNT(*) AS ZLOGINID FROM dbo.LoginMaster WITH (NOLOCK) WHERE LoginID = @LOGINID AND ZoneRemarkRight = 1
+    SELECT COUNT(*) AS ZLOGINID FROM dbo.ZoneId WITH (NOLOCK) WHERE LoginID = @LOGINID
 END
 GO
 IF OBJECT_ID('dbo.Proc_GetRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_GetRemarks
 GO
--- clsBusLogic.GetRemarksData (mdlRequestProcessing.ProcessGetRemarks).
+-- clsBusLogic.GetRemarksData (mdlRequestProcessing.ProcessGetRemarks): the remarks the server's zone form saved.
 CREATE PROCEDURE dbo.Proc_GetRemarks
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT Remarks FROM dbo.RemarksMaster WITH (NOLOCK) ORDER BY Remarks
+    SELECT Remarks FROM dbo.ZoneRmrk WITH (NOLOCK) ORDER BY Remarks
 END
 GO
 IF OBJECT_ID('dbo.Proc_ZoneRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_ZoneRemarks
@@ -366,5 +355,15 @@ BEGIN
         RETURN
     END
     SELECT Symbol, ExpiryDate AS [Date], Seg FROM dbo.ExpiryMaster WITH (NOLOCK) WHERE Seg = @seg ORDER BY Symbol, ExpiryDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_AutoSaveTime') IS NOT NULL DROP PROCEDURE dbo.PROC_AutoSaveTime
+GO
+-- clsBusLogic.20 GetAutoSaveTimeData (mdlRequestProcessing.ProcessAutoSaveTime, at a MINEZO client's login).
+CREATE PROCEDURE dbo.PROC_AutoSaveTime
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT Report AS ReportName, Time FROM dbo.AUTOSAVETIME WITH (NOLOCK) ORDER BY Report
 END
 GO
