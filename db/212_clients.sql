@@ -1,0 +1,323 @@
+-- The client lists a client program gets at login and the client master requests (004 mdlRequestProcessing,
+-- mdlReq_Masters, mdlReq_CSS; 005 clsBusLogic.vb, .47, .48, clsDashBoard): clients, branches, families, ledger balances
+-- and expiry dates of the login, the client master's add/modify/delete and its RMS settings, non-stock collateral, and the
+-- client service screen. Clients come from CUSTOMERMASTER (db/001), scrips from the scrip masters (050, 070).
+-- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
+
+IF OBJECT_ID('dbo.LoginSeesClient') IS NOT NULL DROP FUNCTION dbo.LoginSeesClient
+GO
+-- 1 when a login sees the clients of a branch: '' (the server's head-office call) and a head-office login see all, any
+-- other login the clients of its own branch.
+CREATE FUNCTION dbo.LoginSeesClient (@LoginID varchar(20), @BranchID varchar(20))
+RETURNS int
+AS
+BEGIN
+    IF @LoginID = '' RETURN 1
+    IF EXISTS (SELECT 1 FROM dbo.LoginMaster WHERE LoginID = @LoginID AND (ISHO = 1 OR BranchID = @BranchID)) RETURN 1
+    RETURN 0
+END
+GO
+IF OBJECT_ID('dbo.LedgerBalance') IS NOT NULL DROP TABLE dbo.LedgerBalance
+GO
+-- A client's ledger balances per segment and their ageing (the back office's balance file): LedgerBal is the total,
+-- CurrBal today's, T_4 ... T_30 the part older than that many days, Cheques/Unclr_Cheques cheques deposited and not yet
+-- cleared, Bncd_Chq_30_days cheques bounced in 30 days.
+CREATE TABLE dbo.LedgerBalance (
+    ClientCode varchar(20) NOT NULL PRIMARY KEY,
+    LedgerBal float NOT NULL DEFAULT 0,
+    CashLedBal float NOT NULL DEFAULT 0,
+    FNOLedBal float NOT NULL DEFAULT 0,
+    CurrLedBal float NOT NULL DEFAULT 0,
+    MCXLedBal float NOT NULL DEFAULT 0,
+    NCDEXLedBal float NOT NULL DEFAULT 0,
+    MCXCurrLedBal float NOT NULL DEFAULT 0,
+    CurrBal float NOT NULL DEFAULT 0,
+    T_4 float NOT NULL DEFAULT 0,
+    T_7 float NOT NULL DEFAULT 0,
+    T_15 float NOT NULL DEFAULT 0,
+    T_30 float NOT NULL DEFAULT 0,
+    Cheques float NOT NULL DEFAULT 0,
+    Unclr_Cheques float NOT NULL DEFAULT 0,
+    Bncd_Chq_30_days float NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.tmp_RMSCheckDtls') IS NOT NULL DROP TABLE dbo.tmp_RMSCheckDtls
+GO
+-- Staging of a client's RMS checks per exchange (clsBusLogic.47 bulk copies the client's table, by position, before
+-- each Proc_amdClientMaster<Type>): Checked 1 = the check applies, Value its limit.
+CREATE TABLE dbo.tmp_RMSCheckDtls (
+    Exchange varchar(20) NULL,
+    Checked int NULL,
+    Value float NULL
+)
+GO
+IF OBJECT_ID('dbo.ClientRMSCheck') IS NOT NULL DROP TABLE dbo.ClientRMSCheck
+GO
+-- The RMS checks of a client: Type SPAN, Exposure, MTM, PositionLimit or CMTMLink, per exchange.
+CREATE TABLE dbo.ClientRMSCheck (
+    ClientCode varchar(20) NOT NULL,
+    Type varchar(20) NOT NULL,
+    Exchange varchar(20) NOT NULL,
+    Checked int NOT NULL DEFAULT 0,
+    Value float NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ClientAdvSettings') IS NOT NULL DROP TABLE dbo.ClientAdvSettings
+GO
+-- A client's advanced margin settings per exchange (mdlReq_Masters.ProcessAdvClientMaster).
+CREATE TABLE dbo.ClientAdvSettings (
+    ClientCode varchar(20) NOT NULL,
+    ExchName varchar(20) NOT NULL,
+    ExcludeFromBrokerMargin int NULL, CrossMargin int NULL, InterestRate float NULL, MTMinFundDeploy int NULL,
+    MarginAlert float NULL, PositionLimitAlert float NULL, ConsiderinMarginUtilisation varchar(20) NULL, Suspended int NULL,
+    MarginMode varchar(20) NULL, AdditionalMarginMode varchar(20) NULL, AddtionalMargin float NULL,
+    MinimumAddtionalMargin float NULL, RMSCheckedREquired int NULL, SPAN int NULL, Exposure int NULL, MTM int NULL,
+    PositionLimit int NULL, SPAN_SPAN int NULL, SPAN_MTM int NULL, SPAN_Exposure int NULL, MTM_MTM int NULL,
+    MTM_MTMPremium int NULL
+)
+GO
+IF OBJECT_ID('dbo.tmp_NonStockData') IS NOT NULL DROP TABLE dbo.tmp_NonStockData
+GO
+-- Staging of the non-stock collateral the client program sends (clsBusLogic.48 AMDNonStockUpdation bulk copies it).
+CREATE TABLE dbo.tmp_NonStockData (
+    ClientCode varchar(20) NULL,
+    Particulars varchar(100) NULL,
+    Amount float NULL
+)
+GO
+IF OBJECT_ID('dbo.NonStockData') IS NOT NULL DROP TABLE dbo.NonStockData
+GO
+-- Collateral other than shares (fixed deposits, bank guarantees) per client.
+CREATE TABLE dbo.NonStockData (
+    ClientCode varchar(20) NOT NULL,
+    Particulars varchar(100) NOT NULL,
+    Amount float NOT NULL DEFAULT 0
+)
+GO
+
+IF OBJECT_ID('dbo.PROC_ClientDetailsData') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientDetailsData
+GO
+-- clsBusLogic.GetClientDetailsData (mdlRequestProcessing.SendClientDetailsData, after the login): @sData CL the login's
+-- clients, BR their branches, FM their families, LB their ledger balances.
+CREATE PROCEDURE dbo.PROC_ClientDetailsData
+    @LOGINID varchar(20),
+    @sData varchar(2)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @sData = 'CL'
+        SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchCode,
+               ISNULL(C.Email, '') AS EmailID, CASE WHEN ISNUMERIC(C.Mobile) = 1 THEN CAST(C.Mobile AS bigint) ELSE 0 END AS ContactNo,
+               ISNULL(C.BranchID, '') AS ParentID, '\' + ISNULL(C.BranchID, '') + '\' + C.ClientCode + '\' AS Lineage
+        FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+        WHERE dbo.LoginSeesClient(@LOGINID, C.BranchID) = 1 ORDER BY C.ClientCode
+    ELSE IF @sData = 'BR'
+        SELECT DISTINCT C.BranchID, C.BranchID AS BranchName FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+        WHERE ISNULL(C.BranchID, '') <> '' AND dbo.LoginSeesClient(@LOGINID, C.BranchID) = 1 ORDER BY C.BranchID
+    ELSE IF @sData = 'FM'
+        SELECT DISTINCT C.FamilyCode, C.FamilyCode AS FamilyName FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+        WHERE ISNULL(C.FamilyCode, '') <> '' AND dbo.LoginSeesClient(@LOGINID, C.BranchID) = 1 ORDER BY C.FamilyCode
+    ELSE IF @sData = 'LB'
+        SELECT L.ClientCode, L.CashLedBal, L.FNOLedBal, L.LedgerBal, L.MCXLedBal, L.NCDEXLedBal, L.CurrLedBal, L.MCXCurrLedBal
+        FROM dbo.LedgerBalance L WITH (NOLOCK) INNER JOIN dbo.CUSTOMERMASTER C WITH (NOLOCK) ON C.ClientCode = L.ClientCode
+        WHERE dbo.LoginSeesClient(@LOGINID, C.BranchID) = 1 ORDER BY L.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientDetailsDataMemory') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientDetailsDataMemory
+GO
+-- clsBusLogic.GetClientMemoryData (mdlRequestProcessing.SendClientMemData, VALIDATE_ENTITY): the login's clients.
+CREATE PROCEDURE dbo.PROC_ClientDetailsDataMemory
+    @LoginId varchar(20),
+    @sTime int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+    WHERE dbo.LoginSeesClient(@LoginId, C.BranchID) = 1 ORDER BY C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetCustOfEntity') IS NOT NULL DROP PROCEDURE dbo.Proc_GetCustOfEntity
+GO
+-- clsBusLogic.GetRMClients (mdlRequestProcessing AddRMClientsToCollection, RemoveEntityClients): the clients of an
+-- entity (RM) login.
+CREATE PROCEDURE dbo.Proc_GetCustOfEntity
+    @LoginCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.ClientCode FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+    WHERE dbo.LoginSeesClient(@LoginCode, C.BranchID) = 1 ORDER BY C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetAllExpiry') IS NOT NULL DROP PROCEDURE dbo.PROC_GetAllExpiry
+GO
+-- clsBusLogic.GetAllExpiry (mdlRequestProcessing.SendClientDetailsData): every expiry date of the scrip masters, with
+-- its exchange (Exch); Expiry a D2N date.
+CREATE PROCEDURE dbo.PROC_GetAllExpiry
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT Exch AS Exchange, Expiry FROM dbo.ScripMaster WITH (NOLOCK) WHERE Expiry > 0
+    UNION
+    SELECT Exch AS Exchange, Expiry FROM dbo.ScripMasterMCX WITH (NOLOCK) WHERE Expiry > 0
+    ORDER BY 1, 2
+END
+GO
+
+IF OBJECT_ID('dbo.Proc_amdClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMaster
+GO
+-- clsBusLogic.47 AMDClientMaster (mdlReq_Masters.ProcessClientMaster): @AmdFlag 1 adds, 2 modifies (both answer with
+-- the client's row), 3 deletes, 4 views (answering Status and Msg). @Clientstatus 1 = active.
+CREATE PROCEDURE dbo.Proc_amdClientMaster
+    @ClientCode varchar(20), @ClientName varchar(100), @RegionCode varchar(20), @BranchCode varchar(20),
+    @FamilyCode varchar(20), @CurrCode varchar(20), @CLPosnCat varchar(20), @ExchName varchar(20), @TradingCode varchar(20),
+    @CPCode varchar(20), @ClientType varchar(20), @Add1 varchar(100), @Add2 varchar(100), @Add3 varchar(100),
+    @Add4 varchar(100), @PhnNo varchar(20), @MobNo varchar(20), @EmailId varchar(100), @LimitType varchar(20), @seg int,
+    @Clientstatus int, @AmdFlag int
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @AmdFlag = 1 AND EXISTS (SELECT 1 FROM dbo.CUSTOMERMASTER WHERE ClientCode = @ClientCode)
+    BEGIN
+        SELECT 0 AS Status, 'Client ' + @ClientCode + ' already exists' AS Msg
+        RETURN
+    END
+    IF @AmdFlag = 1
+        INSERT INTO dbo.CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, Mobile, Email, Active)
+        VALUES (@ClientCode, @ClientName, @BranchCode, @RegionCode, @FamilyCode, @MobNo, @EmailId,
+                CASE WHEN @Clientstatus = 1 THEN 'Y' ELSE 'N' END)
+    IF @AmdFlag = 2
+        UPDATE dbo.CUSTOMERMASTER SET ClientName = @ClientName, BranchID = @BranchCode, GroupCode = @RegionCode,
+               FamilyCode = @FamilyCode, Mobile = @MobNo, Email = @EmailId, Active = CASE WHEN @Clientstatus = 1 THEN 'Y' ELSE 'N' END
+        WHERE ClientCode = @ClientCode
+    IF @AmdFlag = 3
+    BEGIN
+        DELETE FROM dbo.CUSTOMERMASTER WHERE ClientCode = @ClientCode
+        DELETE FROM dbo.ClientRMSCheck WHERE ClientCode = @ClientCode
+        SELECT 1 AS Status, 'Client ' + @ClientCode + ' deleted' AS Msg
+        RETURN
+    END
+    IF @AmdFlag = 4
+    BEGIN
+        SELECT COUNT(*) AS Status, ISNULL(MAX(ClientCode + ' ' + ISNULL(ClientName, '') + ' ' + ISNULL(BranchID, '')), 'Client not found') AS Msg
+        FROM dbo.CUSTOMERMASTER WITH (NOLOCK) WHERE ClientCode = @ClientCode
+        RETURN
+    END
+    SELECT ClientCode, ClientName, GroupCode AS RegionCode, BranchID AS BranchCode, FamilyCode, Mobile AS MobNo, Email AS EmailId,
+           CASE WHEN Active = 'Y' THEN 1 ELSE 0 END AS Clientstatus
+    FROM dbo.CUSTOMERMASTER WITH (NOLOCK) WHERE ClientCode = @ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_getClientMasterData') IS NOT NULL DROP PROCEDURE dbo.Proc_getClientMasterData
+GO
+-- clsBusLogic.47 getClientMasterData (mdlReq_Masters.SendClientMasterData): the client's RMS checks of one @Type.
+CREATE PROCEDURE dbo.Proc_getClientMasterData
+    @Clientcode varchar(20),
+    @Type varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT Exchange, Checked, Value FROM dbo.ClientRMSCheck WITH (NOLOCK)
+    WHERE ClientCode = @Clientcode AND Type = @Type ORDER BY Exchange
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdClientMasterRMS') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterRMS
+GO
+-- Replaces the client's RMS checks of one @Type with the staged rows of tmp_RMSCheckDtls (the five procedures below).
+CREATE PROCEDURE dbo.Proc_amdClientMasterRMS
+    @Clientcode varchar(20),
+    @Type varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ClientRMSCheck WHERE ClientCode = @Clientcode AND Type = @Type
+    INSERT INTO dbo.ClientRMSCheck (ClientCode, Type, Exchange, Checked, Value)
+    SELECT @Clientcode, @Type, ISNULL(Exchange, ''), ISNULL(Checked, 0), ISNULL(Value, 0) FROM dbo.tmp_RMSCheckDtls
+    DELETE FROM dbo.tmp_RMSCheckDtls
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdClientMasterSPAN') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterSPAN
+GO
+-- clsBusLogic.47 AMDClientMasterSPAN (mdlReq_Masters eClientMasterSPAN).
+CREATE PROCEDURE dbo.Proc_amdClientMasterSPAN @Clientcode varchar(20)
+AS
+EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'SPAN'
+GO
+IF OBJECT_ID('dbo.Proc_amdClientMasterExposure') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterExposure
+GO
+-- clsBusLogic.47 AMDClientMasterExposure (mdlReq_Masters eClientMasterExposure).
+CREATE PROCEDURE dbo.Proc_amdClientMasterExposure @Clientcode varchar(20)
+AS
+EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'Exposure'
+GO
+IF OBJECT_ID('dbo.Proc_amdClientMasterMTM') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterMTM
+GO
+-- clsBusLogic.47 AMDClientMasterMTM (mdlReq_Masters eClientMasterMTM).
+CREATE PROCEDURE dbo.Proc_amdClientMasterMTM @Clientcode varchar(20)
+AS
+EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'MTM'
+GO
+IF OBJECT_ID('dbo.Proc_amdClientMasterPositionLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterPositionLimit
+GO
+-- clsBusLogic.47 AMDClientMasterPositionLimit (mdlReq_Masters eClientMasterPositionLimit).
+CREATE PROCEDURE dbo.Proc_amdClientMasterPositionLimit @Clientcode varchar(20)
+AS
+EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'PositionLimit'
+GO
+IF OBJECT_ID('dbo.Proc_amdClientMasterCMTMLink') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterCMTMLink
+GO
+-- clsBusLogic.47 AMDClientMasterCMTMLink (mdlReq_Masters eClientMasterCMTMLink).
+CREATE PROCEDURE dbo.Proc_amdClientMasterCMTMLink @Clientcode varchar(20)
+AS
+EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'CMTMLink'
+GO
+IF OBJECT_ID('dbo.Proc_amdAdvClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdAdvClientMaster
+GO
+-- clsBusLogic.47 AMDClientMasterAdv (mdlReq_Masters.ProcessAdvClientMaster): saves the client's settings of an exchange.
+CREATE PROCEDURE dbo.Proc_amdAdvClientMaster
+    @ClientCode varchar(20), @ExchName varchar(20), @ExcludeFromBrokerMargin int, @CrossMargin int, @InterestRate float,
+    @MTMinFundDeploy int, @MarginAlert float, @PositionLimitAlert float, @ConsiderinMarginUtilisation varchar(20),
+    @Suspended int, @MarginMode varchar(20), @AdditionalMarginMode varchar(20), @AddtionalMargin float,
+    @MinimumAddtionalMargin float, @RMSCheckedREquired int, @SPAN int, @Exposure int, @MTM int, @PositionLimit int,
+    @SPAN_SPAN int, @SPAN_MTM int, @SPAN_Exposure int, @MTM_MTM int, @MTM_MTMPremium int
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ClientAdvSettings WHERE ClientCode = @ClientCode AND ExchName = @ExchName
+    INSERT INTO dbo.ClientAdvSettings (ClientCode, ExchName, ExcludeFromBrokerMargin, CrossMargin, InterestRate, MTMinFundDeploy,
+        MarginAlert, PositionLimitAlert, ConsiderinMarginUtilisation, Suspended, MarginMode, AdditionalMarginMode, AddtionalMargin,
+        MinimumAddtionalMargin, RMSCheckedREquired, SPAN, Exposure, MTM, PositionLimit, SPAN_SPAN, SPAN_MTM, SPAN_Exposure, MTM_MTM,
+        MTM_MTMPremium)
+    VALUES (@ClientCode, @ExchName, @ExcludeFromBrokerMargin, @CrossMargin, @InterestRate, @MTMinFundDeploy, @MarginAlert,
+        @PositionLimitAlert, @ConsiderinMarginUtilisation, @Suspended, @MarginMode, @AdditionalMarginMode, @AddtionalMargin,
+        @MinimumAddtionalMargin, @RMSCheckedREquired, @SPAN, @Exposure, @MTM, @PositionLimit, @SPAN_SPAN, @SPAN_MTM, @SPAN_Exposure,
+        @MTM_MTM, @MTM_MTMPremium)
+    SELECT ClientCode, ExchName FROM dbo.ClientAdvSettings WITH (NOLOCK) WHERE ClientCode = @ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_getNonStockData') IS NOT NULL DROP PROCEDURE dbo.Proc_getNonStockData
+GO
+-- clsBusLogic.48 getNonStockData (mdlReq_Masters eNonStockMasterReq): every client's non-stock collateral.
+CREATE PROCEDURE dbo.Proc_getNonStockData
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT N.ClientCode, ISNULL(C.ClientName, '') AS ClientName, N.Particulars, N.Amount
+    FROM dbo.NonStockData N WITH (NOLOCK) LEFT JOIN dbo.CUSTOMERMASTER C WITH (NOLOCK) ON C.ClientCode = N.ClientCode
+    ORDER BY N.ClientCode, N.Particulars
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdNonStockData') IS NOT NULL DROP PROCEDURE dbo.Proc_amdNonStockData
+GO
+-- clsBusLogic.48 AMDNonStockUpdation (mdlReq_Masters eNonStockMasterUpdation): the staged rows replace the collateral of
+-- the clients they name.
+CREATE PROCEDURE dbo.Proc_amdNonStockData
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.NonStockData WHERE ClientCode IN (SELECT ClientCode FROM dbo.tmp_NonStockData)
+    INSERT INTO dbo.NonStockData (ClientCode, Particulars, Amount)
+    SELECT ClientCode, ISNULL(Particulars, ''), ISNULL(Amount, 0) FROM dbo.tmp_NonStockData WHERE ISNULL(ClientCode, '') <> ''
+    DELETE FROM dbo.tmp_NonStockData
+END
+GO
