@@ -167,7 +167,8 @@ GO
 IF OBJECT_ID('dbo.Proc_amdClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMaster
 GO
 -- clsBusLogic.47 AMDClientMaster (mdlReq_Masters.ProcessClientMaster): @AmdFlag 1 adds, 2 modifies (both answer with
--- the client's row), 3 deletes, 4 views (answering Status and Msg). @Clientstatus 1 = active.
+-- the client's row), 3 deletes, 4 views (answering Status and Msg). @Clientstatus 1 = active; @CPCode is the client's
+-- sub-broker (trading member), @TradingCode its dealer.
 CREATE PROCEDURE dbo.Proc_amdClientMaster
     @ClientCode varchar(20), @ClientName varchar(100), @RegionCode varchar(20), @BranchCode varchar(20),
     @FamilyCode varchar(20), @CurrCode varchar(20), @CLPosnCat varchar(20), @ExchName varchar(20), @TradingCode varchar(20),
@@ -183,12 +184,12 @@ BEGIN
         RETURN
     END
     IF @AmdFlag = 1
-        INSERT INTO dbo.CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, Mobile, Email, Active)
-        VALUES (@ClientCode, @ClientName, @BranchCode, @RegionCode, @FamilyCode, @MobNo, @EmailId,
+        INSERT INTO dbo.CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, SubBrokerCode, DealerCode, Mobile, Email, Active)
+        VALUES (@ClientCode, @ClientName, @BranchCode, @RegionCode, @FamilyCode, @CPCode, @TradingCode, @MobNo, @EmailId,
                 CASE WHEN @Clientstatus = 1 THEN 'Y' ELSE 'N' END)
     IF @AmdFlag = 2
         UPDATE dbo.CUSTOMERMASTER SET ClientName = @ClientName, BranchID = @BranchCode, GroupCode = @RegionCode,
-               FamilyCode = @FamilyCode, Mobile = @MobNo, Email = @EmailId, Active = CASE WHEN @Clientstatus = 1 THEN 'Y' ELSE 'N' END
+               FamilyCode = @FamilyCode, SubBrokerCode = @CPCode, DealerCode = @TradingCode, Mobile = @MobNo, Email = @EmailId, Active = CASE WHEN @Clientstatus = 1 THEN 'Y' ELSE 'N' END
         WHERE ClientCode = @ClientCode
     IF @AmdFlag = 3
     BEGIN
@@ -203,7 +204,8 @@ BEGIN
         FROM dbo.CUSTOMERMASTER WITH (NOLOCK) WHERE ClientCode = @ClientCode
         RETURN
     END
-    SELECT ClientCode, ClientName, GroupCode AS RegionCode, BranchID AS BranchCode, FamilyCode, Mobile AS MobNo, Email AS EmailId,
+    SELECT ClientCode, ClientName, GroupCode AS RegionCode, BranchID AS BranchCode, FamilyCode, SubBrokerCode AS CPCode,
+           DealerCode AS TradingCode, Mobile AS MobNo, Email AS EmailId,
            CASE WHEN Active = 'Y' THEN 1 ELSE 0 END AS Clientstatus
     FROM dbo.CUSTOMERMASTER WITH (NOLOCK) WHERE ClientCode = @ClientCode
 END

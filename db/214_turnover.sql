@@ -17,12 +17,15 @@ CREATE TABLE dbo.MarketWidePosnLimit (
 GO
 IF OBJECT_ID('dbo.vwTradeRows') IS NOT NULL DROP VIEW dbo.vwTradeRows
 GO
--- The day's trades under the column names the trade replies read (mdlReq_CSS ProcessClientTradesReq and its kin).
+-- The day's trades under the column names the trade replies read (mdlReq_CSS ProcessClientTradesReq and its kin):
+-- Buysell 1 buy, 2 sell; order, trade and terminal numbers as numbers (0 where the file gave none).
 CREATE VIEW dbo.vwTradeRows AS
 SELECT ISNULL(T.BranchID, ISNULL(C.BranchID, '')) AS BranchId, T.ClientCode, T.Exch, T.ExchType, T.ScripCode,
        ISNULL(T.Symbol, '') AS ScripCodeNse, RTRIM(ISNULL(T.Symbol, '') + ' ' + ISNULL(T.Series, '') + ' ' + T.OptionType) AS SymbolSeries,
-       ISNULL(T.Series, '') AS Series, T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value, ISNULL(T.OrderNo, '') AS OrderNo,
-       ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, ISNULL(T.TradeNo, '') AS TradeNo, ISNULL(T.TerminalID, '') AS TerminalID,
+       ISNULL(T.Series, '') AS Series, T.BuySell AS BS, CASE WHEN T.BuySell = 'B' THEN 1 ELSE 2 END AS Buysell, T.Qty AS TradeQty,
+       T.Rate AS TrdPrice, T.Value, CASE WHEN ISNUMERIC(T.OrderNo) = 1 THEN T.OrderNo ELSE '0' END AS OrderNo,
+       ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, CASE WHEN ISNUMERIC(T.TradeNo) = 1 THEN T.TradeNo ELSE '0' END AS TradeNo,
+       CASE WHEN ISNUMERIC(T.TerminalID) = 1 THEN T.TerminalID ELSE '0' END AS TerminalID,
        ISNULL(C.PAN, '') AS PAN, ISNULL(C.SubBrokerCode, '') AS TMCode
 FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
 GO
@@ -148,10 +151,10 @@ CREATE PROCEDURE dbo.PROC_TradingMemberI
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT TMCode, TMCode AS TMName, SUM(CASE WHEN Buysell = 'B' THEN TradeQty ELSE 0 END) AS BuyQty,
-           SUM(CASE WHEN Buysell = 'B' THEN Value ELSE 0 END) AS BuyValue, SUM(CASE WHEN Buysell = 'S' THEN TradeQty ELSE 0 END) AS SellQty,
-           SUM(CASE WHEN Buysell = 'S' THEN Value ELSE 0 END) AS SellValue,
-           SUM(CASE WHEN Buysell = 'S' THEN Value ELSE -Value END) AS NetObligation
+    SELECT TMCode, TMCode AS TMName, SUM(CASE WHEN BS = 'B' THEN TradeQty ELSE 0 END) AS BuyQty,
+           SUM(CASE WHEN BS = 'B' THEN Value ELSE 0 END) AS BuyValue, SUM(CASE WHEN BS = 'S' THEN TradeQty ELSE 0 END) AS SellQty,
+           SUM(CASE WHEN BS = 'S' THEN Value ELSE 0 END) AS SellValue,
+           SUM(CASE WHEN BS = 'S' THEN Value ELSE -Value END) AS NetObligation
     FROM dbo.vwTradeRows GROUP BY TMCode ORDER BY TMCode
 END
 GO
