@@ -87,3 +87,10 @@ INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Client Position', 5)
 GO
 INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Margin', 5)
 GO
+IF OBJECT_ID('dbo.FOBanScrips') IS NOT NULL DROP TABLE dbo.FOBanScrips
+GO
+-- The F&O symbols in the exchange's ban period (the exchange's ban file; the ban-scrip reports read it).
+CREATE TABLE dbo.FOBanScrips (
+    Symbol varchar(50) NOT NULL PRIMARY KEY
+)
+GO

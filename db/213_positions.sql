@@ -50,7 +50,8 @@ IF OBJECT_ID('dbo.vwClientPosition') IS NOT NULL DROP VIEW dbo.vwClientPosition
 GO
 -- The position of a client in a contract with its client's branch, family and group (CUSTOMERMASTER), the scrip's last
 -- rate (scrip master, else the day's last trade or BOD rate) and lot, the net quantity and value and the MTM
--- (sold - bought - BOD value + net quantity at the last rate).
+-- (sold - bought - BOD value + net quantity at the last rate); Booked the profit of the day's quantity bought and sold
+-- back (the smaller of the two at the difference of the average rates).
 CREATE VIEW dbo.vwClientPosition AS
 SELECT P.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.FamilyCode, '') AS FamilyCode,
        ISNULL(C.GroupCode, '') AS Category, ISNULL(C.DealerCode, '') AS DealerCode, P.Exch, P.ExchType, P.ScripCode, P.Symbol, P.Series,
@@ -62,7 +63,9 @@ SELECT P.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, 
        ISNULL(NULLIF(ISNULL(S.LastRate, M.LastRate), 0), P.LastTradeRate) AS LastRate,
        ISNULL(ISNULL(S.MktLot, M.MktLot), 1) AS MktLot,
        (P.BOD + P.BuyQty - P.SellQty) * ISNULL(NULLIF(ISNULL(S.LastRate, M.LastRate), 0), P.LastTradeRate) AS NetValue,
-       P.SellValue - P.BuyValue - P.BODValue + (P.BOD + P.BuyQty - P.SellQty) * ISNULL(NULLIF(ISNULL(S.LastRate, M.LastRate), 0), P.LastTradeRate) AS MTM
+       P.SellValue - P.BuyValue - P.BODValue + (P.BOD + P.BuyQty - P.SellQty) * ISNULL(NULLIF(ISNULL(S.LastRate, M.LastRate), 0), P.LastTradeRate) AS MTM,
+       CASE WHEN P.BuyQty = 0 OR P.SellQty = 0 THEN 0 WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END
+         * (CASE WHEN P.SellQty <> 0 THEN P.SellValue / P.SellQty ELSE 0 END - CASE WHEN P.BuyQty <> 0 THEN P.BuyValue / P.BuyQty ELSE 0 END) AS Booked
 FROM dbo.vwPositionLegs P
 LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = P.ClientCode
 LEFT JOIN dbo.ScripMaster S ON S.Exch = P.Exch AND S.ExchType = P.ExchType AND CAST(S.ScripCode AS varchar(20)) = P.ScripCode
@@ -79,7 +82,7 @@ SELECT P.ClientCode, P.ClientName, P.BranchID, P.BranchID AS BranchCode, P.Categ
        WHEN P.Exch = 'M' THEN 'MCX' ELSE P.Exch END AS Exchange, P.ScripCode, P.Symbol AS ScripCodeNSE, P.Symbol, P.SymbolSeries,
        P.Series, P.Expiry, P.StrikePrice, P.OptionType, P.OptionType AS Inst, P.BOD, P.Rate, P.BODValue, P.BuyQty, P.BuyAvgRate,
        P.BuyValue, P.SellQty, P.SellAvgRate, P.SellValue, P.DayNetQty, P.DayNetQty AS IntraDayQty, P.NetQty, P.LastRate, P.MktLot,
-       P.NetValue, P.MTM, ISNULL(M.SpanMgn, 0) AS SPANMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn
+       P.NetValue, P.MTM, P.Booked, P.BuyValue + P.SellValue AS Turnover, ISNULL(M.SpanMgn, 0) AS SPANMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn
 FROM dbo.vwClientPosition P
 LEFT JOIN dbo.SPANExposureMgn M ON M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol AND P.ExchType = 'D'
 GO
