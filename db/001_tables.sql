@@ -408,3 +408,49 @@ CREATE TABLE dbo.ClientRemarks (
     EntryTime datetime NULL
 )
 GO
+
+-- requests_reports: tables that the server's forms write and the client's requests read, and the D2N function of the
+-- code's own SQL text (the utility requests' accept/reject updates, among others).
+IF OBJECT_ID('dbo.dton') IS NOT NULL DROP FUNCTION dbo.dton
+GO
+-- A datetime as a D2N number (seconds from 1980-01-01, ClassLibrary D2N); dbo.ntod reads it back.
+CREATE FUNCTION dbo.dton (@d datetime)
+RETURNS bigint
+AS
+BEGIN
+    RETURN DATEDIFF(second, '1980-01-01', @d)
+END
+GO
+IF OBJECT_ID('dbo.ZoneId') IS NOT NULL DROP TABLE dbo.ZoneId
+GO
+-- Logins that may enter zone remarks (frmZoneDALNELIX saves the list; PROC_ZONERMKRGHT reads it).
+CREATE TABLE dbo.ZoneId (
+    LoginID varchar(20) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.ZoneRmrk') IS NOT NULL DROP TABLE dbo.ZoneRmrk
+GO
+-- The remarks a user picks from (frmZoneDALNELIX saves the list; Proc_GetRemarks reads it).
+CREATE TABLE dbo.ZoneRmrk (
+    Remarks varchar(200) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.AUTOSAVETIME') IS NOT NULL DROP TABLE dbo.AUTOSAVETIME
+GO
+-- How often (minutes) the client saves each report (frmAutoSaveUpdate edits Time; PROC_AutoSaveTime sends it at login).
+CREATE TABLE dbo.AUTOSAVETIME (
+    Report varchar(100) NOT NULL PRIMARY KEY,
+    Time int NOT NULL DEFAULT 5
+)
+GO
+INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Client Position', 5)
+GO
+INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Margin', 5)
+GO
+IF OBJECT_ID('dbo.FOBanScrips') IS NOT NULL DROP TABLE dbo.FOBanScrips
+GO
+-- The F&O symbols in the exchange's ban period (the exchange's ban file; the ban-scrip reports read it).
+CREATE TABLE dbo.FOBanScrips (
+    Symbol varchar(50) NOT NULL PRIMARY KEY
+)
+GO
