@@ -1,0 +1,1539 @@
+-- The client-specific report families the client program asks the server for (004 mdlReq_ClientSpecific and the
+-- mdlReq_<client> modules: Lanvira, DALNELIX, MINEZO, EVNOBEX, Galroria, Globe, Dorlalix, Consortium, EvlaLia, Raldavel,
+-- Alvomex, Enrich, SRE, EvdeRia, Synergy, Galvetro; 005 clsBusLogic.*). Most are one row per client of the login with
+-- its ledger, the day's cash and F&O figures, margins and holdings under the names each report reads; they select them
+-- from the view DashClientRisk below, built on 240's views of the trades, positions, margins, ledger and holdings.
+-- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO); after 240.
+
+IF OBJECT_ID('dbo.DashPosnClient') IS NOT NULL DROP VIEW dbo.DashPosnClient
+GO
+-- Each client's day by segment: cash purchases and sales, M2M per segment, futures and options M2M, option premium
+-- bought and sold, the open option value, turnover, cash short sales (open net sales at the last rate) and the F&O
+-- exposure (open quantity at the last rate).
+CREATE VIEW dbo.DashPosnClient AS
+SELECT ClientCode,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') THEN BuyQty ELSE 0 END) AS CashBuyQty, SUM(CASE WHEN Segment IN ('NC', 'BC') THEN BuyValue ELSE 0 END) AS CashBuyValue,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') THEN SellQty ELSE 0 END) AS CashSellQty, SUM(CASE WHEN Segment IN ('NC', 'BC') THEN SellValue ELSE 0 END) AS CashSellValue,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') THEN M2M ELSE 0 END) AS CashM2M, SUM(CASE WHEN Segment IN ('NF', 'BF') THEN M2M ELSE 0 END) AS FNOM2M,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') AND CPType = '' THEN M2M ELSE 0 END) AS FutM2M, SUM(CASE WHEN Segment IN ('NF', 'BF') AND CPType <> '' THEN M2M ELSE 0 END) AS OptM2M,
+       SUM(CASE WHEN Segment = 'NCU' THEN M2M ELSE 0 END) AS CurrM2M, SUM(CASE WHEN Segment = 'MCX' THEN M2M ELSE 0 END) AS MCXM2M,
+       SUM(CASE WHEN Segment = 'NCDEX' THEN M2M ELSE 0 END) AS NCDEXM2M,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') AND CPType <> '' THEN BuyValue ELSE 0 END) AS OptBuyPrem,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') AND CPType <> '' THEN SellValue ELSE 0 END) AS OptSellPrem,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') AND CPType <> '' THEN NetQty * LTP ELSE 0 END) AS OptionValue,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') AND CPType <> '' THEN BODQty * BODRate ELSE 0 END) AS BODOptionValue,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') THEN BuyValue ELSE 0 END) AS FNOBuyValue, SUM(CASE WHEN Segment IN ('NF', 'BF') THEN SellValue ELSE 0 END) AS FNOSellValue,
+       SUM(CASE WHEN Segment = 'NCU' THEN BuyValue + SellValue ELSE 0 END) AS CurrTO, SUM(CASE WHEN Segment IN ('MCX', 'NCDEX') THEN BuyValue + SellValue ELSE 0 END) AS CommTO,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') AND NetQty < 0 THEN -NetQty * LTP ELSE 0 END) AS ShortSell,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') THEN ABS(NetQty) * LTP ELSE 0 END) AS FNOExposure,
+       SUM(BuyValue + SellValue) AS TurnOver, SUM(M2M) AS TotalM2M
+FROM dbo.DashPosition GROUP BY ClientCode
+GO
+IF OBJECT_ID('dbo.DashMarginClient') IS NOT NULL DROP VIEW dbo.DashMarginClient
+GO
+-- Each client's margins by segment, now and at the start of the day (Init*), with MCX/NCDEX tender, additional and
+-- special margins.
+CREATE VIEW dbo.DashMarginClient AS
+SELECT ClientCode,
+       SUM(CASE WHEN Segment = 'NF' THEN SpanMgn ELSE 0 END) AS FNOSpan, SUM(CASE WHEN Segment = 'NF' THEN ExposureMgn ELSE 0 END) AS FNOExp,
+       SUM(CASE WHEN Segment = 'NF' THEN InitSpanMgn ELSE 0 END) AS FNOInitSpan, SUM(CASE WHEN Segment = 'NF' THEN InitExpMgn ELSE 0 END) AS FNOInitExp,
+       SUM(CASE WHEN Segment = 'NCU' THEN SpanMgn ELSE 0 END) AS CurrSpan, SUM(CASE WHEN Segment = 'NCU' THEN ExposureMgn ELSE 0 END) AS CurrExp,
+       SUM(CASE WHEN Segment = 'NCU' THEN InitSpanMgn + InitExpMgn ELSE 0 END) AS CurrInitMgn,
+       SUM(CASE WHEN Segment = 'MCX' THEN SpanMgn ELSE 0 END) AS MCXSpan, SUM(CASE WHEN Segment = 'MCX' THEN ExposureMgn ELSE 0 END) AS MCXExp,
+       SUM(CASE WHEN Segment = 'MCX' THEN InitSpanMgn + InitExpMgn ELSE 0 END) AS MCXInitMgn,
+       SUM(CASE WHEN Segment = 'NCDEX' THEN SpanMgn ELSE 0 END) AS NCDEXSpan, SUM(CASE WHEN Segment = 'NCDEX' THEN ExposureMgn ELSE 0 END) AS NCDEXExp,
+       SUM(CASE WHEN Segment = 'NCDEX' THEN InitSpanMgn + InitExpMgn ELSE 0 END) AS NCDEXInitMgn,
+       SUM(TendMgn) AS TendMgn, SUM(AddMgn) AS AddMgn, SUM(SpecialMgn) AS SpecialMgn
+FROM dbo.DashMargin GROUP BY ClientCode
+GO
+IF OBJECT_ID('dbo.DashHoldClient') IS NOT NULL DROP VIEW dbo.DashHoldClient
+GO
+-- Each client's holdings at the last rate, before and after haircut: all, of A and Z category, in its DP, the broker's
+-- beneficiary account, as collateral and in the pool.
+CREATE VIEW dbo.DashHoldClient AS
+SELECT ClientCode, SUM(TotalQty * Rate) AS HoldValue, SUM(TotalQty * Rate * (100 - Haircut) / 100) AS HoldAHC,
+       SUM(CASE WHEN AZCat = 'A' THEN TotalQty * Rate ELSE 0 END) AS ACat, SUM(CASE WHEN AZCat = 'A' THEN TotalQty * Rate * (100 - Haircut) / 100 ELSE 0 END) AS ACatAHC,
+       SUM(CASE WHEN AZCat = 'Z' THEN TotalQty * Rate ELSE 0 END) AS ZCat, SUM(CASE WHEN AZCat = 'Z' THEN TotalQty * Rate * (100 - Haircut) / 100 ELSE 0 END) AS ZCatAHC,
+       SUM(DPQty * Rate) AS DPValue, SUM(DPQty * Rate * (100 - Haircut) / 100) AS DPAHC, SUM(BenQty * Rate) AS BenValue,
+       SUM(BenQty * Rate * (100 - Haircut) / 100) AS BenAHC, SUM(CollQty * Rate) AS CollValue, SUM(CollQty * Rate * (100 - Haircut) / 100) AS CollAHC,
+       SUM(PoolQty * Rate) AS PoolValue
+FROM dbo.DashHolding GROUP BY ClientCode
+GO
+IF OBJECT_ID('dbo.DashClientRisk') IS NOT NULL DROP VIEW dbo.DashClientRisk
+GO
+-- One row per client of the master: its details, ledger (equity, commodity, all), cheques received and not yet posted
+-- (ChequeUpload), the day's figures, margins (TotalMgn now, InitTotalMgn at the start of the day) and holdings, and
+-- what they leave: NetFund = ledger + cheques + holdings after haircut + M2M - margin - short sales.
+CREATE VIEW dbo.DashClientRisk AS
+SELECT R.*, R.LedgerBal + R.ChequeRecd + R.HoldAHC + R.TotalM2M - R.TotalMgn - R.ShortSell AS NetFund,
+       CASE WHEN R.LedgerBal + R.ChequeRecd + R.HoldAHC <= 0 THEN 0 ELSE R.TotalMgn * 100 / (R.LedgerBal + R.ChequeRecd + R.HoldAHC) END AS MarginPerc,
+       CASE WHEN R.LedgerBal + R.ChequeRecd <= 0 THEN 0 ELSE -R.TotalM2M * 100 / (R.LedgerBal + R.ChequeRecd) END AS M2MPerc
+FROM (SELECT C.ClientCode, C.ClientName, C.BranchID, ISNULL(B.BranchName, C.BranchID) AS BranchName, C.FamilyCode, C.SubBrokerCode,
+             C.DealerID, C.RMCode, ISNULL(T.EntityName, '') AS RMName, C.Category, C.POA, C.Mobile, C.EmailId,
+             ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = C.ClientCode AND L.Segment <> 'COMMODITY'), 0) AS LedEquity,
+             ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'COMMODITY'), 0) AS LedComm,
+             ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = C.ClientCode), 0) AS LedgerBal,
+             ISNULL((SELECT SUM(Q.Amount) FROM dbo.ChequeUpload Q WHERE Q.ClientCode = C.ClientCode AND Q.Posted = 0), 0) AS ChequeRecd,
+             ISNULL(P.CashBuyQty, 0) AS CashBuyQty, ISNULL(P.CashBuyValue, 0) AS CashBuyValue, ISNULL(P.CashSellQty, 0) AS CashSellQty,
+             ISNULL(P.CashSellValue, 0) AS CashSellValue, ISNULL(P.CashM2M, 0) AS CashM2M, ISNULL(P.FNOM2M, 0) AS FNOM2M, ISNULL(P.FutM2M, 0) AS FutM2M,
+             ISNULL(P.OptM2M, 0) AS OptM2M, ISNULL(P.CurrM2M, 0) AS CurrM2M, ISNULL(P.MCXM2M, 0) AS MCXM2M, ISNULL(P.NCDEXM2M, 0) AS NCDEXM2M,
+             ISNULL(P.OptBuyPrem, 0) AS OptBuyPrem, ISNULL(P.OptSellPrem, 0) AS OptSellPrem, ISNULL(P.OptionValue, 0) AS OptionValue,
+             ISNULL(P.BODOptionValue, 0) AS BODOptionValue, ISNULL(P.FNOBuyValue, 0) AS FNOBuyValue, ISNULL(P.FNOSellValue, 0) AS FNOSellValue,
+             ISNULL(P.CurrTO, 0) AS CurrTO, ISNULL(P.CommTO, 0) AS CommTO, ISNULL(P.ShortSell, 0) AS ShortSell, ISNULL(P.FNOExposure, 0) AS FNOExposure,
+             ISNULL(P.TurnOver, 0) AS TurnOver, ISNULL(P.TotalM2M, 0) AS TotalM2M,
+             ISNULL(M.FNOSpan, 0) AS FNOSpan, ISNULL(M.FNOExp, 0) AS FNOExp, ISNULL(M.FNOInitSpan, 0) AS FNOInitSpan, ISNULL(M.FNOInitExp, 0) AS FNOInitExp,
+             ISNULL(M.CurrSpan, 0) AS CurrSpan, ISNULL(M.CurrExp, 0) AS CurrExp, ISNULL(M.CurrInitMgn, 0) AS CurrInitMgn,
+             ISNULL(M.MCXSpan, 0) AS MCXSpan, ISNULL(M.MCXExp, 0) AS MCXExp, ISNULL(M.MCXInitMgn, 0) AS MCXInitMgn,
+             ISNULL(M.NCDEXSpan, 0) AS NCDEXSpan, ISNULL(M.NCDEXExp, 0) AS NCDEXExp, ISNULL(M.NCDEXInitMgn, 0) AS NCDEXInitMgn,
+             ISNULL(M.TendMgn, 0) AS TendMgn, ISNULL(M.AddMgn, 0) AS AddMgn, ISNULL(M.SpecialMgn, 0) AS SpecialMgn,
+             ISNULL(M.FNOSpan + M.FNOExp + M.CurrSpan + M.CurrExp + M.MCXSpan + M.MCXExp + M.NCDEXSpan + M.NCDEXExp, 0) AS TotalMgn,
+             ISNULL(M.FNOInitSpan + M.FNOInitExp + M.CurrInitMgn + M.MCXInitMgn + M.NCDEXInitMgn, 0) AS InitTotalMgn,
+             ISNULL(H.HoldValue, 0) AS HoldValue, ISNULL(H.HoldAHC, 0) AS HoldAHC, ISNULL(H.ACat, 0) AS ACat, ISNULL(H.ACatAHC, 0) AS ACatAHC,
+             ISNULL(H.ZCat, 0) AS ZCat, ISNULL(H.ZCatAHC, 0) AS ZCatAHC, ISNULL(H.DPValue, 0) AS DPValue, ISNULL(H.DPAHC, 0) AS DPAHC,
+             ISNULL(H.BenValue, 0) AS BenValue, ISNULL(H.BenAHC, 0) AS BenAHC, ISNULL(H.CollValue, 0) AS CollValue, ISNULL(H.CollAHC, 0) AS CollAHC,
+             ISNULL(H.PoolValue, 0) AS PoolValue
+      FROM dbo.DashClients C
+      LEFT JOIN dbo.BranchMaster B ON B.BranchID = C.BranchID
+      LEFT JOIN dbo.DashTargets T ON T.EntityType = 'RM' AND T.EntityID = C.RMCode
+      LEFT JOIN dbo.DashPosnClient P ON P.ClientCode = C.ClientCode
+      LEFT JOIN dbo.DashMarginClient M ON M.ClientCode = C.ClientCode
+      LEFT JOIN dbo.DashHoldClient H ON H.ClientCode = C.ClientCode) R
+GO
+
+-- ===== Client reports, one row per client (DashClientRisk) =====
+
+IF OBJECT_ID('dbo.Proc_AgriNonAgriRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_AgriNonAgriRiskReport
+GO
+-- clsBusLogic.23.GetAgriNonAgriRiskReportData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_AgriNonAgriRiskReport
+    @LoginId varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID AS BranchCode, R.LedgerBal AS LedBal,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLed, R.ChequeRecd AS UnClrChq,
+           R.MCXSpan AS MCXAgriSpanMgn, R.MCXSpan AS MCXNonAgriSpanMgn, R.NCDEXSpan AS NCDEXAgriSpanMgn,
+           R.NCDEXSpan AS NCDEXNonAgriSpanMgn, R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS MCXNCDEXAgriSpanMgn,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS MCXNCDEXNonAgriSpanMgn, R.NetFund AS NetAvailable,
+           R.AddMgn AS MCXAddMgn, R.AddMgn AS NCDEXAddMgn, R.TotalMgn AS TotMgn,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS MgnShortfall, R.MarginPerc AS MgnPerc,
+           R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ALLSegmentSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ALLSegmentSummaryReport
+GO
+-- clsBusLogic.13.GetJMAllSegmentSummary (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ALLSegmentSummaryReport
+    @LoginID varchar(50),
+    @Type int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.BranchName, R.ClientName, R.ClientCode, R.RMName, R.BranchName AS Region,
+           R.Category AS Products, R.CashBuyValue AS BuyValue, R.CashSellValue AS SellValue,
+           CAST(0 AS float) AS BOCurrency, CAST(0 AS float) AS BOMXU, CAST(0 AS float) AS BOMCX,
+           CAST(0 AS float) AS BONCDEX, R.TotalM2M AS ProfitLoss, R.TurnOver AS NetTurnOver, R.TurnOver AS TotalTurnOver,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetLedBal, R.FNOSpan AS SpanMgn,
+           R.FNOExp AS ExposureMgn, R.CollValue AS Collateral, R.FNOSpan - R.FNOInitSpan AS SpanIncDec,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SpanShortFall, R.TotalM2M AS LedgerMTM,
+           CAST(0 AS float) AS OP, R.OptBuyPrem AS BuyOptPrem, R.OptSellPrem AS SellOptPrem,
+           R.OptSellPrem - R.OptBuyPrem AS BSOptPrem, R.OptionValue AS OptValLTP, R.OptM2M, R.HoldAHC AS CollAHCExch,
+           R.HoldValue AS CollGrossVal, R.ChequeRecd AS UnclearedCheques
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ALM_BODMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_BODMargin
+GO
+-- clsBusLogic.22.GetLanviraBODMArginReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ALM_BODMargin
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal AS LedBal, R.ChequeRecd AS Cheque,
+           R.FNOSpan + R.FNOExp AS FNOMargin, R.ShortSell, R.LedgerBal + R.HoldValue AS GrossBalance, R.ACat, R.ACatAHC,
+           R.NetFund AS NetMargin, R.MarginPerc, R.ZCat, R.OptSellPrem - R.OptBuyPrem AS OptionDrCr,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue, R.FNOSpan AS SPANMargin,
+           CASE WHEN R.TurnOver > 0 THEN 1 ELSE 0 END AS OnlineClients
+    FROM dbo.DashClientRisk R
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ALM_CASHFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_CASHFNO
+GO
+-- clsBusLogic.22.GetLanviraCashFNNOReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ALM_CASHFNO
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ALM_Consolidate') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_Consolidate
+GO
+-- clsBusLogic.22.GetLanviraConsolidateReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ALM_Consolidate
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ALM_FNOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_ALM_FNOReport
+GO
+-- clsBusLogic.22.GetLanviraFNOReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_ALM_FNOReport
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchName, R.Category AS ID,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedgerBalance,
+           R.LedgerBal AS LedBalFNO, R.CollValue AS Collateral, R.CashM2M AS BPLM2M, R.FNOM2M, R.CurrM2M, R.CashM2M,
+           R.TotalM2M AS NetM2M, R.OptBuyPrem, R.OptSellPrem, R.OptSellPrem - R.OptBuyPrem AS Optbrok,
+           R.OptSellPrem - R.OptBuyPrem AS OptPrem, R.FNOInitSpan AS PrevSpnMgn, R.FNOInitExp AS PrevExMgn,
+           R.FNOSpan AS CurrSpnMg, R.FNOExp AS CurrExpMgn, R.CurrInitMgn AS PrevSPANMgnCURR,
+           R.CurrInitMgn AS PrevExpMgnCURR, R.CurrSpan AS CurrSpnMgnCurr, R.CurrExp AS CurrExpMgnCurr, R.RMName,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue, R.M2MPerc,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortage, R.MarginPerc AS FNOShortagePerc, R.POA
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ALM_FNOShortage') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_FNOShortage
+GO
+-- clsBusLogic.22.GetFNOShortageData (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ALM_FNOShortage
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ALM_M2M') IS NOT NULL DROP PROCEDURE dbo.Proc_ALM_M2M
+GO
+-- clsBusLogic.22.GetLanviraM2MReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_ALM_M2M
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchName, R.LedgerBal AS GrossLedgerBal, R.ACat, R.FNOSpan AS CurrentFNOSPAN,
+           R.FNOExp AS CurrentFNOExposure, R.TotalM2M AS NETMTM, R.FNOM2M AS FNOMTM, R.CashM2M AS CashMTM,
+           R.OptSellPrem - R.OptBuyPrem AS OptPrem, R.OptSellPrem - R.OptBuyPrem AS OptBrok,
+           R.CurrSpan AS CurrCurrencySPANMgn, R.CurrExp AS CurrCurrencyEXPMgn, R.FNOSpan + R.FNOExp AS TotMgnFNO,
+           R.ShortSell, R.NetFund AS NetFundMargin, R.ACatAHC, R.NetFund AS NetMarginCatA,
+           R.MarginPerc AS MarginPercentACat, R.ZCat, R.HoldValue AS TotalStockValuation, R.NetFund AS NetMarginAZCat,
+           R.MarginPerc AS MarginPercentAZCat, R.ChequeRecd AS ChequesRecd, R.ACat AS PayoutShortACat,
+           R.ACatAHC AS PayoutShortACatAHC, R.ACat AS CorpActACat, R.ACatAHC AS CorpActACatAHC,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FundsReqFor50,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS StockReqFor50ACat, R.ZCat AS StockReqFor50ZCat,
+           R.NetFund AS FutureMarginreleased, R.RMName,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue, R.M2MPerc AS OptionPer
+    FROM dbo.DashClientRisk R
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_AlvomexCombinedM2Mreport') IS NOT NULL DROP PROCEDURE dbo.Proc_AlvomexCombinedM2Mreport
+GO
+-- clsBusLogic.13.GetAlvomexCombinedM2MReportData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_AlvomexCombinedM2Mreport
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.LedgerBal AS CashLedBal, R.ShortSell, R.LedgerBal AS FNOLedBal,
+           R.FNOSpan + R.FNOExp AS FNOMargin, R.CashSellValue - R.CashBuyValue AS NetValue, R.TotalM2M AS M2M,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercOnM2M,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercFNOMargin
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_AlvomexM2MReportIII') IS NOT NULL DROP PROCEDURE dbo.PROC_AlvomexM2MReportIII
+GO
+-- clsBusLogic.13.GetAlvomexM2MReportIIIData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_AlvomexM2MReportIII
+    @LoginID varchar(50),
+    @BranchID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.ClientName, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
+           R.CashM2M, R.ShortSell, R.FNOM2M, R.FNOSpan + R.FNOExp AS FNOMargin, R.TotalM2M,
+           R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS Cover,
+           R.CurrM2M AS CurrencyM2M, R.CurrSpan + R.CurrExp AS CurrencyMargin, R.MarginPerc, R.FamilyCode,
+           R.SubBrokerCode AS SubBroker, R.CurrSpan + R.CurrExp AS MCXSXMargin, R.CurrM2M AS MCXSXM2M,
+           R.MCXSpan + R.MCXExp AS MCXCOMMMGN, R.MCXM2M AS MCXCOMMM2M, R.NCDEXSpan + R.NCDEXExp AS NCDEXCOMMMGN,
+           R.NCDEXM2M AS NCDEXCOMMM2M, R.TotalMgn AS TotalMargin, R.LedgerBal AS CombLedBal,
+           CAST(0 AS float) AS CombNOofTime, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS CombAlert,
+           R.LedgerBal AS NBFCLedger, R.HoldValue AS NBFCValue, R.HoldAHC AS NBFCAfterAHC, R.DPAHC, R.BenAHC
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ApprovedUnapprovedReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ApprovedUnapprovedReport
+GO
+-- clsBusLogic.26.GetApprovedUnapproved (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ApprovedUnapprovedReport
+    @Loginid varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS BodLedbal,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedBal, R.ACat AS ApprovedStockVal,
+           R.HoldValue - R.ACat AS NonApprovedstockVal, R.CashBuyValue AS TodayApprovedBuy,
+           CAST(0 AS float) AS TodayNonApprovedBuy, R.CashSellValue AS TodayApprovedSell,
+           CAST(0 AS float) AS TodayNonApprovedsell
+    FROM dbo.DashClientRisk R
+    WHERE (@Loginid = '' OR R.BranchID = @Loginid OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_BPTRMSReport') IS NOT NULL DROP PROCEDURE dbo.Proc_BPTRMSReport
+GO
+-- clsBusLogic.23.GetBPTRMsReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_BPTRMSReport
+    @LoginId varchar(50),
+    @FilterType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.ClientCode AS AccCode, R.ClientName AS AccName, R.FamilyCode AS FamilyName,
+           R.FamilyCode AS GroupCode, R.RMCode, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS EqActualRisk,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS EqProjectedRisk, CAST(0 AS float) AS EqCollection,
+           CAST(0 AS float) AS EqMargin,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS EqPayinout,
+           CAST(0 AS float) AS CommActualRisk, CAST(0 AS float) AS CommProjectedRisk, CAST(0 AS float) AS CommCollection,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommMargin,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS CommPayinout,
+           CAST(0 AS float) AS CurrActualRisk, CAST(0 AS float) AS CurrProjectedRisk, CAST(0 AS float) AS CurrCollection,
+           R.TotalMgn AS CurrMargin,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS CurrPayinout,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotActualRisk,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotProjectedRisk, CAST(0 AS float) AS TotCollection,
+           R.TotalMgn AS TotMargin,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS TotPayinout,
+           R.DPValue AS DPHolding, R.CashSellValue - R.CashBuyValue AS Adjst
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_CombinedConsolidate') IS NOT NULL DROP PROCEDURE dbo.Proc_CombinedConsolidate
+GO
+-- clsBusLogic.24.GetMINEZOCombinedConsolidateReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_CombinedConsolidate
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode AS AcCode, R.ClientName AS AcName, R.BranchID AS Branch, R.LedgerBal AS GrossLedger,
+           R.TotalMgn AS CashMgn, R.TotalMgn AS MarginReq, R.NetFund AS NetFundMargin, R.ACat + R.ZCat AS AZCat,
+           R.ACatAHC + R.ZCatAHC AS AZCatAHC, R.ACat AS ShortMargin, R.ACatAHC AS ShortMarginAHC,
+           R.CashSellValue - R.CashBuyValue AS AdjOpenPosn, R.TotalMgn AS MarginCash, R.FNOSpan + R.FNOExp AS MarginFO,
+           R.NetFund AS StockPerc
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_CommRMSSnapshot') IS NOT NULL DROP PROCEDURE dbo.PROC_CommRMSSnapshot
+GO
+-- clsBusLogic.24.GetCommRMSSnapShotData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_CommRMSSnapshot
+    @LoginID varchar(50),
+    @ClientCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.ClientName, R.HoldValue AS BODLiqValue, R.HoldValue AS LTPLiqValue,
+           CAST(0 AS float) AS ChangeInLiqVal, R.MarginPerc AS LiqValPerc, R.HoldValue AS LTPLiqValxtrem,
+           R.TotalM2M AS MTM, R.FNOSpan AS SpanMgn, R.FNOExp AS ExpMgn,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS AgriMgn,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS NonAgriMgn, R.MarginPerc AS TotMgnPerc, R.Category
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Consortium_CashSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Consortium_CashSummary
+GO
+-- clsBusLogic.26.GetCONOverAllCashSummary (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Consortium_CashSummary
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.CollValue AS Collateral,
+           R.DPValue AS DPholding, R.CashBuyValue AS BuyValue, R.CashSellValue AS SellValue,
+           R.CashSellValue - R.CashBuyValue AS NetValue, R.TurnOver, R.TotalM2M AS BkdM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetledBal, R.POA,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Consortium_Consolidate') IS NOT NULL DROP PROCEDURE dbo.PROC_Consortium_Consolidate
+GO
+-- clsBusLogic.22.GetConsortiumConsolidateReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Consortium_Consolidate
+    @TradedToday int,
+    @iRad int,
+    @sBranchCode varchar(50),
+    @sMTMPerC varchar(50),
+    @sLoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.Category AS ClientType, R.POA, R.LedgerBal AS BODLedger,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedger, R.CollValue AS Collateral,
+           R.CollAHC AS CollateralAHC, R.ShortSell, R.TotalMgn,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS MgnShortFall, R.MarginPerc AS MarginUtilPerc,
+           R.DPAHC AS DPHoldingAHC, R.ZCat, R.InitTotalMgn AS PrevDayMargin, R.ChequeRecd AS ChequesRecd,
+           R.FNOSpan + R.FNOExp AS FNOMargin, R.MCXSpan + R.MCXExp AS MCXMargin,
+           R.CurrSpan + R.CurrExp AS CurrencyMargin, R.OptBuyPrem, R.OptSellPrem, R.OptionValue, R.CashM2M, R.FNOM2M,
+           R.MCXM2M, R.CurrM2M AS CurrencyM2M, R.OptSellPrem - R.OptBuyPrem AS OptionDrCr,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.TotalM2M AS ProfitLoss
+    FROM dbo.DashClientRisk R
+    WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
+      AND (@iRad = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+      AND (@sBranchCode = '' OR R.BranchID = @sBranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sBranchCode))
+      AND (@sMTMPerC = '' OR R.M2MPerc >= CAST(@sMTMPerC AS float))
+      AND (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Consortium_DetailReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Consortium_DetailReport
+GO
+-- clsBusLogic.26.GetConsortiumDetailReportData (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Consortium_DetailReport
+    @rad int,
+    @sM2MPerc varchar(50),
+    @BranchCode varchar(50),
+    @sLoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.Category, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyQty,
+           R.CashBuyValue, R.CashSellQty, R.CashSellValue, R.TotalM2M, R.ShortSell, R.FNOSpan + R.FNOExp AS FNOMargin,
+           R.MCXSpan + R.MCXExp AS MCXMargin, R.CurrSpan + R.CurrExp AS CurrencyMargin,
+           R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem, R.TotalMgn AS TotalExposure,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
+           R.CollAHC AS CollateralAHC, R.DPValue, R.DPAHC AS DPValueAHC, R.OptionValue, R.POA,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercAHC,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
+    FROM dbo.DashClientRisk R
+    WHERE (@rad = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+      AND (@sM2MPerc = '' OR R.M2MPerc >= CAST(@sM2MPerc AS float))
+      AND (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+      AND (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_Consortium_MarginReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Consortium_MarginReport
+GO
+-- clsBusLogic.22.GetConsortiumMarginReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_Consortium_MarginReport
+    @iRad int,
+    @sMgnSeg varchar(50),
+    @sMTMPerC varchar(50),
+    @sLoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchName, R.Category AS ID, R.LedgerBal AS LedBalFNO,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedBal, R.CollAHC AS CollateralAHC,
+           R.DPValue AS DPHolding, R.CashM2M, R.FNOM2M, R.MCXM2M, R.CurrM2M AS CurrencyM2M, R.OptBuyPrem, R.OptSellPrem,
+           R.OptSellPrem - R.OptBuyPrem AS TotalOptBSPrem, R.OptionValue, R.FNOInitSpan + R.FNOInitExp AS PrevFNOMgn,
+           R.MCXInitMgn AS PrevMCXMgn, R.CurrInitMgn AS PrevCurrencyMgn, R.FNOSpan + R.FNOExp AS TodaysFNOMgn,
+           R.MCXSpan + R.MCXExp AS TodaysMCXMgn, R.CurrSpan + R.CurrExp AS TodaysCurrencyMgn,
+           R.FNOSpan + R.FNOExp AS TotalFNOMgn, R.MCXSpan + R.MCXExp AS TotalMCXMgn,
+           R.CurrSpan + R.CurrExp AS TotalCurrencyMgn, R.FNOSpan AS TotalSPANMgn, R.FNOExp AS TotalExpMgn,
+           R.TotalMgn AS TotalMargin, R.M2MPerc, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortage,
+           R.MarginPerc AS FNOShortagePerc, R.POA, R.FNOBuyValue AS fnobuy, R.FNOSellValue AS fnosell,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
+    FROM dbo.DashClientRisk R
+    WHERE (@iRad = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+      AND (@sMTMPerC = '' OR R.M2MPerc >= CAST(@sMTMPerC AS float))
+      AND (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_CURRENCYCOMBINEDREP') IS NOT NULL DROP PROCEDURE dbo.PROC_CURRENCYCOMBINEDREP
+GO
+-- clsBusLogic.24.GetCurrencyCombinedReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_CURRENCYCOMBINEDREP
+    @TRDTODAY int,
+    @LoginID varchar(50),
+    @FilterOption varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID AS BranchCode, R.ClientCode, R.ClientName, R.LedgerBal AS MCXSXLedBal, R.LedgerBal AS NSESXLedBal,
+           R.LedgerBal AS TotalledBal, R.CurrInitMgn AS MCXSXPrevMgn, R.CurrSpan + R.CurrExp AS MCXSXTodaysMgn,
+           R.CurrInitMgn AS NSESXPrevMgn, R.CurrSpan + R.CurrExp AS NSESXTodaysMgn, R.InitTotalMgn AS PrevTotalMgn,
+           R.TotalMgn AS TodaysTotalMgn, R.TotalMgn - R.InitTotalMgn AS TotalIncDecMgn, R.OptBuyPrem AS OptBuyPremum,
+           R.OptSellPrem AS OptSellPremum, R.OptSellPrem - R.OptBuyPrem AS OptBSPremum,
+           R.OptionValue AS OptionLiquidValue, R.TotalM2M AS TotalBkd, R.TotalM2M, R.TotalM2M AS TotalBkdM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS TotFinLedBal, R.CollValue AS TotalColl
+    FROM dbo.DashClientRisk R
+    WHERE (@TRDTODAY <> 1 OR R.TurnOver > 0)
+      AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReport
+GO
+-- clsBusLogic.25.GetDorlalixCombinedReportData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReport
+    @LoginID varchar(50),
+    @ClientCode varchar(50),
+    @Type int,
+    @Filter int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS LedBal, R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal,
+           R.OptionValue AS OptLiqValue, R.HoldValue AS Holding, R.CashBuyValue AS CashBuy, R.CashSellValue AS CashSell,
+           R.CashSellValue - R.CashBuyValue AS NetCash, CAST(0 AS float) AS NetFNO, R.ShortSell AS NakedSell,
+           R.HoldValue AS NetHolding, R.NetFund AS NetBalance, R.TotalM2M AS BkdM2M,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CashCoverPerC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS FNOCoverPerC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
+           R.ChequeRecd
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIInew') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
+GO
+-- clsBusLogic.26.GetDorlalixCombinedReportIINewData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
+    @LoginID varchar(50),
+    @DP int,
+    @Sh int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS CashLedgerBal, R.LedgerBal AS FNOLedgerBal, R.InitTotalMgn,
+           R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn, R.LedgerBal, R.ChequeRecd, R.HoldValue AS Holding,
+           R.CashBuyValue AS CashBuy, R.CashSellValue AS CashSell, R.CashSellValue - R.CashBuyValue AS NetCash,
+           R.CashSellValue - R.CashBuyValue AS DayObligation, R.OptionValue AS OptionLiqValue, R.ShortSell AS NakedSell,
+           R.HoldValue AS NetHolding, R.NetFund AS NetAvalBalance,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS CovDebtAmt,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CovDebtPerc,
+           R.TotalMgn AS CurrTotalMgn, CAST(0 AS float) AS EODCum, CAST(0 AS float) AS EODFNO, R.FamilyCode AS GroupID,
+           GETDATE() AS VDate, R.NetFund AS ExcessBalance,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Flag
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
+GO
+-- clsBusLogic.26.GetDorlalixCombinedReportIIData;clsBusLogic.45.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
+    @LoginID varchar(50) = '',
+    @ClientCode varchar(50) = '',
+    @Type int = 0,
+    @Filter int = 0,
+    @TradeToday int = 0,
+    @Percent int = 0,
+    @GroupId varchar(50) = '',
+    @Coll int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, R.InitTotalMgn,
+           R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn, R.LedgerBal AS LedBal, R.ChequeRecd, R.HoldValue AS Holding,
+           R.CashBuyValue AS CashBuy, R.CashSellValue AS CashSell, R.CashSellValue - R.CashBuyValue AS NetCash,
+           R.CashSellValue - R.CashBuyValue AS DayObligation, R.OptionValue AS OptLiqValue, R.ShortSell AS NakedSell,
+           R.HoldValue AS NetHolding, R.NetFund AS NetAvailBalance,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS CovDebtAmt,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
+           R.TotalMgn AS CurrTotalMgn, CAST(0 AS float) AS EODCum, CAST(0 AS float) AS EODFNO, R.FamilyCode AS GROUPID,
+           GETDATE() AS DisplayDate, R.NetFund AS ExcessBalance, R.DPValue AS DPHolding,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Flag,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetDayOSObligation,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortageAmount,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.CurrInitMgn AS InitTotalMgncds,
+           R.NetFund AS ExcessBalanceCDS, R.CashSellValue - R.CashBuyValue AS DayObligationcds,
+           R.OptionValue AS OptLiqValueCDS, R.LedgerBal AS CDSLedBal, R.CurrSpan + R.CurrExp AS CDSTotalCurrMgn,
+           R.HoldValue AS FundedStockValue, R.HoldAHC AS CollateralStockValue, CAST(0 AS float) AS AllowMarginTrading,
+           CAST(0 AS float) AS AllowIntraDeliveryOrders, R.LedComm AS CommLedbal,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS Comminitialmrg,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommtotalCurrmrg, R.OptionValue AS Commoptionliqvalue
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+      AND (@TradeToday <> 1 OR R.TurnOver > 0)
+      AND (@Percent = 0 OR R.M2MPerc >= @Percent)
+      AND (@GroupId = '' OR R.FamilyCode = @GroupId)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Dorlalix_CommodityCombinedM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CommodityCombinedM2M
+GO
+-- clsBusLogic.37.CommodityCombinedM2MData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Dorlalix_CommodityCombinedM2M
+    @LoginId varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit,
+           CAST(0 AS float) AS AddSubDeposit, R.LedgerBal AS NetDeposit, R.TotalM2M AS M2M, R.M2MPerc,
+           R.TotalM2M AS BookedPL, R.TotalMgn AS TotalMargin,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal,
+           R.MarginPerc AS MgnToNetDepositPerc, R.Mobile AS ClientMb, R.Mobile AS BranchMb, R.EmailId AS ClientEmailid,
+           R.Category AS ProductType, R.MCXSpan + R.MCXExp AS TotMgnUtiMCX, R.NCDEXSpan + R.NCDEXExp AS TotMgnUtiNCDEX,
+           CAST(0 AS float) AS Charges, R.TurnOver AS TotalTO, CAST(0 AS float) AS Upto5, CAST(0 AS float) AS TillEOD,
+           CAST(0 AS float) AS TotSession, CAST(0 AS float) AS Upto9PM, R.OptM2M AS OptMTM
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Dorlalix_FNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_FNOM2MSummary
+GO
+-- clsBusLogic.25.GetDorlalixFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Dorlalix_FNOM2MSummary
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.FamilyCode, R.BranchID AS SubBranchCode, R.ClientName, R.LedgerBal AS LedBalFNO,
+           R.ChequeRecd AS ChequesRecd, R.ChequeRecd AS CashCr, R.FNOInitSpan AS InitSPANMgn,
+           R.FNOInitExp AS InitExposureMgn, R.InitTotalMgn, R.FNOM2M, R.OptBuyPrem, R.OptSellPrem,
+           R.OptSellPrem - R.OptBuyPrem AS OptBSPrem, R.CashSellValue - R.CashBuyValue AS DayObligation,
+           R.FNOSpan AS TodaysSPANMgn, R.FNOExp AS TodaysExposureMgn, R.TotalMgn AS TodaysTotalMgn,
+           R.FNOSpan - R.FNOInitSpan AS IncDecSPANMgn, R.FNOExp - R.FNOInitExp AS IncDecExposureMgn,
+           R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
+           R.OptionValue AS OptLiquidateVal, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Flag, R.OptM2M
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_Dorlalix_Summary') IS NOT NULL DROP PROCEDURE dbo.Proc_Dorlalix_Summary
+GO
+-- clsBusLogic.25.DorlalixSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_Dorlalix_Summary
+    @sLoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.HoldValue AS Holding,
+           R.InitTotalMgn AS PrevMargin, R.FNOM2M, R.OptSellPrem - R.OptBuyPrem AS NetPremium,
+           R.CashSellValue - R.CashBuyValue AS DayObligation, R.TotalMgn AS CurrMargin,
+           R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS FNOObligation,
+           R.FNOBuyValue + R.FNOSellValue AS FNOTurnover, R.FNOBuyValue + R.FNOSellValue AS FNOExposure,
+           R.OptM2M AS OptionM2M, R.CashBuyValue, R.CashSellValue, R.ShortSell AS NeckedSellvalue,
+           R.CashM2M AS IntradayM2M, R.CashSellValue - R.CashBuyValue AS CashM2MObligation,
+           R.HoldValue AS NetHoldingValue,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS CoveredUncovered
+    FROM dbo.DashClientRisk R
+    WHERE (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ElmeVexRiskDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVexRiskDetails
+GO
+-- clsBusLogic.17.GetElmeVexDebitDetailsDtData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ElmeVexRiskDetails
+    @FamilyCode varchar(50),
+    @Type int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.FamilyCode, R.FamilyCode AS FamilyName, R.BranchID AS BranchCode,
+           R.LedgerBal AS CurBal, R.FNOSpan AS SPAN, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NetDebit,
+           R.DPValue AS ActHld, R.BenValue AS POAHld, R.MarginPerc AS PctStock, R.HoldValue AS TotalStk,
+           R.ShortSell AS NakedDr, R.Category AS CAT, R.RMName AS HandledBy, R.FamilyCode AS GroupId,
+           CAST(0 AS float) AS Total, CAST(0 AS float) AS T4, CAST(0 AS float) AS T7, CAST(0 AS float) AS T15,
+           CAST(0 AS float) AS T30
+    FROM dbo.DashClientRisk R
+    WHERE (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ElmeVex_CashFNOMarginCoverReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CashFNOMarginCoverReport
+GO
+-- clsBusLogic.17.GetElmeVexCashFNOMgnCoverData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ElmeVex_CashFNOMarginCoverReport
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CashCoverPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CashFNOMarginCover,
+           R.M2MPerc AS FNOM2MPerc, R.OptM2M AS OptProfitLoss, R.CashBuyValue AS BODOptBuyVal,
+           R.CashSellValue AS BODOptSellVal
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_EnrichM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EnrichM2MReport
+GO
+-- clsBusLogic.13.GetEnrichM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_EnrichM2MReport
+    @LoginID varchar(50),
+    @Segment varchar(50),
+    @Series varchar(50),
+    @Value varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.SubBrokerCode AS SubCode, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.ChequeRecd,
+           R.CashBuyValue, R.CashSellValue, R.CashM2M, R.ShortSell, R.FNOSpan + R.FNOExp AS CurrentFNOMgn,
+           R.FNOInitSpan + R.FNOInitExp AS PrevFNOMgn, R.FNOM2M, R.TotalM2M,
+           R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS Cover,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS BODGHVPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS BODTHVPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CurrentGHVPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CurrentTHVPerc,
+           R.CashSellValue - R.CashBuyValue AS NetCashPosn, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
+           CAST(0 AS float) AS NBFC
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_ENRICH_DayEndM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ENRICH_DayEndM2MReport
+GO
+-- clsBusLogic.13.GetEnrichDayEndM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ENRICH_DayEndM2MReport
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashM2M, R.ShortSell,
+           R.FNOSpan + R.FNOExp AS CurrentFNOMgn, R.FNOInitSpan + R.FNOInitExp AS PrevFNOMgn, R.FNOM2M, R.TotalM2M,
+           R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS Cover,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS BODGHVPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS BODTHVPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CurrentGHVPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CurrentTHVPerc,
+           R.TotalMgn - R.InitTotalMgn AS IncDecMargin
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_evnobex_CashReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_CashReport
+GO
+-- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_evnobex_CashReport
+    @FilterType int,
+    @FilterOption varchar(50),
+    @BranchCode varchar(50),
+    @TradedToday int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedgerBal AS Ledger, R.CollValue,
+           CAST(0 AS float) AS Expenses, R.TotalMgn AS Exposure,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NPA, CAST(0 AS float) AS FinalCollReq,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedgerBal, R.FNOM2M AS FNOBooked,
+           R.FNOM2M, R.FNOM2M AS FNOM2MBkdPL, R.TotalMgn - R.InitTotalMgn AS IncrDecMargin, R.OptM2M AS OptionM2M,
+           R.FNOExp AS PExposure, R.OptSellPrem - R.OptBuyPrem AS PremiumDrCr, R.FNOInitSpan AS PSpan,
+           R.InitTotalMgn AS PTotalReq, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ReqCash,
+           R.CollValue AS ReqColl, R.FNOSpan AS Span, R.TotalMgn AS totalReq, R.Category, R.LedgerBal AS LedBal,
+           R.HoldValue AS Holding, R.FNOExp AS TodayExposure,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal,
+           R.TotalMgn - R.InitTotalMgn AS IncrementalMargin,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ProjectedRisk,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ActualRisk, R.InitTotalMgn AS PMargin,
+           R.TotalMgn AS TotalMargin, R.BranchID AS BranchCode, R.FamilyCode AS GroupCode, R.RMCode, R.FamilyCode,
+           R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, R.LedgerBal AS TotalLedBal, R.HoldValue AS CashHolding,
+           R.CollValue AS Collateral, R.HoldValue AS TotalHolding, R.TotalMgn AS CurrCashExposure,
+           R.TotalMgn AS TotalCurrExposure, R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExposureMgn, R.TotalMgn,
+           R.HoldValue AS CollectionValue, R.ChequeRecd AS UnclearChq, CAST(0 AS float) AS BODRMSLmt,
+           R.DPValue AS DPHolding, R.NetFund AS AvailableMgn, R.CashSellValue AS DeliverySellVal, R.CashM2M AS CashMTM,
+           R.CashSellValue - R.CashBuyValue AS Adjst, R.LedgerBal AS NBFCLedger, R.CollAHC AS NBFCCollateral,
+           CAST(0 AS float) AS DebitGreater5Days, R.HoldAHC AS TotalHoldingAHC, R.LedgerBal AS MTFLedger,
+           R.HoldValue AS MTFHolding, R.HoldAHC AS MTFHoldingAHC
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+      AND (@TradedToday <> 1 OR R.TurnOver > 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_evnobex_CombinedReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_CombinedReport
+GO
+-- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_evnobex_CombinedReport
+    @FilterType int,
+    @FilterOption varchar(50),
+    @BranchCode varchar(50),
+    @TradedToday int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+      AND (@TradedToday <> 1 OR R.TurnOver > 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_evnobex_FnoReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_FnoReport
+GO
+-- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_evnobex_FnoReport
+    @FilterType int,
+    @FilterOption varchar(50),
+    @BranchCode varchar(50),
+    @TradedToday int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+      AND (@TradedToday <> 1 OR R.TurnOver > 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_EVNOBEX_MCXReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_MCXReport
+GO
+-- clsBusLogic.24.GetBPTMCXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_EVNOBEX_MCXReport
+    @TradedToday int,
+    @FilterType int,
+    @FilterOption varchar(50),
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedComm AS MCXLedBal,
+           R.MCXInitMgn AS PrevMCXSPANMgn, R.MCXSpan + R.MCXExp AS TodaysMCXSPANMgn,
+           R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.MCXM2M AS MCXBooked, R.MCXM2M, R.MCXM2M AS MCXBkdM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal, CAST(0 AS float) AS FinalCollReq
+    FROM dbo.DashClientRisk R
+    WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
+      AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_EVNOBEX_NCDEXReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_NCDEXReport
+GO
+-- clsBusLogic.24.GetBPTNCDEXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_EVNOBEX_NCDEXReport
+    @TradedToday int,
+    @FilterType int,
+    @FilterOption varchar(50),
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedComm AS NCDEXLedBal,
+           R.NCDEXInitMgn AS PrevNCDEXSPANMgn, R.NCDEXSpan + R.NCDEXExp AS TodaysNCDEXSPANMgn,
+           R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.NCDEXM2M AS NCDEXBooked, R.NCDEXM2M, R.NCDEXM2M AS NCDEXBkdM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal, CAST(0 AS float) AS FinalCollReq
+    FROM dbo.DashClientRisk R
+    WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
+      AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_GalvetroReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroReport
+GO
+-- clsBusLogic.23.GetGalvetroReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_GalvetroReport
+    @LoginId varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientName, R.ClientCode, R.BranchName AS ClientLocation,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS DervExpTot, R.NCDEXSpan + R.NCDEXExp AS DervExpNCDEX,
+           R.MCXSpan + R.MCXExp AS DervExpMCX, R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CurrDervExpTot,
+           R.NCDEXSpan + R.NCDEXExp AS CurrDervExpNCDEX, R.MCXSpan + R.MCXExp AS CurrDervExpMCX,
+           R.FNOInitSpan AS InitMgnReversal, R.FNOInitExp AS ExpMgnReversal, R.AddMgn AS AddMgnReversal,
+           CAST(0 AS float) AS SpreadMargin, CAST(0 AS float) AS CurrTotMargin,
+           R.NCDEXSpan + R.NCDEXExp AS CurrNCDEXMargin, R.MCXSpan + R.MCXExp AS CurrMCXMargin, R.LedgerBal AS Ledger,
+           R.TotalM2M AS NetLedgerMTM, R.HoldValue AS SecurityB, CAST(0 AS float) AS OtherMgn,
+           CAST(0 AS float) AS MutualFund, R.HoldValue AS PledgeStock, R.HoldAHC AS NLV, R.MarginPerc,
+           R.ChequeRecd AS UnclearCheques, R.TotalM2M AS CurrMTM, R.AddMgn AS AddMgnCPRS, R.FNOExp AS AddExp,
+           R.TotalMgn AS RevisedMgn, CAST(0 AS float) AS RevisedExp, R.MarginPerc AS RevisedMgnPerc,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, CAST(0 AS float) AS K2xLimit,
+           CAST(0 AS float) AS K3xLimit, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS K10Exp,
+           CAST(0 AS float) AS K2xClients, CAST(0 AS float) AS K3xClients, R.TotalMgn AS SumExchMgn,
+           CAST(0 AS float) AS AddlNum1, CAST(0 AS float) AS AddlNum2, CAST(0 AS float) AS Addlnum3
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_ClLedgerSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ClLedgerSummary
+GO
+-- clsBusLogic.26.GlobeClLedgerSummary (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_ClLedgerSummary
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.HoldValue AS BODValue,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue, CAST(0 AS float) AS DiffVal,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CLPercOnBODval,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CLPercOnLiqVal
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_ClWiseObligation') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ClWiseObligation
+GO
+-- clsBusLogic.26.GlobeClWiseOblDetails (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_ClWiseObligation
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS Deposit, R.CashSellValue - R.CashBuyValue AS NetCashBSVal,
+           R.TotalMgn AS CurrTotalMargin, R.InitTotalMgn AS PreviousTotalMargin,
+           R.TotalMgn - R.InitTotalMgn AS NetIncDecMargin, R.TotalM2M AS M2M,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
+           R.FNOSpan + R.FNOExp AS FNOMargin,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS TotalObligation
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CombinedSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CombinedSummary
+GO
+-- clsBusLogic.25.GlobeCombinedSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_CombinedSummary
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.HoldValue AS Holding,
+           R.HoldAHC AS HoldingAHC, R.CashBuyValue AS BuyValue, R.CashSellValue AS SellValue, R.TotalMgn AS TotalMargin,
+           R.TotalM2M AS BkdM2M, R.OptSellPrem - R.OptBuyPrem AS OptionPremium, R.ShortSell,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetLedBal, R.MarginPerc AS UtilPerc
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CurrencyM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CurrencyM2MSummary
+GO
+-- clsBusLogic.26.GlobeCurrencyM2MSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_CurrencyM2MSummary
+    @sSegType varchar(50),
+    @sLoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal AS Deposit, R.TotalM2M, R.M2MPerc,
+           R.TotalMgn AS TotalMargin, R.MarginPerc
+    FROM dbo.DashClientRisk R
+    WHERE (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_DebitCheck') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_DebitCheck
+GO
+-- clsBusLogic.26.GlobeExchDebtChkData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_DebitCheck
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS DebitAmount,
+           CAST(0 AS float) AS BCashTurnOver, R.CashBuyValue + R.CashSellValue AS NCashTurnOver,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS Netobligation,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClearedNotCleared
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_ExchangeWiseMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ExchangeWiseMargin
+GO
+-- clsBusLogic.25.GlobeExchangeWiseMarginData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_ExchangeWiseMargin
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS EqDeposit, R.CashSellValue - R.CashBuyValue AS BSEBuySell,
+           R.CashSellValue - R.CashBuyValue AS NSEBuySell, R.FNOInitSpan + R.FNOInitExp AS PrevFNOMgn,
+           R.FNOSpan + R.FNOExp AS CurrFNOMgn, R.CashM2M AS EqM2M, R.LedgerBal AS CurrencyDeposit,
+           R.CurrInitMgn AS PrevNSEMgnCurrency, R.CurrSpan + R.CurrExp AS CurrNSEMgnCurrency,
+           R.CurrInitMgn AS PrevMCXCurrencyMgn, R.CurrSpan + R.CurrExp AS CurrMCXCurrencyMgn,
+           R.CurrM2M AS MCXCurrencyM2M, R.LedComm AS CommDeposit, R.MCXInitMgn AS PrevMCXMgn,
+           R.MCXSpan + R.MCXExp AS CurrMCXMgn, R.NCDEXInitMgn AS PrevNCDEXMgn, R.NCDEXSpan + R.NCDEXExp AS CurrNCDEXMgn,
+           CAST(0 AS float) AS PrevICEXMgn, CAST(0 AS float) AS CurrICEXMgn, R.MCXM2M + R.NCDEXM2M AS CombCommodityM2M,
+           R.LedgerBal AS TotalDeposite, R.TotalMgn, R.CashSellValue - R.CashBuyValue AS TotalBuySell, R.TotalM2M
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_M2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_M2MReport
+GO
+-- clsBusLogic.25.GlobeM2MReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_M2MReport
+    @BranchCode varchar(50),
+    @TrdToday varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit, R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc,
+           R.FNOSpan + R.FNOExp AS FNOMargin, R.CurrSpan + R.CurrExp AS CDSMargin, R.TotalMgn AS TotalMargin,
+           R.MarginPerc AS FNOUtilisationPerc, R.MarginPerc, R.LedgerBal AS CurrLedBal, R.OptionValue AS NetOpitionRisk,
+           R.MarginPerc AS ApprovedStkMgnPerc, R.ACat AS ApprovedStock, R.HoldValue AS CurrTotalStock, R.ChequeRecd,
+           R.NetFund, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.NetFund AS ComNetFund,
+           R.NetFund AS CurNetFund, R.NetFund AS NetFundBOD, CAST(0 AS float) AS Expenses
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+      AND (@TrdToday <> '1' OR R.TurnOver > 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_StockPayoutReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_StockPayoutReport
+GO
+-- clsBusLogic.26.GlobeStockPayoutReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_StockPayoutReport
+    @BranchCode varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.LedgerBal AS CurrLedBal, R.ACat AS ApprovedStock,
+           R.HoldValue - R.ACat AS NonApprovedStock, R.MarginPerc AS MarginPercApprovedStk,
+           CAST(0 AS float) AS ApprovedStockReq, R.NetFund AS ApprovedStockRelease,
+           R.HoldValue - R.ACat AS NonApprovedStockRelease
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_TMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_TMReport
+GO
+-- clsBusLogic.25.TMReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Globe_TMReport
+    @BranchCode varchar(50),
+    @TrdToday varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit, R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc,
+           R.FNOSpan + R.FNOExp AS FNOMargin, R.MarginPerc AS FNOUtilisationPerc, R.MarginPerc,
+           R.LedgerBal AS CurrLedBal, R.OptionValue AS NetOpitionRisk, R.MarginPerc AS ApprovedStkMgnPerc,
+           R.ACat AS ApprovedStock, R.NetFund AS NetFundBOD, R.ChequeRecd, R.NetFund,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
+    FROM dbo.DashClientRisk R
+    WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
+      AND (@TrdToday <> '1' OR R.TurnOver > 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_JMCashReport') IS NOT NULL DROP PROCEDURE dbo.PROC_JMCashReport
+GO
+-- clsBusLogic.13.GetJMCashReportData (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_JMCashReport
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode AS CPCode, R.ClientCode, R.ClientName, R.BranchName, CAST(0 AS float) AS BFNetQty, R.HoldValue,
+           CAST(0 AS float) AS OP, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SpanShortfall, R.TotalM2M AS LedgerMTM,
+           R.CashBuyQty AS DayBuyQty, R.CashBuyValue AS DayBuyValue, R.CashSellQty AS DaySellQty,
+           R.CashSellValue AS DaySellValue, CAST(0 AS float) AS DayNetQty,
+           R.CashSellValue - R.CashBuyValue AS DayNetValue, CAST(0 AS float) AS NetQty,
+           R.CashSellValue - R.CashBuyValue AS NetValue, CAST(0 AS float) AS VarMargin, R.CashM2M AS DayM2M, R.TotalM2M,
+           CAST(0 AS float) AS NetExposure, R.LedgerBal AS Ledger, R.CollValue AS Collateral, R.HoldAHC AS AHCMargin,
+           R.HoldValue AS BHCMargin, CAST(0 AS float) AS AHCMarginPerc, CAST(0 AS float) AS BHCMarginPerc
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_JMMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_JMMarginReport
+GO
+-- clsBusLogic.12.GetJMMarginReportIData (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_JMMarginReport
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode AS CustCode, R.ClientCode, R.ClientName, R.BranchName, R.LedgerBal AS LedBal,
+           R.CollValue AS FNOCollateral, CAST(0 AS float) AS OP,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SpanShortfall, R.TotalM2M AS LedgerMTM,
+           R.FNOSpan - R.FNOInitSpan AS SpanIncDec, R.FNOInitSpan AS InitSpanMgn, R.FNOInitExp AS InitExpMgn,
+           R.InitTotalMgn, R.FNOM2M, R.OptBuyPrem, R.OptSellPrem, R.OptSellPrem - R.OptBuyPrem AS OptBSPrem,
+           R.CashSellValue - R.CashBuyValue AS DayObligation, R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExpMgn,
+           R.TotalMgn AS CurrTotalMgn, R.FNOSpan - R.FNOInitSpan AS IncDecSpanMgn,
+           R.FNOExp - R.FNOInitExp AS IncDecExpMgn, R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
+           R.BranchName AS Region, R.ChequeRecd AS UnclearedCheques, R.SubBrokerCode AS SubBroker, R.RMName, R.Category,
+           R.Category AS Products, R.OptionValue AS OptValLTP, R.OptM2M, R.HoldAHC AS CollAHCExch,
+           R.HoldValue AS CollGrossVal, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientsRemarks,
+           R.HoldAHC AS CollAHCPreviousClose, R.ChequeRecd AS FundTransfer, CAST(0 AS float) AS UnsettledBills,
+           CAST(0 AS float) AS SEBIMTFMargins, CAST(0 AS float) AS SEBIMTFCashColateral
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_KYN_FNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_KYN_FNOM2MSummary
+GO
+-- clsBusLogic.25.GetFNOM2MSummaryNewData;clsBusLogic.25.GetKNAFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_KYN_FNOM2MSummary
+    @LoginID varchar(50) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.FamilyCode, R.BranchID AS SubBranchCode, R.ClientName, R.ChequeRecd AS ChequesRecd, R.FNOM2M,
+           R.OptBuyPrem, R.OptSellPrem, R.OptSellPrem - R.OptBuyPrem AS OptBSPrem, R.FNOSpan AS TodaysSPANMgn,
+           R.FNOExp AS TodaysExposureMgn, R.TotalMgn AS TodaysTotalMgn, R.OptionValue AS OptLiquidateVal, R.OptM2M,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FOShortage,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Risk, R.NetFund,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remark, R.M2MPerc,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommodityMgn, R.MCXM2M + R.NCDEXM2M AS CommodityM2M,
+           R.CurrSpan + R.CurrExp AS CurrencyMgn, R.CurrM2M AS CurrencyM2M
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_LKPRISKREPORT') IS NOT NULL DROP PROCEDURE dbo.PROC_LKPRISKREPORT
+GO
+-- clsBusLogic.39.GetRiskMonitoring (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_LKPRISKREPORT
+    @LoginID varchar(50),
+    @ClientCode varchar(50),
+    @FilterType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
+           R.Category AS ClientType, R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd,
+           R.CashBuyValue, R.CashSellValue, R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTmLedbal, R.HoldValue AS RealTmtotStkBHC,
+           R.OptBuyPrem AS RealTmOptBuyPrem, R.OptSellPrem AS RealTmOptSellPrem, R.NetFund AS CoverValBHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValBHCPer,
+           R.HoldAHC AS RealTmTotStkAHC, R.NetFund AS CoverValAHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
+           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM,
+           CAST(0 AS float) AS ApprovedUncoveredLimit, R.RMName AS ApprovedBy,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, GETDATE() AS ValidityDate,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
+           CAST(0 AS float) AS ExpUnderlying, R.CurrM2M AS TodaysCURRMTM, R.CurrSpan + R.CurrExp AS SpanExpCurrMgnApp,
+           R.ChequeRecd AS RemarksAmt, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ZoneRemarks,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS MgnShortFall, R.ShortSell AS OSSales,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS SBNetBalAmt, R.RMName AS ContactPerson,
+           CAST(0 AS float) AS Ageing, R.FamilyCode, R.HoldAHC AS RealTmTotStkAHCLKP, R.HoldAHC AS MutualFundValAHC,
+           R.HoldValue AS MutualFundValBHC, R.FNOSpan AS SPANMgn, R.FNOExp AS EXPMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFall
+GO
+-- clsbuslogic.16.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_MarginShortFall
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.FNOSpan AS SpanMgn, R.OptBuyPrem, R.FNOSpan AS TotalSpanMgn, R.FNOExp AS ExposureMgn,
+           R.FNOSpan AS SPANRecd, GETDATE() AS Datadt, R.FNOSpan AS TotalSPAN,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallBroker,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallExch, R.DPValue AS DPBHC,
+           R.DPValue AS DPBroker, R.DPValue AS DPExch, R.CollValue AS COLLBHC, R.CollValue AS CollBroker,
+           R.CollValue AS COLLExch, CAST(0 AS float) AS TotalExch, CAST(0 AS float) AS TotalBroker,
+           R.ChequeRecd AS ChequeRecev, R.POA, R.BranchID AS BranchCode, R.ClientName, CAST(0 AS float) AS PenaltyAmt,
+           R.TotalM2M AS MTM, R.MarginPerc AS MgnShortfallPer, R.CurrSpan AS CurrencySpan,
+           R.OptSellPrem - R.OptBuyPrem AS Premium, R.LedgerBal AS T1Ledger, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
+           R.CurrSpan AS CurrenySpan, R.LedgerBal AS LedBalCurrency, R.CurrM2M AS CurrencyMTM,
+           R.OptSellPrem - R.OptBuyPrem AS NetPremium, CAST(0 AS float) AS EPIStock,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue AS OPTLIQUIDVALUE
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_MarginShortfallNew') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginShortfallNew
+GO
+-- clsBusLogic.24.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_MarginShortfallNew
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_MINEZO_M2MSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
+GO
+-- clsBusLogic.24.GetKNAM2MSummaryReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
+    @LoginID varchar(50),
+    @ClientCode varchar(50),
+    @ShowAll tinyint,
+    @UpdatedMgnAvail varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.ChequeRecd, R.NetFund AS MarginAvailOnBOD,
+           R.HoldValue AS StockValue, R.CashBuyValue, R.CashSellValue, R.CashM2M, R.ShortSell,
+           R.FNOSpan + R.FNOExp AS FNOMargin, R.FNOM2M AS FNOPL, R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue, R.NetFund AS MarginAvailOnLTP,
+           R.NetFund AS NetMarginAvail, R.FNOSpan AS SPANMgn, CAST(0 AS float) AS TotalShortMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@ShowAll = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_MINEZO_RMSSnapshot') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
+GO
+-- clsBusLogic.24.GetKNARMSSnapShotData (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
+    @LoginID varchar(50),
+    @ClientCode varchar(50),
+    @LiqValFilter varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_MINEZO_ShortMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_MINEZO_ShortMargin
+GO
+-- clsBusLogic.24.GetMINEZOShortMarginReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_MINEZO_ShortMargin
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode AS AcCode, R.ClientName AS AcName, R.BranchID AS BranchCode, R.LedgerBal AS GrossLedger,
+           R.ChequeRecd AS PendingCheque, R.LedgerBal, R.HoldAHC AS AfterHCSTKAvail, R.HoldValue AS BeforeHCSTKAvail,
+           R.FNOSpan AS SpanMargin, R.CurrSpan AS currencySpanMgn, R.OptionValue AS NetOptionValue,
+           R.OptionValue AS CurrNetOptionValue, R.TotalM2M AS BookedM2M, R.CashSellValue AS CreditforSell,
+           R.TotalM2M AS BookedPL, R.LedgerBal AS WithoutPendingCheque,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS WithPendingCheque,
+           CAST(0 AS float) AS Penaltyamt
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_NBFCRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCRiskReport
+GO
+-- clsBusLogic.23.GetNBFCRiskReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_NBFCRiskReport
+    @LoginId varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, CAST(0 AS float) AS LoanLim, R.LedgerBal AS FCHLed, R.LedgerBal AS FCSLLed,
+           R.LedgerBal AS CombinedLed, R.HoldValue AS FCHHoldValue, R.HoldValue AS GrossHolding, R.HoldAHC AS AfterHCVal,
+           R.NetFund AS MarginSafety, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS Shortage,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS Funding, R.CashBuyValue AS TodayBuying,
+           R.CashSellValue AS TodaySelling, R.ShortSell, R.NetFund AS SafetyCover, R.NetFund AS SafetyCoverAHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercAHC,
+           R.ChequeRecd AS ChequeRec, R.FNOSpan AS FNOSpanMgn, R.FNOExp AS FNOExpMgn,
+           R.OptSellPrem - R.OptBuyPrem AS FNONetPrem, R.OptionValue AS OptVal,
+           R.OptSellPrem - R.OptBuyPrem AS CurrNetPrem, R.OptionValue AS CurrOptVal,
+           R.CurrSpan + R.CurrExp AS CurrTotMgn, R.TotalM2M AS TotMTM, R.TotalMgn - R.InitTotalMgn AS IncDecMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2M
+GO
+-- clsBusLogic.13.GetRaldavelOptionFNOM2MData (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2M
+    @loginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.BranchName, R.RMName, R.LedgerBal AS LedBal, R.HoldValue AS StockValue, R.FNOM2M,
+           R.OptBuyPrem AS PremiumDr, R.OptSellPrem AS PremiumCr, R.OptM2M, R.NetFund AS NetWorth,
+           R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExpMgn, R.TotalMgn, R.TotalMgn - R.InitTotalMgn AS IncDecMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@loginID = '' OR R.BranchID = @loginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @loginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2MNew') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew
+GO
+-- clsBusLogic.13.GetRaldavelOptionFNOM2MNewData (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew
+    @loginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.BranchName, R.RMName, R.LedgerBal AS LedBal, R.HoldValue AS StockValue,
+           R.NetFund AS NetWorth, R.FNOM2M, R.OptM2M AS FNOOptM2M, R.FNOSpan AS FNOSpanMgn, R.FNOExp AS FNOExpMgn,
+           R.TotalMgn, R.TotalMgn - R.InitTotalMgn AS IncDecMgn, R.OptBuyPrem AS PremiumDr, R.OptSellPrem AS PremiumCr,
+           R.CurrM2M AS FXM2M, R.OptM2M AS ForexOptM2M, R.OptBuyPrem AS ForexPremDr, R.OptSellPrem AS ForexPremCr,
+           R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExpMgn, R.CurrSpan + R.CurrExp AS ForexTotMgn, R.MCXM2M, R.NCDEXM2M,
+           R.MCXM2M AS MCXOptMTM, R.NCDEXM2M AS NCDEXOptMTM, R.OptBuyPrem AS MCXOptBuyPremium,
+           R.OptSellPrem AS MCXOptSellPremium, R.OptBuyPrem AS NCDEXOptBuyPremium, R.OptSellPrem AS NCDEXOptSellPremium,
+           R.MCXSpan AS SpanMgnMCX, R.MCXExp AS ExposureMgnMCX, R.MCXSpan + R.MCXExp AS TotmgnMCX,
+           R.NCDEXSpan AS SpanmgnNCDEX, R.NCDEXExp AS ExposuremgnNCDEX, R.NCDEXSpan + R.NCDEXExp AS TotmgnNCDEX,
+           R.TendMgn, R.AddMgn, R.SpecialMgn, R.FNOExp AS AddExpMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@loginID = '' OR R.BranchID = @loginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @loginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2MNew1') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew1
+GO
+-- clsBusLogic.13.GetRaldavelOptionFNOM2MNew1Data (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew1
+    @loginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchID, R.BranchName, R.RMName, R.LedgerBal AS LedBal, R.HoldValue AS StockValue,
+           R.NetFund AS NetWorth, R.FNOM2M, R.OptM2M AS FNOOptM2M, R.FNOSpan AS FNOSpanMgn, R.FNOExp AS FNOExpMgn,
+           R.TotalMgn, R.TotalMgn - R.InitTotalMgn AS IncDecMgn, R.OptBuyPrem AS PremiumDr, R.OptSellPrem AS PremiumCr,
+           R.CurrM2M AS FXM2M, R.OptM2M AS ForexOptM2M, R.OptBuyPrem AS ForexPremDr, R.OptSellPrem AS ForexPremCr,
+           R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExpMgn, R.CurrSpan + R.CurrExp AS ForexTotMgn, R.MCXM2M, R.NCDEXM2M,
+           R.MCXM2M AS MCXOptMTM, R.NCDEXM2M AS NCDEXOptMTM, R.OptBuyPrem AS MCXOptBuyPremium,
+           R.OptSellPrem AS MCXOptSellPremium, R.OptBuyPrem AS NCDEXOptBuyPremium, R.OptSellPrem AS NCDEXOptSellPremium,
+           R.MCXSpan AS SpanMgnMCX, R.MCXExp AS ExposureMgnMCX, R.MCXSpan + R.MCXExp AS TotmgnMCX,
+           R.NCDEXSpan AS SpanmgnNCDEX, R.NCDEXExp AS ExposuremgnNCDEX, R.NCDEXSpan + R.NCDEXExp AS TotmgnNCDEX,
+           R.TendMgn, R.AddMgn, R.SpecialMgn, R.FNOExp AS AddExpMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@loginID = '' OR R.BranchID = @loginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @loginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_RealTimeRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_RealTimeRiskReport
+GO
+-- clsBusLogic.26.GetRealTimeRiskReport (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_RealTimeRiskReport
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchName, R.HoldValue AS BODHolding, R.LedgerBal AS BODLedger,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetLedgerBal,
+           R.HoldValue AS NetHoldingValExDemat, R.DPValue AS DematHolding, R.FNOSpan + R.FNOExp AS FNOMargin,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NetFundShortage, R.NetFund AS RiskCoverageValue,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS RiskCoverPer,
+           R.HoldAHC AS ApprovedNetHoldingValue,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS RiskCoverPerOnApprovedStock
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_RiskMonitoringSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskMonitoringSummary
+GO
+-- clsBusLogic.39.GetRiskMonitoringSummary (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_RiskMonitoringSummary
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.Category AS ClientType, R.BranchID, R.BranchName AS ZoneCode,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTmLedbal, R.NetFund AS CoverValBHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValBHCPer,
+           R.NetFund AS CoverValAHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
+           R.FNOSpan AS SMgn, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks,
+           R.RMName AS ContPerson, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS SBNetBalAmt,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
+           CAST(0 AS float) AS Ageing, CAST(0 AS float) AS ExpUnderlying,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ZoneRemarks, R.ChequeRecd AS RemarksAmt,
+           R.CurrSpan + R.CurrExp AS SpanExpCurr
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_RiskReportCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskReportCommodity
+GO
+-- clsBusLogic.39.GetRiskMonitoringCommodity (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_RiskReportCommodity
+    @LoginID varchar(50),
+    @ClientCode varchar(50),
+    @MyClients smallint,
+    @MyClients1 smallint,
+    @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
+           R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
+           R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTmLedbal, R.HoldValue AS RealTmtotStkBHC,
+           R.OptBuyPrem AS RealTmOptBuyPrem, R.OptSellPrem AS RealTmOptSellPrem, R.NetFund AS CoverValBHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValBHCPer,
+           R.HoldAHC AS RealTmTotStkAHC, R.NetFund AS CoverValAHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
+           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM, CAST(0 AS float) AS ExcessMgnUtilised,
+           R.FamilyCode
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_RiskReportComparison') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskReportComparison
+GO
+-- clsBusLogic.39.GetRiskMonitoringComparison (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_RiskReportComparison
+    @LoginID varchar(50),
+    @ClientCode varchar(50),
+    @MyClients smallint,
+    @MyClients1 smallint,
+    @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
+           R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
+           R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTmLedbal, R.HoldValue AS RealTmtotStkBHC,
+           R.OptBuyPrem AS RealTmOptBuyPrem, R.OptSellPrem AS RealTmOptSellPrem, R.NetFund AS CoverValBHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValBHCPer,
+           R.HoldAHC AS RealTmTotStkAHC, R.NetFund AS CoverValAHC,
+           CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
+           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM, R.LedgerBal AS PrevDayLedWOSpnMgn,
+           CAST(0 AS float) AS PrevDayCoverValBHC, CAST(0 AS float) AS DiffPrevCurrDayLed,
+           CAST(0 AS float) AS DiffPrevCurrDayCoverBHC, CAST(0 AS float) AS DebitAboveT90
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_Shi_SummaryReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Shi_SummaryReport
+GO
+-- clsBusLogic.25.GetGalroriaSummaryReportData (mdlReq_Galroria): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_Shi_SummaryReport
+    @SearchByBranch varchar(50),
+    @SearchByMTMPerc varchar(50),
+    @SearchByLogin varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.LedgerBal, R.CollValue AS Collateral, R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc,
+           R.NetFund AS NetBal, R.CashBuyValue AS BuyValue, R.CashSellValue AS Sellvalue,
+           R.CashSellValue - R.CashBuyValue AS NetCash, R.InitTotalMgn AS PrevTotalMgn, R.TotalMgn AS CurrTotalMgn,
+           R.MarginPerc AS TotalUtilization
+    FROM dbo.DashClientRisk R
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_SRE_CommodityMarginSummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryII
+GO
+-- clsBusLogic.36.GetSRECommodityMarginSummaryIIData (mdlReq_SRE): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryII
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedComm AS MCXDrCr, R.LedComm AS NCDEXDrCr,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalDrCr, R.ChequeRecd AS UncLear,
+           R.CollValue AS Collateral, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS OverallDrCr,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS SPANReq, CAST(0 AS float) AS ExpNoOfTimes,
+           R.TotalM2M AS M2M, R.M2MPerc, R.MCXSpan + R.MCXExp AS SREMCXMgn, R.NCDEXSpan + R.NCDEXExp AS SRENCDEXMgn,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS SecuredUnSecured
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_StressPoint') IS NOT NULL DROP PROCEDURE dbo.PROC_StressPoint
+GO
+-- clsBusLogic.13.GetStressPointReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_StressPoint
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit, R.FutM2M AS FutMTM,
+           R.OptSellPrem - R.OptBuyPrem AS OptBSPrem, R.OptionValue AS OptLiqVal, R.NetFund,
+           CAST(0 AS float) AS BullBearRat, CAST(0 AS float) AS BullBearQty, CAST(0 AS float) AS BullBearV,
+           CAST(0 AS float) AS BullBearVal, CAST(0 AS float) AS StressPt, R.FNOSpan AS SpanMgn
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_Ven_MarginShortfall') IS NOT NULL DROP PROCEDURE dbo.PROC_Ven_MarginShortfall
+GO
+-- clsBusLogic.24.GetVenMarginData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_Ven_MarginShortfall
+    @LoginID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.BranchID AS BranchCode, R.LedgerBal AS CashLedBal,
+           CAST(0 AS float) AS StockReceivable,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetCMBal, R.LedgerBal AS FNOLedBal,
+           R.CollAHC AS CollaterAHC, R.ChequeRecd AS PayReceived, R.DPAHC, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
+           R.OptionValue AS NetOptValue,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
+           R.FNOExp AS CurrExpMgn, R.FNOSpan AS CurrSpanMgn, R.NetFund AS MgnAvailable,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall, CAST(0 AS float) AS PenaltyAmt
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
