@@ -172,7 +172,12 @@ CREATE PROCEDURE dbo.PROC_ALM_CASHFNO
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.ChequeRecd AS Cheque,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS DayLedger, R.CollValue AS Collateral,
+           R.CashBuyValue AS NetBuy, R.CashSellValue AS NetSell, R.ShortSell,
+           R.CashSellValue - R.CashBuyValue AS NetBuySell, R.OptSellPrem - R.OptBuyPrem AS OptionDrCr,
+           R.FNOSpan AS TotalSpan, R.TotalMgn AS TotalExposure, R.TotalMgn, R.CashM2M, R.FNOM2M, R.TotalM2M, R.M2MPerc,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS Shortage
     FROM dbo.DashClientRisk R
     ORDER BY R.ClientCode
 END
@@ -184,7 +189,10 @@ CREATE PROCEDURE dbo.PROC_ALM_Consolidate
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.ClientCode, R.BranchID, R.LedgerBal AS BODLedger,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedger, R.CashM2M, R.FNOM2M,
+           R.CurrM2M, R.CollValue AS Collateral, R.OptSellPrem - R.OptBuyPrem AS OptionDrCr, R.M2MPerc, R.ZCat,
+           R.OptionValue, CASE WHEN R.OptionValue = 0 THEN 0 ELSE R.OptM2M * 100 / ABS(R.OptionValue) END AS OptM2MPerC
     FROM dbo.DashClientRisk R
     ORDER BY R.ClientCode
 END
@@ -218,7 +226,12 @@ CREATE PROCEDURE dbo.PROC_ALM_FNOShortage
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.ClientCode, R.BranchID, R.Category AS CustType, R.LedgerBal AS BODLedger,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedger, R.CashM2M, R.FNOM2M,
+           R.CollValue AS Collateral, R.OptSellPrem - R.OptBuyPrem AS OptionDrCr, R.FNOSpan AS TotalSPAN,
+           R.TotalMgn AS TotalExposure, R.TotalMgn, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortageS,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortageSE, R.ChequeRecd AS ChequesRecd,
+           R.MarginPerc, R.RMName
     FROM dbo.DashClientRisk R
     ORDER BY R.ClientCode
 END
@@ -705,6 +718,32 @@ BEGIN
     ORDER BY R.ClientCode
 END
 GO
+IF OBJECT_ID('dbo.PROC_ElmeVex_MarginData') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_MarginData
+GO
+-- clsBusLogic.26.ElmeVexMarginData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.PROC_ElmeVex_MarginData
+    @LoginId varchar(50),
+    @FilterOption varchar(50),
+    @FilterType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ClientName, R.FamilyCode, R.FamilyCode AS FamilyName, R.BranchID AS MainBranchCode,
+           R.BranchID AS BranchCode, R.SubBrokerCode AS Introducer, R.Category AS Cat, R.RMName AS Handle,
+           R.FamilyCode AS GroupID, CAST(0 AS float) AS TtoT, R.LedgerBal AS CurrentBalance, R.FNOSpan AS SpanMargin,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NetDr, CAST(0 AS float) AS T4, CAST(0 AS float) AS T5,
+           CAST(0 AS float) AS T7, CAST(0 AS float) AS T15, CAST(0 AS float) AS T30, R.DPValue AS ActHold,
+           R.BenValue AS POAHold, R.HoldValue AS TotalStock,
+           CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE R.HoldValue * 100 / -R.LedgerBal END AS PercentStock,
+           R.ZCat AS TZStockValue, R.ZCat AS XtoZStock,
+           CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE R.HoldValue * 100 / -R.LedgerBal END AS XtoZPerStock,
+           R.CashBuyValue AS BuyAmt, R.CashSellValue AS SellAmt, R.ShortSell, R.ZCat, R.HoldAHC AS TotalStockAHC,
+           CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE R.HoldValue * 100 / -R.LedgerBal END AS PercentStockAHC
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
 IF OBJECT_ID('dbo.PROC_EnrichM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EnrichM2MReport
 GO
 -- clsBusLogic.13.GetEnrichM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk.
@@ -769,28 +808,13 @@ CREATE PROCEDURE dbo.Proc_evnobex_CashReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedgerBal AS Ledger, R.CollValue,
-           CAST(0 AS float) AS Expenses, R.TotalMgn AS Exposure,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NPA, CAST(0 AS float) AS FinalCollReq,
-           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedgerBal, R.FNOM2M AS FNOBooked,
-           R.FNOM2M, R.FNOM2M AS FNOM2MBkdPL, R.TotalMgn - R.InitTotalMgn AS IncrDecMargin, R.OptM2M AS OptionM2M,
-           R.FNOExp AS PExposure, R.OptSellPrem - R.OptBuyPrem AS PremiumDrCr, R.FNOInitSpan AS PSpan,
-           R.InitTotalMgn AS PTotalReq, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ReqCash,
-           R.CollValue AS ReqColl, R.FNOSpan AS Span, R.TotalMgn AS totalReq, R.Category, R.LedgerBal AS LedBal,
-           R.HoldValue AS Holding, R.FNOExp AS TodayExposure,
+    SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal,
+           R.HoldValue AS Holding, CAST(0 AS float) AS Expenses, R.FNOExp AS TodayExposure,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal,
            R.TotalMgn - R.InitTotalMgn AS IncrementalMargin,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ProjectedRisk,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ActualRisk, R.InitTotalMgn AS PMargin,
-           R.TotalMgn AS TotalMargin, R.BranchID AS BranchCode, R.FamilyCode AS GroupCode, R.RMCode, R.FamilyCode,
-           R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, R.LedgerBal AS TotalLedBal, R.HoldValue AS CashHolding,
-           R.CollValue AS Collateral, R.HoldValue AS TotalHolding, R.TotalMgn AS CurrCashExposure,
-           R.TotalMgn AS TotalCurrExposure, R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExposureMgn, R.TotalMgn,
-           R.HoldValue AS CollectionValue, R.ChequeRecd AS UnclearChq, CAST(0 AS float) AS BODRMSLmt,
-           R.DPValue AS DPHolding, R.NetFund AS AvailableMgn, R.CashSellValue AS DeliverySellVal, R.CashM2M AS CashMTM,
-           R.CashSellValue - R.CashBuyValue AS Adjst, R.LedgerBal AS NBFCLedger, R.CollAHC AS NBFCCollateral,
-           CAST(0 AS float) AS DebitGreater5Days, R.HoldAHC AS TotalHoldingAHC, R.LedgerBal AS MTFLedger,
-           R.HoldValue AS MTFHolding, R.HoldAHC AS MTFHoldingAHC
+           R.TotalMgn AS TotalMargin, R.Category
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
       AND (@TradedToday <> 1 OR R.TurnOver > 0)
@@ -808,7 +832,19 @@ CREATE PROCEDURE dbo.Proc_evnobex_CombinedReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.BranchName, R.BranchID AS BranchCode, R.FamilyCode AS GroupCode, R.RMCode, R.FamilyCode, R.ClientCode,
+           R.ClientName, R.Category, R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, R.LedgerBal AS TotalLedBal,
+           R.HoldValue AS CashHolding, R.CollValue AS Collateral, R.HoldValue AS TotalHolding,
+           R.TotalMgn AS CurrCashExposure, R.FNOM2M, R.TotalMgn AS TotalCurrExposure, R.FNOSpan AS CurrSpanMgn,
+           R.FNOExp AS CurrExposureMgn, R.TotalMgn, R.OptSellPrem - R.OptBuyPrem AS PremiumDrCr, R.OptM2M AS OptionM2M,
+           CAST(0 AS float) AS Expenses, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ActualRisk,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ProjectedRisk, R.HoldValue AS CollectionValue,
+           R.ChequeRecd AS UnclearChq, CAST(0 AS float) AS BODRMSLmt, R.DPValue AS DPHolding,
+           R.TotalMgn - R.InitTotalMgn AS IncrDecMargin, R.NetFund AS AvailableMgn, R.CashSellValue AS DeliverySellVal,
+           R.CashM2M AS CashMTM, R.CashSellValue - R.CashBuyValue AS Adjst, R.LedgerBal AS NBFCLedger,
+           R.CollAHC AS NBFCCollateral, CAST(0 AS float) AS DebitGreater5Days, R.HoldAHC AS TotalHoldingAHC,
+           R.LedgerBal AS MTFLedger, R.HoldValue AS MTFHolding, R.HoldAHC AS MTFHoldingAHC
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
       AND (@TradedToday <> 1 OR R.TurnOver > 0)
@@ -826,7 +862,14 @@ CREATE PROCEDURE dbo.Proc_evnobex_FnoReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedgerBal AS Ledger, R.CollValue,
+           CAST(0 AS float) AS Expenses, R.TotalMgn AS Exposure,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NPA, CAST(0 AS float) AS FinalCollReq,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedgerBal, R.FNOM2M AS FNOBooked,
+           R.FNOM2M, R.FNOM2M AS FNOM2MBkdPL, R.TotalMgn - R.InitTotalMgn AS IncrDecMargin, R.OptM2M AS OptionM2M,
+           R.FNOExp AS PExposure, R.OptSellPrem - R.OptBuyPrem AS PremiumDrCr, R.FNOInitSpan AS PSpan,
+           R.InitTotalMgn AS PTotalReq, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ReqCash,
+           R.CollValue AS ReqColl, R.FNOSpan AS Span, R.TotalMgn AS totalReq, R.Category
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
       AND (@TradedToday <> 1 OR R.TurnOver > 0)
@@ -875,6 +918,24 @@ BEGIN
     ORDER BY R.ClientCode
 END
 GO
+IF OBJECT_ID('dbo.Proc_FinancialObligation') IS NOT NULL DROP PROCEDURE dbo.Proc_FinancialObligation
+GO
+-- clsBusLogic.23.GetFinancialObligation (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_FinancialObligation
+    @LoginId varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.LedgerBal AS AccBalTDay, R.LedgerBal AS AccBalT1Day,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS TDayTrxObli,
+           R.CashSellValue - R.CashBuyValue AS TDayCashTrxObli, R.FNOM2M AS TDayFNOTrxObli, R.ShortSell AS ShortSalesLTP,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
+           R.ChequeRecd AS FundBlockReceipt, CAST(0 AS float) AS BOMPush, CAST(0 AS float) AS BOMPull
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    ORDER BY R.ClientCode
+END
+GO
 IF OBJECT_ID('dbo.Proc_GalvetroReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroReport
 GO
 -- clsBusLogic.23.GetGalvetroReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
@@ -892,7 +953,7 @@ BEGIN
            R.NCDEXSpan + R.NCDEXExp AS CurrNCDEXMargin, R.MCXSpan + R.MCXExp AS CurrMCXMargin, R.LedgerBal AS Ledger,
            R.TotalM2M AS NetLedgerMTM, R.HoldValue AS SecurityB, CAST(0 AS float) AS OtherMgn,
            CAST(0 AS float) AS MutualFund, R.HoldValue AS PledgeStock, R.HoldAHC AS NLV, R.MarginPerc,
-           R.ChequeRecd AS UnclearCheques, R.TotalM2M AS CurrMTM, R.AddMgn AS AddMgnCPRS, R.FNOExp AS AddExp,
+           R.ChequeRecd AS UnclearCheques, R.CurrM2M AS CurrMTM, R.AddMgn AS AddMgnCPRS, R.FNOExp AS AddExp,
            R.TotalMgn AS RevisedMgn, CAST(0 AS float) AS RevisedExp, R.MarginPerc AS RevisedMgnPerc,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, CAST(0 AS float) AS K2xLimit,
@@ -1120,6 +1181,23 @@ BEGIN
     ORDER BY R.ClientCode
 END
 GO
+IF OBJECT_ID('dbo.Proc_JobDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_JobDetails
+GO
+-- clsbuslogic.40.GetJobbersDetails (mdlReq_Synergy): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_JobDetails
+    @Loginid varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.BranchID AS BranchCode, R.FamilyCode, R.ClientCode AS JobberCode, R.ClientName AS JobberName,
+           R.FNOSpan AS SpanMgn, R.FNOExp AS ExpMgn, R.TendMgn AS TenderMgn, R.AddMgn, R.SpecialMgn, R.TotalMgn,
+           R.CollValue AS CashCollateral, R.MarginPerc, R.TotalM2M AS TotalMTM, R.LedgerBal AS LedBal,
+           R.M2MPerc AS MTMPerc, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS AlertLevel
+    FROM dbo.DashClientRisk R
+    WHERE (@Loginid = '' OR R.BranchID = @Loginid OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid))
+    ORDER BY R.ClientCode
+END
+GO
 IF OBJECT_ID('dbo.PROC_KYN_FNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_KYN_FNOM2MSummary
 GO
 -- clsBusLogic.25.GetFNOM2MSummaryNewData;clsBusLogic.25.GetKNAFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
@@ -1208,7 +1286,18 @@ CREATE PROCEDURE dbo.Proc_MarginShortfallNew
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.ClientCode, R.FNOSpan AS SpanMgn, R.OptBuyPrem, R.FNOSpan AS TotalSpanMgn, R.FNOExp AS ExposureMgn,
+           R.FNOSpan AS SPANRecd, GETDATE() AS Datadt, R.FNOSpan AS TotalSPAN,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallBroker,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallExch, R.DPValue AS DPBHC,
+           R.DPValue AS DPBroker, R.DPValue AS DPExch, R.CollValue AS COLLBHC, R.CollValue AS CollBroker,
+           R.CollValue AS COLLExch, CAST(0 AS float) AS TotalExch, CAST(0 AS float) AS TotalBroker,
+           R.ChequeRecd AS ChequeRecev, R.POA, R.BranchID AS BranchCode, R.ClientName, CAST(0 AS float) AS PenaltyAmt,
+           R.TotalM2M AS MTM, R.MarginPerc AS MgnShortfallPer, R.CurrSpan AS CurrencySpan,
+           R.OptSellPrem - R.OptBuyPrem AS Premium, R.LedgerBal AS T1Ledger, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
+           R.CurrSpan AS CurrenySpan, R.LedgerBal AS LedBalCurrency, R.CurrM2M AS CurrencyMTM,
+           R.OptSellPrem - R.OptBuyPrem AS NetPremium, CAST(0 AS float) AS EPIStock,
+           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue AS OPTLIQUIDVALUE
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -1248,7 +1337,11 @@ CREATE PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, R.BranchID, R.LedgerBal, R.TotalM2M, R.TotalMgn, R.NetFund
+    SELECT R.ClientCode, R.BranchID, R.ClientName, R.HoldValue AS BODLiqValue, R.HoldValue AS LTPLiqValue,
+           CAST(0 AS float) AS ChangeInLiqVal, R.MarginPerc AS LiqValPerc, R.HoldValue AS LTPLiqValxtrem,
+           R.FNOSpan AS SpanMgn, R.FNOExp AS ExpMgn, R.LedgerBal AS LedBal, R.TotalMgn,
+           R.CashSellValue - R.CashBuyValue AS NetDelv, R.OptSellPrem - R.OptBuyPrem AS OPTBSPrem,
+           R.BODOptionValue AS OPTBODVal, R.ChequeRecd AS FundRecd
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
@@ -1513,6 +1606,27 @@ BEGIN
            CAST(0 AS float) AS BullBearVal, CAST(0 AS float) AS StressPt, R.FNOSpan AS SpanMgn
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    ORDER BY R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_SurveillanceData') IS NOT NULL DROP PROCEDURE dbo.Proc_SurveillanceData
+GO
+-- clsBusLogic.23.GetSurveillanceData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+CREATE PROCEDURE dbo.Proc_SurveillanceData
+    @FromDate int,
+    @ToDate int,
+    @LoginId varchar(50),
+    @Show int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, GETDATE() AS Date, R.CashM2M AS CashMTM, R.FNOM2M AS FNOMTM, R.CurrM2M AS CurrMTM,
+           R.TotalM2M AS TotMTM, R.CashBuyValue + R.CashSellValue AS CashVol, R.FNOBuyValue + R.FNOSellValue AS FNOVol,
+           R.CurrTO AS CurrVol, R.TurnOver AS TotVol, R.BranchName AS ZoneCode, R.BranchID AS BranchCode, R.ClientName,
+           R.Category AS ClientType, R.CashM2M AS CashBkdPL, R.FNOM2M AS FNOBkdPL, R.CurrM2M AS CURRBkdPL
+    FROM dbo.DashClientRisk R
+    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+      AND (@Show <> 1 OR R.TurnOver > 0)
     ORDER BY R.ClientCode
 END
 GO
