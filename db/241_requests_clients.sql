@@ -1280,27 +1280,13 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MarginShortfallNew') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginShortfallNew
 GO
--- clsBusLogic.24.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.24.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): the same report as PROC_MarginShortFall.
 CREATE PROCEDURE dbo.Proc_MarginShortfallNew
     @LoginID varchar(50)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.FNOSpan AS SpanMgn, R.OptBuyPrem, R.FNOSpan AS TotalSpanMgn, R.FNOExp AS ExposureMgn,
-           R.FNOSpan AS SPANRecd, GETDATE() AS Datadt, R.FNOSpan AS TotalSPAN,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallBroker,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallExch, R.DPValue AS DPBHC,
-           R.DPValue AS DPBroker, R.DPValue AS DPExch, R.CollValue AS COLLBHC, R.CollValue AS CollBroker,
-           R.CollValue AS COLLExch, CAST(0 AS float) AS TotalExch, CAST(0 AS float) AS TotalBroker,
-           R.ChequeRecd AS ChequeRecev, R.POA, R.BranchID AS BranchCode, R.ClientName, CAST(0 AS float) AS PenaltyAmt,
-           R.TotalM2M AS MTM, R.MarginPerc AS MgnShortfallPer, R.CurrSpan AS CurrencySpan,
-           R.OptSellPrem - R.OptBuyPrem AS Premium, R.LedgerBal AS T1Ledger, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
-           R.CurrSpan AS CurrenySpan, R.LedgerBal AS LedBalCurrency, R.CurrM2M AS CurrencyMTM,
-           R.OptSellPrem - R.OptBuyPrem AS NetPremium, CAST(0 AS float) AS EPIStock,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue AS OPTLIQUIDVALUE
-    FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
-    ORDER BY R.ClientCode
+    EXEC dbo.PROC_MarginShortFall @LoginID
 END
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_M2MSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
@@ -1433,25 +1419,13 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2MNew1') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew1
 GO
--- clsBusLogic.13.GetRaldavelOptionFNOM2MNew1Data (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.13.GetRaldavelOptionFNOM2MNew1Data (mdlReq_Raldavel): the same report as PROC_RaldavelOptionFNOM2MNew.
 CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew1
     @loginID varchar(50)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.BranchID, R.BranchName, R.RMName, R.LedgerBal AS LedBal, R.HoldValue AS StockValue,
-           R.NetFund AS NetWorth, R.FNOM2M, R.OptM2M AS FNOOptM2M, R.FNOSpan AS FNOSpanMgn, R.FNOExp AS FNOExpMgn,
-           R.TotalMgn, R.TotalMgn - R.InitTotalMgn AS IncDecMgn, R.OptBuyPrem AS PremiumDr, R.OptSellPrem AS PremiumCr,
-           R.CurrM2M AS FXM2M, R.OptM2M AS ForexOptM2M, R.OptBuyPrem AS ForexPremDr, R.OptSellPrem AS ForexPremCr,
-           R.FNOSpan AS CurrSpanMgn, R.FNOExp AS CurrExpMgn, R.CurrSpan + R.CurrExp AS ForexTotMgn, R.MCXM2M, R.NCDEXM2M,
-           R.MCXM2M AS MCXOptMTM, R.NCDEXM2M AS NCDEXOptMTM, R.OptBuyPrem AS MCXOptBuyPremium,
-           R.OptSellPrem AS MCXOptSellPremium, R.OptBuyPrem AS NCDEXOptBuyPremium, R.OptSellPrem AS NCDEXOptSellPremium,
-           R.MCXSpan AS SpanMgnMCX, R.MCXExp AS ExposureMgnMCX, R.MCXSpan + R.MCXExp AS TotmgnMCX,
-           R.NCDEXSpan AS SpanmgnNCDEX, R.NCDEXExp AS ExposuremgnNCDEX, R.NCDEXSpan + R.NCDEXExp AS TotmgnNCDEX,
-           R.TendMgn, R.AddMgn, R.SpecialMgn, R.FNOExp AS AddExpMgn
-    FROM dbo.DashClientRisk R
-    WHERE (@loginID = '' OR R.BranchID = @loginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @loginID))
-    ORDER BY R.ClientCode
+    EXEC dbo.PROC_RaldavelOptionFNOM2MNew @loginID
 END
 GO
 IF OBJECT_ID('dbo.Proc_RealTimeRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_RealTimeRiskReport
