@@ -38,7 +38,9 @@ CREATE TABLE dbo.Details (
     ReloadAllTrades char(1) NULL,
     ReloadAutoSpan char(1) NULL,
     withthreading char(1) NULL,
-    SegAllowed int NOT NULL DEFAULT 0
+    SegAllowed int NOT NULL DEFAULT 0,
+    BaseCapital money NULL,
+    PublicIP varchar(50) NULL, IP varchar(50) NULL, TradePlusIP varchar(50) NULL, TradePlusDBName varchar(100) NULL
 )
 GO
 INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed)
