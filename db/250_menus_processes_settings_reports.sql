@@ -333,3 +333,517 @@ BEGIN
         SELECT ClientAbove, MinimumStockValue FROM dbo.PledgeSetting WITH (NOLOCK)
 END
 GO
+
+-- =====================================================================================================================
+-- Back-office data the day processes read (each filled by its file import through FileImport, frmFileImport/frmBODProcess)
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.Ledger') IS NOT NULL DROP TABLE dbo.Ledger
+GO
+-- The back-office ledger: one row per voucher; DrCr D debit, C credit; Segment EQUITY or COMMODITY, Exchange NSE/BSE/MCX/...
+CREATE TABLE dbo.Ledger (
+    ClientCode varchar(20) NOT NULL,
+    Exchange varchar(10) NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    VoucherDate datetime NULL,
+    Amount float NOT NULL,
+    DrCr char(1) NOT NULL,
+    Narration varchar(200) NULL
+)
+GO
+IF OBJECT_ID('dbo.DERLedBal') IS NOT NULL DROP TABLE dbo.DERLedBal
+GO
+-- Day end RMS: each client's ledger balance (credit positive), from Ledger (Proc_UpdateLedBal; frmProcess AMR reads it).
+CREATE TABLE dbo.DERLedBal (
+    ClientCode varchar(20) NOT NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    LedBal float NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.EquityZeroLedBal') IS NOT NULL DROP TABLE dbo.EquityZeroLedBal
+GO
+-- MDIRiskPert EquityZeroLedBalProcess / CommodityZeroLedBalProcess: the clients whose ledger nets to zero on an exchange.
+CREATE TABLE dbo.EquityZeroLedBal (
+    ClientCode varchar(20) NULL,
+    Exch varchar(10) NULL
+)
+GO
+IF OBJECT_ID('dbo.CommodityZeroLedBal') IS NOT NULL DROP TABLE dbo.CommodityZeroLedBal
+GO
+CREATE TABLE dbo.CommodityZeroLedBal (
+    ClientCode varchar(20) NULL,
+    Exch varchar(10) NULL
+)
+GO
+IF OBJECT_ID('dbo.HoldingData') IS NOT NULL DROP TABLE dbo.HoldingData
+GO
+-- The depository holding file: ScripCode is the back-office scrip code (BSE code or NSE symbol), HoldingType BEN
+-- (beneficiary) or DPF (pool/margin), UploadedOn the time of the upload.
+CREATE TABLE dbo.HoldingData (
+    ClientCode varchar(20) NOT NULL,
+    ScripCode varchar(20) NOT NULL,
+    ISIN varchar(20) NULL,
+    Qty int NOT NULL,
+    HoldingType varchar(5) NOT NULL DEFAULT 'BEN',
+    UploadedOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.Stock') IS NOT NULL DROP TABLE dbo.Stock
+GO
+-- Each client's stock per scrip (frmProcess's file SQL: CCode, SCode, Ben, DPF, DPF1): Ben beneficiary quantity, DPF the
+-- pool quantity, DPF1 the pool quantity free of debit (DPF for clients without debit).
+CREATE TABLE dbo.Stock (
+    CCode varchar(20) NOT NULL,
+    SCode varchar(20) NOT NULL,
+    Ben int NOT NULL DEFAULT 0,
+    DPF int NOT NULL DEFAULT 0,
+    DPF1 int NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ScripNseBseMapping') IS NOT NULL DROP TABLE dbo.ScripNseBseMapping
+GO
+-- The NSE symbol and BSE code of each ISIN (Proc_MapNseBse); LDCode is the back-office code (the BSE code).
+CREATE TABLE dbo.ScripNseBseMapping (
+    LDCode varchar(20) NOT NULL,
+    ScripCode varchar(20) NULL,
+    NSESymbol varchar(50) NULL,
+    ISIN varchar(20) NULL
+)
+GO
+IF OBJECT_ID('dbo.ScripNseBseMappingBak') IS NOT NULL DROP TABLE dbo.ScripNseBseMappingBak
+GO
+CREATE TABLE dbo.ScripNseBseMappingBak (
+    LDCode varchar(20) NOT NULL,
+    ScripCode varchar(20) NULL,
+    NSESymbol varchar(50) NULL,
+    ISIN varchar(20) NULL
+)
+GO
+IF OBJECT_ID('dbo.ChequeUpload') IS NOT NULL DROP TABLE dbo.ChequeUpload
+GO
+-- The cheque file of the day (Daily Import): PROC_ChequeUpload credits each unposted cheque to the ledger.
+CREATE TABLE dbo.ChequeUpload (
+    ClientCode varchar(20) NOT NULL,
+    ChequeNo varchar(20) NULL,
+    Amount float NOT NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    Posted bit NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.PledgeAllocation') IS NOT NULL DROP TABLE dbo.PledgeAllocation
+GO
+-- frmPledgeSettings: the debit of each client covered by the pledge of its stock (Source PLEDGE or MTF), per company.
+CREATE TABLE dbo.PledgeAllocation (
+    ClientCode varchar(20) NOT NULL,
+    CompanyName varchar(100) NULL,
+    Source varchar(10) NOT NULL,
+    Amount float NOT NULL,
+    AllocatedOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.DataExportDetails') IS NOT NULL DROP TABLE dbo.DataExportDetails
+GO
+-- File > Export Data (frmExportReport): each export, the procedure that gives its rows (PostSP = DisplayProcName), the
+-- last file written, and the logins that may run it ('|'-separated, ALL for everyone).
+CREATE TABLE dbo.DataExportDetails (
+    ReportName varchar(100) NOT NULL,
+    DisplayProcName varchar(100) NOT NULL,
+    PostSP varchar(100) NOT NULL,
+    FileName varchar(300) NULL,
+    LoginIDs varchar(500) NOT NULL DEFAULT 'ALL'
+)
+GO
+INSERT INTO dbo.DataExportDetails (ReportName, DisplayProcName, PostSP, FileName) VALUES ('Corporate Actions', 'PROC_Getlistofcrpact', 'PROC_Getlistofcrpact', 'Output Files\CorporateActions.csv')
+GO
+IF OBJECT_ID('dbo.SettlementFileSetting') IS NOT NULL DROP TABLE dbo.SettlementFileSetting
+GO
+-- Where the NSE F&O settlement price file is downloaded from (proc_getsettlement); a setting, on this machine here.
+CREATE TABLE dbo.SettlementFileSetting (
+    webadd varchar(500) NOT NULL
+)
+GO
+INSERT INTO dbo.SettlementFileSetting (webadd) VALUES ('http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv')
+GO
+IF OBJECT_ID('dbo.TickData') IS NOT NULL DROP TABLE dbo.TickData
+GO
+-- The ticks of a scrip (mdlreq_Utils HandleTickDataRequest): TickDt the tick's date and time, LastTime seconds of the day.
+CREATE TABLE dbo.TickData (
+    ScripCode int NOT NULL,
+    TickDt datetime NOT NULL,
+    LastRate float NOT NULL,
+    LastQty int NOT NULL DEFAULT 0,
+    LastTime int NOT NULL DEFAULT 0,
+    TotalQty int NOT NULL DEFAULT 0,
+    ATP float NOT NULL DEFAULT 0,
+    High float NOT NULL DEFAULT 0,
+    Low float NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.FundUtilization') IS NOT NULL DROP TABLE dbo.FundUtilization
+GO
+-- mdlreq_Utils: the fund amount a client program's user records for a client and segment.
+CREATE TABLE dbo.FundUtilization (
+    ClientCode varchar(20) NOT NULL,
+    Segment varchar(10) NOT NULL,
+    Amount varchar(100) NULL,
+    LoginID varchar(20) NULL,
+    UpdatedOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.ClientStock') IS NOT NULL DROP TABLE dbo.ClientStock
+GO
+-- mdlreq_Utils StockUpdateRequest: the BOD quantity and rate a user sets for a client's scrip.
+CREATE TABLE dbo.ClientStock (
+    ClientCode varchar(20) NOT NULL,
+    ScripName varchar(50) NOT NULL,
+    Type varchar(2) NULL,
+    BODQty bigint NOT NULL DEFAULT 0,
+    Rate money NOT NULL DEFAULT 0,
+    LoginID varchar(20) NULL,
+    UpdatedOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+
+-- =====================================================================================================================
+-- Ledger, stock, holding, mapping, cheques, pledge
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.Proc_UpdateLedBal') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateLedBal
+GO
+-- frmProcess (Day End Margin Process, Process Validation): each client's ledger balance from Ledger.
+CREATE PROCEDURE dbo.Proc_UpdateLedBal
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.DERLedBal
+    INSERT INTO dbo.DERLedBal (ClientCode, Segment, LedBal)
+    SELECT ClientCode, Segment, SUM(CASE WHEN DrCr = 'D' THEN -Amount ELSE Amount END)
+    FROM dbo.Ledger GROUP BY ClientCode, Segment
+END
+GO
+IF OBJECT_ID('dbo.Proc_UpdateStock') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateStock
+GO
+-- frmProcess (Day End Margin Process, Process Validation): each client's stock from the holding file; DPF1 is the pool
+-- stock of the clients without an equity debit.
+CREATE PROCEDURE dbo.Proc_UpdateStock
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.Stock
+    INSERT INTO dbo.Stock (CCode, SCode, Ben, DPF, DPF1)
+    SELECT H.ClientCode, H.ScripCode, SUM(CASE WHEN H.HoldingType = 'BEN' THEN H.Qty ELSE 0 END),
+        SUM(CASE WHEN H.HoldingType = 'DPF' THEN H.Qty ELSE 0 END),
+        CASE WHEN ISNULL((SELECT SUM(L.LedBal) FROM dbo.DERLedBal L WHERE L.ClientCode = H.ClientCode AND L.Segment = 'EQUITY'), 0) < 0 THEN 0
+            ELSE SUM(CASE WHEN H.HoldingType = 'DPF' THEN H.Qty ELSE 0 END) END
+    FROM dbo.HoldingData H GROUP BY H.ClientCode, H.ScripCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_HoldingDataImport') IS NOT NULL DROP PROCEDURE dbo.PROC_HoldingDataImport
+GO
+-- MDIRiskPert GetHoldingDataImport (File > Holding Import): the uploaded holding file becomes the clients' stock; one row,
+-- ERROR, tells the result.
+CREATE PROCEDURE dbo.PROC_HoldingDataImport
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.Proc_UpdateStock
+    SELECT 'Holding Data Imported: ' + CONVERT(varchar(10), COUNT(*)) + ' stock rows of ' + CONVERT(varchar(10), COUNT(DISTINCT CCode)) + ' clients' AS ERROR
+    FROM dbo.Stock
+END
+GO
+IF OBJECT_ID('dbo.PROC_HoldingDataImportNew') IS NOT NULL DROP PROCEDURE dbo.PROC_HoldingDataImportNew
+GO
+-- MDIRiskPert GetHoldingDataImportNew (File > Online Process): the same, with the ledger balances first.
+CREATE PROCEDURE dbo.PROC_HoldingDataImportNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.Proc_UpdateLedBal
+    EXEC dbo.PROC_HoldingDataImport
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetBackOfficeLedData') IS NOT NULL DROP PROCEDURE dbo.Proc_GetBackOfficeLedData
+GO
+-- MDIRiskPert Equity/CommodityZeroLedBalProcess: the segment's ledger entries in client and exchange order.
+CREATE PROCEDURE dbo.Proc_GetBackOfficeLedData
+    @Segment varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Exchange, Amount, DrCr FROM dbo.Ledger WITH (NOLOCK)
+    WHERE Segment = @Segment ORDER BY ClientCode, Exchange, VoucherDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_ChequeUpload') IS NOT NULL DROP PROCEDURE dbo.PROC_ChequeUpload
+GO
+-- MDIRiskPert mnuChequeUpload_Click (File > Cheque Upload): credits the unposted cheques to the clients' ledger.
+CREATE PROCEDURE dbo.PROC_ChequeUpload
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO dbo.Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr, Narration)
+    SELECT ClientCode, '', Segment, GETDATE(), Amount, 'C', 'Cheque ' + ISNULL(ChequeNo, '') FROM dbo.ChequeUpload WHERE Posted = 0
+    UPDATE dbo.ChequeUpload SET Posted = 1 WHERE Posted = 0
+    EXEC dbo.Proc_UpdateLedBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_Ready4Mapping') IS NOT NULL DROP PROCEDURE dbo.Proc_Ready4Mapping
+GO
+-- MDIRiskPert Allowed2Map (Masters > NSE BSE Mapping): 1 when today's scrip master, and today's holding file, are uploaded.
+CREATE PROCEDURE dbo.Proc_Ready4Mapping
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CASE WHEN EXISTS (SELECT 1 FROM dbo.ScripMaster WHERE Exch IN ('N', 'B') AND ExchType = 'C'
+            AND DATEDIFF(day, dbo.ntod(RecordUpdatedOn), GETDATE()) = 0) THEN 1 ELSE 0 END AS ScripMasterUploaded,
+        CASE WHEN EXISTS (SELECT 1 FROM dbo.HoldingData WHERE DATEDIFF(day, UploadedOn, GETDATE()) = 0) THEN 1 ELSE 0 END AS HoldingUploaded
+END
+GO
+IF OBJECT_ID('dbo.Proc_MapNseBse') IS NOT NULL DROP PROCEDURE dbo.Proc_MapNseBse
+GO
+-- MDIRiskPert ExecuteNseBseMapping: maps each ISIN's BSE code to its NSE symbol from the cash scrip masters, keeping the
+-- previous mapping for Proc_Revert_MapNseBse; RetMsg tells the result.
+CREATE PROCEDURE dbo.Proc_MapNseBse
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ScripNseBseMappingBak
+    INSERT INTO dbo.ScripNseBseMappingBak (LDCode, ScripCode, NSESymbol, ISIN) SELECT LDCode, ScripCode, NSESymbol, ISIN FROM dbo.ScripNseBseMapping
+    DELETE FROM dbo.ScripNseBseMapping
+    INSERT INTO dbo.ScripNseBseMapping (LDCode, ScripCode, NSESymbol, ISIN)
+    SELECT CONVERT(varchar(20), B.ScripCode), CONVERT(varchar(20), B.ScripCode), N.Name, B.ISIN
+    FROM dbo.ScripMaster B INNER JOIN dbo.ScripMaster N ON N.ISIN = B.ISIN AND N.Exch = 'N' AND N.ExchType = 'C'
+    WHERE B.Exch = 'B' AND B.ExchType = 'C' AND ISNULL(B.ISIN, '') <> ''
+    SELECT 'Scrip(ISIN) Mapping done for ' + CONVERT(varchar(10), COUNT(*)) + ' scrips' AS RetMsg FROM dbo.ScripNseBseMapping
+END
+GO
+IF OBJECT_ID('dbo.Proc_Revert_MapNseBse') IS NOT NULL DROP PROCEDURE dbo.Proc_Revert_MapNseBse
+GO
+-- MDIRiskPert ExecuteNseBseMapping, when the mapping failed: puts the previous mapping back.
+CREATE PROCEDURE dbo.Proc_Revert_MapNseBse
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ScripNseBseMapping
+    INSERT INTO dbo.ScripNseBseMapping (LDCode, ScripCode, NSESymbol, ISIN) SELECT LDCode, ScripCode, NSESymbol, ISIN FROM dbo.ScripNseBseMappingBak
+END
+GO
+IF OBJECT_ID('dbo.Proc_PledgePROCESS0') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgePROCESS0
+GO
+-- frmPledgeSettings.btnProc1_Click (the 1st allocation): covers each equity debit above the setting's ClientAbove with the
+-- value of the client's stock (pool stock, beneficiary stock too with @UnPledged 1), at the scrip master's last rate,
+-- taken from the first company by priority; logs the run. The SHI installations pass only @Filter/@Filter1.
+CREATE PROCEDURE dbo.Proc_PledgePROCESS0
+    @Filter smallint = 0,
+    @Filter1 smallint = 0,
+    @Dt int = 0,
+    @UnPledged int = 0,
+    @Pledged int = 0,
+    @CompLimit int = 0,
+    @Source int = 0,
+    @PortfolioLimit int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.PledgeAllocation WHERE Source = 'PLEDGE'
+    INSERT INTO dbo.PledgeAllocation (ClientCode, CompanyName, Source, Amount)
+    SELECT L.ClientCode, (SELECT TOP 1 CompanyName FROM dbo.PledgeCompany ORDER BY Priority), 'PLEDGE',
+        CASE WHEN -L.LedBal < V.StockValue THEN -L.LedBal ELSE V.StockValue END
+    FROM dbo.DERLedBal L
+    INNER JOIN (SELECT S.CCode, SUM((S.DPF + CASE WHEN @UnPledged = 1 THEN S.Ben ELSE 0 END) * ISNULL(M.LastRate, 0)) AS StockValue
+                FROM dbo.Stock S LEFT JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
+                LEFT JOIN dbo.ScripMaster M ON M.Exch = 'N' AND M.ExchType = 'C' AND M.Name = ISNULL(P.NSESymbol, S.SCode)
+                GROUP BY S.CCode) V ON V.CCode = L.ClientCode
+    WHERE L.Segment = 'EQUITY' AND -L.LedBal > CONVERT(float, (SELECT TOP 1 ClientAbove FROM dbo.PledgeSetting))
+        AND V.StockValue >= CONVERT(float, (SELECT TOP 1 MinimumStockValue FROM dbo.PledgeSetting)) AND V.StockValue > 0
+    INSERT INTO dbo.XtremLog (LogName, Remarks) VALUES ('PledgeProcess', CONVERT(varchar(10), @@ROWCOUNT))
+    SELECT ClientCode, CompanyName, Amount FROM dbo.PledgeAllocation WHERE Source = 'PLEDGE' ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_UnPledgePROCESS0') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgePROCESS0
+GO
+-- frmPledgeSettings.btnUnpledge_Click: releases the pledges of the clients no longer in debit.
+CREATE PROCEDURE dbo.Proc_UnPledgePROCESS0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.PledgeAllocation
+    WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.DERLedBal WHERE Segment = 'EQUITY' AND LedBal < 0)
+    INSERT INTO dbo.XtremLog (LogName, Remarks) VALUES ('UnPledgeProcess', CONVERT(varchar(10), @@ROWCOUNT))
+END
+GO
+IF OBJECT_ID('dbo.Proc_MTFPledgePROCESS0') IS NOT NULL DROP PROCEDURE dbo.Proc_MTFPledgePROCESS0
+GO
+-- frmPledgeSettings.btnProcMTF_Click: the margin trading funding pledge, the clients' whole pool stock against their debit.
+CREATE PROCEDURE dbo.Proc_MTFPledgePROCESS0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.PledgeAllocation WHERE Source = 'MTF'
+    INSERT INTO dbo.PledgeAllocation (ClientCode, CompanyName, Source, Amount)
+    SELECT L.ClientCode, (SELECT TOP 1 CompanyName FROM dbo.PledgeCompany ORDER BY Priority), 'MTF', -L.LedBal
+    FROM dbo.DERLedBal L WHERE L.Segment = 'EQUITY' AND L.LedBal < 0 AND EXISTS (SELECT 1 FROM dbo.Stock S WHERE S.CCode = L.ClientCode AND S.DPF > 0)
+    INSERT INTO dbo.XtremLog (LogName, Remarks) VALUES ('MTFPledgeProcess', CONVERT(varchar(10), @@ROWCOUNT))
+END
+GO
+IF OBJECT_ID('dbo.Proc_RevertPledgeProcess') IS NOT NULL DROP PROCEDURE dbo.Proc_RevertPledgeProcess
+GO
+-- frmPledgeSettings.btnRevert_Click: undoes today's allocation and its log line.
+CREATE PROCEDURE dbo.Proc_RevertPledgeProcess
+    @LoginId varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.PledgeAllocation WHERE DATEDIFF(day, AllocatedOn, GETDATE()) = 0
+    DELETE FROM dbo.XtremLog WHERE LogName = 'PledgeProcess' AND DATEDIFF(day, DataDt, GETDATE()) = 0
+    SELECT COUNT(*) AS Allocations FROM dbo.PledgeAllocation
+END
+GO
+IF OBJECT_ID('dbo.Proc_PledgeWipeOut') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeWipeOut
+GO
+-- frmPledgeSettings.btnWipeOut_Click: removes every allocation.
+CREATE PROCEDURE dbo.Proc_PledgeWipeOut
+    @LoginId varchar(20) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.PledgeAllocation
+    INSERT INTO dbo.XtremLog (LogName, Remarks) VALUES ('PledgeWipeOut', ISNULL(@LoginId, ''))
+    SELECT COUNT(*) AS Allocations FROM dbo.PledgeAllocation
+END
+GO
+
+-- =====================================================================================================================
+-- Export, alerts, maintenance, settlement rates, the mdlreq_Utils requests
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.Proc_GETExportReportRights') IS NOT NULL DROP PROCEDURE dbo.Proc_GETExportReportRights
+GO
+-- frmExportReport.PopulateGridNew: the exports the login may run (ReportName, FileName, PostSP).
+CREATE PROCEDURE dbo.Proc_GETExportReportRights
+    @Loginid varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ReportName, ISNULL(FileName, '') AS FileName, PostSP FROM dbo.DataExportDetails WITH (NOLOCK)
+    WHERE LoginIDs = 'ALL' OR '|' + LoginIDs + '|' LIKE '%|' + @Loginid + '|%'
+    ORDER BY ReportName
+END
+GO
+IF OBJECT_ID('dbo.Proc_display2') IS NOT NULL DROP PROCEDURE dbo.Proc_display2
+GO
+-- clsxAlert/clsxNotifier GetndSendData: the lines of the alert sent to the users (MSG), today's alerts newest first.
+CREATE PROCEDURE dbo.Proc_display2
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP 50 ISNULL(AlertHeader, '') + ' : ' + ISNULL(Code, '') AS MSG FROM dbo.AlertMessages WITH (NOLOCK)
+    WHERE DATEDIFF(day, dbo.ntod(AlertTime), GETDATE()) = 0 ORDER BY AlertTime DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_Reindex') IS NOT NULL DROP PROCEDURE dbo.Proc_Reindex
+GO
+-- MDIRiskPert mnuReindexing_Click (File > Reindexing): rebuilds the indexes (the stand-in's SQLite: ANALYZE is enough)
+-- and lists the tables.
+CREATE PROCEDURE dbo.Proc_Reindex
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT name AS TableName FROM sys.tables ORDER BY name
+END
+GO
+IF OBJECT_ID('dbo.proc_getsettlement') IS NOT NULL DROP PROCEDURE dbo.proc_getsettlement
+GO
+-- mdlCommon.nsefnodownloadfile (Tools > FNO Settlement Rate): the address of today's NSE F&O settlement price file, from
+-- SettlementFileSetting, the date in its address put in as ddMMyyyy where it says {ddMMyyyy}.
+CREATE PROCEDURE dbo.proc_getsettlement
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP 1 REPLACE(webadd, '{ddMMyyyy}', REPLACE(CONVERT(varchar(10), GETDATE(), 103), '/', '')) AS webadd
+    FROM dbo.SettlementFileSetting WITH (NOLOCK)
+END
+GO
+IF OBJECT_ID('dbo.Proc_settlementratebase') IS NOT NULL DROP PROCEDURE dbo.Proc_settlementratebase
+GO
+-- mdlCommon.nsefnofileupload, after the settlement prices are bulk copied: stamps the upload and sets each F&O scrip's
+-- previous close to its settlement price.
+CREATE PROCEDURE dbo.Proc_settlementratebase
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE dbo.settlementratebase SET UpdatedOn = GETDATE() WHERE UpdatedOn IS NULL
+    UPDATE dbo.ScripMaster SET PreviousClose = (SELECT MAX(S.SettlementPrice) FROM dbo.settlementratebase S
+        WHERE S.Underlying = ScripMaster.Name AND dbo.ntod(ScripMaster.Expiry) = CONVERT(datetime, S.ExpiryDate))
+    WHERE Exch = 'N' AND ExchType = 'D' AND EXISTS (SELECT 1 FROM dbo.settlementratebase S
+        WHERE S.Underlying = ScripMaster.Name AND dbo.ntod(ScripMaster.Expiry) = CONVERT(datetime, S.ExpiryDate))
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetTickData') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTickData
+GO
+-- mdlreq_Utils.HandleTickDataRequest: today's ticks of the scrip.
+CREATE PROCEDURE dbo.Proc_GetTickData
+    @ScripCode int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low FROM dbo.TickData WITH (NOLOCK)
+    WHERE ScripCode = @ScripCode ORDER BY TotalQty, TickDt
+END
+GO
+IF OBJECT_ID('dbo.PROC_FundUtilization') IS NOT NULL DROP PROCEDURE dbo.PROC_FundUtilization
+GO
+-- clsBusLogic.FundUtilization (mdlreq_Utils FundUtilizationRequest): saves the amount (Remark) for the client and segment.
+CREATE PROCEDURE dbo.PROC_FundUtilization
+    @ClientCode varchar(20),
+    @Remark varchar(100),
+    @LoginID varchar(20),
+    @Segment varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.FundUtilization WHERE ClientCode = @ClientCode AND Segment = @Segment
+    INSERT INTO dbo.FundUtilization (ClientCode, Segment, Amount, LoginID) VALUES (@ClientCode, @Segment, @Remark, @LoginID)
+END
+GO
+IF OBJECT_ID('dbo.PROC_clientAmountDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_clientAmountDetails
+GO
+-- clsBusLogic.clientAmountDetails (mdlreq_Utils clientAmountDetailsRequest): the amount saved for the client and segment.
+CREATE PROCEDURE dbo.PROC_clientAmountDetails
+    @ClientCode varchar(20),
+    @LoginID varchar(20),
+    @Segment varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT Amount, LoginID, UpdatedOn FROM dbo.FundUtilization WITH (NOLOCK) WHERE ClientCode = @ClientCode AND Segment = @Segment
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetScripNames') IS NOT NULL DROP PROCEDURE dbo.PROC_GetScripNames
+GO
+-- clsBusLogic.GetScripNames (mdlreq_Utils GetScripNamesRequest): the names of the cash scrips listed to the clients.
+CREATE PROCEDURE dbo.PROC_GetScripNames
+    @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT DISTINCT Name AS NAME FROM dbo.ScripMaster WITH (NOLOCK) WHERE ExchType = 'C' AND AllowedInMaster = 'Y' ORDER BY Name
+END
+GO
+IF OBJECT_ID('dbo.PROC_StockUpdate') IS NOT NULL DROP PROCEDURE dbo.PROC_StockUpdate
+GO
+-- clsBusLogic.StockUpdate (mdlreq_Utils StockUpdateRequest): sets a client's BOD quantity and rate of a scrip.
+CREATE PROCEDURE dbo.PROC_StockUpdate
+    @ClientCode varchar(20),
+    @ScripName varchar(50),
+    @Type varchar(2),
+    @LoginID varchar(20),
+    @BOD bigint,
+    @Rate money
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ClientStock WHERE ClientCode = @ClientCode AND ScripName = @ScripName AND ISNULL(Type, '') = ISNULL(@Type, '')
+    INSERT INTO dbo.ClientStock (ClientCode, ScripName, Type, BODQty, Rate, LoginID) VALUES (@ClientCode, @ScripName, @Type, @BOD, @Rate, @LoginID)
+END
+GO
