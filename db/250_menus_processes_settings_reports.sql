@@ -847,3 +847,138 @@ BEGIN
     INSERT INTO dbo.ClientStock (ClientCode, ScripName, Type, BODQty, Rate, LoginID) VALUES (@ClientCode, @ScripName, @Type, @BOD, @Rate, @LoginID)
 END
 GO
+
+-- =====================================================================================================================
+-- Day processes: morning process, day reset, reload trades, BOD
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.ReloadTradeTypes') IS NOT NULL DROP TABLE dbo.ReloadTradeTypes
+GO
+-- Transaction > Reload Trades: the trade files (Trades.UploadType, an eUploadType) behind each segment code the menus pass.
+CREATE TABLE dbo.ReloadTradeTypes (
+    Segment varchar(10) NOT NULL,
+    UploadType int NOT NULL
+)
+GO
+INSERT INTO dbo.ReloadTradeTypes (Segment, UploadType)
+SELECT 'TN', 0 UNION ALL SELECT 'TD', 1 UNION ALL SELECT 'TD', 6 UNION ALL SELECT 'TU', 2 UNION ALL SELECT 'TM', 3
+UNION ALL SELECT 'TE', 4 UNION ALL SELECT 'TE', 9 UNION ALL SELECT 'TX', 5 UNION ALL SELECT 'TB', 10 UNION ALL SELECT 'BD', 11
+UNION ALL SELECT 'TI', 13 UNION ALL SELECT 'TS', 14 UNION ALL SELECT 'TNCME', 15 UNION ALL SELECT 'BU', 16 UNION ALL SELECT 'MTN', 18
+UNION ALL SELECT 'MTD', 19 UNION ALL SELECT 'DG', 20 UNION ALL SELECT 'IP', 21 UNION ALL SELECT 'TL', 22 UNION ALL SELECT 'MOA', 24
+UNION ALL SELECT 'MMA', 25 UNION ALL SELECT 'NG', 26 UNION ALL SELECT 'BM', 27 UNION ALL SELECT 'MN', 8 UNION ALL SELECT 'MN', 51
+GO
+IF OBJECT_ID('dbo.PROC_MorningProcess') IS NOT NULL DROP PROCEDURE dbo.PROC_MorningProcess
+GO
+-- frmMornProc (File > Morning Process): carries the positions forward. Each client's BOD position (ClientPositionDaily)
+-- and the trades of the previous days add up to the new BOD position (net quantity, value, rate = value / quantity);
+-- flat and expired positions drop out, the old trades go. @Commodity 1 (PROC_MorningProcessCommodity) takes the
+-- commodity segments (MCX, NCDEX: Exch M or ExchType X), 0 the others. The run is logged as Done.
+CREATE PROCEDURE dbo.PROC_MorningProcess
+    @Commodity bit = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Today datetime
+    SET @Today = CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120))
+    SELECT ClientCode, MAX(Type) AS Type, Seg, Exch, ExchType, ScripCode, MAX(ScripCodeNse) AS ScripCodeNse, MAX(SymbolSeries) AS SymbolSeries,
+        Series, Expiry, StrikePrice, OptionType, SUM(BuyQty) AS BuyQty, SUM(SellQty) AS SellQty, SUM(Value) AS Value
+    INTO #Posn
+    FROM (SELECT ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, ISNULL(Series, '') AS Series,
+              ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
+              CASE WHEN NetQty > 0 THEN NetQty ELSE 0 END AS BuyQty, CASE WHEN NetQty < 0 THEN -NetQty ELSE 0 END AS SellQty, NetQty * Rate AS Value
+          FROM dbo.ClientPositionDaily
+          UNION ALL
+          SELECT ClientCode, NULL, Seg, Exch, ExchType, ScripCode, Symbol, Symbol, ISNULL(Series, ''), Expiry, StrikePrice, OptionType,
+              CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END,
+              CASE WHEN BuySell = 'B' THEN Value ELSE -Value END
+          FROM dbo.Trades WHERE TradeDate < @Today) T
+    WHERE (@Commodity = 1 AND (Exch = 'M' OR ExchType = 'X')) OR (@Commodity = 0 AND NOT (Exch = 'M' OR ExchType = 'X'))
+    GROUP BY ClientCode, Seg, Exch, ExchType, ScripCode, Series, Expiry, StrikePrice, OptionType
+    DELETE FROM dbo.ClientPositionDaily
+    WHERE (@Commodity = 1 AND (Exch = 'M' OR ExchType = 'X')) OR (@Commodity = 0 AND NOT (Exch = 'M' OR ExchType = 'X'))
+    INSERT INTO dbo.ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series,
+        Expiry, StrikePrice, OptionType, BuyQty, SellQty, NetQty, Rate, Value)
+    SELECT @Today, ClientCode, ISNULL(Type, CASE WHEN ExchType = 'C' AND Exch = 'N' THEN 'TN' WHEN ExchType = 'C' AND Exch = 'B' THEN 'TB'
+            WHEN ExchType = 'D' THEN 'TD' ELSE ExchType END),
+        Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, Expiry, StrikePrice, OptionType, BuyQty, SellQty,
+        BuyQty - SellQty, Value / (BuyQty - SellQty), Value
+    FROM #Posn WHERE BuyQty <> SellQty AND (Expiry = 0 OR dbo.ntod(Expiry) >= @Today)
+    DELETE FROM dbo.Trades WHERE TradeDate < @Today
+        AND ((@Commodity = 1 AND (Exch = 'M' OR ExchType = 'X')) OR (@Commodity = 0 AND NOT (Exch = 'M' OR ExchType = 'X')))
+    DROP TABLE #Posn
+    INSERT INTO dbo.Log_StoredProcedure (Proc_Name, Remarks)
+    VALUES (CASE WHEN @Commodity = 1 THEN 'Proc_MorningProcessCommodity' ELSE 'Proc_MorningProcess' END, 'Done')
+END
+GO
+IF OBJECT_ID('dbo.PROC_MorningProcessCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_MorningProcessCommodity
+GO
+-- frmMornProc (File > Morning Process Commodity): the morning process of the commodity segments.
+CREATE PROCEDURE dbo.PROC_MorningProcessCommodity
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.PROC_MorningProcess @Commodity = 1
+END
+GO
+IF OBJECT_ID('dbo.Proc_ResetDay') IS NOT NULL DROP PROCEDURE dbo.Proc_ResetDay
+GO
+-- frmDayReset (File > Reset): @Seg the checked segments (ExchSegment values, comma separated); @BOD_DAY 0 empties their
+-- BOD positions, 1 their trades of the day.
+CREATE PROCEDURE dbo.Proc_ResetDay
+    @Seg varchar(200),
+    @BOD_DAY int
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @BOD_DAY = 0
+        DELETE FROM dbo.ClientPositionDaily WHERE ',' + @Seg + ',' LIKE '%,' + CONVERT(varchar(10), Seg) + ',%'
+    ELSE
+        DELETE FROM dbo.Trades WHERE ',' + @Seg + ',' LIKE '%,' + CONVERT(varchar(10), Seg) + ',%'
+            AND DATEDIFF(day, TradeDate, GETDATE()) = 0
+END
+GO
+IF OBJECT_ID('dbo.PROC_ReloadTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_ReloadTrades
+GO
+-- MDIRiskPert/clsTrades ReloadTrades (Transaction > Reload Trades): removes today's trades of the segment's trade files,
+-- so that the file is read again from its first line.
+CREATE PROCEDURE dbo.PROC_ReloadTrades
+    @Segment varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.Trades WHERE UploadType IN (SELECT UploadType FROM dbo.ReloadTradeTypes WHERE Segment = @Segment)
+        AND DATEDIFF(day, TradeDate, GETDATE()) = 0
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetBODProcessData') IS NOT NULL DROP PROCEDURE dbo.Proc_GetBODProcessData
+GO
+-- frmBODProcess.GetDatatoUpload (File > BOD Process): the files of a group (MasterData, BhavCopy, HoldingData, ...).
+CREATE PROCEDURE dbo.Proc_GetBODProcessData
+    @Loginid varchar(20),
+    @GroupName varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT FileType, Extensions, FileName, TableName, Description, IgnoreFirstLine, Separator, Segment, PreSP, PostSP,
+        IgnoreFooter, Fields, FileGroup AS GroupName, DBName
+    FROM dbo.FileImport WITH (NOLOCK) WHERE FileGroup = @GroupName ORDER BY sequence
+END
+GO
+IF OBJECT_ID('dbo.Proc_RunMorningProcessAlririo') IS NOT NULL DROP PROCEDURE dbo.Proc_RunMorningProcessAlririo
+GO
+-- MDIRiskPert GetMasterDataFromTradePlus (File > Master Data Import): after the morning process, takes the back-office
+-- masters in: the NSE-BSE mapping and the ledger balances; ERROR tells the result.
+CREATE PROCEDURE dbo.Proc_RunMorningProcessAlririo
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @sMap varchar(100)
+    CREATE TABLE #Ret (RetMsg varchar(100))
+    INSERT INTO #Ret EXEC dbo.Proc_MapNseBse
+    EXEC dbo.Proc_UpdateLedBal
+    SELECT 'Master Data Imported: ' + CONVERT(varchar(10), (SELECT COUNT(*) FROM dbo.CUSTOMERMASTER)) + ' clients, '
+        + CONVERT(varchar(10), (SELECT COUNT(*) FROM dbo.ScripNseBseMapping)) + ' mapped scrips, '
+        + CONVERT(varchar(10), (SELECT COUNT(*) FROM dbo.DERLedBal)) + ' ledger balances' AS ERROR
+    DROP TABLE #Ret
+END
+GO
