@@ -982,3 +982,372 @@ BEGIN
     DROP TABLE #Ret
 END
 GO
+
+-- =====================================================================================================================
+-- Corporate actions on the BOD positions
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.Proc_ProcessCorporateActFNO') IS NOT NULL DROP PROCEDURE dbo.Proc_ProcessCorporateActFNO
+GO
+-- frmCorporateActionNew.btnProcess_Click: applies the pending F&O actions to the BOD positions of their underlying
+-- (quantities times AdjustFactor, rates and strikes times RevsFactor) and marks them Processed.
+CREATE PROCEDURE dbo.Proc_ProcessCorporateActFNO
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE P SET NetQty = P.NetQty * A.AdjustFactor, BuyQty = P.BuyQty * A.AdjustFactor, SellQty = P.SellQty * A.AdjustFactor,
+        Rate = P.Rate * A.RevsFactor, StrikePrice = P.StrikePrice * A.RevsFactor
+    FROM dbo.ClientPositionDaily P INNER JOIN dbo.CorporateActionNew A ON A.Underlying = P.ScripCodeNse
+    WHERE P.ExchType = 'D' AND A.CorpActStatus = 'Pending'
+    UPDATE dbo.CorporateActionNew SET CorpActStatus = 'Processed' WHERE CorpActStatus = 'Pending'
+END
+GO
+IF OBJECT_ID('dbo.PROC_CoorporateActionnnew') IS NOT NULL DROP PROCEDURE dbo.PROC_CoorporateActionnnew
+GO
+-- frmCorporateAction.Button1_Click (Tools > Corporate Action): a bonus (RatioFrom new for RatioTo held) or a split
+-- (RatioFrom : RatioTo) of an underlying multiplies its BOD quantities by the factor and divides rates (and strikes) by it,
+-- in the segment's positions (FNO derivatives, EQ cash, BOTH); the action is recorded with its factor.
+CREATE PROCEDURE dbo.PROC_CoorporateActionnnew
+    @Underlying varchar(50),
+    @Segment varchar(10),
+    @Exch varchar(20),
+    @RatioFrom decimal(18,4),
+    @RatioTo decimal(18,4),
+    @CrpActValue varchar(10),
+    @Datadate bigint,
+    @Effdate bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Factor float
+    IF @CrpActValue = 'Bonus'
+        SET @Factor = (@RatioFrom + @RatioTo) / @RatioTo
+    ELSE
+        SET @Factor = @RatioFrom / @RatioTo
+    UPDATE dbo.ClientPositionDaily SET NetQty = NetQty * @Factor, BuyQty = BuyQty * @Factor, SellQty = SellQty * @Factor,
+        Rate = Rate / @Factor, StrikePrice = StrikePrice / @Factor
+    WHERE ScripCodeNse = @Underlying AND ((@Segment = 'FNO' AND ExchType = 'D') OR (@Segment = 'EQ' AND ExchType = 'C') OR @Segment = 'BOTH')
+    INSERT INTO dbo.CorporateAction (Underlying, Segment, Exch, RatioFrom, RatioTo, CrpActValue, Datadate, Effdate, Factor)
+    VALUES (@Underlying, @Segment, @Exch, @RatioFrom, @RatioTo, @CrpActValue, @Datadate, @Effdate, @Factor)
+END
+GO
+IF OBJECT_ID('dbo.proc_ReverseCrpAct') IS NOT NULL DROP PROCEDURE dbo.proc_ReverseCrpAct
+GO
+-- frmCorporateAction.btnUndo_Click: undoes the underlying's recorded actions on the BOD positions and forgets them.
+CREATE PROCEDURE dbo.proc_ReverseCrpAct
+    @Underlying varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE P SET NetQty = P.NetQty / A.Factor, BuyQty = P.BuyQty / A.Factor, SellQty = P.SellQty / A.Factor,
+        Rate = P.Rate * A.Factor, StrikePrice = P.StrikePrice * A.Factor
+    FROM dbo.ClientPositionDaily P INNER JOIN dbo.CorporateAction A ON A.Underlying = P.ScripCodeNse
+    WHERE A.Underlying = @Underlying AND ((A.Segment = 'FNO' AND P.ExchType = 'D') OR (A.Segment = 'EQ' AND P.ExchType = 'C') OR A.Segment = 'BOTH')
+    DELETE FROM dbo.CorporateAction WHERE Underlying = @Underlying
+END
+GO
+IF OBJECT_ID('dbo.PROC_CorporateActEQ') IS NOT NULL DROP PROCEDURE dbo.PROC_CorporateActEQ
+GO
+-- frmCorporateActEQ.UpdateData: an equity action on the cash BOD positions of the scrip (NSE symbol or BSE code).
+CREATE PROCEDURE dbo.PROC_CorporateActEQ
+    @NSESymbol varchar(50),
+    @Series varchar(10),
+    @BSEScripCode varchar(20),
+    @iADjuFact decimal(18,6),
+    @CorpActType varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE dbo.ClientPositionDaily SET NetQty = NetQty * @iADjuFact, BuyQty = BuyQty * @iADjuFact, SellQty = SellQty * @iADjuFact,
+        Rate = Rate / @iADjuFact
+    WHERE ExchType = 'C' AND (ScripCodeNse = @NSESymbol OR ScripCode = @BSEScripCode)
+    INSERT INTO dbo.CorporateAction (Underlying, Segment, Exch, RatioFrom, RatioTo, CrpActValue, Datadate, Effdate, Factor)
+    VALUES (@NSESymbol, 'EQ', 'NSE & BSE', @iADjuFact, 1, @CorpActType, DATEDIFF(second, '1980-01-01', GETDATE()),
+        DATEDIFF(second, '1980-01-01', GETDATE()), @iADjuFact)
+END
+GO
+
+-- =====================================================================================================================
+-- Day End RMS (frmProcess): margins, categories, shorts, morning liquidation, the upload files
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.DERMargin') IS NOT NULL DROP TABLE dbo.DERMargin
+GO
+-- Each client's F&O margin on its BOD positions (Proc_UpdateMargin): SPAN from the SPAN file's rows, exposure from
+-- ExposureMargin's percentages.
+CREATE TABLE dbo.DERMargin (
+    ClientCode varchar(20) NOT NULL,
+    SpanMargin float NOT NULL DEFAULT 0,
+    ExposureMargin float NOT NULL DEFAULT 0,
+    Margin float NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.DERShort') IS NOT NULL DROP TABLE dbo.DERShort
+GO
+-- Today's cash sales beyond the client's stock (Proc_Der_Short).
+CREATE TABLE dbo.DERShort (
+    ClientCode varchar(20) NOT NULL,
+    Symbol varchar(50) NOT NULL,
+    ShortQty int NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.FNODer') IS NOT NULL DROP TABLE dbo.FNODer
+GO
+-- The clients' F&O positions for the day end files (Proc_DER_FNO; frmProcess FNO reads these columns).
+CREATE TABLE dbo.FNODer (
+    CID varchar(20) NOT NULL,
+    Instrument varchar(10) NULL,
+    Symbol varchar(50) NULL,
+    Expiry varchar(11) NULL,
+    Strike varchar(20) NULL,
+    OptType varchar(2) NULL,
+    BuyQty int NOT NULL DEFAULT 0,
+    SellQty int NOT NULL DEFAULT 0,
+    BuyAmt float NOT NULL DEFAULT 0,
+    SellAmt float NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ClientHoldingValue') IS NOT NULL DROP VIEW dbo.ClientHoldingValue
+GO
+-- Each client's stock at the NSE (else BSE) last rate: PoolValue the pool (DPF), BenValue the beneficiary stock.
+CREATE VIEW dbo.ClientHoldingValue AS
+SELECT S.CCode AS ClientCode, SUM(S.DPF * ISNULL(ISNULL(N.LastRate, B.LastRate), 0)) AS PoolValue,
+    SUM(S.Ben * ISNULL(ISNULL(N.LastRate, B.LastRate), 0)) AS BenValue
+FROM dbo.Stock S LEFT JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
+LEFT JOIN dbo.ScripMaster N ON N.Exch = 'N' AND N.ExchType = 'C' AND N.Name = ISNULL(P.NSESymbol, S.SCode)
+LEFT JOIN dbo.ScripMaster B ON B.Exch = 'B' AND B.ExchType = 'C' AND CONVERT(varchar(20), B.ScripCode) = S.SCode
+GROUP BY S.CCode
+GO
+IF OBJECT_ID('dbo.Proc_UpdateMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateMargin
+GO
+-- frmProcess (Margin Report step): each client's SPAN and exposure margin on its F&O BOD positions.
+CREATE PROCEDURE dbo.Proc_UpdateMargin
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.DERMargin
+    INSERT INTO dbo.DERMargin (ClientCode, SpanMargin, ExposureMargin, Margin)
+    SELECT ClientCode, SUM(SpanMgn), SUM(ExpMgn), SUM(SpanMgn + ExpMgn)
+    FROM (SELECT P.ClientCode, ISNULL(ABS(P.NetQty) * 1.0 / NULLIF(S.LotSize, 0) * S.SPANMgnPerLot, 0) AS SpanMgn,
+              ABS(P.Value) * ISNULL(E.ExposureMgn, 0) / 100 AS ExpMgn
+          FROM dbo.ClientPositionDaily P
+          LEFT JOIN dbo.SPAN S ON S.ScripName = P.SymbolSeries
+          LEFT JOIN dbo.ExposureMargin E ON E.ScripName = P.ScripCodeNse
+          WHERE P.ExchType = 'D') T
+    GROUP BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_Der_AfterMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_Der_AfterMargin
+GO
+-- frmProcess (A Category step), MDIRiskPert Reload Category A: the clients' pool stock as NSE cash BOD positions (Type A)
+-- at the last rate.
+CREATE PROCEDURE dbo.Proc_Der_AfterMargin
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ClientPositionDaily WHERE Type = 'A'
+    INSERT INTO dbo.ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series,
+        BuyQty, NetQty, Rate, Value)
+    SELECT CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120)), S.CCode, 'A', 0, 'N', 'C', S.SCode, P.NSESymbol, P.NSESymbol, 'EQ',
+        S.DPF, S.DPF, ISNULL(M.LastRate, 0), S.DPF * ISNULL(M.LastRate, 0)
+    FROM dbo.Stock S INNER JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
+    LEFT JOIN dbo.ScripMaster M ON M.Exch = 'N' AND M.ExchType = 'C' AND M.Name = P.NSESymbol
+    WHERE S.DPF <> 0
+END
+GO
+IF OBJECT_ID('dbo.Proc_Der_BeforeMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_Der_BeforeMargin
+GO
+-- frmProcess (B Category step), MDIRiskPert Reload Category B: the clients' beneficiary stock as BSE cash BOD positions
+-- (Type B) at the last rate.
+CREATE PROCEDURE dbo.Proc_Der_BeforeMargin
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ClientPositionDaily WHERE Type = 'B'
+    INSERT INTO dbo.ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series,
+        BuyQty, NetQty, Rate, Value)
+    SELECT CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120)), S.CCode, 'B', 1, 'B', 'C', S.SCode, P.NSESymbol, M.Name, M.Series,
+        S.Ben, S.Ben, ISNULL(M.LastRate, 0), S.Ben * ISNULL(M.LastRate, 0)
+    FROM dbo.Stock S LEFT JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
+    LEFT JOIN dbo.ScripMaster M ON M.Exch = 'B' AND M.ExchType = 'C' AND CONVERT(varchar(20), M.ScripCode) = S.SCode
+    WHERE S.Ben <> 0
+END
+GO
+IF OBJECT_ID('dbo.Proc_Der_Short') IS NOT NULL DROP PROCEDURE dbo.Proc_Der_Short
+GO
+-- frmProcess (Short step): today's net cash sales of each client and symbol beyond its stock.
+CREATE PROCEDURE dbo.Proc_Der_Short
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.DERShort
+    INSERT INTO dbo.DERShort (ClientCode, Symbol, ShortQty)
+    SELECT T.ClientCode, T.Symbol, T.SoldQty - ISNULL((SELECT SUM(S.Ben + S.DPF) FROM dbo.Stock S INNER JOIN dbo.ScripNseBseMapping P
+            ON P.LDCode = S.SCode WHERE S.CCode = T.ClientCode AND P.NSESymbol = T.Symbol), 0)
+    FROM (SELECT ClientCode, Symbol, SUM(CASE WHEN BuySell = 'S' THEN Qty ELSE -Qty END) AS SoldQty FROM dbo.Trades
+          WHERE ExchType = 'C' AND DATEDIFF(day, TradeDate, GETDATE()) = 0 GROUP BY ClientCode, Symbol) T
+    WHERE T.SoldQty - ISNULL((SELECT SUM(S.Ben + S.DPF) FROM dbo.Stock S INNER JOIN dbo.ScripNseBseMapping P
+            ON P.LDCode = S.SCode WHERE S.CCode = T.ClientCode AND P.NSESymbol = T.Symbol), 0) > 0
+END
+GO
+IF OBJECT_ID('dbo.Proc_DER_MorningLiquidation') IS NOT NULL DROP PROCEDURE dbo.Proc_DER_MorningLiquidation
+GO
+-- frmProcess (Morning Margin step): each client's ledger, stock and margin, and the shortfall to liquidate next morning.
+CREATE PROCEDURE dbo.Proc_DER_MorningLiquidation
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MorningLiquidation
+    INSERT INTO dbo.MorningLiquidation (ClientCode, LedBal, HoldingValue, Margin, Payouts, Shortfall)
+    SELECT C.ClientCode, ISNULL(L.LedBal, 0), ISNULL(H.PoolValue + H.BenValue, 0), ISNULL(M.Margin, 0), 0,
+        CASE WHEN ISNULL(M.Margin, 0) - ISNULL(L.LedBal, 0) - ISNULL(H.PoolValue + H.BenValue, 0) > 0
+            THEN ISNULL(M.Margin, 0) - ISNULL(L.LedBal, 0) - ISNULL(H.PoolValue + H.BenValue, 0) ELSE 0 END
+    FROM (SELECT ClientCode FROM dbo.DERLedBal WHERE Segment = 'EQUITY' UNION SELECT ClientCode FROM dbo.DERMargin) C
+    LEFT JOIN dbo.DERLedBal L ON L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'
+    LEFT JOIN dbo.ClientHoldingValue H ON H.ClientCode = C.ClientCode
+    LEFT JOIN dbo.DERMargin M ON M.ClientCode = C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_DER_BONUSCorp') IS NOT NULL DROP PROCEDURE dbo.Proc_DER_BONUSCorp
+GO
+-- frmProcess (Bonus step): the cash bonus actions taking effect today multiply the clients' stock of the scrip.
+CREATE PROCEDURE dbo.Proc_DER_BONUSCorp
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE S SET Ben = S.Ben * A.Factor, DPF = S.DPF * A.Factor, DPF1 = S.DPF1 * A.Factor
+    FROM dbo.Stock S INNER JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
+    INNER JOIN dbo.CorporateAction A ON A.Underlying = P.NSESymbol
+    WHERE A.CrpActValue = 'Bonus' AND A.Segment IN ('EQ', 'BOTH') AND DATEDIFF(day, dbo.ntod(A.Effdate), GETDATE()) = 0
+END
+GO
+IF OBJECT_ID('dbo.Proc_DER_FNO') IS NOT NULL DROP PROCEDURE dbo.Proc_DER_FNO
+GO
+-- frmProcess (FNO step): each client's F&O contracts with the BOD and today's bought and sold quantities and amounts.
+CREATE PROCEDURE dbo.Proc_DER_FNO
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.FNODer
+    INSERT INTO dbo.FNODer (CID, Instrument, Symbol, Expiry, Strike, OptType, BuyQty, SellQty, BuyAmt, SellAmt)
+    SELECT ClientCode, CASE WHEN OptionType = '' THEN 'FUTSTK' ELSE 'OPTSTK' END, Symbol, CONVERT(varchar(11), dbo.ntod(Expiry), 106),
+        CASE WHEN OptionType = '' THEN '' ELSE CONVERT(varchar(20), StrikePrice) END, OptionType,
+        SUM(BuyQty), SUM(SellQty), SUM(BuyAmt), SUM(SellAmt)
+    FROM (SELECT ClientCode, ScripCodeNse AS Symbol, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice,
+              ISNULL(OptionType, '') AS OptionType, BuyQty, SellQty, BuyQty * Rate AS BuyAmt, SellQty * Rate AS SellAmt
+          FROM dbo.ClientPositionDaily WHERE ExchType = 'D'
+          UNION ALL
+          SELECT ClientCode, Symbol, Expiry, StrikePrice, OptionType, CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END,
+              CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END
+          FROM dbo.Trades WHERE ExchType = 'D' AND DATEDIFF(day, TradeDate, GETDATE()) = 0) T
+    GROUP BY ClientCode, Symbol, Expiry, StrikePrice, OptionType
+END
+GO
+IF OBJECT_ID('dbo.PROC_CleanData4Jholclients') IS NOT NULL DROP PROCEDURE dbo.PROC_CleanData4Jholclients
+GO
+-- frmProcess.DayEndProcess, last: drops the day end data of clients that are not active in the client master.
+CREATE PROCEDURE dbo.PROC_CleanData4Jholclients
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.DERLedBal WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER WHERE ISNULL(Active, 'Y') = 'Y')
+    DELETE FROM dbo.Stock WHERE CCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER WHERE ISNULL(Active, 'Y') = 'Y')
+    DELETE FROM dbo.DERMargin WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER WHERE ISNULL(Active, 'Y') = 'Y')
+    DELETE FROM dbo.FNODer WHERE CID NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER WHERE ISNULL(Active, 'Y') = 'Y')
+    DELETE FROM dbo.MorningLiquidation WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER WHERE ISNULL(Active, 'Y') = 'Y')
+END
+GO
+IF OBJECT_ID('dbo.PROC_DER_NEWOMNESTOCK') IS NOT NULL DROP PROCEDURE dbo.PROC_DER_NEWOMNESTOCK
+GO
+-- frmProcess Generate Files, NEW OMNYSYS STOCK: each equity client's holdings (pool quantity, beneficiary as collateral).
+CREATE PROCEDURE dbo.PROC_DER_NEWOMNESTOCK
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.CCode AS AccountCode, 'NSE' AS Exchange, ISNULL(P.NSESymbol, S.SCode) AS Symbol, ISNULL(P.ISIN, '') AS ISIN, S.DPF AS Qty,
+        S.Ben AS CollateralQty
+    FROM dbo.Stock S LEFT JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
+    INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.CCode AND C.BusinessType = 'E'
+    WHERE S.DPF + S.Ben <> 0 ORDER BY S.CCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_DER_NEWOMNELIMIT') IS NOT NULL DROP PROCEDURE dbo.PROC_DER_NEWOMNELIMIT
+GO
+-- frmProcess Generate Files, NEW OMNYSYS LIMIT: each equity client's limit, ledger plus pool stock less the margin.
+CREATE PROCEDURE dbo.PROC_DER_NEWOMNELIMIT
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.ClientCode AS AccountCode, 'EQUITY' AS Segment,
+        ISNULL(L.LedBal, 0) + ISNULL(H.PoolValue, 0) - ISNULL(M.Margin, 0) AS [Limit]
+    FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.DERLedBal L ON L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'
+    LEFT JOIN dbo.ClientHoldingValue H ON H.ClientCode = C.ClientCode
+    LEFT JOIN dbo.DERMargin M ON M.ClientCode = C.ClientCode
+    WHERE C.BusinessType = 'E' AND ISNULL(C.Active, 'Y') = 'Y' ORDER BY C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_DER_NEWOMNELIMIT_Comm') IS NOT NULL DROP PROCEDURE dbo.PROC_DER_NEWOMNELIMIT_Comm
+GO
+-- frmProcess Generate Files, NEW OMNYSYS LIMIT Comm: each client's commodity ledger balance as its limit.
+CREATE PROCEDURE dbo.PROC_DER_NEWOMNELIMIT_Comm
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT L.ClientCode AS AccountCode, 'COMMODITY' AS Segment, L.LedBal AS [Limit]
+    FROM dbo.DERLedBal L WHERE L.Segment = 'COMMODITY' ORDER BY L.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_DER_NEWOMNESCHEME') IS NOT NULL DROP PROCEDURE dbo.PROC_DER_NEWOMNESCHEME
+GO
+-- frmProcess Generate Files, NEW OMNYSYS SCHEME: the RMS category of each equity client, from its product code.
+CREATE PROCEDURE dbo.PROC_DER_NEWOMNESCHEME
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode AS AccountCode, CASE ProductCode WHEN 1 THEN 'MARGIN' WHEN 2 THEN 'INTRADAY' WHEN 3 THEN 'CTCL' ELSE 'DEFAULT' END AS Scheme
+    FROM dbo.CUSTOMERMASTER WHERE BusinessType = 'E' AND ISNULL(Active, 'Y') = 'Y' ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_DER_NEWOMNESCHEME_Comm') IS NOT NULL DROP PROCEDURE dbo.PROC_DER_NEWOMNESCHEME_Comm
+GO
+-- frmProcess Generate Files, NEW OMNYSYS SCHEME Comm: the RMS category of each client with a commodity ledger.
+CREATE PROCEDURE dbo.PROC_DER_NEWOMNESCHEME_Comm
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT C.ClientCode AS AccountCode, CASE C.ProductCode WHEN 1 THEN 'MARGIN' WHEN 2 THEN 'INTRADAY' ELSE 'DEFAULT' END AS Scheme
+    FROM dbo.CUSTOMERMASTER C WHERE ISNULL(C.Active, 'Y') = 'Y'
+        AND EXISTS (SELECT 1 FROM dbo.DERLedBal L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'COMMODITY')
+    ORDER BY C.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_DERLimitNew') IS NOT NULL DROP PROCEDURE dbo.PROC_DERLimitNew
+GO
+-- frmProcess Generate Files, OLDLIMIT / CTCLLIMIT: the limit file's rows, as NEW OMNYSYS LIMIT.
+CREATE PROCEDURE dbo.PROC_DERLimitNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.PROC_DER_NEWOMNELIMIT
+END
+GO
+IF OBJECT_ID('dbo.PROC_DERSchemeNew') IS NOT NULL DROP PROCEDURE dbo.PROC_DERSchemeNew
+GO
+-- frmProcess Generate Files, OLDSCHEME / CTCLSCHEME: the scheme file's rows, as NEW OMNYSYS SCHEME.
+CREATE PROCEDURE dbo.PROC_DERSchemeNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.PROC_DER_NEWOMNESCHEME
+END
+GO
+IF OBJECT_ID('dbo.PROC_DERCSPOnline') IS NOT NULL DROP PROCEDURE dbo.PROC_DERCSPOnline
+GO
+-- frmProcess Generate Files, CSP: each client's ledger, stock, margin and shortfall (from the morning liquidation).
+CREATE PROCEDURE dbo.PROC_DERCSPOnline
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, LedBal, HoldingValue, Margin, Shortfall FROM dbo.MorningLiquidation ORDER BY ClientCode
+END
+GO
