@@ -1351,3 +1351,213 @@ BEGIN
     SELECT ClientCode, LedBal, HoldingValue, Margin, Shortfall FROM dbo.MorningLiquidation ORDER BY ClientCode
 END
 GO
+
+-- =====================================================================================================================
+-- Net positions, maal phodo (square-off of debit clients), the client's net position
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.ClientNetPosition') IS NOT NULL DROP VIEW dbo.ClientNetPosition
+GO
+-- Each client's open position per contract: the BOD position plus today's trades (DayQty, DayValue: today's trades alone),
+-- valued at cost (Value) and at the scrip master's last rate (MktValue), with its lot.
+CREATE VIEW dbo.ClientNetPosition AS
+SELECT T.ClientCode, T.Exch, T.ExchType, T.ScripCode, MAX(T.Symbol) AS Symbol, T.Series, T.Expiry, T.StrikePrice, T.OptionType,
+    SUM(T.Intraday * T.NetQty) AS DayQty, SUM(T.Intraday * T.Value) AS DayValue, SUM(T.NetQty) AS NetQty, SUM(T.Value) AS Value, MAX(ISNULL(M.LastRate, 0)) AS LastRate,
+    SUM(T.NetQty) * MAX(ISNULL(M.LastRate, 0)) AS MktValue, MAX(ISNULL(M.MktLot, 1)) AS MktLot
+FROM (SELECT ClientCode, Exch, ExchType, ScripCode, ISNULL(ScripCodeNse, SymbolSeries) AS Symbol, ISNULL(Series, '') AS Series,
+          ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, 0 AS Intraday,
+          NetQty, NetQty * Rate AS Value
+      FROM dbo.ClientPositionDaily
+      UNION ALL
+      SELECT ClientCode, Exch, ExchType, ScripCode, Symbol, ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 1,
+          CASE WHEN BuySell = 'B' THEN Qty ELSE -Qty END, CASE WHEN BuySell = 'B' THEN Value ELSE -Value END
+      FROM dbo.Trades WHERE DATEDIFF(day, TradeDate, GETDATE()) = 0) T
+LEFT JOIN dbo.ScripMaster M ON M.Exch = T.Exch AND M.ExchType = T.ExchType AND CONVERT(varchar(20), M.ScripCode) = T.ScripCode
+GROUP BY T.ClientCode, T.Exch, T.ExchType, T.ScripCode, T.Series, T.Expiry, T.StrikePrice, T.OptionType
+GO
+IF OBJECT_ID('dbo.ClientNetMargin') IS NOT NULL DROP VIEW dbo.ClientNetMargin
+GO
+-- Each client's ledger balance, stock value, mark to market of its open positions, F&O margin, and the net of them
+-- (NetMargin below 0: the debit the square-off has to recover).
+CREATE VIEW dbo.ClientNetMargin AS
+SELECT C.ClientCode, ISNULL(L.LedBal, 0) AS LedBal, ISNULL(H.PoolValue + H.BenValue, 0) AS HoldingValue,
+    ISNULL(P.BODValue, 0) AS BODValue, ISNULL(P.TurnOver, 0) AS TurnOver, ISNULL(P.MTM, 0) AS MTM, ISNULL(M.Margin, 0) AS Margin,
+    ISNULL(L.LedBal, 0) + ISNULL(H.PoolValue + H.BenValue, 0) + ISNULL(P.MTM, 0) - ISNULL(M.Margin, 0) AS NetMargin
+FROM dbo.CUSTOMERMASTER C
+LEFT JOIN dbo.DERLedBal L ON L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'
+LEFT JOIN dbo.ClientHoldingValue H ON H.ClientCode = C.ClientCode
+LEFT JOIN (SELECT ClientCode, SUM(Value - DayValue) AS BODValue, SUM(ABS(DayValue)) AS TurnOver,
+               SUM(CASE WHEN LastRate = 0 THEN 0 ELSE MktValue - Value END) AS MTM
+           FROM dbo.ClientNetPosition GROUP BY ClientCode) P ON P.ClientCode = C.ClientCode
+LEFT JOIN dbo.DERMargin M ON M.ClientCode = C.ClientCode
+GO
+IF OBJECT_ID('dbo.Proc_ClientPosition3REPORT') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPosition3REPORT
+GO
+-- frmMaalPhodo.DisplayDetails: the client's margin summary (column 1 ledger balance, column 7 net margin), the net margin
+-- also in @NetMargin.
+CREATE PROCEDURE dbo.Proc_ClientPosition3REPORT
+    @ClientCode varchar(20),
+    @NetMargin int OUTPUT
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT @NetMargin = NetMargin FROM dbo.ClientNetMargin WHERE ClientCode = @ClientCode
+    SELECT ClientCode, LedBal, HoldingValue, BODValue, TurnOver, MTM, Margin, NetMargin FROM dbo.ClientNetMargin WHERE ClientCode = @ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalFodoClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPosition
+GO
+-- mdlMaalPhodo/clsBusLogic GetClientPosition4MaalPhodo (Maal Phodo > Online Clients, Normal): the client's open positions in
+-- square-off order: priority 1 cash (AZCat A/B from the exchange), 2 futures, 3 options (AZCat F); status B long, S short;
+-- EachLot the value of one lot at the last rate. @Intraday 1 takes today's trades alone, @Exch one exchange's cash only.
+CREATE PROCEDURE dbo.Proc_MaalFodoClientPosition
+    @ClientCode varchar(20),
+    @Intraday int = 0,
+    @Exch varchar(2) = ''
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT 0 AS identifier, CASE WHEN ExchType = 'C' THEN 1 WHEN OptionType = '' THEN 2 ELSE 3 END AS priority,
+        Symbol AS ScripCodeNSE, ScripCode, Symbol AS SymbolSeries, CASE WHEN ExchType = 'C' THEN Series ELSE OptionType END AS NewSeries,
+        Series, dbo.ntod(Expiry) AS Expiry, StrikePrice,
+        CASE WHEN ExchType = 'C' THEN 'EQ' WHEN OptionType = '' THEN 'FUTSTK' ELSE 'OPTSTK' END AS InstrumentType,
+        LastRate, CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END AS NetPosition, MktLot, MktLot * LastRate AS EachLot,
+        CASE WHEN (CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END) > 0 THEN 'B' ELSE 'S' END AS status,
+        CASE WHEN ExchType <> 'C' THEN 'F' WHEN Exch = 'B' THEN 'B' ELSE 'A' END AS AZCat, '' AS Participant
+    FROM dbo.ClientNetPosition
+    WHERE ClientCode = @ClientCode AND (CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END) <> 0
+        AND (@Exch = '' OR (Exch = @Exch AND ExchType = 'C'))
+    ORDER BY priority, ABS(MktValue) DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionIntraDay') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionIntraDay
+GO
+-- GetClientPosition4MaalPhodo, Intraday: the positions of today's trades alone.
+CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionIntraDay
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.Proc_MaalFodoClientPosition @ClientCode = @ClientCode, @Intraday = 1
+END
+GO
+IF OBJECT_ID('dbo.proc_maalfodoclientposition5daysdebit') IS NOT NULL DROP PROCEDURE dbo.proc_maalfodoclientposition5daysdebit
+GO
+-- GetClientPosition4MaalPhodo, Fiveday: the positions of a client in debit for five days (no rows for another client).
+CREATE PROCEDURE dbo.proc_maalfodoclientposition5daysdebit
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF EXISTS (SELECT 1 FROM dbo.Ledger WHERE ClientCode = @ClientCode AND Segment = 'EQUITY' AND DATEDIFF(day, VoucherDate, GETDATE()) >= 5
+               GROUP BY ClientCode HAVING SUM(CASE WHEN DrCr = 'D' THEN -Amount ELSE Amount END) < 0)
+        EXEC dbo.Proc_MaalFodoClientPosition @ClientCode = @ClientCode
+    ELSE
+        EXEC dbo.Proc_MaalFodoClientPosition @ClientCode = @ClientCode, @Exch = '-'
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoNEAT') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
+GO
+-- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions (@MaalPhodoType: 0 normal,
+-- 1 T30, the same positions).
+CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
+    @MaalPhodoType int,
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.Proc_MaalFodoClientPosition @ClientCode = @ClientCode, @Exch = 'N'
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoBSE') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoBSE
+GO
+-- GetClientPosition4MaalPhodo, the BSE square-off file: the client's BSE cash positions.
+CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoBSE
+    @MaalPhodoType int,
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.Proc_MaalFodoClientPosition @ClientCode = @ClientCode, @Exch = 'B'
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetClients4MaalFodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClients4MaalFodo
+GO
+-- mdlMaalPhodo.GetMaalPhodo4ReqClients: the clients in debit (NetMargin below 0), the largest debit first.
+CREATE PROCEDURE dbo.Proc_GetClients4MaalFodo
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, NetMargin FROM dbo.ClientNetMargin WHERE NetMargin < 0 ORDER BY NetMargin
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetClient45DaysDebit4MaalFodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClient45DaysDebit4MaalFodo
+GO
+-- mdlMaalPhodo.CreateMaalFodo5Day: the clients in debit whose ledger was in debit five days ago too.
+CREATE PROCEDURE dbo.Proc_GetClient45DaysDebit4MaalFodo
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT N.ClientCode, N.NetMargin FROM dbo.ClientNetMargin N
+    WHERE N.NetMargin < 0 AND N.ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Segment = 'EQUITY' AND DATEDIFF(day, VoucherDate, GETDATE()) >= 5
+        GROUP BY ClientCode HAVING SUM(CASE WHEN DrCr = 'D' THEN -Amount ELSE Amount END) < 0)
+    ORDER BY N.NetMargin
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetClients4MaalPhodo_Valtavo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClients4MaalPhodo_Valtavo
+GO
+-- mdlMaalPhodo.CreateMaalFodoValtavo (Maal Phodo > Valtavo MaalFodo): the clients whose debit is between @PerFrom and @PerTo
+-- percent of their stock; @MaalPhodoType 1 (T30) only those whose ledger was in debit thirty days ago.
+CREATE PROCEDURE dbo.Proc_GetClients4MaalPhodo_Valtavo
+    @MaalPhodoType int,
+    @PerFrom decimal(18,2),
+    @PerTo decimal(18,2)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT N.ClientCode, N.NetMargin FROM dbo.ClientNetMargin N
+    WHERE N.NetMargin < 0 AND N.HoldingValue > 0 AND -N.NetMargin * 100.0 / N.HoldingValue BETWEEN @PerFrom AND @PerTo
+        AND (@MaalPhodoType = 0 OR N.ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Segment = 'EQUITY'
+            AND DATEDIFF(day, VoucherDate, GETDATE()) >= 30 GROUP BY ClientCode HAVING SUM(CASE WHEN DrCr = 'D' THEN -Amount ELSE Amount END) < 0))
+    ORDER BY N.NetMargin
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetClients4MaalPhodo_Valtavo4Client') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClients4MaalPhodo_Valtavo4Client
+GO
+-- mdlMaalPhodo.CreateMaalFodoValtavo4Client: every client in debit with stock to sell (@MaalPhodoType as above).
+CREATE PROCEDURE dbo.Proc_GetClients4MaalPhodo_Valtavo4Client
+    @MaalPhodoType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.Proc_GetClients4MaalPhodo_Valtavo @MaalPhodoType = @MaalPhodoType, @PerFrom = 0, @PerTo = 1000000000
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetSummaryReportNew4Maalphodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetSummaryReportNew4Maalphodo
+GO
+-- mdlMaalPhodo.CreateMaalFodoIntra: the clients whose loss on today's positions is at least @RiskPer percent of their
+-- ledger and stock.
+CREATE PROCEDURE dbo.Proc_GetSummaryReportNew4Maalphodo
+    @RiskPer int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, NetMargin FROM dbo.ClientNetMargin
+    WHERE MTM < 0 AND (LedBal + HoldingValue <= 0 OR -MTM * 100.0 / (LedBal + HoldingValue) >= @RiskPer)
+    ORDER BY NetMargin
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetNetPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_GetNetPosition
+GO
+-- clsBusLogic.GetNetPosition (mdlClient, a client program's trades): the client's net position of the day per scrip, as
+-- trade rows (Rate in paise, the average of the net side).
+CREATE PROCEDURE dbo.Proc_GetNetPosition
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT Exch, ExchType, ScripCode, LEN(Symbol) AS SNlen, Symbol AS Symbolseries, CASE WHEN DayQty > 0 THEN 'B' ELSE 'S' END AS BuySell,
+        ABS(DayQty) AS Qty, ROUND(DayValue * 100.0 / DayQty, 0) AS Rate, ABS(DayQty) AS OrgQty, 0 AS PendQty, 0 AS ExchOrdID
+    FROM dbo.ClientNetPosition WHERE ClientCode = @ClientCode AND DayQty <> 0
+END
+GO
