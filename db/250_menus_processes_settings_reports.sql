@@ -1561,3 +1561,217 @@ BEGIN
     FROM dbo.ClientNetPosition WHERE ClientCode = @ClientCode AND DayQty <> 0
 END
 GO
+
+-- =====================================================================================================================
+-- Bulk portfolio file (frmBulkPortfolioFile): the scrip master's names, expiries, lots and strikes of a segment
+-- (CASH, FUTURES, OPTIONS from ScripMaster, MCX from ScripMasterMCX)
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.Proc_GetScrip') IS NOT NULL DROP PROCEDURE dbo.Proc_GetScrip
+GO
+-- frmBulkPortfolioFile cmbSegment/cmbSegType: the names of the segment's scrips (CASH on NSE).
+CREATE PROCEDURE dbo.Proc_GetScrip
+    @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT DISTINCT Name FROM dbo.ScripMaster WITH (NOLOCK)
+    WHERE Exch = 'N' AND ((@Segment = 'CASH' AND ExchType = 'C') OR (@Segment = 'FUTURES' AND ExchType = 'D' AND ISNULL(CPType, '') IN ('', 'XX', 'FF'))
+        OR (@Segment = 'OPTIONS' AND ExchType = 'D' AND CPType IN ('CE', 'PE')))
+    UNION
+    SELECT DISTINCT Name FROM dbo.ScripMasterMCX WITH (NOLOCK) WHERE @Segment = 'MCX'
+    ORDER BY Name
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetScripBSE') IS NOT NULL DROP PROCEDURE dbo.Proc_GetScripBSE
+GO
+-- frmBulkPortfolioFile cmbSegType BSE: the names of the BSE cash scrips.
+CREATE PROCEDURE dbo.Proc_GetScripBSE
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT DISTINCT Name FROM dbo.ScripMaster WITH (NOLOCK) WHERE Exch = 'B' AND ExchType = 'C' ORDER BY Name
+END
+GO
+IF OBJECT_ID('dbo.Proc_ADM_GetExpiry') IS NOT NULL DROP PROCEDURE dbo.Proc_ADM_GetExpiry
+GO
+-- frmBulkPortfolioFile cmbScripNames: the expiries of the scrip in the segment, as the D2N number and as a date.
+CREATE PROCEDURE dbo.Proc_ADM_GetExpiry
+    @Name varchar(50),
+    @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT Expiry AS ExpiryInN, CONVERT(varchar(11), dbo.ntod(Expiry), 106) AS expiry FROM (
+        SELECT DISTINCT Expiry FROM dbo.ScripMaster WITH (NOLOCK)
+        WHERE Name = @Name AND Exch = 'N' AND ExchType = 'D' AND @Segment IN ('FUTURES', 'OPTIONS') AND Expiry > 0
+        UNION
+        SELECT DISTINCT Expiry FROM dbo.ScripMasterMCX WITH (NOLOCK) WHERE Name = @Name AND @Segment = 'MCX' AND Expiry > 0) E
+    ORDER BY Expiry
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetMktLot') IS NOT NULL DROP PROCEDURE dbo.PROC_GetMktLot
+GO
+-- frmBulkPortfolioFile cmbScripNames: the scrip's market lot in the segment.
+CREATE PROCEDURE dbo.PROC_GetMktLot
+    @ScripName varchar(50),
+    @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(MktLot) AS mktlot FROM (
+        SELECT MktLot FROM dbo.ScripMaster WITH (NOLOCK)
+        WHERE Name = @ScripName AND Exch = 'N' AND ((@Segment = 'CASH' AND ExchType = 'C') OR (@Segment IN ('FUTURES', 'OPTIONS') AND ExchType = 'D'))
+        UNION ALL
+        SELECT MktLot FROM dbo.ScripMasterMCX WITH (NOLOCK) WHERE Name = @ScripName AND @Segment = 'MCX') L
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetStrikeRate') IS NOT NULL DROP PROCEDURE dbo.Proc_GetStrikeRate
+GO
+-- frmBulkPortfolioFile cmbCallPut: the strikes of the scrip's calls (CE) or puts (PE) of the expiry.
+CREATE PROCEDURE dbo.Proc_GetStrikeRate
+    @CPType varchar(2),
+    @Expiry int,
+    @ScripName varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT DISTINCT StrikeRate FROM dbo.ScripMaster WITH (NOLOCK)
+    WHERE Name = @ScripName AND Exch = 'N' AND ExchType = 'D' AND CPType = @CPType AND Expiry = @Expiry
+    ORDER BY StrikeRate
+END
+GO
+
+-- =====================================================================================================================
+-- Online SMS files (frmSMSFileGeneration), MCX trade export (FrmExport), MCX alerts (mdlCommon.CreatendSendAlert)
+-- =====================================================================================================================
+
+IF OBJECT_ID('dbo.SMSLog') IS NOT NULL DROP TABLE dbo.SMSLog
+GO
+-- The runs of the SMS files (Proc_SMSUpdateSenton): each run's files hold the trades since the previous run.
+CREATE TABLE dbo.SMSLog (
+    SentOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.ExportedTrades') IS NOT NULL DROP TABLE dbo.ExportedTrades
+GO
+-- The trades already written to the trade export file (PROC_Readdatatoexport).
+CREATE TABLE dbo.ExportedTrades (
+    TradeID int NOT NULL,
+    Segment varchar(10) NULL,
+    ExportedOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.PROC_OnlineSMSFileGeneration') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineSMSFileGeneration
+GO
+-- frmSMSFileGeneration.btnStart_Click: one SMS line per client with a mobile number and trades in the checked segments
+-- (@Segment: its ExchangeSMS values, comma separated: 0 NSE cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency, 4 MCX, 5 MCX-SX,
+-- 6 NCDEX) since the previous run of the day; @WithMobile 0 (PROC_OLSMSFileGenerationWithoutMobile) those without one.
+CREATE PROCEDURE dbo.PROC_OnlineSMSFileGeneration
+    @Segment varchar(50),
+    @WithMobile bit = 1
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @From datetime
+    SELECT @From = MAX(SentOn) FROM dbo.SMSLog WHERE DATEDIFF(day, SentOn, GETDATE()) = 0
+    SET @From = ISNULL(@From, CONVERT(datetime, CONVERT(varchar(10), GETDATE(), 120)))
+    SELECT ISNULL(C.Mobile, '') AS Mobile, T.ClientCode, 'Dear ' + ISNULL(C.ClientName, T.ClientCode) + ', today you bought Rs '
+        + CONVERT(varchar(20), SUM(CASE WHEN T.BuySell = 'B' THEN T.Value ELSE 0 END)) + ' and sold Rs '
+        + CONVERT(varchar(20), SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE 0 END)) AS Message
+    FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+    WHERE T.UploadedOn >= @From AND DATEDIFF(day, T.TradeDate, GETDATE()) = 0
+        AND ',' + @Segment + ',' LIKE '%,' + CONVERT(varchar(2), CASE WHEN T.Exch = 'N' AND T.ExchType = 'C' THEN 0
+            WHEN T.Exch = 'B' AND T.ExchType = 'C' THEN 1 WHEN T.Exch = 'N' AND T.ExchType = 'D' THEN 2 WHEN T.Exch = 'N' AND T.ExchType = 'U' THEN 3
+            WHEN T.Exch = 'M' THEN 4 WHEN T.ExchType = 'X' THEN 6 ELSE 5 END) + ',%'
+        AND ((@WithMobile = 1 AND ISNULL(C.Mobile, '') <> '') OR (@WithMobile = 0 AND ISNULL(C.Mobile, '') = ''))
+    GROUP BY C.Mobile, T.ClientCode, C.ClientName
+    ORDER BY T.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_OLSMSFileGenerationWithoutMobile') IS NOT NULL DROP PROCEDURE dbo.PROC_OLSMSFileGenerationWithoutMobile
+GO
+-- frmSMSFileGeneration.btnStart_Click: the same lines for the clients without a mobile number.
+CREATE PROCEDURE dbo.PROC_OLSMSFileGenerationWithoutMobile
+    @Segment varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    EXEC dbo.PROC_OnlineSMSFileGeneration @Segment = @Segment, @WithMobile = 0
+END
+GO
+IF OBJECT_ID('dbo.PROC_SMSDATAMCXSUMMARY') IS NOT NULL DROP PROCEDURE dbo.PROC_SMSDATAMCXSUMMARY
+GO
+-- frmSMSFileGeneration.btnStart_Click: each client's MCX trades of the day (bought and sold value, net quantity).
+CREATE PROCEDURE dbo.PROC_SMSDATAMCXSUMMARY
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode, ISNULL(MAX(C.Mobile), '') AS Mobile, SUM(CASE WHEN T.BuySell = 'B' THEN T.Value ELSE 0 END) AS BuyValue,
+        SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE 0 END) AS SellValue, SUM(CASE WHEN T.BuySell = 'B' THEN T.Qty ELSE -T.Qty END) AS NetQty
+    FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+    WHERE T.Exch = 'M' AND DATEDIFF(day, T.TradeDate, GETDATE()) = 0
+    GROUP BY T.ClientCode ORDER BY T.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_SMSUpdateSenton') IS NOT NULL DROP PROCEDURE dbo.Proc_SMSUpdateSenton
+GO
+-- frmSMSFileGeneration.btnStart_Click, after writing the files: records the run.
+CREATE PROCEDURE dbo.Proc_SMSUpdateSenton
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO dbo.SMSLog (SentOn) VALUES (GETDATE())
+    SELECT COUNT(*) AS RunsToday FROM dbo.SMSLog WHERE DATEDIFF(day, SentOn, GETDATE()) = 0
+END
+GO
+IF OBJECT_ID('dbo.PROC_Readdatatoexport') IS NOT NULL DROP PROCEDURE dbo.PROC_Readdatatoexport
+GO
+-- FrmExport.Readdatatoexport (File Export > Mcx Trade File Export, on its timer): the segment's trades of the day not yet
+-- written to the file (MCX: Exch M), which are then marked written.
+CREATE PROCEDURE dbo.PROC_Readdatatoexport
+    @Segment varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TradeID, TradeNo, CONVERT(varchar(10), TradeDate, 103) AS TradeDate, ClientCode, Symbol, CONVERT(varchar(11), dbo.ntod(Expiry), 106) AS Expiry,
+        BuySell, Qty, Rate, OrderNo
+    INTO #Export
+    FROM dbo.Trades
+    WHERE DATEDIFF(day, TradeDate, GETDATE()) = 0 AND ((@Segment = 'MCX' AND Exch = 'M') OR (@Segment <> 'MCX' AND Exch = LEFT(@Segment, 1)))
+        AND TradeID NOT IN (SELECT TradeID FROM dbo.ExportedTrades)
+    INSERT INTO dbo.ExportedTrades (TradeID, Segment) SELECT TradeID, @Segment FROM #Export
+    SELECT TradeNo, TradeDate, ClientCode, Symbol, Expiry, BuySell, Qty, Rate, OrderNo FROM #Export ORDER BY TradeID
+    DROP TABLE #Export
+END
+GO
+IF OBJECT_ID('dbo.fn_SessionID') IS NOT NULL DROP FUNCTION dbo.fn_SessionID
+GO
+-- clsBusLogic.CheckndCreateAlert: the session of an alert run, the D2N time of its start.
+CREATE FUNCTION dbo.fn_SessionID ()
+RETURNS varchar(20)
+AS
+BEGIN
+    RETURN CONVERT(varchar(20), DATEDIFF(second, '1980-01-01', GETDATE()))
+END
+GO
+IF OBJECT_ID('dbo.Proc_CheckndCreateAlert') IS NOT NULL DROP PROCEDURE dbo.Proc_CheckndCreateAlert
+GO
+-- clsBusLogic.CheckndCreateAlert (mdlCommon.CreatendSendAlert, after an MCX alert file upload): raises the uploaded MCX
+-- alerts for the head-office users (AlertMessages) and returns the users to tell (EmailSettings), the margin alerts, the
+-- trading member's OI alerts (no client, Col2 empty) and the clients' OI alerts, as the file gave them.
+CREATE PROCEDURE dbo.Proc_CheckndCreateAlert
+    @SessionID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO dbo.AlertMessages (AlertHeader, Code, AlertTime)
+    SELECT 'MCX Margin Alert', ISNULL(Col0, '') + ' ' + ISNULL(Col1, '') + ' ' + ISNULL(Col2, ''), CONVERT(int, @SessionID) FROM dbo.TradeMCXMAAlertsUpload
+    INSERT INTO dbo.AlertMessages (AlertHeader, Code, AlertTime)
+    SELECT 'MCX OI Alert', ISNULL(Col0, '') + ' ' + ISNULL(Col1, '') + ' ' + ISNULL(Col2, ''), CONVERT(int, @SessionID) FROM dbo.TradeMCXOIAlertsUpload
+    SELECT LoginID, UserName FROM dbo.LoginMaster WHERE ISHO = 1 AND IsActive = 'Y'
+    SELECT * FROM dbo.TradeMCXMAAlertsUpload
+    SELECT * FROM dbo.TradeMCXOIAlertsUpload WHERE ISNULL(Col2, '') = ''
+    SELECT * FROM dbo.TradeMCXOIAlertsUpload WHERE ISNULL(Col2, '') <> ''
+END
+GO
