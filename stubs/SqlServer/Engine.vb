@@ -252,7 +252,7 @@ Partial Public Class Engine
             Dim pp As ProcParam = Nothing
             If a.Name <> "" Then
                 bNamed = True
-                pp = p.Params.FirstOrDefault(Function(x) x.Name.Equals(a.Name, StringComparison.OrdinalIgnoreCase))
+                pp = p.Params.FirstOrDefault(Function(x) x.Name.Equals(a.Name.TrimEnd(), StringComparison.OrdinalIgnoreCase))
                 If pp Is Nothing Then Throw New TsqlError(8145, a.Name & " is not a parameter for procedure " & p.Name & ".", 16, 2)
             Else
                 If iPos >= p.Params.Count Then Throw New TsqlError(8144, "Procedure or function " & p.Name & " has too many arguments specified.", 16, 2)
