@@ -244,8 +244,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ChgSymb') IS NOT NULL DROP PROCEDURE dbo.Proc_ChgSymb
 GO
--- frmChgSym.btnChgSym_Click: renames a symbol in the scrip master of the checked segments (@Seg: bit n = ExchSegment n,
--- 0 NSE cash, 1 BSE cash, 2 NSE F&O) and answers Msg.
+-- frmChgSym.btnChgSym_Click: renames a symbol in the scrip master of the checked segments (@Seg: bit n = item n of
+-- Custom.GetAllSegments: 0 all segments, 1 NSE cash, 2 BSE cash, 3 NSE derivatives) and answers Msg.
 CREATE PROCEDURE dbo.Proc_ChgSymb
     @OldSym varchar(50),
     @NewSym varchar(50),
@@ -255,8 +255,8 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @iCount int
     UPDATE dbo.ScripMaster SET Name = @NewSym
-    WHERE Name = @OldSym AND ((@Seg & 1 <> 0 AND Exch = 'N' AND ExchType = 'C') OR (@Seg & 2 <> 0 AND Exch = 'B' AND ExchType = 'C')
-        OR (@Seg & 4 <> 0 AND Exch = 'N' AND ExchType = 'D'))
+    WHERE Name = @OldSym AND (@Seg & 1 <> 0 OR (@Seg & 2 <> 0 AND Exch = 'N' AND ExchType = 'C') OR (@Seg & 4 <> 0 AND Exch = 'B' AND ExchType = 'C')
+        OR (@Seg & 8 <> 0 AND Exch = 'N' AND ExchType = 'D'))
     SET @iCount = @@ROWCOUNT
     IF @iCount > 0
         INSERT INTO dbo.SymbolChangeLog (OldSym, NewSym, Seg, ScripsChanged) VALUES (@OldSym, @NewSym, @Seg, @iCount)
@@ -922,8 +922,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ResetDay') IS NOT NULL DROP PROCEDURE dbo.Proc_ResetDay
 GO
--- frmDayReset (File > Reset): @Seg the checked segments (ExchSegment values, comma separated); @BOD_DAY 0 empties their
--- BOD positions, 1 their trades of the day.
+-- frmDayReset (File > Reset): @Seg the checked segments (ExchSegment values, comma separated; -1 All Segments); @BOD_DAY 0
+-- empties their BOD positions, 1 their trades of the day.
 CREATE PROCEDURE dbo.Proc_ResetDay
     @Seg varchar(200),
     @BOD_DAY int
@@ -931,9 +931,9 @@ AS
 BEGIN
     SET NOCOUNT ON
     IF @BOD_DAY = 0
-        DELETE FROM dbo.ClientPositionDaily WHERE ',' + @Seg + ',' LIKE '%,' + CONVERT(varchar(10), Seg) + ',%'
+        DELETE FROM dbo.ClientPositionDaily WHERE ',' + @Seg + ',' LIKE '%,' + CONVERT(varchar(10), Seg) + ',%' OR ',' + @Seg + ',' LIKE '%,-1,%'
     ELSE
-        DELETE FROM dbo.Trades WHERE ',' + @Seg + ',' LIKE '%,' + CONVERT(varchar(10), Seg) + ',%'
+        DELETE FROM dbo.Trades WHERE (',' + @Seg + ',' LIKE '%,' + CONVERT(varchar(10), Seg) + ',%' OR ',' + @Seg + ',' LIKE '%,-1,%')
             AND DATEDIFF(day, TradeDate, GETDATE()) = 0
 END
 GO

@@ -76,8 +76,8 @@ Partial Public Class frmCorporateAction
         End Try
     End Sub
     ''' <summary>
-    ''' Needs a segment selected in ComboBox2. With none, SelectedItem is Nothing, the call fails
-    ''' into ErrorLog and the scrip list stays as it was.
+    ''' Needs a segment selected in ComboBox2. With none (the form's load, the reset after a save), the
+    ''' segment is empty, no scrips come back and the scrip list stays as it was.
     ''' </summary>
     Private Sub PopulateUnderlyingData()
 
@@ -87,7 +87,7 @@ Partial Public Class frmCorporateAction
             Dim i As Integer
             With oclsADO
                 .BuildNewSQLCommand("PROC_UnderLyingData")
-                .AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", ComboBox2.SelectedItem.ToString, ParameterDirection.Input)
+                .AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", Convert.ToString(ComboBox2.SelectedItem), ParameterDirection.Input)
                 oData = .GetDataTableFromSP(g_sConnStr)
                 If IsNothing(oData) = False AndAlso oData.Rows.Count > 0 Then
                     ' The list is cleared only when rows come back, so an empty result leaves the

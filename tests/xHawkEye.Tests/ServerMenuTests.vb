@@ -27,6 +27,19 @@ Public Class ServerMenuTests
     End Function
 
     ''' <summary>
+    ''' The MDI window the forms' closing and the morning process touch (its menus), made as the start makes it.
+    ''' </summary>
+    Private Shared Sub NeedMdi()
+        If xHawkEyeServer.mdlCommon.g_oMDIRiskPert Is Nothing OrElse xHawkEyeServer.mdlCommon.g_oMDIRiskPert.IsDisposed Then
+            xHawkEyeServer.mdlCommon.g_oMDIRiskPert = New xHawkEyeServer.MDIRiskPert
+        End If
+    End Sub
+
+    Private Shared Function Ctl(Of T As Control)(ByVal frm As Form, ByVal sName As String) As T
+        Return CType(frm.Controls.Find(sName, True)(0), T)
+    End Function
+
+    ''' <summary>
     ''' Opens the form as its menu item does and clicks the button, answering No to each box the job shows on the way.
     ''' </summary>
     Private Shared Sub ClickIn(ByVal frm As Form, ByVal sButton As String)
@@ -74,5 +87,77 @@ Public Class ServerMenuTests
             Assert.Equal(CUInt(10150), stTicks.Data(1).LastRate)
         End Using
         Assert.Equal(15L, CLng(Scalar("SELECT BODQty FROM ClientStock WHERE ClientCode = 'UT01' AND ScripName = 'RELIANCE'")))
+    End Sub
+    ''' <summary>
+    ''' File > Morning Process: yesterday's BOD position and yesterday's trade of a client become today's BOD position (the
+    ''' quantities add up, the rate is the value over the quantity), the old trade goes and the run is logged as done.
+    ''' </summary>
+    <Fact>
+    Public Sub MorningProcess_CarriesTheBODAndYesterdaysTradesForward()
+        Exec("DELETE FROM Log_StoredProcedure WHERE Proc_Name = 'Proc_MorningProcess'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MP01'",
+             "DELETE FROM Trades WHERE ClientCode = 'MP01'",
+             "INSERT INTO ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES (DATEADD(day, -1, GETDATE()), 'MP01', 'TN', 0, 'N', 'C', '2885', 'RELIANCE', 'RELIANCE', 'EQ', 10, 10, 2400, 24000)",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', DATEADD(day, -1, GETDATE()), 'MP01', '2885', 'RELIANCE', 'EQ', 'B', 10, 2600, 26000, 0)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmMornProc("MorningProcess")
+            ClickIn(frm, "btnMornProc")
+            Assert.Contains("run earlier at", Ctl(Of Control)(frm, "lblMornProcStatus").Text)
+        End Using
+        Assert.Equal(20, CInt(Scalar("SELECT NetQty FROM ClientPositionDaily WHERE ClientCode = 'MP01'")))
+        Assert.Equal(2500.0, CDbl(Scalar("SELECT Rate FROM ClientPositionDaily WHERE ClientCode = 'MP01'")))
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM Trades WHERE ClientCode = 'MP01'")))
+    End Sub
+
+    ''' <summary>
+    ''' Transaction > Reload Trades > NSE Cash removes today's NSE cash trades (the file is then read again); File > Reset
+    ''' with NSE Cash and BOD checked empties the NSE cash BOD positions; the other segments' rows stay.
+    ''' </summary>
+    <Fact>
+    Public Sub ReloadTradesAndDayReset_EmptyTheirSegmentOnly()
+        Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'RT01'", "DELETE FROM Trades WHERE ClientCode = 'RT01'",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', GETDATE(), 'RT01', '2885', 'RELIANCE', 'B', 1, 2500, 2500, 0)",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (2, 'N', 'D', GETDATE(), 'RT01', '40001', 'NIFTY', 'B', 25, 100, 2500, 1)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, NetQty, Rate, Value) VALUES ('RT01', 'TN', 0, 'N', 'C', '2885', 5, 2500, 12500)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, NetQty, Rate, Value) VALUES ('RT01', 'TD', 2, 'N', 'D', '40001', 25, 100, 2500)")
+        NeedMdi()
+        Assert.True(xHawkEyeServer.mdlCommon.g_oMDIRiskPert.ReloadTrades("TN"))
+        Assert.Equal("40001", CStr(Scalar("SELECT ScripCode FROM Trades WHERE ClientCode = 'RT01'")))
+        Using frm As New xHawkEyeServer.frmDayReset
+            frm.Show()
+            Dim ccbSeg = Ctl(Of CheckComboBoxTest.CheckedComboBox)(frm, "ccbSeg")
+            ccbSeg.SetItemChecked(0, False)
+            ccbSeg.SetItemChecked(1, True)
+            ccbSeg.SelectedIndex = 1
+            Ctl(Of CheckBox)(frm, "chkBOD").Checked = True
+            ClickIn(frm, "btnReset")
+        End Using
+        Assert.Equal("40001", CStr(Scalar("SELECT ScripCode FROM ClientPositionDaily WHERE ClientCode = 'RT01'")))
+    End Sub
+
+    ''' <summary>
+    ''' Tools > Corporate Action: a 2:1 split of an F&O underlying doubles its BOD quantities and halves their rates, and the
+    ''' form's list shows the action.
+    ''' </summary>
+    <Fact>
+    Public Sub CorporateActionSplit_AdjustsTheUnderlyingsBODPositions()
+        Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CA01'", "DELETE FROM CorporateAction WHERE Underlying = 'CATEST'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49901",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType) VALUES ('N', 'D', 49901, 'CATEST', 50, 0, '')",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, BuyQty, NetQty, Rate, Value) VALUES ('CA01', 'TD', 2, 'N', 'D', '49901', 'CATEST', 50, 50, 300, 15000)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmCorporateAction
+            frm.Show()
+            Ctl(Of ComboBox)(frm, "ComboBox2").SelectedItem = "FNO"
+            Dim cmbUnderlying = Ctl(Of ComboBox)(frm, "cmbUnderlying")
+            cmbUnderlying.SelectedIndex = cmbUnderlying.Items.IndexOf("CATEST")
+            Ctl(Of RadioButton)(frm, "rdbSplit").Checked = True
+            Ctl(Of Control)(frm, "xtbRatioFrom").Text = "2"
+            Ctl(Of Control)(frm, "xtbRatioTo").Text = "1"
+            ClickIn(frm, "Button1")
+            Dim dt As DataTable = CType(Ctl(Of DevExpress.XtraGrid.GridControl)(frm, "GridControl1").DataSource, DataTable)
+            Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Underlying")) = "CATEST" AndAlso CStr(r("CrpActValue")) = "Split")
+        End Using
+        Assert.Equal(100, CInt(Scalar("SELECT NetQty FROM ClientPositionDaily WHERE ClientCode = 'CA01'")))
+        Assert.Equal(150.0, CDbl(Scalar("SELECT Rate FROM ClientPositionDaily WHERE ClientCode = 'CA01'")))
     End Sub
 End Class
