@@ -160,4 +160,85 @@ Public Class ServerMenuTests
         Assert.Equal(100, CInt(Scalar("SELECT NetQty FROM ClientPositionDaily WHERE ClientCode = 'CA01'")))
         Assert.Equal(150.0, CDbl(Scalar("SELECT Rate FROM ClientPositionDaily WHERE ClientCode = 'CA01'")))
     End Sub
+    ''' <summary>
+    ''' Day End RMS > Day End Margin Process: its nine steps run in turn; from a client's ledger, holding file, F&O BOD position
+    ''' and the SPAN and exposure rows, the morning liquidation holds the ledger balance, the stock's value, the SPAN plus
+    ''' exposure margin and the shortfall.
+    ''' </summary>
+    <Fact>
+    Public Sub DayEndProcess_ComputesTheMorningLiquidationFromLedgerStockAndMargin()
+        Exec("DELETE FROM Ledger WHERE ClientCode = 'DE01'", "DELETE FROM HoldingData WHERE ClientCode = 'DE01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'DE01'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49902", "DELETE FROM ScripNseBseMapping WHERE LDCode = '59902'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'DE01'",
+             "DELETE FROM SPAN WHERE ScripName = 'DETEST26DECFUT'", "DELETE FROM ExposureMargin WHERE ScripName = 'DETEST'",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('DE01', 'Day End', 1, 'E', 'Y')",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49902, 'DETEST', 'EQ', 1, 100)",
+             "INSERT INTO ScripNseBseMapping (LDCode, ScripCode, NSESymbol) VALUES ('59902', '59902', 'DETEST')",
+             "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('DE01', 'NSE', 'EQUITY', 10000, 'D')",
+             "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('DE01', 'NSE', 'EQUITY', 4000, 'C')",
+             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('DE01', '59902', 10, 'DPF')",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, BuyQty, NetQty, Rate, Value) VALUES ('DE01', 'TD', 2, 'N', 'D', '49903', 'DETEST', 'DETEST26DECFUT', 50, 50, 100, 5000)",
+             "INSERT INTO SPAN (ScripName, LotSize, SPANMgnPerLot) VALUES ('DETEST26DECFUT', 50, 1000)",
+             "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('DETEST', 5)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmProcess With {.CurrProcess = xHawkEyeServer.frmProcess.ProcessType.DayEndProcess}
+            ClickIn(frm, "btnStartProcess")
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1Process")
+            Assert.Equal(10, c1fg.Rows.Count)
+            Assert.All(Enumerable.Range(1, 9), Sub(i) Assert.EndsWith("done successfully.", CStr(c1fg.Rows(i).Item("Desc"))))
+        End Using
+        Using dt As DataTable = Db().GetDataTable("SELECT LedBal, HoldingValue, Margin, Shortfall FROM MorningLiquidation WHERE ClientCode = 'DE01'", DatabaseTests.ConnStr())
+            Assert.Equal({-6000.0, 1000.0, 1250.0, 6250.0}, dt.Rows(0).ItemArray.Select(Function(o) CDbl(o)).ToArray)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Tools > Pledge Settings, 1st allocation: after the ledger and stock of Process Validation, a client's debit is covered by
+    ''' the value of its pool stock, from the first company by priority, and the form shows the run.
+    ''' </summary>
+    <Fact>
+    Public Sub PledgeProcess_CoversTheDebitWithTheStocksValue()
+        Exec("DELETE FROM Ledger WHERE ClientCode = 'PL01'", "DELETE FROM HoldingData WHERE ClientCode = 'PL01'", "DELETE FROM XtremLog WHERE LogName = 'PledgeProcess'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49904", "DELETE FROM ScripNseBseMapping WHERE LDCode = '59904'",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49904, 'PLTEST', 'EQ', 1, 100)",
+             "INSERT INTO ScripNseBseMapping (LDCode, ScripCode, NSESymbol) VALUES ('59904', '59904', 'PLTEST')",
+             "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('PL01', 'NSE', 'EQUITY', 5000, 'D')",
+             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('PL01', '59904', 100, 'DPF')")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmProcess With {.CurrProcess = xHawkEyeServer.frmProcess.ProcessType.ValidateProcess}
+            ClickIn(frm, "btnStartProcess")
+        End Using
+        Using frm As New xHawkEyeServer.frmPledgeSettings
+            ClickIn(frm, "btnProc1")
+            Assert.Contains(Now.ToString("dd MMM yyyy"), Ctl(Of Control)(frm, "lblStatus").Text)
+        End Using
+        Assert.Equal(5000.0, CDbl(Scalar("SELECT Amount FROM PledgeAllocation WHERE ClientCode = 'PL01' AND CompanyName = 'Own Funds'")))
+    End Sub
+
+    ''' <summary>
+    ''' Maal Phodo > Online Clients: the client's ledger balance and net margin (ledger plus the mark to market of its
+    ''' positions at the last rate) and its open positions, the cash position first.
+    ''' </summary>
+    <Fact>
+    Public Sub MaalPhodo_ShowsTheNetMarginAndThePositionsToSquareOff()
+        Exec("DELETE FROM DERLedBal WHERE ClientCode = 'MF01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MF01'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MF01'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49905",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49905, 'MFTEST', 'EQ', 1, 120)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('MF01', 'Maal Phodo', 1, 'E', 'Y')",
+             "INSERT INTO DERLedBal (ClientCode, Segment, LedBal) VALUES ('MF01', 'EQUITY', -5000)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MF01', 'TN', 0, 'N', 'C', '49905', 'MFTEST', 'MFTEST', 'EQ', 30, 30, 100, 3000)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmMaalPhodo
+            frm.Show()
+            Ctl(Of Control)(frm, "xtbClientCode").Text = "MF01"
+            Ctl(Of Control)(frm, "xtbReqAmt").Text = "1000"
+            Ctl(Of ComboBox)(frm, "cmbTradeTime").SelectedIndex = 0
+            ClickIn(frm, "btnMaalPhodo")
+            Dim sMsg As String = Ctl(Of Control)(frm, "xtbMessages").Text
+            Assert.Contains("LEDGER BALANCE --> -5000", sMsg)
+            Assert.Contains("NET MARGIN --> -4400", sMsg)
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1ActualData")
+            Assert.Equal(2, c1fg.Rows.Count)
+            Assert.Equal({"ScripCodeNSE", "MFTEST"}, {CStr(c1fg(0, 2)), CStr(c1fg(1, 2))})
+        End Using
+    End Sub
 End Class
