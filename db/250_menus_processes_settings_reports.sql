@@ -540,15 +540,19 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_HoldingDataImport') IS NOT NULL DROP PROCEDURE dbo.PROC_HoldingDataImport
 GO
--- MDIRiskPert GetHoldingDataImport (File > Holding Import): the uploaded holding file becomes the clients' stock; one row,
--- ERROR, tells the result.
+-- MDIRiskPert GetHoldingDataImport (File > Holding Import): today's holding file becomes the clients' stock. One row, ERROR:
+-- 1 when done (the caller's success), else what is missing.
 CREATE PROCEDURE dbo.PROC_HoldingDataImport
 AS
 BEGIN
     SET NOCOUNT ON
+    IF NOT EXISTS (SELECT 1 FROM dbo.HoldingData WHERE DATEDIFF(day, UploadedOn, GETDATE()) = 0)
+    BEGIN
+        SELECT 'Holding file not uploaded today' AS ERROR
+        RETURN
+    END
     EXEC dbo.Proc_UpdateStock
-    SELECT 'Holding Data Imported: ' + CONVERT(varchar(10), COUNT(*)) + ' stock rows of ' + CONVERT(varchar(10), COUNT(DISTINCT CCode)) + ' clients' AS ERROR
-    FROM dbo.Stock
+    SELECT '1' AS ERROR
 END
 GO
 IF OBJECT_ID('dbo.PROC_HoldingDataImportNew') IS NOT NULL DROP PROCEDURE dbo.PROC_HoldingDataImportNew
@@ -967,19 +971,21 @@ GO
 IF OBJECT_ID('dbo.Proc_RunMorningProcessAlririo') IS NOT NULL DROP PROCEDURE dbo.Proc_RunMorningProcessAlririo
 GO
 -- MDIRiskPert GetMasterDataFromTradePlus (File > Master Data Import): after the morning process, takes the back-office
--- masters in: the NSE-BSE mapping and the ledger balances; ERROR tells the result.
+-- masters in: the NSE-BSE mapping and the ledger balances. ERROR: 1 when done (the caller's success), else what is missing.
 CREATE PROCEDURE dbo.Proc_RunMorningProcessAlririo
 AS
 BEGIN
     SET NOCOUNT ON
-    DECLARE @sMap varchar(100)
+    IF NOT EXISTS (SELECT 1 FROM dbo.CUSTOMERMASTER)
+    BEGIN
+        SELECT 'Client master not uploaded' AS ERROR
+        RETURN
+    END
     CREATE TABLE #Ret (RetMsg varchar(100))
     INSERT INTO #Ret EXEC dbo.Proc_MapNseBse
     EXEC dbo.Proc_UpdateLedBal
-    SELECT 'Master Data Imported: ' + CONVERT(varchar(10), (SELECT COUNT(*) FROM dbo.CUSTOMERMASTER)) + ' clients, '
-        + CONVERT(varchar(10), (SELECT COUNT(*) FROM dbo.ScripNseBseMapping)) + ' mapped scrips, '
-        + CONVERT(varchar(10), (SELECT COUNT(*) FROM dbo.DERLedBal)) + ' ledger balances' AS ERROR
     DROP TABLE #Ret
+    SELECT '1' AS ERROR
 END
 GO
 

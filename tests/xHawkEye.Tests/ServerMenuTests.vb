@@ -40,6 +40,15 @@ Public Class ServerMenuTests
     End Function
 
     ''' <summary>
+    ''' Answers Yes to each box (the menu processes ask "do you want to continue?" first).
+    ''' </summary>
+    Private Shared Sub AnswerYes(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+            If frm.Modal Then frm.DialogResult = DialogResult.Yes
+        Next
+    End Sub
+
+    ''' <summary>
     ''' Opens the form as its menu item does and clicks the button, answering No to each box the job shows on the way.
     ''' </summary>
     Private Shared Sub ClickIn(ByVal frm As Form, ByVal sButton As String)
@@ -239,6 +248,36 @@ Public Class ServerMenuTests
             Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1ActualData")
             Assert.Equal(2, c1fg.Rows.Count)
             Assert.Equal({"ScripCodeNSE", "MFTEST"}, {CStr(c1fg(0, 2)), CStr(c1fg(1, 2))})
+        End Using
+    End Sub
+    ''' <summary>
+    ''' The processes File > Holding Import, Cheque Upload, Master Data Import, Masters > NSE BSE Mapping and Day End RMS >
+    ''' Zero Balance Process, each from its menu item, answering Yes: each turns the test's uploaded rows into what the
+    ''' reports read (stock, ledger balance, mapping, zero-balance clients).
+    ''' </summary>
+    <Fact>
+    Public Sub MenuProcesses_TurnTheUploadedRowsIntoStockLedgerAndMapping()
+        Exec("DELETE FROM HoldingData WHERE ClientCode = 'HI01'", "DELETE FROM ChequeUpload WHERE ClientCode = 'CQ01'", "DELETE FROM Ledger WHERE ClientCode IN ('CQ01', 'MD01', 'ZB01')",
+             "DELETE FROM ScripMaster WHERE ScripCode IN (49906, 49907, 59907)", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MD01'",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('N', 'C', 49907, 'NBTEST', 'EQ', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('B', 'C', 59907, 'NBTEST', 'A', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName) VALUES ('MD01', 'Master Data')",
+             "INSERT INTO Log_StoredProcedure (Proc_Name, Remarks) VALUES ('Proc_MorningProcess', 'Done')")
+        Dim aCases = {
+            New With {.Menu = "mnuFile_Holding", .Rows = "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('HI01', '59907', 7, 'DPF')", .Check = "SELECT DPF FROM Stock WHERE CCode = 'HI01'", .Expected = "7"},
+            New With {.Menu = "mnuFile_ChequeUpload", .Rows = "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('CQ01', '000123', 2500)", .Check = "SELECT LedBal FROM DERLedBal WHERE ClientCode = 'CQ01'", .Expected = "2500"},
+            New With {.Menu = "mnuFile_MasterDataImport", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MD01', 'BSE', 'EQUITY', 300, 'D')", .Check = "SELECT LedBal FROM DERLedBal WHERE ClientCode = 'MD01'", .Expected = "-300"},
+            New With {.Menu = "mnuMast_NBMapping", .Rows = "DELETE FROM ScripNseBseMapping WHERE LDCode = '59907'", .Check = "SELECT NSESymbol FROM ScripNseBseMapping WHERE LDCode = '59907'", .Expected = "NBTEST"},
+            New With {.Menu = "mnuDER_ZeroBalProcess", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'D' UNION ALL SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'C'", .Check = "SELECT Exch FROM EquityZeroLedBal WHERE ClientCode = 'ZB01'", .Expected = "NSE"}}
+        NeedMdi()
+        Using tmrAnswer As New Timer With {.Interval = 200}
+            AddHandler tmrAnswer.Tick, AddressOf AnswerYes
+            tmrAnswer.Start()
+            For Each oCase In aCases
+                Exec(oCase.Rows)
+                ServerStartTests.MenuItem(oCase.Menu).PerformClick()
+                Assert.Equal(oCase.Expected, Convert.ToString(Scalar(oCase.Check)))
+            Next
         End Using
     End Sub
 End Class
