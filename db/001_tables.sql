@@ -43,8 +43,9 @@ CREATE TABLE dbo.Details (
     PublicIP varchar(50) NULL, IP varchar(50) NULL, TradePlusIP varchar(50) NULL, TradePlusDBName varchar(100) NULL
 )
 GO
-INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed)
-VALUES ('STD', 'Risk Server', 0, 10, 10, 'N', 'N', 'N', 'N', 'N', 32767)
+INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed,
+    BaseCapital, PublicIP, IP, TradePlusIP, TradePlusDBName)
+VALUES ('STD', 'Risk Server', 0, 10, 10, 'N', 'N', 'N', 'N', 'N', 32767, 10000000, '127.0.0.1', '127.0.0.1', '127.0.0.1', 'TradePlus')
 GO
 -- The one server user: login ADMIN, password ADMIN123 (the login form upper-cases both; its password box takes letters and
 -- digits only). Rights: every menu tag but 9 (File > Database Process), so one tagged menu stays hidden.

@@ -280,4 +280,83 @@ Public Class ServerMenuTests
             Next
         End Using
     End Sub
+    ''' <summary>
+    ''' The Tools settings, each through its form as the server's start leaves it (user ADMIN, the settings file, the console's
+    ''' notifier): Update Symbol renames an NSE cash scrip, Details Table Update saves the base capital after its password,
+    ''' Auto Save Update a report's minutes, Zone Remarks the logins that exist, Pledge Settings 2 its limits, DataBase
+    ''' BackUp its folder; each case reads back what was saved.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsForms_SaveWhatTheUserEntered()
+        Dim sCfg As String = Path.GetTempFileName
+        Dim sBackup As String = Path.Combine(Path.GetTempPath, "xHawkEyeBackup")
+        File.Copy(ServerStartTests.ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
+        Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot) VALUES ('N', 'C', 49908, 'SYTEST', 'EQ', 1)")
+        xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
+        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
+        xHawkEyeServer.mdlCommon.g_oNotifierTest = New xHawkEyeServer.clsxNotifier
+        NeedMdi()
+        Dim aCases = {
+            New With {.Form = CType(Function() New xHawkEyeServer.frmChgSym With {.ConnStr = xHawkEyeServer.mdlCommon.g_sConnStr}, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of CheckComboBoxTest.CheckedComboBox)(f, "ccbSeg").SetItemChecked(1, True)
+                                 Ctl(Of Control)(f, "xtbOldSymbol").Text = "SYTEST"
+                                 Ctl(Of Control)(f, "xtbNewSymbol").Text = "SYTEST2"
+                                 ClickIn(f, "btnChgSym")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT Name FROM ScripMaster WHERE ScripCode = 49908", .Expected = "SYTEST2"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmUpdateDetailTable, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 Ctl(Of Control)(f, "xtbPwd").Text = "DETAIL"
+                                 ClickIn(f, "btnok")
+                                 Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "c1fgServerDetail")(3, 1) = "5000000"
+                                 ClickIn(f, "btnUpdate")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT CONVERT(int, BaseCapital) FROM Details", .Expected = "5000000"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmAutoSaveUpdate, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "cfgAutoSaveUpdate").Rows(1)("Time") = 7
+                                 ClickIn(f, "btnSave")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT Time FROM AUTOSAVETIME WHERE Report = 'Client Position'", .Expected = "7"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmZoneDALNELIX, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of RadioButton)(f, "rdZoneID").Checked = True
+                                 Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "c1fgZone")
+                                 c1fg.Rows.Count = 3
+                                 c1fg(1, 0) = "CLIENT1"
+                                 c1fg(2, 0) = "NOUSER"
+                                 ClickIn(f, "btnSave")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT COUNT(*) FROM ZoneId WHERE LoginID = 'CLIENT1'", .Expected = "1"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmPledgeSettings2, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of Control)(f, "xtbClientDebit").Text = "1000"
+                                 Ctl(Of Control)(f, "xtbMinStock").Text = "500"
+                                 ClickIn(f, "btnSave")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT ClientAbove + '/' + MinimumStockValue FROM PledgeSetting", .Expected = "1000/500"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmDatabaseBackup, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 Ctl(Of Control)(f, "xtbBackupPath").Text = sBackup
+                                 ClickIn(f, "btnBackup")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT DBPath FROM DatabaseBackup", .Expected = sBackup}}
+        Try
+            For Each oCase In aCases
+                Using frm As Form = oCase.Form.Invoke()
+                    oCase.Act.Invoke(frm)
+                End Using
+                Assert.Equal(oCase.Expected, Convert.ToString(Scalar(oCase.Check)))
+            Next
+            Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM ZoneId WHERE LoginID = 'NOUSER'")))
+        Finally
+            File.Delete(sCfg)
+        End Try
+    End Sub
 End Class
