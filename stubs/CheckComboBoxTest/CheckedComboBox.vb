@@ -76,6 +76,7 @@ Namespace CheckComboBoxTest
 
         Public Sub SetItemChecked(ByVal iIndex As Integer, ByVal bValue As Boolean)
             m_lst.SetItemChecked(iIndex, bValue)
+            If Not m_lst.IsHandleCreated Then BuildText()
         End Sub
 
         Public Function GetItemCheckState(ByVal iIndex As Integer) As CheckState
@@ -84,27 +85,21 @@ Namespace CheckComboBoxTest
 
         Public Sub SetItemCheckState(ByVal iIndex As Integer, ByVal eState As CheckState)
             m_lst.SetItemCheckState(iIndex, eState)
+            If Not m_lst.IsHandleCreated Then BuildText()
         End Sub
 
         ' The list's state changes only after ItemCheck, so the text (and TextChanged, whose handlers read
-        ' CheckedItems) follows once the list holds the new check.
+        ' CheckedItems) follows once the list holds the new check: posted here, or at once after a check set
+        ' in code before the list has a window (SetItemChecked, SetItemCheckState).
         Private Sub m_lst_ItemCheck(ByVal sender As Object, ByVal e As ItemCheckEventArgs) Handles m_lst.ItemCheck
             RaiseEvent ItemCheck(Me, e)
-            If m_lst.IsHandleCreated Then
-                m_lst.BeginInvoke(New MethodInvoker(AddressOf BuildText))
-            Else
-                BuildText(e.Index, e.NewValue = CheckState.Checked)
-            End If
+            If m_lst.IsHandleCreated Then m_lst.BeginInvoke(New MethodInvoker(AddressOf BuildText))
         End Sub
 
         Private Sub BuildText()
-            BuildText(-1, False)
-        End Sub
-
-        Private Sub BuildText(ByVal iChanged As Integer, ByVal bNewValue As Boolean)
             Dim sb As New StringBuilder
             For i As Integer = 0 To m_lst.Items.Count - 1
-                If If(i = iChanged, bNewValue, m_lst.GetItemChecked(i)) Then
+                If m_lst.GetItemChecked(i) Then
                     If sb.Length > 0 Then sb.Append(m_sValueSeparator)
                     sb.Append(m_lst.GetItemText(m_lst.Items(i)))
                 End If

@@ -359,4 +359,88 @@ Public Class ServerMenuTests
             File.Delete(sCfg)
         End Try
     End Sub
+    Private Shared Sub SelectText(ByVal cmb As ComboBox, ByVal sText As String)
+        cmb.SelectedIndex = cmb.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList.IndexOf(sText)
+    End Sub
+
+    ''' <summary>
+    ''' Reports and exports, each through its form: File > Export Data writes the rows of the export's procedure, Online SMS
+    ''' File Generation a line per client with a mobile and trades of the day, Day End RMS > Generate Files the limit file,
+    ''' Bulk PortFolio File lists the strikes of an option's expiry; each case looks for the test's values in what it gave.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportsAndExports_GiveTheRowsOfTheirProcedures()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeExports")
+        If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        ' Export Data writes the file under the name the export's setting gives (Output Files\CorporateActions.csv), where the
+        ' program runs.
+        File.Delete("CorporateActions.csv")
+        Directory.CreateDirectory(sDir)
+        Exec("DELETE FROM CorporateAction WHERE Underlying = 'EXTEST'", "DELETE FROM SMSLog", "DELETE FROM Trades WHERE ClientCode = 'SM01'",
+             "DELETE FROM CUSTOMERMASTER WHERE ClientCode IN ('SM01', 'GF01')", "DELETE FROM DERLedBal WHERE ClientCode = 'GF01'", "DELETE FROM ScripMaster WHERE ScripCode = 49909",
+             "INSERT INTO CorporateAction (Underlying, Segment, Exch, RatioFrom, RatioTo, CrpActValue, Datadate, Effdate, Factor) VALUES ('EXTEST', 'EQ', 'All', 1, 1, 'Bonus', 0, 0, 2)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, Mobile, BusinessType, Active) VALUES ('SM01', 'Sms Client', '9800000001', 'E', 'Y')",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', GETDATE(), 'SM01', '2885', 'RELIANCE', 'B', 4, 2500, 10000, 0)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BusinessType, Active) VALUES ('GF01', 'Limit Client', 'E', 'Y')",
+             "INSERT INTO DERLedBal (ClientCode, Segment, LedBal) VALUES ('GF01', 'EQUITY', -700)",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType, StrikeRate) VALUES ('N', 'D', 49909, 'BPTEST', 75, 1500000000, 'CE', 450)")
+        xHawkEyeServer.mdlCommon.gblVar.ClientType = "STD"
+        NeedMdi()
+        Dim sLimitFile As String = Path.Combine(Application.StartupPath, "Output Files", "NEWOMNELIMIT" & Now.ToString("yyyyMMdd") & ".CSV")
+        Dim aCases = {
+            New With {.Form = CType(Function() New xHawkEyeServer.frmExportReport, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of CheckBox)(f, "chkAll").Checked = True
+                                 ClickIn(f, "btnExport")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) File.ReadAllText("CorporateActions.csv"), Func(Of Form, String)), .Expected = "EXTEST,EQ,All"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmSMSFileGeneration, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of Control)(f, "xtbFilePath").Text = sDir
+                                 Ctl(Of CheckComboBoxTest.CheckedComboBox)(f, "ccbSegments").SetItemChecked(0, True)
+                                 Application.DoEvents()
+                                 Ctl(Of Control)(f, "XtbHr").Text = "0"
+                                 Ctl(Of Control)(f, "XtbMin").Text = "30"
+                                 ClickIn(f, "btnStart")
+                                 ClickIn(f, "btnStop")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) File.ReadAllText(Directory.GetFiles(sDir, "LorsaDexSMSWithMobile_*.csv")(0)), Func(Of Form, String)), .Expected = "9800000001,SM01,Dear Sms Client, today you bought Rs 10000"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmProcess With {.CurrProcess = xHawkEyeServer.frmProcess.ProcessType.GenerateFile}, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "c1Process")(2, 0) = True
+                                 ClickIn(f, "btnStartProcess")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) File.ReadAllText(sLimitFile), Func(Of Form, String)), .Expected = "GF01,EQUITY,-700"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmBulkPortfolioFile, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbSegment"), "OPTIONS")
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbScripNames"), "BPTEST")
+                                 Ctl(Of ComboBox)(f, "cmbExpiry").SelectedIndex = 0
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbCallPut"), "CALL")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) Ctl(Of Control)(f, "txtQty").Text & "|" & String.Join(",", Ctl(Of ComboBox)(f, "cmbStrikePrice").Items.Cast(Of Object)), Func(Of Form, String)), .Expected = "75|450"}}
+        For Each oCase In aCases
+            Using frm As Form = oCase.Form.Invoke()
+                oCase.Act.Invoke(frm)
+                Assert.Contains(oCase.Expected, oCase.Result.Invoke(frm))
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The console's alert (clsxAlert, on its timer): the alerts raised today, under the alert's name.
+    ''' </summary>
+    <Fact>
+    Public Sub Alert_SendsTheAlertsRaisedToday()
+        Exec("DELETE FROM AlertMessages WHERE AlertHeader = 'Menu test'",
+             "INSERT INTO AlertMessages (AlertHeader, Code, AlertTime) VALUES ('Menu test', 'CL99 over limit', DATEDIFF(second, '1980-01-01', GETDATE()))")
+        Dim oAlert As New xHawkEyeServer.clsxAlert With {.SettgName = "Risk alerts"}
+        Dim sMsg As String = oAlert.GetndSendData()
+        Assert.StartsWith("Risk alerts", sMsg)
+        Assert.Contains("Menu test : CL99 over limit", sMsg)
+    End Sub
 End Class
