@@ -10,6 +10,17 @@ Imports xHawkEyeStructures.mdlStructures
 ''' reads back what the procedures computed from them. The SQL Server stand-in serves the database, as test.sh starts it.
 ''' </summary>
 Public Class ServerMenuTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test leaves no MDI window behind (the listener's start, shared by the request tests, goes on into the console's
+    ''' start when it finds one).
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If xHawkEyeServer.mdlCommon.g_oMDIRiskPert IsNot Nothing Then xHawkEyeServer.mdlCommon.g_oMDIRiskPert.Dispose()
+        xHawkEyeServer.mdlCommon.g_oMDIRiskPert = Nothing
+    End Sub
+
     Private Shared Function Db() As ClassLibrary.clsADO
         xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
         Return New ClassLibrary.clsADO
