@@ -60,11 +60,14 @@ CREATE TABLE dbo.Details (
     ReloadAllTrades char(1) NULL,
     ReloadAutoSpan char(1) NULL,
     withthreading char(1) NULL,
-    SegAllowed int NOT NULL DEFAULT 0
+    SegAllowed int NOT NULL DEFAULT 0,
+    BaseCapital money NULL,
+    PublicIP varchar(50) NULL, IP varchar(50) NULL, TradePlusIP varchar(50) NULL, TradePlusDBName varchar(100) NULL
 )
 GO
-INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed)
-VALUES ('STD', 'Risk Server', 0, 10, 10, 'N', 'N', 'N', 'N', 'N', 32767)
+INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed,
+    BaseCapital, PublicIP, IP, TradePlusIP, TradePlusDBName)
+VALUES ('STD', 'Risk Server', 0, 10, 10, 'N', 'N', 'N', 'N', 'N', 32767, 10000000, '127.0.0.1', '127.0.0.1', '127.0.0.1', 'TradePlus')
 GO
 -- The one server user: login ADMIN, password ADMIN123 (the login form upper-cases both; its password box takes letters and
 -- digits only). Rights: every menu tag but 9 (File > Database Process), so one tagged menu stays hidden.
@@ -452,5 +455,18 @@ GO
 -- The F&O symbols in the exchange's ban period (the exchange's ban file; the ban-scrip reports read it).
 CREATE TABLE dbo.FOBanScrips (
     Symbol varchar(50) NOT NULL PRIMARY KEY
+)
+GO
+-- procs (menus, processes, settings, reports): the morning liquidation of the day end process (250 Proc_DER_MorningLiquidation
+-- writes it, the limit requests update Payouts): each client's ledger, stock value, margin, payouts and shortfall.
+IF OBJECT_ID('dbo.MorningLiquidation') IS NOT NULL DROP TABLE dbo.MorningLiquidation
+GO
+CREATE TABLE dbo.MorningLiquidation (
+    ClientCode varchar(20) NOT NULL,
+    LedBal float NOT NULL DEFAULT 0,
+    HoldingValue float NOT NULL DEFAULT 0,
+    Margin float NOT NULL DEFAULT 0,
+    Payouts float NOT NULL DEFAULT 0,
+    Shortfall float NOT NULL DEFAULT 0
 )
 GO
