@@ -37,6 +37,29 @@ CREATE TABLE dbo.RiskAlerts (
 )
 GO
 
+IF OBJECT_ID('dbo.MaalPhodoOrders') IS NOT NULL DROP TABLE dbo.MaalPhodoOrders
+GO
+-- The maal-phodo (sell-off of debit clients) work of each login: Stage 1 the clients whose ledger after M2M is in debit
+-- beyond the amount asked (DebitAmt), 2 their open positions to square off, 3 the orders that cover the debit.
+CREATE TABLE dbo.MaalPhodoOrders (
+    LoginID varchar(20) NOT NULL,
+    Stage int NOT NULL,
+    ClientCode varchar(20) NOT NULL,
+    Exch varchar(2) NULL,
+    ExchType varchar(2) NULL,
+    ScripCode varchar(20) NULL,
+    Symbol varchar(50) NULL,
+    Series varchar(10) NULL,
+    Expiry int NULL,
+    StrikePrice float NULL,
+    OptionType varchar(2) NULL,
+    BuySell char(1) NULL,
+    Qty int NULL,
+    Rate float NULL,
+    DebitAmt float NULL,
+    CreatedOn datetime NOT NULL
+)
+GO
 IF OBJECT_ID('dbo.fn_MainSeg') IS NOT NULL DROP FUNCTION dbo.fn_MainSeg
 GO
 -- 1 when a row of segment @Seg (ExchSegment), exchange @Exch and type @ExchType is of the segment a request names: ''
@@ -2144,5 +2167,245 @@ BEGIN
     SELECT *, MCXDrCr AS MCXSXDrCr, NSEDrCr AS NSESXDrCr, MTMPerc AS M2MPerC FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
     ORDER BY BranchID, ClientCode
+END
+GO
+
+-- ---------------------------------------------------------------- maal phodo: the sell-off of debit clients
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientData') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientData
+GO
+-- clsBusLogic.11 GetMaalProc1Data (mdlReq_xHawkEye.16 ProcessMaalProc1Request, NewMaalPhodoProc1; frmWelvinorSettings
+-- Process 1): starts login @LoginID's sell-off anew with the clients whose ledger after M2M is in debit by more than @Amt.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientData @LoginID varchar(20), @Amt varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID
+    INSERT INTO dbo.MaalPhodoOrders (LoginID, Stage, ClientCode, DebitAmt, CreatedOn)
+    SELECT @LoginID, 1, ClientCode, -(LedgerBal + M2M), GETDATE() FROM dbo.vwMainClientSumm
+    WHERE LedgerBal + M2M < -CONVERT(float, ISNULL(NULLIF(@Amt, ''), '0')) AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    SELECT ClientCode, DebitAmt FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 1 ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodo_Process_T7') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodo_Process_T7
+GO
+-- clsBusLogic.11 GetMaalProc2Data (mdlReq_xHawkEye.16, NewMaalPhodoProc2; frmWelvinorSettings Process 2): the open
+-- positions of the clients of stage 1, each with the order that squares it off at the last rate.
+CREATE PROCEDURE dbo.Proc_MaalPhodo_Process_T7 @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage IN (2, 3)
+    INSERT INTO dbo.MaalPhodoOrders (LoginID, Stage, ClientCode, Exch, ExchType, ScripCode, Symbol, Series, Expiry, StrikePrice, OptionType, BuySell, Qty, Rate, DebitAmt, CreatedOn)
+    SELECT @LoginID, 2, P.ClientCode, P.Exch, P.ExchType, P.ScripCode, P.Symbol, P.Series, P.Expiry, P.StrikePrice, P.OptionType,
+           CASE WHEN P.NetQty > 0 THEN 'S' ELSE 'B' END, ABS(P.NetQty), P.LastRate, O.DebitAmt, GETDATE()
+    FROM dbo.vwMainPosition P JOIN dbo.MaalPhodoOrders O ON O.ClientCode = P.ClientCode AND O.LoginID = @LoginID AND O.Stage = 1
+    WHERE P.NetQty <> 0
+    SELECT ClientCode, Symbol, BuySell, Qty, Rate FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 2 ORDER BY ClientCode, Symbol
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoProcess3') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoProcess3
+GO
+-- clsBusLogic.12 GetMaalProc3Data (mdlReq_xHawkEye.16, NewMaalPhodoProc3; frmWelvinorSettings Process 3): of each stage 2
+-- position the quantity that covers the client's debit (plus @Amt) at the last rate, as the sell-off orders.
+CREATE PROCEDURE dbo.Proc_MaalPhodoProcess3 @LoginID varchar(20), @Amt varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 3
+    INSERT INTO dbo.MaalPhodoOrders (LoginID, Stage, ClientCode, Exch, ExchType, ScripCode, Symbol, Series, Expiry, StrikePrice, OptionType, BuySell, Qty, Rate, DebitAmt, CreatedOn)
+    SELECT LoginID, 3, ClientCode, Exch, ExchType, ScripCode, Symbol, Series, Expiry, StrikePrice, OptionType, BuySell,
+           CASE WHEN Rate <= 0 THEN Qty WHEN CEILING((DebitAmt + CONVERT(float, ISNULL(NULLIF(@Amt, ''), '0'))) / Rate) < Qty
+                THEN CEILING((DebitAmt + CONVERT(float, ISNULL(NULLIF(@Amt, ''), '0'))) / Rate) ELSE Qty END,
+           Rate, DebitAmt, GETDATE()
+    FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 2
+    SELECT ClientCode, Symbol, BuySell, Qty, Rate FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 3 ORDER BY ClientCode, Symbol
+END
+GO
+IF OBJECT_ID('dbo.PROC_MainMaalRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainMaalRows
+GO
+-- The sell-off rows of login @LoginID ('' every login) at stage @Stage, of exchange @Exch and kind @ExchType ('' all) and
+-- client @ClientCode ('' all), with the order's value and the position's M2M at the last rate; @Reverse 1 turns each
+-- order round (the buy-back of a sell).
+CREATE PROCEDURE dbo.PROC_MainMaalRows @LoginID varchar(20), @Stage int, @Exch varchar(2), @ExchType varchar(2), @ClientCode varchar(20), @Reverse int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT O.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(O.Exch, '') AS Exch,
+           ISNULL(O.Exch, '') + '' + ISNULL(O.ExchType, '') AS Segment, ISNULL(O.ScripCode, '') AS ScripCode, ISNULL(O.Symbol, '') AS Symbol,
+           ISNULL(O.Series, '') AS Series, CASE WHEN ISNULL(O.Expiry, 0) = 0 THEN NULL ELSE dbo.ntod(O.Expiry) END AS Expiry, ISNULL(O.StrikePrice, 0) AS StrikePrice,
+           ISNULL(O.OptionType, '') AS OptionType, CASE WHEN @Reverse = 1 AND O.BuySell = 'S' THEN 'B' WHEN @Reverse = 1 THEN 'S' ELSE ISNULL(O.BuySell, '') END AS BuySell,
+           ISNULL(O.Qty, 0) AS Qty, ISNULL(O.Rate, 0) AS Rate, ISNULL(O.Qty, 0) * ISNULL(O.Rate, 0) AS Value, O.DebitAmt,
+           ISNULL((SELECT SUM(P.M2M) FROM dbo.vwMainPosition P WHERE P.ClientCode = O.ClientCode AND P.ScripCode = O.ScripCode AND P.Exch = O.Exch), 0) AS M2M
+    FROM dbo.MaalPhodoOrders O LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = O.ClientCode
+    WHERE (ISNULL(@LoginID, '') = '' OR O.LoginID = @LoginID) AND O.Stage = @Stage AND (@Exch = '' OR O.Exch = @Exch)
+      AND (@ExchType = '' OR O.ExchType = @ExchType) AND (ISNULL(@ClientCode, '') = '' OR O.ClientCode = @ClientCode)
+    ORDER BY O.ClientCode, O.Symbol
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataDisplay') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataDisplay
+GO
+-- clsBusLogic.11 GetMaalDtFileData (mdlReq_xHawkEye.15 ProcessMaalDTRequest): the clients of stage 1 and their debit.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataDisplay @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 1, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataAnalysisVal') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal
+GO
+-- clsBusLogic.12 GetMaalValData, clsBusLogic.2 getMaalClientData (mdlReq_xHawkEye.16, NewMaalPhodoFile): a client's stage 2 positions.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal @LoginID varchar(20), @ClientCode varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', @ClientCode, 0
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataAnalysisVal1') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal1
+GO
+-- clsBusLogic.12 GetMaalVal1Data, clsBusLogic.2/.3 (mdlReq_xHawkEye.16, .17, NewMaalPhodoFile1): a client's stage 3 orders.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal1 @LoginID varchar(20), @ClientCode varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', @ClientCode, 0
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoM2M
+GO
+-- clsBusLogic.11 GetMaalPhodoM2MData (mdlReq_xHawkEye.15, NewMaalPhodoM2M): the stage 3 orders of exchange @Filter with the M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoM2M @Filter varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows '', 3, @Filter, '', '', 0
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoM2M1') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoM2M1
+GO
+-- clsBusLogic.11 GetMaalPhodoM2M1Data (mdlReq_xHawkEye.15, NewMaalPhodoM2M1): every stage 2 position with its M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoM2M1
+AS
+    EXEC dbo.PROC_MainMaalRows '', 2, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodo_Reverse') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodo_Reverse
+GO
+-- clsBusLogic.10 GetReverseData (mdlReq_xHawkEye.15, .16: NewMaalPhodoReverse, 1, 2): the stage 3 orders of exchange @Filter turned round.
+CREATE PROCEDURE dbo.Proc_MaalPhodo_Reverse @LoginID varchar(20), @Filter varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, @Filter, '', '', 1
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoCashM2M1') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoCashM2M1
+GO
+-- clsBusLogic.48 GetMaalPhodoCashM2M1Data (mdlReq_xHawkEye.47, MaalPhodoCashMTM1): the stage 2 cash positions with their M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoCashM2M1 @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoCashM2M2') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoCashM2M2
+GO
+-- clsBusLogic.48 GetMaalPhodoCashM2M2Data (mdlReq_xHawkEye.47, MaalPhodoCashMTM2): the stage 3 cash orders with their M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoCashM2M2 @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientI
+GO
+-- clsBusLogic.2 getMaalPhodoFileData (mdlReq_xHawkEye.16 ProcessMaalPhodoFile, MaalPhodoFile), table BasketOrder: every stage 3 order.
+CREATE PROCEDURE dbo.Proc_T7ClientI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientII') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientII
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table T7-ClientSelection: the clients of stage 1.
+CREATE PROCEDURE dbo.Proc_T7ClientII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 1, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientIII') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientIII
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table T7-ClientStock: the stage 2 positions.
+CREATE PROCEDURE dbo.Proc_T7ClientIII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientV') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientV
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table BSEFORMAT: the stage 3 BSE cash orders.
+CREATE PROCEDURE dbo.Proc_T7ClientV @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'B', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientVI') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientVI
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table NSECash: the stage 3 NSE cash orders.
+CREATE PROCEDURE dbo.Proc_T7ClientVI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientVII') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientVII
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table NFOtest: the stage 3 NSE F&O orders.
+CREATE PROCEDURE dbo.Proc_T7ClientVII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'D', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientI
+GO
+-- clsBusLogic.3 getDownldReverseFileData (mdlReq_xHawkEye.16 ProcessDownloadReverseFiles), table BSEFORMAT: the BSE cash orders turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'B', 'C', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientII') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientII
+GO
+-- clsBusLogic.3 getDownldReverseFileData, table NSECash: the NSE cash orders turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'C', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientIII') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientIII
+GO
+-- clsBusLogic.3 getDownldReverseFileData, table NFOtest: the NSE F&O orders turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientIII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'D', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientIV') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientIV
+GO
+-- clsBusLogic.3 getDownldReverseFileData, table BasketOrder: every order turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientIV @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientI
+GO
+-- clsBusLogic.3 getDownldMTMFileData (mdlReq_xHawkEye.16 ProcessDownloadMTMFiles), table BSEFORMAT: the BSE cash square-off orders of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'B', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientII') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientII
+GO
+-- clsBusLogic.3 getDownldMTMFileData, table NSECash: the NSE cash square-off orders of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'N', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientIII') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientIII
+GO
+-- clsBusLogic.3 getDownldMTMFileData, table NFOtest: the NSE F&O square-off orders of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientIII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'N', 'D', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientIV') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientIV
+GO
+-- clsBusLogic.3 getDownldMTMFileData, table BasketOrder: every square-off order of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientIV @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientIV') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientIV
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table T7-ClientSummary: per client of login @LoginID its debit, the value of its
+-- positions (stage 2) and of the orders that cover it (stage 3).
+CREATE PROCEDURE dbo.Proc_T7ClientIV @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, MAX(DebitAmt) AS DebitAmt, SUM(CASE WHEN Stage = 2 THEN Qty * Rate ELSE 0 END) AS PositionValue,
+           SUM(CASE WHEN Stage = 3 THEN Qty * Rate ELSE 0 END) AS OrderValue
+    FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID GROUP BY ClientCode ORDER BY ClientCode
 END
 GO
