@@ -60,6 +60,50 @@ CREATE TABLE dbo.MaalPhodoOrders (
     CreatedOn datetime NOT NULL
 )
 GO
+IF OBJECT_ID('dbo.OfflineOrdersmcx') IS NOT NULL DROP TABLE dbo.OfflineOrdersmcx
+GO
+-- The offline (MCX) orders the client program's users enter for square-off (clsBusLogic.6 setOfflineOrdersmcx bulk
+-- copies them by name; proc_offlineorders moves the generated file's rows in from OfflineOrdersmcx1).
+CREATE TABLE dbo.OfflineOrdersmcx (
+    clientcode varchar(20) NULL, nsescripcode varchar(50) NULL, symbolseries varchar(60) NULL, bod int NULL, rate float NULL, buyqty int NULL,
+    buyavgrate float NULL, sellqty int NULL, netqty int NULL, sellavgrate float NULL, lastrate float NULL, enteredby varchar(20) NULL, enteredat datetime NULL
+)
+GO
+IF OBJECT_ID('dbo.OfflineOrdersmcx1') IS NOT NULL DROP TABLE dbo.OfflineOrdersmcx1
+GO
+-- The rows of one generated order file (clsBusLogic.6 setGenerateFile bulk copies them by position, its Select column
+-- removed), in OfflineOrdersmcx's columns.
+CREATE TABLE dbo.OfflineOrdersmcx1 (
+    clientcode varchar(20) NULL, nsescripcode varchar(50) NULL, symbolseries varchar(60) NULL, bod int NULL, rate float NULL, buyqty int NULL,
+    buyavgrate float NULL, sellqty int NULL, netqty int NULL, sellavgrate float NULL, lastrate float NULL, enteredby varchar(20) NULL, enteredat datetime NULL
+)
+GO
+IF OBJECT_ID('dbo.DTFileFormats') IS NOT NULL DROP TABLE dbo.DTFileFormats
+GO
+-- The files the client program's file generator writes (Proc_DTFileGen): the file name, whether it has a header line
+-- and its format (CSV or TXT), by serial number.
+CREATE TABLE dbo.DTFileFormats (
+    SrNo int NOT NULL PRIMARY KEY,
+    FileN varchar(100) NOT NULL,
+    IsHeader bit NOT NULL DEFAULT 1,
+    SaveFormat varchar(10) NOT NULL DEFAULT 'CSV'
+)
+GO
+INSERT INTO dbo.DTFileFormats (SrNo, FileN, IsHeader, SaveFormat) VALUES (1, 'BasketOrder', 1, 'CSV')
+GO
+INSERT INTO dbo.DTFileFormats (SrNo, FileN, IsHeader, SaveFormat) VALUES (2, 'NSECash', 0, 'TXT')
+GO
+IF OBJECT_ID('dbo.GUSessions') IS NOT NULL DROP TABLE dbo.GUSessions
+GO
+-- The status of each trade and RMS session of the GU link (Proc_amdGUTRades, Proc_amdGUTRMS): Kind T trades, R RMS;
+-- Flag the message code that set it.
+CREATE TABLE dbo.GUSessions (
+    SessionID varchar(50) NOT NULL,
+    Kind char(1) NOT NULL,
+    Flag int NOT NULL,
+    UpdatedOn datetime NOT NULL
+)
+GO
 IF OBJECT_ID('dbo.fn_MainSeg') IS NOT NULL DROP FUNCTION dbo.fn_MainSeg
 GO
 -- 1 when a row of segment @Seg (ExchSegment), exchange @Exch and type @ExchType is of the segment a request names: ''
@@ -2407,5 +2451,234 @@ BEGIN
     SELECT ClientCode, MAX(DebitAmt) AS DebitAmt, SUM(CASE WHEN Stage = 2 THEN Qty * Rate ELSE 0 END) AS PositionValue,
            SUM(CASE WHEN Stage = 3 THEN Qty * Rate ELSE 0 END) AS OrderValue
     FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID GROUP BY ClientCode ORDER BY ClientCode
+END
+GO
+
+-- ---------------------------------------------------------------- ageing, SMS and alerts
+IF OBJECT_ID('dbo.PROC_AgeingData') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingData
+GO
+-- clsBusLogic.37 GetAgeingReportData, frmAgeing SubmitRequest (mdlReq_xHawkEye.31 ProcessAgeingReport): the clients whose
+-- ledger is in debit (@BalanceType 1), in credit (2) or either, by more than @BalanceRs, whose oldest open voucher is more
+-- than @BalanceInfo days old and who have not traded for @TradesInfo days; Datadt that voucher's day (D2N). @ClientType
+-- 1 only the clients with a position, 2 only those without; @ColData names no filter of its own here.
+CREATE PROCEDURE dbo.PROC_AgeingData @BalanceType int, @ClientType int, @BalanceInfo int, @TradesInfo int, @BalanceRs decimal(18, 2), @ColData varchar(500)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal AS LedBal,
+           DATEDIFF(second, '1980-01-01', (SELECT MIN(L.VoucherDate) FROM dbo.Ledger L WHERE L.ClientCode = S.ClientCode)) AS Datadt
+    FROM dbo.vwMainClientSumm S
+    WHERE (@BalanceType <> 1 OR S.LedgerBal < 0) AND (@BalanceType <> 2 OR S.LedgerBal > 0) AND ABS(S.LedgerBal) > @BalanceRs
+      AND ISNULL(DATEDIFF(day, (SELECT MIN(L.VoucherDate) FROM dbo.Ledger L WHERE L.ClientCode = S.ClientCode), GETDATE()), 0) >= @BalanceInfo
+      AND ISNULL(DATEDIFF(day, (SELECT MAX(T.TradeDate) FROM dbo.Trades T WHERE T.ClientCode = S.ClientCode), GETDATE()), 99999) >= @TradesInfo
+      AND (@ClientType <> 1 OR S.NoOfScrips > 0) AND (@ClientType <> 2 OR S.NoOfScrips = 0)
+    ORDER BY S.LedgerBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_NewAgeingReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NewAgeingReport
+GO
+-- clsBusLogic.11 GetAgeingData (mdlReq_xHawkEye.15 ProcessAgeingNewReportRequest, sent as a table): each client's ledger
+-- (segment @Segment: EQUITY, COMMODITY, '' both) by the age of its vouchers: up to 30 days, 31-60, 61-90 and older.
+CREATE PROCEDURE dbo.Proc_NewAgeingReport @LoginID varchar(20), @ClientCode varchar(20), @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT L.ClientCode, SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) AS LedgerBal,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) <= 30 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS Days0To30,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) BETWEEN 31 AND 60 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS Days31To60,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) BETWEEN 61 AND 90 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS Days61To90,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) > 90 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS DaysAbove90
+    FROM dbo.Ledger L
+    WHERE (ISNULL(@ClientCode, '') = '' OR L.ClientCode = @ClientCode) AND (ISNULL(@Segment, '') = '' OR L.Segment = @Segment)
+      AND L.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY L.ClientCode ORDER BY L.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_AgeingLedgerWiseData') IS NOT NULL DROP PROCEDURE dbo.Proc_AgeingLedgerWiseData
+GO
+-- clsBusLogic.11 GetAgeingLedger, GetAgeingM2M (mdlReq_xHawkEye.15, AgeingNewReport): a client's vouchers with their age.
+CREATE PROCEDURE dbo.Proc_AgeingLedgerWiseData @LoginID varchar(20), @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT L.ClientCode, L.Exchange, L.Segment, L.VoucherDate, CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END AS Amount,
+           DATEDIFF(day, L.VoucherDate, GETDATE()) AS Days, L.Narration
+    FROM dbo.Ledger L
+    WHERE L.ClientCode = @ClientCode AND L.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY L.VoucherDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_AgeingLowerGrid') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingLowerGrid
+GO
+-- clsBusLogic.11 GetAgeingTradesData (mdlReq_xHawkEye.15, AgeingNewReport1): a client's buys, sells and net per scrip and
+-- day, of scrip @ScripCode ('' all) and day @DataDt (yyyy-mm-dd, '' all).
+CREATE PROCEDURE dbo.PROC_AgeingLowerGrid @LoginID varchar(20), @ClientCode varchar(20), @ScripCode varchar(50), @DataDt varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode, T.ScripCode, T.ScripCodeNse AS Name, CONVERT(varchar(10), T.TradeDate, 120) AS DataDt,
+           SUM(CASE WHEN T.Buysell = 'B' THEN T.TradeValue ELSE 0 END) AS Buy, SUM(CASE WHEN T.Buysell = 'S' THEN T.TradeValue ELSE 0 END) AS Sell,
+           SUM(CASE WHEN T.Buysell = 'S' THEN T.TradeValue ELSE -T.TradeValue END) AS Net, T.Segment
+    FROM dbo.vwMainTrades T
+    WHERE T.ClientCode = @ClientCode AND (ISNULL(@ScripCode, '') = '' OR T.ScripCode = @ScripCode OR T.ScripCodeNse = @ScripCode)
+      AND (ISNULL(@DataDt, '') = '' OR CONVERT(varchar(10), T.TradeDate, 120) = @DataDt)
+      AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.ClientCode, T.ScripCode, T.ScripCodeNse, CONVERT(varchar(10), T.TradeDate, 120), T.Segment
+    ORDER BY 4, 2
+END
+GO
+IF OBJECT_ID('dbo.Proc_ALLClientSMS') IS NOT NULL DROP PROCEDURE dbo.Proc_ALLClientSMS
+GO
+-- clsBusLogic.26 GetDayEndSMSSummaryData (mdlReq_xHawkEye.26, DayEndSMSSummary): the day-end SMS of each client that traded
+-- in segment @Segment: its mobile (ClientData) and its day's buys, sells, M2M and ledger (MsgData); @ClientType 1 only
+-- the clients with a mobile number.
+CREATE PROCEDURE dbo.Proc_ALLClientSMS @ClientType smallint, @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, ISNULL(C.Mobile, '') AS ClientData,
+           'Dear ' + S.ClientName + ', today Buy ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.BuyAmt)) + ' Sell ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.SellAmt))
+           + ' M2M ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.M2M)) + ' Ledger ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.LedgerBal)) AS MsgData
+    FROM dbo.vwMainClientSumm S JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.ClientCode
+    WHERE S.TurnOver > 0 AND (@ClientType <> 1 OR ISNULL(C.Mobile, '') <> '')
+      AND S.ClientCode IN (SELECT T.ClientCode FROM dbo.Trades T WHERE dbo.fn_MainSeg(@Segment, T.Seg, T.Exch, T.ExchType) = 1)
+    ORDER BY S.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_OpeningBellSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_OpeningBellSummary
+GO
+-- clsBusLogic.26 GetOpeningBalSummaryData (mdlReq_xHawkEye.26: OpeningBalSummary, OpeningBalSummaryNew): the opening bell
+-- message of each client with a ledger or a BOD position: its mobile (ClientData), ledger and BOD holding (MsgData).
+CREATE PROCEDURE dbo.Proc_OpeningBellSummary
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, ISNULL(C.Mobile, '') AS ClientData,
+           'Dear ' + S.ClientName + ', opening ledger ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.LedgerBal)) + ' holding '
+           + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.Holding)) AS MsgData
+    FROM dbo.vwMainClientSumm S JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.ClientCode
+    WHERE S.LedgerBal <> 0 OR S.Holding <> 0
+    ORDER BY S.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_TickerSound') IS NOT NULL DROP PROCEDURE dbo.PROC_TickerSound
+GO
+-- clsBusLogic.6 getTickerSound (mdlReq_xHawkEye.43 ProcessTickersoundRequest, TickerSound): the alerts that sound (PROC_AmdAlerts).
+CREATE PROCEDURE dbo.PROC_TickerSound @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ISNULL(SoundText, Alert) AS Active, Alert, Seg FROM dbo.RiskAlerts WHERE Sound = 1 ORDER BY Srno
+END
+GO
+IF OBJECT_ID('dbo.Proc_DTFileGen') IS NOT NULL DROP PROCEDURE dbo.Proc_DTFileGen
+GO
+-- clsBusLogic.10 GetDtFileGenData (mdlReq_xHawkEye.11 ProcessDTFileGenRequest, DTFileGen): the file format of serial @SrNo
+-- ('' or 0 all).
+CREATE PROCEDURE dbo.Proc_DTFileGen @LoginID varchar(20), @SrNo varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SrNo, FileN, IsHeader, SaveFormat FROM dbo.DTFileFormats WHERE ISNULL(@SrNo, '') IN ('', '0') OR CONVERT(varchar(10), SrNo) = @SrNo ORDER BY SrNo
+END
+GO
+
+-- ---------------------------------------------------------------- orders, trade approval, GU sessions
+IF OBJECT_ID('dbo.proc_offlineorders') IS NOT NULL DROP PROCEDURE dbo.proc_offlineorders
+GO
+-- clsBusLogic.6 setGenerateFile (mdlReq_xHawkEye.42 ProcessGenerateFileRequest, GenerateFile): moves the generated order
+-- file's rows (OfflineOrdersmcx1) into the offline orders.
+CREATE PROCEDURE dbo.proc_offlineorders
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO dbo.OfflineOrdersmcx (clientcode, nsescripcode, symbolseries, bod, rate, buyqty, buyavgrate, sellqty, netqty, sellavgrate, lastrate, enteredby, enteredat)
+    SELECT clientcode, nsescripcode, symbolseries, bod, rate, buyqty, buyavgrate, sellqty, netqty, sellavgrate, lastrate, enteredby, ISNULL(enteredat, GETDATE())
+    FROM dbo.OfflineOrdersmcx1
+    DELETE FROM dbo.OfflineOrdersmcx1
+END
+GO
+IF OBJECT_ID('dbo.proc_OfflineOrdersHO') IS NOT NULL DROP PROCEDURE dbo.proc_OfflineOrdersHO
+GO
+-- clsBusLogic.6 setOfflineOrdersHO (mdlReq_xHawkEye.42 ProcessOfflineOrdersHORequest): the offline orders entered today.
+CREATE PROCEDURE dbo.proc_OfflineOrdersHO
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.OfflineOrdersmcx WHERE DATEDIFF(day, enteredat, GETDATE()) = 0 ORDER BY enteredat
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetTradesApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTradesApproval
+GO
+-- clsBusLogic.45 GetTradesApproval (mdlReq_xHawkEye.45 ProcessTradesApproval): the trades no dealer has taken yet.
+CREATE PROCEDURE dbo.Proc_GetTradesApproval
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TradeID AS SrNo, ClientCode, ClientName, Exchange, ScripCodeNse, Buysell, TradeQty, TrdPrice, TradeNo, Tradetime
+    FROM dbo.vwMainTrades WHERE DealerID = '' ORDER BY TradeID
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradesRejection') IS NOT NULL DROP PROCEDURE dbo.Proc_TradesRejection
+GO
+-- clsBusLogic.45 GetTradesRejection (mdlReq_xHawkEye.45 ProcessTradesRejection, TradeRejectGU): takes out trade @SrNo of
+-- client @ClientCode.
+CREATE PROCEDURE dbo.Proc_TradesRejection @SrNo int, @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.Trades WHERE TradeID = @SrNo AND ClientCode = @ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradeReconcile') IS NOT NULL DROP PROCEDURE dbo.Proc_TradeReconcile
+GO
+-- clsBusLogic.45 GetReconcileTrades (mdlReq_xHawkEye.45 ProcessTradeReconciliation): per segment and upload the trades,
+-- quantity and value; @Filter 1 the NSE F&O trades the exchange modified (TradeNseFNOOrder status 12) instead.
+CREATE PROCEDURE dbo.Proc_TradeReconcile @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @Filter = 1
+        SELECT * FROM dbo.TradeNseFNOOrder WHERE TradeStatus = 12
+    ELSE
+        SELECT Seg, Exch + '' + ExchType AS Segment, ISNULL(UploadType, 0) AS UploadType, COUNT(*) AS Trades, SUM(Qty) AS Qty, SUM(Value) AS Value
+        FROM dbo.Trades GROUP BY Seg, Exch, ExchType, UploadType ORDER BY Seg
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdGUTRades') IS NOT NULL DROP PROCEDURE dbo.Proc_amdGUTRades
+GO
+-- clsBusLogic.48 AMDGUTrades (mdlReq_xHawkEye.47 ProcessTradeGU_StatusUpdate): keeps the status (message code @Flag) of
+-- trade session @SessionID.
+CREATE PROCEDURE dbo.Proc_amdGUTRades @Flag int, @SessionID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'T'
+    INSERT INTO dbo.GUSessions (SessionID, Kind, Flag, UpdatedOn) VALUES (@SessionID, 'T', @Flag, GETDATE())
+    SELECT SessionID, Flag, UpdatedOn FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'T'
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdGUTRMS') IS NOT NULL DROP PROCEDURE dbo.Proc_amdGUTRMS
+GO
+-- clsBusLogic.48 AMDGURMS (mdlReq_xHawkEye.47 ProcessRMSGU_StatusUpdate): keeps the status of RMS session @SessionID.
+CREATE PROCEDURE dbo.Proc_amdGUTRMS @Flag int, @SessionID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'R'
+    INSERT INTO dbo.GUSessions (SessionID, Kind, Flag, UpdatedOn) VALUES (@SessionID, 'R', @Flag, GETDATE())
+    SELECT SessionID, Flag, UpdatedOn FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'R'
+END
+GO
+IF OBJECT_ID('dbo.PROC_GETDATAFORACTIVECLIENTS') IS NOT NULL DROP PROCEDURE dbo.PROC_GETDATAFORACTIVECLIENTS
+GO
+-- clsBusLogic.6 getACTIVECLIENTSDATA (mdlReq_xHawkEye.42 activeclientstimer): the clients that traded today, with their
+-- trades, turnover and M2M.
+CREATE PROCEDURE dbo.PROC_GETDATAFORACTIVECLIENTS
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.ClientName, S.BranchID, (SELECT COUNT(*) FROM dbo.Trades T WHERE T.ClientCode = S.ClientCode) AS Trades, S.TurnOver, S.M2M
+    FROM dbo.vwMainClientSumm S WHERE S.TurnOver > 0 ORDER BY S.ClientCode
 END
 GO
