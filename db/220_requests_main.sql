@@ -104,6 +104,21 @@ CREATE TABLE dbo.GUSessions (
     UpdatedOn datetime NOT NULL
 )
 GO
+IF OBJECT_ID('dbo.ScripConcentration') IS NOT NULL DROP TABLE dbo.ScripConcentration
+GO
+-- The scrip concentration of each client (Proc_ProcessScripConcentration): a scrip's value at the last rate in the client's
+-- cash positions and its percent of all of them.
+CREATE TABLE dbo.ScripConcentration (
+    LoginID varchar(20) NOT NULL,
+    ClientCode varchar(20) NOT NULL,
+    ScripCode varchar(20) NULL,
+    Symbol varchar(50) NULL,
+    ScripValue float NULL,
+    TotalValue float NULL,
+    Perc float NULL,
+    ProcessedOn datetime NOT NULL
+)
+GO
 IF OBJECT_ID('dbo.fn_MainSeg') IS NOT NULL DROP FUNCTION dbo.fn_MainSeg
 GO
 -- 1 when a row of segment @Seg (ExchSegment), exchange @Exch and type @ExchType is of the segment a request names: ''
@@ -383,6 +398,19 @@ FROM (SELECT CONVERT(varchar(20), S.ScripCode) AS ScripCode, S.Exch, CASE S.Exch
        ISNULL((SELECT MIN(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)
                AND T.TradeID = (SELECT MIN(F.TradeID) FROM dbo.Trades F WHERE F.Exch = S.Exch AND F.ExchType = S.ExchType AND F.ScripCode = CONVERT(varchar(20), S.ScripCode))), 0) AS OpenRate
       FROM dbo.ScripMaster S WHERE S.ExchType = 'C') D
+GO
+
+IF OBJECT_ID('dbo.vwMainOptionPosn') IS NOT NULL DROP VIEW dbo.vwMainOptionPosn
+GO
+-- The option positions with the underlying's spot price (the NSE cash scrip of the same name: its last rate, else its
+-- previous close) and whether the option is in the money (ITM), out of it (OTM) or at it (ATM), and by how much (Diff).
+CREATE VIEW dbo.vwMainOptionPosn AS
+SELECT O.*, CASE WHEN O.SpotPrice = O.StrikePrice THEN 'ATM'
+                 WHEN (O.OptType IN ('CE', 'CA') AND O.SpotPrice > O.StrikePrice) OR (O.OptType IN ('PE', 'PA') AND O.SpotPrice < O.StrikePrice) THEN 'ITM'
+                 ELSE 'OTM' END AS OutOrIn, ABS(O.SpotPrice - O.StrikePrice) AS Diff
+FROM (SELECT R.*, ISNULL((SELECT MAX(COALESCE(NULLIF(M.LastRate, 0), M.PreviousClose)) FROM dbo.ScripMaster M
+                          WHERE M.Exch = 'N' AND M.ExchType = 'C' AND M.Name = R.ScripCodeNSE), 0) AS SpotPrice
+      FROM dbo.vwMainPosnReport R WHERE R.ExchType = 'D' AND R.OptType <> '') O
 GO
 
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
@@ -2680,5 +2708,199 @@ BEGIN
     SET NOCOUNT ON
     SELECT S.ClientCode, S.ClientName, S.BranchID, (SELECT COUNT(*) FROM dbo.Trades T WHERE T.ClientCode = S.ClientCode) AS Trades, S.TurnOver, S.M2M
     FROM dbo.vwMainClientSumm S WHERE S.TurnOver > 0 ORDER BY S.ClientCode
+END
+GO
+
+-- ---------------------------------------------------------------- positions: BOD tree, combined, options, limits, obligations
+IF OBJECT_ID('dbo.Proc_ClientPositionBODTree') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBODTree
+GO
+-- clsBusLogic.27 getCombinedClPosnBOD (mdlReq_xHawkEye.26 ProcessCombinedClPosnBODRequest): a client's positions in every segment.
+CREATE PROCEDURE dbo.Proc_ClientPositionBODTree @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode ORDER BY Seg, SymbolSeries, Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_CurrCombinedClPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrCombinedClPosition
+GO
+-- clsBusLogic.21 GetNSEBSESummaryDetailsResponse, GetNSEMCXSummaryDetailsResponse (mdlReq_xHawkEye.25: NSEBSESummaryDetails,
+-- NSEMCXSummaryDetails): a client's positions in every segment behind one row of the NSE/BSE and NSE/MCX summaries.
+CREATE PROCEDURE dbo.Proc_CurrCombinedClPosition @ClientCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, '', 1
+GO
+IF OBJECT_ID('dbo.proc_DGCXSUMMARYDETAILS') IS NOT NULL DROP PROCEDURE dbo.proc_DGCXSUMMARYDETAILS
+GO
+-- clsBusLogic.3 getDGCXDETAILS (mdlReq_xHawkEye.40 ProcessDGCXSummary, code 19233): each commodity client's (one client's
+-- when @ClientCode is given) buys, sells, BOD, P&L, turnover, ledger after the day and margins.
+CREATE PROCEDURE dbo.proc_DGCXSUMMARYDETAILS @ClientCode varchar(20), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(P.BranchID) AS BranchId, MAX(P.BranchName) AS BranchName, P.ClientCode, MAX(P.ClientName) AS ClientName, SUM(P.BuyValue) AS BuyValue,
+           SUM(P.SellValue) AS SellValue, SUM(P.BODValue) AS BONCDEX, SUM(P.M2M) AS ProfitLoss, SUM(P.SellValue - P.BuyValue) AS NetTurnOver,
+           SUM(P.BuyValue + P.SellValue) AS TotalTurnOver, MAX(C.CommLedgerBal) + SUM(P.SellValue - P.BuyValue) AS NetLedBal, SUM(P.SPANMgn) AS SpanMgn,
+           SUM(P.ExposureMgn) AS ExposureMgn, SUM(P.SPANMgn + P.ExposureMgn) AS TotalMgn, SUM(P.BuyQty) AS BuyQty, SUM(P.SellQty) AS SellQty, SUM(P.BOD) AS Bod
+    FROM dbo.vwMainPosition P JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode
+    WHERE P.ExchType IN ('M', 'X') AND (ISNULL(@ClientCode, '') = '' OR P.ClientCode = @ClientCode)
+      AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY P.ClientCode ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_InTheMoneyOutTheMoney') IS NOT NULL DROP PROCEDURE dbo.Proc_InTheMoneyOutTheMoney
+GO
+-- clsBusLogic.28 getInMoneyOutMoneyIData (mdlReq_xHawkEye.28, code 535): the clients' option positions in the money
+-- (@Option 1), out of it (2) or both, within @TickValue of the spot price (0 any), of expiry @Expiry (D2N) when
+-- @ExpiryOption is 1.
+CREATE PROCEDURE dbo.Proc_InTheMoneyOutTheMoney @LoginID varchar(20), @TickValue int, @Option int, @ExpiryOption int, @Expiry int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT *, BuyAvgRate AS BuyPrice, SellAvgRate AS SellPrice, NetValue AS TotalValue FROM dbo.vwMainOptionPosn
+    WHERE (@Option <> 1 OR OutOrIn = 'ITM') AND (@Option <> 2 OR OutOrIn = 'OTM') AND (@TickValue <= 0 OR Diff <= @TickValue)
+      AND (@ExpiryOption <> 1 OR DATEDIFF(second, '1980-01-01', Expiry) = @Expiry)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, SymbolSeries, StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.PROC_OptionITMOTM') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionITMOTM
+GO
+-- clsBusLogic.28 getInMoneyOutMoneyDataII (mdlReq_xHawkEye.28, code 536): every open option position with its spot price,
+-- in or out of the money and by how much.
+CREATE PROCEDURE dbo.PROC_OptionITMOTM @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainOptionPosn
+    WHERE NetQty <> 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, SymbolSeries, StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.Proc_MktWiseScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_MktWiseScripDetails
+GO
+-- clsBusLogic.5 MarketWide4Scrip (mdlReq_xHawkEye.4 ProcessMarketWidePosnLimit, MarketWidePosnLimit): the clients' open
+-- interest in each contract of symbol @SymbolSeries.
+CREATE PROCEDURE dbo.Proc_MktWiseScripDetails @SymbolSeries varchar(60)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SymbolSeries, SUM(ABS(NetQty)) AS OpenInterest FROM dbo.vwMainPosnReport
+    WHERE ExchType = 'D' AND (ScripCodeNSE = @SymbolSeries OR SymbolSeries = @SymbolSeries) GROUP BY SymbolSeries ORDER BY SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.PROC_MWPosnClientLimit') IS NOT NULL DROP PROCEDURE dbo.PROC_MWPosnClientLimit
+GO
+-- clsbusLogic.8 GetClientWisePosnLimitData (mdlReq_xHawkEye.8, mcReqPosnLimitClientWise_CombQty): each client's open
+-- quantity in an F&O underlying against its limit, 5% of every client's open quantity there; NPH the net position held.
+CREATE PROCEDURE dbo.PROC_MWPosnClientLimit @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode AS TMCode, P.Symbol AS SymbolSeries,
+           (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.ExchType = 'D' AND A.Symbol = P.Symbol) * 0.05 AS LimitQty,
+           SUM(ABS(P.NetQty)) AS ActualQty,
+           SUM(ABS(P.NetQty)) * 100.0 / ((SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.ExchType = 'D' AND A.Symbol = P.Symbol) * 0.05) AS Percentage,
+           SUM(P.NetQty) AS NPH,
+           SUM(P.NetQty) * 100.0 / ((SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.ExchType = 'D' AND A.Symbol = P.Symbol) * 0.05) AS NPHPercent
+    FROM dbo.vwMainPosition P
+    WHERE P.ExchType = 'D' AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY P.ClientCode, P.Symbol HAVING SUM(ABS(P.NetQty)) > 0 ORDER BY 5 DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchObligationNew') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchObligationNew
+GO
+-- clsBusLogic.5 getBranchObligation (mdlReq_xHawkEye.5 ProcessBranchObligationRequest, code 209): per branch the day's cash
+-- buys and sells and the obligation (sells - buys) of the clients login @BranchCode sees.
+CREATE PROCEDURE dbo.PROC_BranchObligationNew @BranchCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT BranchID AS BranchId, MAX(BranchName) AS BranchName, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty,
+           SUM(SellValue) AS SellValue, SUM(SellValue - BuyValue) AS ObligationValue, SUM(SellValue - BuyValue) AS Released
+    FROM dbo.vwMainPosition
+    WHERE ExchType = 'C' AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    GROUP BY BranchID ORDER BY BranchID
+END
+GO
+IF OBJECT_ID('dbo.Proc_ObligationBranch') IS NOT NULL DROP PROCEDURE dbo.Proc_ObligationBranch
+GO
+-- clsBusLogic.6 getBranchObligationUni (mdlReq_xHawkEye.5 ProcessObligationBranchRequest, code 208): per branch the cash
+-- obligation released (sells - buys) over every client.
+CREATE PROCEDURE dbo.Proc_ObligationBranch
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT BranchID AS BranchId, SUM(SellValue - BuyValue) AS Released FROM dbo.vwMainPosition WHERE ExchType = 'C' GROUP BY BranchID ORDER BY BranchID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CompanyWisePosition') IS NOT NULL DROP PROCEDURE dbo.PROC_CompanyWisePosition
+GO
+-- clsBusLogic.38 GetCompanyWisePosition (mdlReq_xHawkEye.32, CompanyWisePosition): per scrip the clients' BOD quantity
+-- (Column3-5), their beneficiary holding (HoldingData BEN, Column6-8) and pool holding (DPF, Column9-11) with the last
+-- rate and value, and the totals (Column12-13).
+CREATE PROCEDURE dbo.PROC_CompanyWisePosition @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT X.Column1, X.Column2, X.Column3, X.Column4, X.Column3 * X.Column4 AS Column5, X.Column6, X.Column4 AS Column7, X.Column6 * X.Column4 AS Column8,
+           X.Column9, X.Column4 AS Column10, X.Column9 * X.Column4 AS Column11, X.Column3 + X.Column6 + X.Column9 AS Column12,
+           (X.Column3 + X.Column6 + X.Column9) * X.Column4 AS Column13
+    FROM (SELECT P.ScripCode AS Column1, MAX(P.ScripCodeNSE) AS Column2, SUM(P.BOD) AS Column3, MAX(P.LastRate) AS Column4,
+                 ISNULL((SELECT SUM(H.Qty) FROM dbo.HoldingData H WHERE H.ScripCode IN (P.ScripCode, MAX(P.ScripCodeNSE)) AND H.HoldingType = 'BEN'
+                         AND H.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)), 0) AS Column6,
+                 ISNULL((SELECT SUM(H.Qty) FROM dbo.HoldingData H WHERE H.ScripCode IN (P.ScripCode, MAX(P.ScripCodeNSE)) AND H.HoldingType = 'DPF'
+                         AND H.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)), 0) AS Column9
+          FROM dbo.vwMainPosnReport P
+          WHERE P.ExchType = 'C' AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+          GROUP BY P.ScripCode) X
+    ORDER BY X.Column2
+END
+GO
+IF OBJECT_ID('dbo.Proc_getproDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_getproDetails
+GO
+-- clsBusLogic.6 getScripProDetails (mdlReq_xHawkEye.42 ProcessScripProDetailsRequest, sent as a table): the proprietary
+-- trades (codes outside the client master) in symbol @Symbol ('' all); @Holding 1 the net per symbol instead.
+CREATE PROCEDURE dbo.Proc_getproDetails @LoginID varchar(20), @Holding int, @Symbol varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @Holding = 1
+        SELECT ScripCodeNse AS Symbol, SUM(CASE WHEN Buysell = 'B' THEN TradeQty ELSE -TradeQty END) AS NetQty,
+               SUM(CASE WHEN Buysell = 'S' THEN TradeValue ELSE -TradeValue END) AS NetValue
+        FROM dbo.vwMainTrades WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
+        GROUP BY ScripCodeNse ORDER BY ScripCodeNse
+    ELSE
+        SELECT ClientCode, Exchange, ScripCodeNse AS Symbol, Buysell, TradeQty, TrdPrice, TradeNo, Tradetime FROM dbo.vwMainTrades
+        WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
+        ORDER BY Tradetime
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetTextBox') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTextBox
+GO
+-- clsBusLogic.50 GetPMLAReport (mdlReq_xHawkEye.44 ProcessPMLAReport, sent as a table): the clients' trades in scrip
+-- @Scripname of 10 lakh and more (PMLA reporting).
+CREATE PROCEDURE dbo.Proc_GetTextBox @Loginid varchar(20), @Scripname varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, Exchange, ScripCodeNse AS Symbol, Buysell, TradeQty, TrdPrice, TradeValue, TradeNo, Tradetime FROM dbo.vwMainTrades
+    WHERE (ISNULL(@Scripname, '') = '' OR ScripCodeNse = @Scripname) AND TradeValue >= 1000000
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @Loginid)
+    ORDER BY TradeValue DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_AntimoneyLaundering') IS NOT NULL DROP PROCEDURE dbo.Proc_AntimoneyLaundering
+GO
+-- clsBusLogic.44 GetAntimoneyLaundering (mdlReq_xHawkEye.45, AntimoneyLaundering): per day and scrip the quantity the
+-- clients login @LoginID sees traded (Volume) against all trades' quantity (ExchQty) and its percent.
+CREATE PROCEDURE dbo.Proc_AntimoneyLaundering @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.TradeDate AS DataDt, T.ScripCode, (SELECT SUM(A.Qty) FROM dbo.Trades A WHERE A.ScripCode = T.ScripCode AND A.TradeDate = T.TradeDate) AS ExchQty,
+           SUM(T.Qty) AS Volume, SUM(T.Qty) * 100.0 / (SELECT SUM(A.Qty) FROM dbo.Trades A WHERE A.ScripCode = T.ScripCode AND A.TradeDate = T.TradeDate) AS Percentage
+    FROM dbo.Trades T WHERE T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.TradeDate, T.ScripCode ORDER BY T.TradeDate, T.ScripCode
 END
 GO
