@@ -2904,3 +2904,198 @@ BEGIN
     GROUP BY T.TradeDate, T.ScripCode ORDER BY T.TradeDate, T.ScripCode
 END
 GO
+
+-- ---------------------------------------------------------------- margin calculator, VaR, margin difference, risk lists
+IF OBJECT_ID('dbo.PROC_MarginCalculatorExpiry') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginCalculatorExpiry
+GO
+-- clsBusLogic.15 GetMarginExpiry (mdlReq_xHawkEye.21 ProcessMarginExpiry, code 180): the expiries of the NSE F&O SPAN
+-- file (D2N), for the margin calculator's list.
+CREATE PROCEDURE dbo.PROC_MarginCalculatorExpiry
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT DISTINCT DATEDIFF(second, '1980-01-01', Expirydt) AS Expiry FROM dbo.SPAN WHERE ISNULL(Expirydt, '') <> '' ORDER BY 1
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarginCalculatorScrip') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginCalculatorScrip
+GO
+-- clsBusLogic.15 GetMarginScrip (mdlReq_xHawkEye.21 ProcessMarginScrip, code 180): the contracts of the NSE F&O SPAN file
+-- with their lot size.
+CREATE PROCEDURE dbo.PROC_MarginCalculatorScrip
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ScripName, MAX(LotSize) AS LotSize FROM dbo.SPAN GROUP BY ScripName ORDER BY ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_VarMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_VarMargin
+GO
+-- clsBusLogic.6 getVarMargin (mdlReq_xHawkEye.41 ProcessVarMarginRequest, sent as a file): the VaR/exposure rate
+-- (percent) per scrip of segment @seg: 1 BSE (ExposureMarginBSE), 3 NSE currency, else NSE (ExposureMargin).
+CREATE PROCEDURE dbo.PROC_VarMargin @seg smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @seg = 1
+        SELECT ScripName, ExposureMgn AS VarMargin FROM dbo.ExposureMarginBSE ORDER BY ScripName
+    ELSE IF @seg = 3
+        SELECT ScripName, ExposureMgn AS VarMargin FROM dbo.ExposureMarginNSECurr ORDER BY ScripName
+    ELSE
+        SELECT ScripName, ExposureMgn AS VarMargin, AddExpMgn FROM dbo.ExposureMargin ORDER BY ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_MarginDiffReport') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginDiffReport
+GO
+-- clsBusLogic.6 getMarginDifferenceReport (mdlReq_xHawkEye.41, margindifferencereport, sent as a table): each client's
+-- margins per segment now and at the start of the day and the difference.
+CREATE PROCEDURE dbo.Proc_MarginDiffReport
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Seg, SUM(ISNULL(initspanmgn, 0) + ISNULL(initexpmgn, 0)) AS InitMargin, SUM(SpanMgn + ExposureMgn) AS CurrMargin,
+           SUM(SpanMgn + ExposureMgn) - SUM(ISNULL(initspanmgn, 0) + ISNULL(initexpmgn, 0)) AS Difference
+    FROM dbo.vwMainClientMgn GROUP BY ClientCode, Seg ORDER BY ClientCode, Seg
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientWiseScripWiseVaRMgn') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseScripWiseVaRMgn
+GO
+-- clsBusLogic.38 GetClientWiseScripWiseVarMgn (mdlReq_xHawkEye.35, ClientWiseScripWiseVarMgn): the clients' cash positions
+-- in scrips whose VaR rate (ExposureMargin, percent) is @VarMgn or more, with the day's buys and sells.
+CREATE PROCEDURE dbo.PROC_ClientWiseScripWiseVaRMgn @LoginID varchar(20), @VarMgn int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.BranchID AS BranchCode, P.ClientCode, P.BranchID AS ZoneCode, C.ProductCode AS ClientType, P.ScripCode, P.Symbol, X.ExposureMgn AS VarPerc,
+           P.BuyValue, P.SellValue, P.BuyValue + P.SellValue AS TotValue
+    FROM dbo.vwMainPosition P JOIN dbo.ExposureMargin X ON X.ScripName = P.Symbol JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode
+    WHERE P.ExchType = 'C' AND X.ExposureMgn >= @VarMgn AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY P.ClientCode, P.Symbol
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseScripConcentrationReport') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseScripConcentrationReport
+GO
+-- clsBusLogic.38 GetBranchWiseScripConcentrationReport (mdlReq_xHawkEye.34): per branch and scrip the net buying on NSE
+-- and BSE of @BuyValue or more, in scrips whose VaR rate is @VarMgnVal percent or more when @VarMgn is 1.
+CREATE PROCEDURE dbo.PROC_BranchWiseScripConcentrationReport @LoginID varchar(20), @VarMgn int, @VarMgnVal int, @BuyValue int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.BranchID AS BranchCode, ISNULL(MAX(E.ParentId), '') AS ZoneCode, P.Symbol AS NSEScripCode, MAX(P.Series) AS Series,
+           MAX(CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END) AS BSECode, MAX(P.AZCat) AS BSEGroup, SUM(P.BuyValue - P.SellValue) AS NetBuyingBSENSEAmt
+    FROM dbo.vwMainPosition P LEFT JOIN dbo.EntityMaster E ON E.EntityId = P.BranchID
+    WHERE P.ExchType = 'C' AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+      AND (@VarMgn <> 1 OR ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) >= @VarMgnVal)
+    GROUP BY P.BranchID, P.Symbol HAVING SUM(P.BuyValue - P.SellValue) >= @BuyValue ORDER BY 7 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_ProcessScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Proc_ProcessScripConcentration
+GO
+-- clsBusLogic.44 ProcessScripConcentrationReport (mdlReq_xHawkEye.34, ProcessScripConcentration): works out anew each
+-- client's scrip concentration (ScripConcentration) over the clients login @LoginID sees.
+CREATE PROCEDURE dbo.Proc_ProcessScripConcentration @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ScripConcentration WHERE LoginID = @LoginID
+    INSERT INTO dbo.ScripConcentration (LoginID, ClientCode, ScripCode, Symbol, ScripValue, TotalValue, Perc, ProcessedOn)
+    SELECT @LoginID, P.ClientCode, P.ScripCode, P.Symbol, P.NetValue, T.Total, CASE WHEN T.Total = 0 THEN 0 ELSE P.NetValue * 100 / T.Total END, GETDATE()
+    FROM dbo.vwMainPosition P
+    JOIN (SELECT ClientCode, SUM(NetValue) AS Total FROM dbo.vwMainPosition WHERE ExchType = 'C' AND NetQty > 0 GROUP BY ClientCode) T ON T.ClientCode = P.ClientCode
+    WHERE P.ExchType = 'C' AND P.NetQty > 0 AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+END
+GO
+IF OBJECT_ID('dbo.Proc_VenScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Proc_VenScripConcentration
+GO
+-- clsBusLogic.44 getVenScripConc (mdlReq_xHawkEye.34 ProcessVenScripConcReport, sent as a table): the processed scrip
+-- concentrations of scrip @Scrip ('' all) worth @Amt or more and @percent percent or more of the client's stock.
+CREATE PROCEDURE dbo.Proc_VenScripConcentration @LoginID varchar(20), @Scrip varchar(50), @Amt int, @percent int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ScripCode, Symbol, ScripValue, TotalValue, Perc, ProcessedOn FROM dbo.ScripConcentration
+    WHERE LoginID = @LoginID AND (ISNULL(@Scrip, '') = '' OR Symbol = @Scrip OR ScripCode = @Scrip) AND ScripValue >= @Amt AND Perc >= @percent
+    ORDER BY Perc DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_RiskManagement') IS NOT NULL DROP PROCEDURE dbo.Proc_RiskManagement
+GO
+-- clsBusLogic.11 GetRiskManagement (mdlReq_xHawkEye.13 ProcessRiskManagement, sent as a table): each client's funds,
+-- margins, M2M, shortfall and the part of its funds used.
+CREATE PROCEDURE dbo.Proc_RiskManagement @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, LedgerBal, CashValue AS Collateral, M2M, SPANMgn, ExposureMgn, TotalMgn, ShortFall, UtilPerc
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    ORDER BY ShortFall DESC, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ApprovedScripList') IS NOT NULL DROP PROCEDURE dbo.Proc_ApprovedScripList
+GO
+-- clsBusLogic.11 GetRiskObserv1 (mdlReq_xHawkEye.12 ProcessRiskObserv1, RiskObserv1, sent as a table): the cash scrips
+-- allowed to trade, with their VaR rate and the clients' open value in them.
+CREATE PROCEDURE dbo.Proc_ApprovedScripList @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.Exch, S.ScripCode, S.Name, S.Series, ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = S.Name), 0) AS VarPerc,
+           ISNULL((SELECT SUM(P.NetValue) FROM dbo.vwMainPosition P WHERE P.Exch = S.Exch AND P.ExchType = 'C' AND P.ScripCode = CONVERT(varchar(20), S.ScripCode)
+                   AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)), 0) AS ClientValue
+    FROM dbo.ScripMaster S WHERE S.ExchType = 'C' AND S.AllowedToTrade = 'Y' ORDER BY S.Exch, S.Name
+END
+GO
+IF OBJECT_ID('dbo.Proc_NBFCReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCReport
+GO
+-- clsBusLogic.45 GetNBFCReport (mdlReq_xHawkEye.46 ProcessNBFCReport, sent as a table): the clients in debit with the stock
+-- that funds it (NBFC), the debit's part of the stock; @Filter 1 only those whose debit passes half their stock.
+CREATE PROCEDURE dbo.Proc_NBFCReport @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, -LedgerBal AS Debit, CashValue AS StockValue,
+           CASE WHEN CashValue <= 0 THEN 100 ELSE -LedgerBal * 100 / CashValue END AS DebitPerc
+    FROM dbo.vwMainClientSumm
+    WHERE LedgerBal < 0 AND (@Filter <> 1 OR -LedgerBal * 2 > CashValue) ORDER BY LedgerBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_XtremOnline_MTF') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnline_MTF
+GO
+-- clsBusLogic.10 GetMTFLiveDtData (mdlReq_xHawkEye.11, MTFLiveReport, sent as a table): the clients whose cash buys are
+-- funded (margin trading): buys beyond their ledger, with the funded amount and their stock.
+CREATE PROCEDURE dbo.Proc_XtremOnline_MTF @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, LedgerBal, BuyAmt, SellAmt, BuyAmt - SellAmt - LedgerBal AS FundedAmt, CashValue AS StockValue, M2M
+    FROM dbo.vwMainClientSumm
+    WHERE BuyAmt - SellAmt > LedgerBal AND BuyAmt > 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY 7 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_XtremOnline_TWM') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnline_TWM
+GO
+-- clsBusLogic.10 GetTradingWithoutMoneyDtData (mdlReq_xHawkEye.11, TradingWithoutMoney, sent as a table): the clients that
+-- traded today with no credit in the ledger.
+CREATE PROCEDURE dbo.Proc_XtremOnline_TWM @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, LedgerBal, BuyAmt, SellAmt, TurnOver, TotalMgn, M2M FROM dbo.vwMainClientSumm
+    WHERE TurnOver > 0 AND LedgerBal <= 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY TurnOver DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_Xtrem_ONMI_23Leg') IS NOT NULL DROP PROCEDURE dbo.Proc_Xtrem_ONMI_23Leg
+GO
+-- clsBusLogic.10 GetTwoThreeLegDtData (mdlReq_xHawkEye.12, TwoThreeLeg, sent as a table): the clients holding two or
+-- more open F&O contracts of one underlying (spreads, two and three leg positions).
+CREATE PROCEDURE dbo.Proc_Xtrem_ONMI_23Leg @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Symbol, COUNT(*) AS Legs, SUM(NetQty) AS NetQty, SUM(SPANMgn) AS SPANMgn, SUM(M2M) AS M2M FROM dbo.vwMainPosition
+    WHERE ExchType = 'D' AND NetQty <> 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY ClientCode, Symbol HAVING COUNT(*) >= 2 ORDER BY ClientCode, Symbol
+END
+GO
