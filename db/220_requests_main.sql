@@ -413,6 +413,28 @@ FROM (SELECT R.*, ISNULL((SELECT MAX(COALESCE(NULLIF(M.LastRate, 0), M.PreviousC
       FROM dbo.vwMainPosnReport R WHERE R.ExchType = 'D' AND R.OptType <> '') O
 GO
 
+IF OBJECT_ID('dbo.vwMainHoldingReport') IS NOT NULL DROP VIEW dbo.vwMainHoldingReport
+GO
+-- Each client's cash scrips as the holding reports (Welvinor BO, CO, holding, position conversion) read them: BOD
+-- holding, today's buys and sells, the quantity now, its value at the last rate before and after the haircut (the
+-- scrip's VaR rate), the client's ledger debit and the scrip's part of the client's stock.
+CREATE VIEW dbo.vwMainHoldingReport AS
+SELECT H.*, H.TotalQty * H.LTP AS GrossStockValue, H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS GrossStockValueAHC,
+       H.TotalQty * H.LTP AS GrossStockValueTR, H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS GrossStockValueAHCTR,
+       H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS VarNetColl, H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS VarELMNetColl,
+       CASE WHEN H.ClientStock = 0 THEN 0 ELSE H.TotalQty * H.LTP * 100 / H.ClientStock END AS ScriptConcentration,
+       CASE WHEN H.TotalQty * H.LTP = 0 THEN 0 ELSE H.LedgerDebit * 100 / (H.TotalQty * H.LTP) END AS LTV
+FROM (SELECT P.ClientCode, P.ClientName, P.Symbol AS ScripName, P.Symbol AS NSESymbol, P.ScripCode, P.Series, P.ScripCode AS xToken, P.Exchange,
+             P.BOD AS BODTotal, P.NetQty AS TotalQty, P.LastRate AS LTP, P.BuyQty AS TDayOpenBuy, P.SellQty AS TDaySell,
+             CASE WHEN P.NetQty > 0 THEN P.NetQty ELSE 0 END AS NetBuyPosition, CASE WHEN P.NetQty < 0 THEN -P.NetQty ELSE 0 END AS ShortSellQty,
+             ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) AS Haircut,
+             CASE WHEN C.LedgerBal < 0 THEN -C.LedgerBal ELSE 0 END AS LedgerDebit, 0 AS SebiMTFDebit, 0 AS RFLLoan, P.BranchID AS Branch,
+             C.SubBrokerCode AS Partner, P.BranchName AS Region, P.BranchID AS Zone, P.FamilyCode AS Family, C.DealerCode AS RMCode,
+             ISNULL((SELECT MAX(M.ISIN) FROM dbo.ScripMaster M WHERE M.Exch = P.Exch AND M.ExchType = 'C' AND CONVERT(varchar(20), M.ScripCode) = P.ScripCode), '') AS ISIN,
+             ISNULL((SELECT SUM(A.NetValue) FROM dbo.vwMainPosition A WHERE A.ClientCode = P.ClientCode AND A.ExchType = 'C' AND A.NetQty > 0), 0) AS ClientStock
+      FROM dbo.vwMainPosition P JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode WHERE P.ExchType = 'C') H
+GO
+
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
 GO
 -- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.28 ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
@@ -3097,5 +3119,131 @@ BEGIN
     SELECT ClientCode, Symbol, COUNT(*) AS Legs, SUM(NetQty) AS NetQty, SUM(SPANMgn) AS SPANMgn, SUM(M2M) AS M2M FROM dbo.vwMainPosition
     WHERE ExchType = 'D' AND NetQty <> 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
     GROUP BY ClientCode, Symbol HAVING COUNT(*) >= 2 ORDER BY ClientCode, Symbol
+END
+GO
+
+-- ---------------------------------------------------------------- holdings (Welvinor) and pledges
+IF OBJECT_ID('dbo.Proc_WelvinorHoldingReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorHoldingReport
+GO
+-- clsBusLogic.43 GetWelvinorHoldingReportData (mdlReq_xHawkEye.43, WelvinorHoldingReport): the clients' holdings now.
+CREATE PROCEDURE dbo.Proc_WelvinorHoldingReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE TotalQty > 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_WelvinorBOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorBOReport
+GO
+-- clsBusLogic.43 GetWelvinorBOReportData (mdlReq_xHawkEye.43, WelvinorBOReport): the holdings sold today (back office sells).
+CREATE PROCEDURE dbo.Proc_WelvinorBOReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE TDaySell > 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_WelvinorCOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorCOReport
+GO
+-- clsBusLogic.43 GetWelvinorCOReportData (mdlReq_xHawkEye.43, WelvinorCOReport): the scrips bought today or sold short.
+CREATE PROCEDURE dbo.Proc_WelvinorCOReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE (TDayOpenBuy > 0 OR ShortSellQty > 0) AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_WelvinorPositionConversion') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorPositionConversion
+GO
+-- clsBusLogic.43 GetWelvinorPositionConversionreportData (mdlReq_xHawkEye.43, WelvinorPositionConversionReport): the
+-- day's buys to take to delivery (the quantity bought and not sold again).
+CREATE PROCEDURE dbo.Proc_WelvinorPositionConversion @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE TDayOpenBuy > TDaySell AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetPledgeHistData') IS NOT NULL DROP PROCEDURE dbo.PROC_GetPledgeHistData
+GO
+-- clsBusLogic.49 GetPledgeHistory (mdlReq_MCXNCDEX REQ_GET_PLEDGE_HISTORICAL_DATA, mdlReq_xHawkEye.48, sent as a file):
+-- the pledge allocations (PledgeAllocation) of day @Filter (yyyy-mm-dd, '' all) of the clients login @LoginID sees.
+CREATE PROCEDURE dbo.PROC_GetPledgeHistData @LoginID varchar(20), @Filter varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT A.ClientCode, ISNULL(C.ClientName, '') AS ClientName, A.CompanyName, A.Source, A.Amount, A.AllocatedOn
+    FROM dbo.PledgeAllocation A LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = A.ClientCode
+    WHERE (ISNULL(@Filter, '') = '' OR CONVERT(varchar(10), A.AllocatedOn, 120) = @Filter)
+      AND A.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY A.AllocatedOn, A.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetPledgeHistDates') IS NOT NULL DROP PROCEDURE dbo.PROC_GetPledgeHistDates
+GO
+-- clsBusLogic.49 GetPledgeHistDates (REQ_GET_PLEDGE_DETAILS_FOR_DATE, sent as a file): the days pledges were allocated on,
+-- with their number and amount.
+CREATE PROCEDURE dbo.PROC_GetPledgeHistDates @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CONVERT(varchar(10), AllocatedOn, 120) AS PledgeDate, COUNT(*) AS Allocations, SUM(Amount) AS Amount FROM dbo.PledgeAllocation
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY CONVERT(varchar(10), AllocatedOn, 120) ORDER BY 1 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_PledgeReportV') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportV
+GO
+-- clsBusLogic.10 GetPledgeVData, clsBusLogic.44 GetWelvinorAnalysisDetails (mdlReq_xHawkEye.12, .13: PledgeReportV,
+-- WelvinorAnalysisDetails, sent as tables): each client's pledged amount against its ledger debit and stock; @Filter 1
+-- only the clients whose debit passes the pledge.
+CREATE PROCEDURE dbo.Proc_PledgeReportV @LoginID varchar(20), @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal, S.CashValue AS StockValue,
+           ISNULL((SELECT SUM(A.Amount) FROM dbo.PledgeAllocation A WHERE A.ClientCode = S.ClientCode), 0) AS PledgeAmount
+    FROM dbo.vwMainClientSumm S
+    WHERE S.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+      AND (S.LedgerBal < 0 OR S.ClientCode IN (SELECT ClientCode FROM dbo.PledgeAllocation))
+      AND (@Filter <> 1 OR -S.LedgerBal > ISNULL((SELECT SUM(A.Amount) FROM dbo.PledgeAllocation A WHERE A.ClientCode = S.ClientCode), 0))
+    ORDER BY S.LedgerBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_UnPledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgeReportI
+GO
+-- clsBusLogic.3 getUnPledgeReportI (mdlReq_xHawkEye.17, UnPledgeReportI, sent as a table): the clients whose pledge passes
+-- their ledger debit, the excess that can be released (at most @MaxAmt when above 0) and its percent of the pledge,
+-- @Perc percent or more; @Filter 1 only clients with no debit at all.
+CREATE PROCEDURE dbo.Proc_UnPledgeReportI @LoginID varchar(20), @MaxAmt int, @Perc int, @Filter int, @Filter1 int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT X.*, CASE WHEN @MaxAmt > 0 AND X.Excess > @MaxAmt THEN @MaxAmt ELSE X.Excess END AS Releasable,
+           CASE WHEN X.PledgeAmount = 0 THEN 0 ELSE X.Excess * 100 / X.PledgeAmount END AS ExcessPerc
+    FROM (SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal, SUM(A.Amount) AS PledgeAmount,
+                 SUM(A.Amount) - CASE WHEN S.LedgerBal < 0 THEN -S.LedgerBal ELSE 0 END AS Excess
+          FROM dbo.vwMainClientSumm S JOIN dbo.PledgeAllocation A ON A.ClientCode = S.ClientCode
+          WHERE S.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (@Filter <> 1 OR S.LedgerBal >= 0)
+          GROUP BY S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal) X
+    WHERE X.Excess > 0 AND (X.PledgeAmount = 0 OR X.Excess * 100 / X.PledgeAmount >= @Perc)
+    ORDER BY X.Excess DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_UnPledgeReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgeReportIDetails
+GO
+-- clsBusLogic.3 getUnPledgeReportIDetails (mdlReq_xHawkEye.17, UnPledgeReportDetails, sent as a table): a client's pledge
+-- allocations; @Filter 1 only those of the pledge source (PLEDGE).
+CREATE PROCEDURE dbo.Proc_UnPledgeReportIDetails @ClientCode varchar(20), @Filter int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, CompanyName, Source, Amount, AllocatedOn FROM dbo.PledgeAllocation
+    WHERE ClientCode = @ClientCode AND (@Filter <> 1 OR Source = 'PLEDGE') ORDER BY AllocatedOn
 END
 GO
