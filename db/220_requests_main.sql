@@ -3247,3 +3247,135 @@ BEGIN
     WHERE ClientCode = @ClientCode AND (@Filter <> 1 OR Source = 'PLEDGE') ORDER BY AllocatedOn
 END
 GO
+
+-- ---------------------------------------------------------------- banned contracts, commodity dealers and limits
+IF OBJECT_ID('dbo.PROC_BanCommsummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BanCommsummary
+GO
+-- clsBusLogic.18 BanCommsummary (mdlReq_xHawkEye.39, BanCommSummary): the clients' positions in the symbols in ban
+-- (FOBanScrips) of segment @Segment (ExchSegment) with every client's open quantity there (ExchQty), the client's (OI) and
+-- its percent; @Holding 0 only the contracts traded today.
+CREATE PROCEDURE dbo.PROC_BanCommsummary @LoginID varchar(20), @Holding int, @Segment int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ScripCode, R.ScripCodeNSE AS ScripCodeNse, R.SymbolSeries, R.Exch, R.BOD, R.BuyQty, R.BuyAvgRate AS BuyPrice, R.SellQty,
+           R.SellAvgRate AS Sellprice, R.NetQty, R.NetValue AS NetAmt, R.TerminalID,
+           (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.Symbol = R.ScripCodeNSE AND A.Seg = R.Seg) AS ExchQty, ABS(R.NetQty) AS OI,
+           ABS(R.NetQty) * 100.0 / (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.Symbol = R.ScripCodeNSE AND A.Seg = R.Seg) AS Perc
+    FROM dbo.vwMainPosnReport R
+    WHERE R.Seg = @Segment AND R.ScripCodeNSE IN (SELECT Symbol FROM dbo.FOBanScrips) AND R.NetQty <> 0 AND (@Holding <> 0 OR R.BuyQty + R.SellQty > 0)
+      AND R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY R.ScripCodeNSE, R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_BanCommTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_BanCommTrades
+GO
+-- clsBusLogic.34 GetBanCommTrades (mdlReq_xHawkEye.39 ProcessBanCommTrades): the day's trades of segment @Segment
+-- (ExchSegment) in the symbols in ban.
+CREATE PROCEDURE dbo.Proc_BanCommTrades @Segment int, @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainTrades
+    WHERE Seg = @Segment AND ScripCodeNse IN (SELECT Symbol FROM dbo.FOBanScrips)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY Tradetime, TradeID
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradedBanComm') IS NOT NULL DROP PROCEDURE dbo.Proc_TradedBanComm
+GO
+-- clsBusLogic.24 GetTradedBanCommReport (mdlReq_xHawkEye.39, TradedBanComm): the contracts of segment @Segment in ban that
+-- the clients hold, or (@IsTraded 1) traded today.
+CREATE PROCEDURE dbo.Proc_TradedBanComm @LoginId varchar(20), @Segment int, @IsTraded int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SymbolSeries AS Contract, ISNULL(CONVERT(varchar(11), Expiry, 106), '') AS Expiry, MAX(Exchange) AS Exchange
+    FROM dbo.vwMainPosnReport
+    WHERE Seg = @Segment AND ScripCodeNSE IN (SELECT Symbol FROM dbo.FOBanScrips)
+      AND ((@IsTraded = 1 AND BuyQty + SellQty > 0) OR (@IsTraded <> 1 AND NetQty <> 0))
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    GROUP BY SymbolSeries, Expiry ORDER BY SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.Proc_CDB_DealerData') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_DealerData
+GO
+-- clsBusLogic.41 DealerData (mdlRMDashBoardNew ProcessDealerData, GetDealerData): per dealer its brokerage target
+-- (DashTargets) and the brokerage of its clients' trades from day @From to @TO (D2N; 0 every day) at its brokerage rate,
+-- and the deviation from the target (a fraction).
+CREATE PROCEDURE dbo.Proc_CDB_DealerData @Loginid varchar(20), @UserRight varchar(20), @From bigint, @TO bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT X.DealerName, X.TGTBROK, X.ACTBROK, CASE WHEN X.TGTBROK = 0 THEN 0 ELSE (X.ACTBROK - X.TGTBROK) / X.TGTBROK END AS BROKDEV
+    FROM (SELECT ISNULL(D.EntityName, D.EntityID) AS DealerName, D.TgtBrok AS TGTBROK,
+                 ISNULL((SELECT SUM(T.Value) FROM dbo.Trades T JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+                         WHERE (C.DealerCode = D.EntityID OR T.DealerID = D.EntityID)
+                           AND (@From = 0 OR T.TradeDate >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeDate <= dbo.ntod(@TO))), 0) * D.BrokPerc / 100 AS ACTBROK
+          FROM dbo.DashTargets D) X
+    ORDER BY X.DealerName
+END
+GO
+IF OBJECT_ID('dbo.Proc_DealerWiseCommReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseCommReport
+GO
+-- clsBusLogic.10 GetCommodityTurnOver (mdlReq_xHawkEye.12, CommodityTurnOver, sent as a table): the commodity turnover
+-- per dealer terminal and symbol (@ScripName, '' all) with its percent of the whole, @Percent percent or more.
+CREATE PROCEDURE dbo.Proc_DealerWiseCommReport @LoginID varchar(20), @Segment varchar(20), @Percent int, @Filter1 int, @ScripName varchar(50), @Filter int, @Series varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Total float
+    SELECT @Total = SUM(TradeValue) FROM dbo.vwMainTrades WHERE ExchType IN ('M', 'X')
+    SELECT TerminalID AS DealerID, ScripCodeNse AS Symbol, COUNT(*) AS Trades, SUM(TradeQty) AS Qty, SUM(TradeValue) AS TurnOver,
+           CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(TradeValue) * 100 / @Total END AS Perc
+    FROM dbo.vwMainTrades
+    WHERE ExchType IN ('M', 'X') AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1 AND (ISNULL(@ScripName, '') = '' OR ScripCodeNse = @ScripName)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY TerminalID, ScripCodeNse
+    HAVING CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(TradeValue) * 100 / @Total END >= @Percent
+    ORDER BY 5 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommodityMTFReport') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityMTFReport
+GO
+-- clsBusLogic.11 GetCommMTFData (mdlReq_xHawkEye.12 ProcessCommMTFReport, sent as a table): the commodity clients whose
+-- margin and M2M loss pass their commodity ledger, and the funding they need.
+CREATE PROCEDURE dbo.Proc_CommodityMTFReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, CommLedgerBal, CommMgn, CommM2M, CommMgn - CommM2M - CommLedgerBal AS FundingNeeded FROM dbo.vwMainClientSumm
+    WHERE CommMgn - CommM2M > CommLedgerBal AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY 7 DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CommodityCLReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityCLReport1
+GO
+-- clsBusLogic.46 GetCombinedClientLimit (mdlReq_MCXNCDEX REQ_TM_TO_CLIENTWISE, sent as a table): each commodity client's
+-- ledger, margin and M2M against its limits (CUSTOMERMASTER); @FilterType 1 only the clients over a limit.
+CREATE PROCEDURE dbo.PROC_Globe_CommodityCLReport1 @LoginId varchar(20), @FilterType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, CommLedgerBal, CommMgn, CommM2M, MarginLimit, ExposureLimit,
+           CommLedgerBal + MarginLimit + CommM2M - CommMgn AS AvailableLimit
+    FROM dbo.vwMainClientSumm
+    WHERE (CommMgn > 0 OR CommLedgerBal <> 0) AND (@FilterType <> 1 OR CommLedgerBal + MarginLimit + CommM2M - CommMgn < 0)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_OpenInterestComm_CLIENT') IS NOT NULL DROP PROCEDURE dbo.Proc_OpenInterestComm_CLIENT
+GO
+-- clsBusLogic.45 GetCombinedClientOIV (mdlReq_MCXNCDEX REQ_COMBINED_PENDING_ORDER_CLIENT_LIMIT1each, sent as a table): the
+-- commodity open interest and its value of client @TMCode ('' every client) per contract.
+CREATE PROCEDURE dbo.Proc_OpenInterestComm_CLIENT @LoginId varchar(20), @TMCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Exchange, SymbolSeries, Expiry, ABS(NetQty) AS OI, ABS(NetValue) AS OIV, LastRate FROM dbo.vwMainPosnReport
+    WHERE ExchType IN ('M', 'X') AND NetQty <> 0 AND (ISNULL(@TMCode, '') = '' OR ClientCode = @TMCode)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    ORDER BY ClientCode, SymbolSeries
+END
+GO
