@@ -146,9 +146,13 @@ END
 GO
 IF OBJECT_ID('dbo.vwMainLoginClients') IS NOT NULL DROP VIEW dbo.vwMainLoginClients
 GO
--- The clients each login of the client program sees: all of them for a head-office login, else its branch's (LoginMaster).
+-- The clients each login of the client program sees (all of them for a head-office login, else its branch's; LoginMaster)
+-- and the clients under each entity (branch, zone, head office) of the entity tree (EntityMaster Lineage), as requests
+-- name either.
 CREATE VIEW dbo.vwMainLoginClients AS
 SELECT L.LoginID, C.ClientCode FROM dbo.LoginMaster L JOIN dbo.CUSTOMERMASTER C ON L.ISHO = 1 OR C.BranchID = L.BranchID OR C.BranchID = L.LoginID
+UNION
+SELECT E.EntityId, C.ClientCode FROM dbo.EntityMaster E JOIN dbo.EntityMaster B ON B.Lineage LIKE '%\' + E.EntityId + '\%' JOIN dbo.CUSTOMERMASTER C ON C.BranchID = B.EntityId
 GO
 IF OBJECT_ID('dbo.vwMainClients') IS NOT NULL DROP VIEW dbo.vwMainClients
 GO
@@ -168,7 +172,7 @@ GO
 CREATE VIEW dbo.vwMainTrades AS
 SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(T.BranchID, '') AS BranchID, ISNULL(T.ScripCode, '') AS ScripCode,
        ISNULL(T.Symbol, '') AS ScripCodeNse, ISNULL(T.Symbol, '') + '' + ISNULL(T.Series, '') AS SymbolSeries, ISNULL(T.Series, '') AS Series,
-       ISNULL(T.InstType, '') AS Inst, T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue,
+       ISNULL(T.InstType, '') AS Inst, T.BuySell AS Side, CASE T.BuySell WHEN 'B' THEN 1 ELSE 2 END AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue,
        ISNULL(T.OrderNo, '0') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, ISNULL(T.TradeNo, '0') AS TradeNo,
        ISNULL(T.TerminalID, '0') AS TerminalID, ISNULL(T.DealerID, '') AS DealerID, T.StrikePrice, T.OptionType, T.Expiry AS ExpiryN,
        CASE WHEN T.Expiry = 0 THEN '' ELSE CONVERT(varchar(20), dbo.ntod(T.Expiry), 120) END AS Expiry,
@@ -661,7 +665,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainTrades
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
-      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S') AND (@Type <> 'BD' OR TradeValue >= 50000000)
+      AND (@Type <> 'TB' OR Side = 'B') AND (@Type <> 'TN' OR Side = 'S') AND (@Type <> 'BD' OR TradeValue >= 50000000)
       AND (ISNULL(@scripname, '') = '' OR ScripCodeNse = @scripname) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
     ORDER BY Tradetime, TradeID
 END
@@ -738,7 +742,7 @@ BEGIN
     SELECT @PrevLedgerBal = LedgerBal FROM dbo.vwMainClients WHERE ClientCode = @ClientCode
     SELECT * FROM dbo.vwMainTrades
     WHERE ClientCode = @ClientCode AND (SymbolSeries = @SymbolSeries OR ScripCodeNse = @SymbolSeries)
-      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S')
+      AND (@Type <> 'TB' OR Side = 'B') AND (@Type <> 'TN' OR Side = 'S')
     ORDER BY Tradetime, TradeID
 END
 GO
@@ -758,7 +762,7 @@ BEGIN
     SELECT @PrevLedgerBal = LedgerBal FROM dbo.vwMainClients WHERE ClientCode = @ClientCode
     SELECT * FROM dbo.vwMainTrades
     WHERE ClientCode = @ClientCode AND (SymbolSeries = @SymbolSeries OR ScripCodeNse = @SymbolSeries)
-      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S')
+      AND (@Type <> 'TB' OR Side = 'B') AND (@Type <> 'TN' OR Side = 'S')
       AND (@DataDt IS NULL OR DATEDIFF(day, TradeDate, @DataDt) = 0)
     ORDER BY Tradetime, TradeID
 END
@@ -1298,8 +1302,8 @@ CREATE PROCEDURE dbo.Proc_NseBseSummary @LoginID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.*, ISNULL((SELECT SUM(T.TradeValue * CASE T.Buysell WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'B'), 0) AS BSESXDrCr,
-           ISNULL((SELECT SUM(T.TradeValue * CASE T.Buysell WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'N'), 0) AS NSESXDrCr,
+    SELECT R.*, ISNULL((SELECT SUM(T.TradeValue * CASE T.Side WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'B'), 0) AS BSESXDrCr,
+           ISNULL((SELECT SUM(T.TradeValue * CASE T.Side WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'N'), 0) AS NSESXDrCr,
            R.LedgerBal + R.SellAmt - R.BuyAmt AS FinalDrCr, R.MTMPerc AS M2MPerC
     FROM dbo.vwMainRiskReport R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (R.NoOfScrips > 0 OR R.LedgerBal <> 0)
@@ -2107,10 +2111,10 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT MAX(T.TradeDate) AS Date, MAX(T.Exchange) AS Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientCode,
-           MAX(T.ClientName) AS ClientName, T.Buysell AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
+           MAX(T.ClientName) AS ClientName, T.Side AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
            SUM(T.TradeValue) AS DealValue, 'Bulk' AS Remarks
     FROM dbo.vwMainTrades T WHERE T.ExchType = 'C'
-    GROUP BY T.ClientCode, T.ScripCodeNse, T.Buysell HAVING SUM(T.TradeValue) >= 10000000
+    GROUP BY T.ClientCode, T.ScripCodeNse, T.Side HAVING SUM(T.TradeValue) >= 10000000
     ORDER BY SUM(T.TradeValue) DESC
 END
 GO
@@ -2121,7 +2125,7 @@ CREATE PROCEDURE dbo.PROC_MarketBlockDeals
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT T.TradeDate AS Date, T.Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientName, T.Buysell AS BuySell,
+    SELECT T.TradeDate AS Date, T.Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientName, T.Side AS BuySell,
            T.TradeQty AS QuantityTraded, T.TrdPrice AS TradePrice
     FROM dbo.vwMainTrades T WHERE T.ExchType = 'C' AND T.TradeValue >= 50000000 ORDER BY T.TradeValue DESC
 END
@@ -2135,12 +2139,12 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT MAX(T.TradeDate) AS Date, T.Exchange, MAX(T.ScripCode) AS ScripCode, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientCode,
-           MAX(T.ClientName) AS ClientName, T.Buysell AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
+           MAX(T.ClientName) AS ClientName, T.Side AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
            SUM(T.TradeValue) AS DealValue, 'Bulk' AS Remarks
     FROM dbo.vwMainTrades T
-    WHERE T.ExchType = 'C' AND ((@BSE = 1 AND T.Exch = 'B') OR (@NSE = 1 AND T.Exch = 'N')) AND (@Filter <> 1 OR T.Buysell = 'B') AND (@Filter <> 2 OR T.Buysell = 'S')
+    WHERE T.ExchType = 'C' AND ((@BSE = 1 AND T.Exch = 'B') OR (@NSE = 1 AND T.Exch = 'N')) AND (@Filter <> 1 OR T.Side = 'B') AND (@Filter <> 2 OR T.Side = 'S')
       AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
-    GROUP BY T.Exchange, T.ClientCode, T.ScripCodeNse, T.Buysell HAVING SUM(T.TradeValue) >= 10000000
+    GROUP BY T.Exchange, T.ClientCode, T.ScripCodeNse, T.Side HAVING SUM(T.TradeValue) >= 10000000
     ORDER BY SUM(T.TradeValue) DESC
 END
 GO
@@ -2567,8 +2571,8 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT T.ClientCode, T.ScripCode, T.ScripCodeNse AS Name, CONVERT(varchar(10), T.TradeDate, 120) AS DataDt,
-           SUM(CASE WHEN T.Buysell = 'B' THEN T.TradeValue ELSE 0 END) AS Buy, SUM(CASE WHEN T.Buysell = 'S' THEN T.TradeValue ELSE 0 END) AS Sell,
-           SUM(CASE WHEN T.Buysell = 'S' THEN T.TradeValue ELSE -T.TradeValue END) AS Net, T.Segment
+           SUM(CASE WHEN T.Side = 'B' THEN T.TradeValue ELSE 0 END) AS Buy, SUM(CASE WHEN T.Side = 'S' THEN T.TradeValue ELSE 0 END) AS Sell,
+           SUM(CASE WHEN T.Side = 'S' THEN T.TradeValue ELSE -T.TradeValue END) AS Net, T.Segment
     FROM dbo.vwMainTrades T
     WHERE T.ClientCode = @ClientCode AND (ISNULL(@ScripCode, '') = '' OR T.ScripCode = @ScripCode OR T.ScripCodeNse = @ScripCode)
       AND (ISNULL(@DataDt, '') = '' OR CONVERT(varchar(10), T.TradeDate, 120) = @DataDt)
@@ -2888,8 +2892,8 @@ AS
 BEGIN
     SET NOCOUNT ON
     IF @Holding = 1
-        SELECT ScripCodeNse AS Symbol, SUM(CASE WHEN Buysell = 'B' THEN TradeQty ELSE -TradeQty END) AS NetQty,
-               SUM(CASE WHEN Buysell = 'S' THEN TradeValue ELSE -TradeValue END) AS NetValue
+        SELECT ScripCodeNse AS Symbol, SUM(CASE WHEN Side = 'B' THEN TradeQty ELSE -TradeQty END) AS NetQty,
+               SUM(CASE WHEN Side = 'S' THEN TradeValue ELSE -TradeValue END) AS NetValue
         FROM dbo.vwMainTrades WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
         GROUP BY ScripCodeNse ORDER BY ScripCodeNse
     ELSE

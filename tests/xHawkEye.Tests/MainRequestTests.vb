@@ -30,7 +30,8 @@ Public Class MainRequestTests
                 "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MR01', 0, 'N', 'C', '11536', 'TCS', 'TCSEQ', 'EQ', 10, 10, 3500, 35000)",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR01', 'BR01', '2885', 'RELIANCE', 'EQ', 'B', 100, 2400, 240000, '9001', '8001', '333')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR01', 'BR01', '2885', 'RELIANCE', 'EQ', 'S', 40, 2460, 98400, '9002', '8002', '333')",
-                "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR01', 'NSE', 'EQUITY', 50000, 'C')"}
+                "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR01', 'NSE', 'EQUITY', 50000, 'C')",
+                "DELETE FROM ExposureMargin WHERE ScripName = 'RELIANCE'", "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('RELIANCE', 20)"}
             For Each sSql As String In aSql
                 Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
             Next
@@ -73,5 +74,53 @@ Public Class MainRequestTests
         Dim stTcs As stClientPositionData = stRes.stClPosnData.First(Function(x) x.NSEScripCode = "TCS")
         Assert.Equal(10L, stTcs.BOD)
         Assert.Equal(3500.0F, stTcs.Rate)
+    End Sub
+    ''' <summary>
+    ''' The client-data menu's trade requests (mdlReq_ClientData): the client's buys (TB), sells (TN) or all its trades (TD),
+    ''' each answered with its own reply code, for the branch the request names (HO: every branch).
+    ''' </summary>
+    <Theory>
+    <InlineData(MessageCodes.ClBuyTrades, MessageCodes.TradeRes, 1, 100L, 1)>
+    <InlineData(MessageCodes.ClSellTrades, MessageCodes.TradeRNRes, 2, 40L, 1)>
+    <InlineData(MessageCodes.ClAllTrades, MessageCodes.TradeRDRes, 1, 100L, 2)>
+    Public Sub ClientTradesRequest_AnswersTheClientsTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal iFirstSide As Integer, ByVal lFirstQty As Long, ByVal iTrades As Integer)
+        Dim stReq As New NetMarginBrWiseRequest
+        stReq.CLCode = cClient
+        stReq.BrCode = "HO"
+        stReq.UsrType = ""
+        Dim stRes As TradePositionRes = CType(Ask(MsgCd, stReq, ReplyCd, GetType(TradePositionRes)), TradePositionRes)
+        Dim aTrades() As TradePosition = stRes.TradePos.Where(Function(x) x.ScripCodeNse = "RELIANCE").ToArray
+        Assert.Equal(iTrades, aTrades.Length)
+        Assert.Equal(iFirstSide, CInt(aTrades(0).Buysell))
+        Assert.Equal(lFirstQty, CLng(aTrades(0).TradedQty))
+    End Sub
+
+    ''' <summary>
+    ''' The margin menu's net margin requests (mdlReq_MarginData): 204 for one branch, 206 for every client the login sees;
+    ''' the client's ledger (50000) and net margin (ledger + M2M - margins: 50000 + 5430 (RELIANCE) + 202.5 (TCS) - the
+    ''' 20% VaR of RELIANCE's 60 shares at 2450.5), in paise.
+    ''' </summary>
+    <Theory>
+    <InlineData(204)>
+    <InlineData(206)>
+    Public Sub NetMarginRequest_NetsLedgerM2MAndMargin(ByVal iMsgCd As Integer)
+        Dim oReq As Object
+        If iMsgCd = 204 Then
+            Dim stBr As New NetMarginBrWiseRequest
+            stBr.CLCode = ""
+            stBr.BrCode = "BR01"
+            stBr.UsrType = "CLIENT1"
+            oReq = stBr
+        Else
+            Dim stAll As New ClientReq
+            stAll.Loginid = "CLIENT1"
+            oReq = stAll
+        End If
+        Dim oType As Type = If(iMsgCd = 204, GetType(NetMarginBrWiseResponse), GetType(NetMarginAllBrResponse))
+        Dim oRes As Object = Ask(CType(iMsgCd, MessageCodes), oReq, CType(iMsgCd, MessageCodes), oType)
+        Dim aData() As NetMarginBrWiseData = CType(oType.GetField("NetMarginBrWiseData").GetValue(oRes), NetMarginBrWiseData())
+        Dim stRow As NetMarginBrWiseData = aData.First(Function(x) x.ClientCode = cClient)
+        Assert.Equal(5000000L, stRow.LedgerBal)
+        Assert.Equal(CLng((50000 + 5430 + 202.5 - 60 * 2450.5 * 0.2) * 100), stRow.NetMargin)
     End Sub
 End Class
