@@ -131,8 +131,8 @@ BEGIN
     IF @Segment = CONVERT(varchar(5), @Seg) OR UPPER(@Segment) = @Exch + '' + @ExchType RETURN 1
     IF UPPER(@Segment) IN ('CASH', 'CM', 'EQ') AND @ExchType = 'C' RETURN 1
     IF UPPER(@Segment) IN ('FO', 'FNO', 'F&O', 'DERIVATIVES') AND @ExchType = 'D' RETURN 1
-    IF UPPER(@Segment) IN ('CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
-    IF UPPER(@Segment) IN ('COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
+    IF UPPER(@Segment) IN ('CU', 'CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
+    IF UPPER(@Segment) IN ('CO', 'COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
     IF UPPER(@Segment) IN ('NSECASH', 'N') AND @Seg = 0 RETURN 1
     IF UPPER(@Segment) IN ('BSECASH', 'B') AND @Seg = 1 RETURN 1
     IF UPPER(@Segment) = 'NB' AND @Seg IN (0, 1) RETURN 1
@@ -255,7 +255,7 @@ SELECT P.BranchID, P.BranchName, P.ClientCode, P.ClientName, P.Category, P.Famil
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdPL,
        P.M2M - CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdM2M,
-       P.TerminalID, P.TerminalID AS DealerID, 'N' AS offlinestatus, CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END AS BSECode,
+       P.TerminalID, P.TerminalID AS DealerID, 0 AS offlinestatus, CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END AS BSECode,
        P.ScripCodeNSE AS NSECode, P.NetQty AS NetPosn, P.NetQty AS NetPosnQty, P.NetValue AS CashPosnAmt, P.ExposureMgn AS ExpMgn,
        CASE WHEN P.NetQty < 0 AND P.ExchType = 'C' THEN -P.NetQty ELSE 0 END AS AShort, P.ScripCodeNSE AS ScripName
 FROM dbo.vwMainPosition P
@@ -378,7 +378,7 @@ SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS R
        R.FNOMTM - R.OptMTM AS FutureMTM, R.OptMTM AS OptMTMonLtp, R.OptMTM + R.OptSellPrem - R.OptBuyPrem AS OptValuePlusPrem, R.OptSellPrem AS PremtoRecv,
        R.OptBuyPrem AS PremtoPay, R.InitSPANMgn AS PSpan, R.InitExpMgn AS PExposure, R.TotalInitMgn AS PTotalReq, R.SellAmt - R.BuyAmt AS DayNetvalue,
        R.CashValue AS NetValue, R.ExposureMgn AS Cashmargin, 0 AS Splmargin, R.CashM2M AS CashMTM, R.CashM2M AS HoldMTM, R.FNOTurnOver AS FOTurnOver, 0 AS Naked,
-       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc
+       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc, R.MarginPerc AS PER
 FROM dbo.vwMainRiskReport R
 GO
 
@@ -796,13 +796,13 @@ GO
 IF OBJECT_ID('dbo.Proc_NetMarginTemp') IS NOT NULL DROP PROCEDURE dbo.Proc_NetMarginTemp
 GO
 -- clsBusLogic.5 GetBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginBrWiseRequest, code 204): the net margin of the
--- clients of branch @BrCode ('' every branch) that login @UserCode sees.
+-- clients under entity @BrCode (a branch; HO or '' every branch) that login @UserCode sees.
 CREATE PROCEDURE dbo.Proc_NetMarginTemp @BrCode varchar(20), @UserCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainMarginReport
-    WHERE (@BrCode = '' OR BranchID = @BrCode)
+    WHERE (@BrCode = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BrCode))
       AND (@UserCode = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @UserCode))
     ORDER BY ClientCode
 END
@@ -845,7 +845,7 @@ GO
 -- ---------------------------------------------------------------- client and branch summaries, turnover
 IF OBJECT_ID('dbo.PROC_MainClientSummRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainClientSummRows
 GO
--- Each client's day in segment @Segment (dbo.fn_MainSeg) for the clients login @LoginID sees, of branch @BranchCode and
+-- Each client's day in segment @Segment (dbo.fn_MainSeg) for the clients login @LoginID sees, under entity @BranchCode (a branch; HO every branch) and
 -- under entity path @Lineage ('' all): buy and sell values, turnover and its share of all (PerCen), trades, BOD holding,
 -- P&L (M2M), margins, ledger, the cash squared off in the day (Intraday) and taken to delivery. @Level 1 sums them per branch.
 CREATE PROCEDURE dbo.PROC_MainClientSummRows
@@ -871,7 +871,7 @@ BEGIN
            SUM(CASE WHEN P.Seg <> 1 THEN 0 ELSE ABS(P.BuyQty - P.SellQty) * P.LastRate END) AS BSEDelivery
     INTO #Cl
     FROM dbo.vwMainClients C JOIN dbo.vwMainPosition P ON P.ClientCode = C.ClientCode LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
-    WHERE dbo.fn_MainSeg(@Segment, P.Seg, P.Exch, P.ExchType) = 1 AND (ISNULL(@BranchCode, '') = '' OR C.BranchID = @BranchCode)
+    WHERE dbo.fn_MainSeg(@Segment, P.Seg, P.Exch, P.ExchType) = 1 AND (ISNULL(@BranchCode, '') = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode))
       AND (ISNULL(@Lineage, '') = '' OR E.Lineage LIKE @Lineage + '%')
       AND C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
     GROUP BY C.BranchID, C.BranchName, C.ClientCode, C.ClientName, C.GroupCode, C.FamilyCode, C.DealerCode, C.LedgerBal
@@ -1169,7 +1169,8 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
-      AND (ISNULL(@BranchCode, '') = '' OR BranchID = @BranchCode) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
+      AND (ISNULL(@BranchCode, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode))
+      AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
     ORDER BY BranchID, ClientCode
 END
 GO
@@ -1635,7 +1636,7 @@ GO
 -- clsBusLogic.12 GetXM2MReportData (mdlReq_xHawkEye.19 ProcessXM2MReportRequest, codes 207 and 725): each client's cash
 -- and F&O M2M, margins and cover, of client @ClientCode, branch @BranchID and family @Family ('' all); @Filter1 1 only
 -- the clients in loss.
-CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20), @Filter1 int
+CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20) = '', @Filter1 int = 0
 AS
 BEGIN
     SET NOCOUNT ON
@@ -2238,7 +2239,7 @@ GO
 IF OBJECT_ID('dbo.PROC_AML_Trades') IS NOT NULL DROP PROCEDURE dbo.PROC_AML_Trades
 GO
 -- clsBusLogic.6 getCustomerLastTradeAnalysis (mdlReq_xHawkEye.44, CustomerLastTrade1): each client's last trade in segment
--- @Segment and the days since; Color Red past 180 days, Yellow past 30, else Green; @Filter > 0 only those idle that many
+-- @Segment and the days since; Color (ARGB) red past 180 days, yellow past 30, else green; @Filter > 0 only those idle that many
 -- days or more.
 CREATE PROCEDURE dbo.PROC_AML_Trades @LoginID varchar(20), @ClientCode varchar(20), @Filter int, @Segment varchar(20)
 AS
@@ -2246,7 +2247,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT T.ClientCode AS Clientcode, MAX(T.Exch + '' + T.ExchType) AS Segment, MAX(T.TradeDate) AS LastTrade,
            DATEDIFF(day, MAX(T.TradeDate), GETDATE()) AS DaysSinceLastTrade,
-           CASE WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 180 THEN 'Red' WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 30 THEN 'Yellow' ELSE 'Green' END AS Color
+           CASE WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 180 THEN -65536 WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 30 THEN -256 ELSE -16744448 END AS Color
     FROM dbo.Trades T
     WHERE (ISNULL(@ClientCode, '') = '' OR T.ClientCode = @ClientCode) AND dbo.fn_MainSeg(@Segment, T.Seg, T.Exch, T.ExchType) = 1
       AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)

@@ -275,7 +275,7 @@ Partial Module mdlReq_xHawkEye
 
             oTradeUpdationReq = CType(Bytes2Struct(Bytes2Process, oTradeUpdationReq.GetType), TradeUpdationRes)
             Dim i As Integer
-            For i = 0 To 49
+            For i = 0 To TradeUpdationRes.cNoOfRecs - 1
                 If oTradeUpdationReq.TradePos(i).DealerID <> "" Then
                     Dim udtResGetTradesData As FuncResponse = g_oBusLogic.GetTradesDataUpdateNew(oTradeUpdationReq.TradePos(i).ClientName.Trim, oTradeUpdationReq.TradePos(i).DealerID.Trim, oTradeUpdationReq.TradePos(i).SalesPersonName.Trim)
                 End If
