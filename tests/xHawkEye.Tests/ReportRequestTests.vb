@@ -1,0 +1,214 @@
+Imports System.Net.Sockets
+Imports System.Runtime.InteropServices
+Imports xHawkEyeStructures.mdlStructures
+Imports xHawkEyeStructures.clsUtilityStructures
+
+''' <summary>
+''' The report, position, master and utility requests of the client program over a real socket (ServerRequestTests'
+''' client), one table of message codes per request family. The rows they answer from go in once: a client through the
+''' client master request, e-mail settings and a voucher through their save requests, and the day's trades, BOD position,
+''' ledger balance, position limit and zone lists (written by the imports and the server's forms) through clsADO.
+''' Each case finds in its reply the text and the number the procedures computed from those rows.
+''' </summary>
+Public Class ReportRequestTests
+    Private Shared ReadOnly m_oLock As New Object
+    Private Shared m_bSeeded As Boolean
+
+    Private Shared Sub Seed()
+        SyncLock m_oLock
+            If m_bSeeded Then Return
+            Dim oADO As New ClassLibrary.clsADO
+            Dim sConn As String = DatabaseTests.ConnStr()
+            For Each sSql As String In New String() {
+                "DELETE FROM Trades WHERE ClientCode = 'CLRPT1'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT1'",
+                "DELETE FROM LedgerBalance WHERE ClientCode = 'CLRPT1'", "DELETE FROM MarketWidePosnLimit WHERE Symbol = 'RPTSCRIP'",
+                "DELETE FROM ZoneId WHERE LoginID = 'CLIENT1'", "DELETE FROM ZoneRmrk WHERE Remarks = 'FUNDS AWAITED'",
+                "DELETE FROM Util_VoucherTransaction WHERE BranchId = 'BRRPT'", "DELETE FROM ScripMaster WHERE ScripCode = 99011",
+                "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, LastRate, AllowedInMaster) VALUES ('N', 'D', 99011, 'RPTSCRIP', 50, 1482000000, 210, 'Y')",
+                "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'B', 10, 100, 1000, '101', '1001')",
+                "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'S', 4, 110, 440, '102', '1001')",
+                "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Expiry, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (2, 'N', 'D', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '99011', 'RPTSCRIP', 1482000000, 'B', 50, 200, 10000, '103', '1001')",
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, NetQty, Rate) VALUES ('CLRPT1', 1, 'N', 'C', '9901', 'RPTSCRIP', 'EQ', 5, 90)",
+                "INSERT INTO LedgerBalance (ClientCode, LedgerBal, CashLedBal) VALUES ('CLRPT1', 2500, 1500)",
+                "INSERT INTO MarketWidePosnLimit (Symbol, MWPL, LimitQty, FOLimitQty) VALUES ('RPTSCRIP', 1000, 44, 500)",
+                "INSERT INTO ZoneId (LoginID) VALUES ('CLIENT1')", "INSERT INTO ZoneRmrk (Remarks) VALUES ('FUNDS AWAITED')"}
+                Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
+            Next
+            Using oClient As TcpClient = ServerRequestTests.Connect()
+                Dim ns As NetworkStream = oClient.GetStream
+                Dim stClient As New ClientMasterRequest
+                stClient.ClientCode = "CLRPT1" : stClient.ClientName = "Report Client" : stClient.BranchCode = "BRRPT"
+                stClient.FamilyCode = "FMRPT" : stClient.RegionCode = "RGRPT" : stClient.CPCode = "CPRPT" : stClient.MobNo = "9800011111" : stClient.EmailId = "rpt@example.com"
+                stClient.AMDFlag = eAMDFlag.Added
+                Request(ns, MessageCodes.eClientMasterReq, stClient, MessageCodes.eClientMasterReq, True)
+                Dim stMail As New EmailSettings
+                stMail.SMTPServer = "smtp.reports.test" : stMail.SenderID = "risk@reports.test" : stMail.UserName = "Risk Desk"
+                stMail.Password = "mailpwd" : stMail.PORT = 25 : stMail.AMDFlag = eAMDFlag.MODIFY
+                Request(ns, MessageCodes.eGetSMTPSettings, stMail, MessageCodes.Error_Msg)
+                Dim stVchr As New VoucherUtility
+                stVchr.VoucherNo = "BRRPT/1" : stVchr.Branch = "BRRPT" : stVchr.Amount = 750 : stVchr.Enteredby = "CLIENT1"
+                Request(ns, MessageCodes.utility_savevoucher, stVchr, MessageCodes.Error_Msg)
+            End Using
+            m_bSeeded = True
+        End SyncLock
+    End Sub
+
+    ''' <summary>
+    ''' Sends a request and reads until the reply with ReplyCd, which it returns as text (Latin-1, one character a byte);
+    ''' an error message on the way fails the test unless it is the awaited reply or holds sNote (the utilities send their
+    ''' "saved" note as an error message). With bCompressed the reply is a table
+    ''' sent as FileData packets, and the text is its rows' values.
+    ''' </summary>
+    Private Shared Function Request(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes, ByVal oReq As Object, ByVal ReplyCd As MessageCodes, Optional ByVal bCompressed As Boolean = False, Optional ByVal sNote As String = "") As Byte()
+        If oReq IsNot Nothing Then ServerRequestTests.SendMsg(ns, MsgCd, If(TypeOf oReq Is Byte(), CType(oReq, Byte()), ClientServer.mdlCommon.Struct2Bytes(oReq)))
+        Dim iHdr As Integer = Marshal.SizeOf(GetType(ClientServer.MSG_HEADER))
+        Dim aTable As New List(Of Byte)
+        Do
+            Dim stHdr As ClientServer.MSG_HEADER = CType(ClientServer.mdlCommon.Bytes2Struct(ServerRequestTests.ReadBytes(ns, iHdr), GetType(ClientServer.MSG_HEADER)), ClientServer.MSG_HEADER)
+            Dim aPayLoad() As Byte = ServerRequestTests.ReadBytes(ns, stHdr.MsgLen - iHdr)
+            If stHdr.MsgCd = CUShort(MessageCodes.Error_Msg) AndAlso ReplyCd <> MessageCodes.Error_Msg AndAlso (sNote = "" OrElse Not Text.Encoding.ASCII.GetString(aPayLoad).Contains(sNote)) Then
+                Assert.Fail(MsgCd.ToString & " answered an error: " & Text.Encoding.ASCII.GetString(aPayLoad).Replace(vbNullChar, ""))
+            End If
+            If stHdr.MsgCd <> CUShort(ReplyCd) Then Continue Do
+            If Not bCompressed Then Return aPayLoad
+            Dim stFile As ClientServer.mdlCustom.FileData = CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ClientServer.mdlCustom.FileData)), ClientServer.mdlCustom.FileData)
+            aTable.AddRange(stFile.FileContent.Take(stFile.NoOfBytes))
+            If stFile.DownloadComplete Then
+                Dim dt As DataTable = New ClassLibrary.clsFileIO().DecompressDataTable(aTable.Take(stFile.FileSize).ToArray)
+                Return Text.Encoding.GetEncoding(28591).GetBytes(String.Join("|", dt.Rows.Cast(Of DataRow).SelectMany(Function(r) r.ItemArray).Select(Function(o) o.ToString)))
+            End If
+        Loop
+    End Function
+
+    ''' <summary>Logs in as CLIENT1, sends the request and checks that its reply holds sText and the number dNumber.</summary>
+    Private Shared Sub AssertReply(ByVal MsgCd As MessageCodes, ByVal oReq As Object, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, Optional ByVal bCompressed As Boolean = False, Optional ByVal sNote As String = "")
+        Seed()
+        Using oClient As TcpClient = ServerRequestTests.Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Assert.True(ServerRequestTests.Login(ns, "CLIENT@123").Success)
+            Dim aReply() As Byte = Request(ns, MsgCd, oReq, ReplyCd, bCompressed, sNote)
+            Dim sReply As String = Text.Encoding.GetEncoding(28591).GetString(aReply)
+            Assert.Contains(sText, sReply)
+            If dNumber <> 0 Then
+                Dim colForms As New List(Of Byte()) From {BitConverter.GetBytes(dNumber), BitConverter.GetBytes(CSng(dNumber)),
+                    BitConverter.GetBytes(CLng(dNumber))}
+                If Math.Abs(dNumber) < Integer.MaxValue Then colForms.Add(BitConverter.GetBytes(CInt(dNumber)))
+                Assert.True(colForms.Any(Function(a) sReply.Contains(Text.Encoding.GetEncoding(28591).GetString(a))), MsgCd.ToString & " reply lacks " & dNumber)
+            End If
+        End Using
+    End Sub
+
+    Private Shared Function PosnRequest(ByVal sLoginID As String, Optional ByVal sSegment As String = "", Optional ByVal sClient As String = "") As ClientPosnRequest
+        Dim stReq As New ClientPosnRequest
+        stReq.LoginID = sLoginID : stReq.Segment = sSegment : stReq.ClientCode = sClient : stReq.Series = "" : stReq.DealerID = ""
+        stReq.MktIncDec = "" : stReq.BranchCode = "" : stReq.Lineage = "" : stReq.ScripName = "" : stReq.Exch = ""
+        Return stReq
+    End Function
+
+    ''' <summary>mdlRequestProcessing: what a login brings (user details, menu rights, mail account, client and ledger lists) and the session requests.</summary>
+    <Theory>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GET_USER_DETAILS, "client1@example.com", 9800000001.0)>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.USR_MENU_RIGHTS, "1|2|3", 0)>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GET_EMAIL_DETAILS, "smtp.reports.test", 0)>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GETCLIENTDETAILSDATA, "Report Client", 9800011111.0)>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GETCLIENTDETAILSDATA3, "CLRPT1", 2500)>
+    <InlineData(MessageCodes.VALIDATE_ENTITY, MessageCodes.VALIDATE_ENTITY, "Report Client", 0)>
+    <InlineData(MessageCodes.REQ_GET_REMARKS, MessageCodes.REQ_GET_REMARKS, "FUNDS AWAITED", 0)>
+    <InlineData(MessageCodes.REQ_ZONE_REMARKS_VALIDATE, MessageCodes.RES_ZONE_REMARKS_VALIDATE, "ÿ", 0)>
+    <InlineData(MessageCodes.CHANGE_PASSWORD_REQ, MessageCodes.RES_CHANGE_PASSWORD_REQ, "Password changed", 0)>
+    <InlineData(MessageCodes.PLM_REQUEST, MessageCodes.PLM_RESPONSE, "Successfully set PLM", 0)>
+    Public Sub RequestProcessing_AnswersFromTheLoginsRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        Dim oReq As Object = Nothing
+        Select Case MsgCd
+            Case MessageCodes.VALIDATE_ENTITY
+                Dim stReq As New stClientDetailsLoadRequest
+                stReq.LoginID = "CLIENT1"
+                oReq = stReq
+            Case MessageCodes.REQ_GET_REMARKS : oReq = New Byte(3) {}
+            Case MessageCodes.REQ_ZONE_REMARKS_VALIDATE : oReq = Text.Encoding.ASCII.GetBytes("CLIENT1")
+            Case MessageCodes.CHANGE_PASSWORD_REQ
+                Dim stReq As New ClassLibrary.mdlCommon.ChangePasswordRequest
+                stReq.LoginID = "CLIENT1" : stReq.OldPassword = "CLIENT@123" : stReq.NewPassword = "CLIENT@123"
+                oReq = stReq
+            Case MessageCodes.PLM_REQUEST
+                Dim stReq As New PLMRequest
+                stReq.LoginID = "CLIENT1"
+                oReq = stReq
+        End Select
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber)
+    End Sub
+
+    ''' <summary>mdlReq_Masters: the client master and the mail settings read back what their save requests stored.</summary>
+    <Theory>
+    <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.VIEW, MessageCodes.Error_Msg, "CLRPT1 Report Client BRRPT")>
+    <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.MODIFY, MessageCodes.eClientMasterReq, "rpt@example.com")>
+    <InlineData(MessageCodes.eGetSMTPSettings, eAMDFlag.Added, MessageCodes.eGetSMTPSettings, "risk@reports.test")>
+    Public Sub Masters_ReadBackWhatWasSaved(ByVal MsgCd As MessageCodes, ByVal AMDFlag As eAMDFlag, ByVal ReplyCd As MessageCodes, ByVal sText As String)
+        Dim oReq As Object
+        If MsgCd = MessageCodes.eClientMasterReq Then
+            Dim stReq As New ClientMasterRequest
+            stReq.ClientCode = "CLRPT1" : stReq.ClientName = "Report Client" : stReq.BranchCode = "BRRPT" : stReq.FamilyCode = "FMRPT"
+            stReq.RegionCode = "RGRPT" : stReq.CPCode = "CPRPT" : stReq.MobNo = "9800011111" : stReq.EmailId = "rpt@example.com" : stReq.AMDFlag = AMDFlag
+            oReq = stReq
+        Else
+            Dim stReq As New EmailSettings
+            stReq.AMDFlag = AMDFlag
+            oReq = stReq
+        End If
+        AssertReply(MsgCd, oReq, ReplyCd, sText, 0, ReplyCd = MessageCodes.eClientMasterReq)
+    End Sub
+
+    ''' <summary>mdlReq_Utilities: a saved entry shows in the pending list the save answers with; the voucher number counts on.</summary>
+    <Theory>
+    <InlineData(MessageCodes.utility_getNewVoucherNo, MessageCodes.RET_NEXTVCHRNO, "BRRPT/2", 0)>
+    <InlineData(MessageCodes.SAVE_JVENTRY, MessageCodes.RET_PENDINGJVS, "CLRPT1", 300)>
+    <InlineData(MessageCodes.SAVE_JOURNALENTRY, MessageCodes.RET_PENDINGJOURNALS, "CLRPT2", 300)>
+    <InlineData(MessageCodes.Utility_CMSReq, MessageCodes.RET_CMSPAYREQ, "", 30000)>
+    Public Sub Utilities_SavedEntriesAreListed(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        Dim oReq As Object
+        Select Case MsgCd
+            Case MessageCodes.SAVE_JVENTRY
+                Dim stReq As New JVUtility
+                stReq.clientCode = "CLRPT1" : stReq.JVAmount = 300 : stReq.Remarks = "" : stReq.ReqBy = "BRRPT" : stReq.BranchId = "BRRPT"
+                oReq = stReq
+            Case MessageCodes.SAVE_JOURNALENTRY
+                Dim stReq As New JournalUtility
+                stReq.CrClient = "CLRPT1" : stReq.DbClient = "CLRPT2" : stReq.JAmount = 300 : stReq.Remarks = "" : stReq.ReqBy = "BRRPT" : stReq.BranchId = "BRRPT"
+                oReq = stReq
+            Case MessageCodes.Utility_CMSReq
+                Dim stReq As New PaymentUtility
+                stReq.PUAmount = 30000 : stReq.BranchId = "BRRPT" : stReq.ReqBy = "BRRPT"
+                oReq = stReq
+            Case Else
+                Dim stReq As New VoucherUtility
+                stReq.Branch = "BRRPT"
+                oReq = stReq
+        End Select
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber, False, "Saved Successfully")
+    End Sub
+
+    ''' <summary>
+    ''' mdlReq_xHawkEyeServer and mdlReq_TradeData: turnover, limits and trading-member reports over the day's trades
+    ''' (bought 10 at 100, sold 4 at 110) and the BOD position of 5.
+    ''' </summary>
+    <Theory>
+    <InlineData(MessageCodes.mcReqTurnOverData_FNO, CType(222, MessageCodes), "RPTSCRIP", 44000)>
+    <InlineData(MessageCodes.mcReqTurnOverData_Cash_Contract, CType(220, MessageCodes), "RPTSCRIP", 144000)>
+    <InlineData(MessageCodes.mcReqTotalTOData, CType(218, MessageCodes), "NSE Cash", 0)>
+    <InlineData(MessageCodes.mcReqPosnLimitMarketWide_CombQty, CType(265, MessageCodes), "RPTSCRIP", 500)>
+    <InlineData(MessageCodes.mcReqPosnLimitTradingMember_CombQty, CType(269, MessageCodes), "RPTSCRIP", 2500)>
+    <InlineData(MessageCodes.mcReqTradeWTPANNo, CType(256, MessageCodes), "CLRPT1", 11000)>
+    <InlineData(MessageCodes.mcReqTradingMemberIData, MessageCodes.mcReqTradingMemberIData, "CPRPT", -1056000)>
+    Public Sub TurnoverAndTradingMember_ComputedFromTheTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        AssertReply(MsgCd, PosnRequest("CLIENT1"), ReplyCd, sText, dNumber)
+    End Sub
+
+    ''' <summary>mdlReq_ClientPosition: a client's position nets the BOD 5 with the day's 10 bought and 4 sold (11 at the last 110: 1210, sent as 12100000).</summary>
+    <Theory>
+    <InlineData("C", MessageCodes.MSG_CLIENT_POSITIONDATA_RESP_BOD_C, "RPTSCRIP", 12100000)>
+    Public Sub ClientPosition_NetsBODAndTrades(ByVal sSegment As String, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        Dim stReq As New ClientPositionDataRequest
+        stReq.LoginID = "CLIENT1" : stReq.ClientCode = "CLRPT1" : stReq.Segment = sSegment : stReq.Filter = "" : stReq.IsBod = 1
+        AssertReply(MessageCodes.ClientwiseCashPosition, stReq, ReplyCd, sText, dNumber)
+    End Sub
+End Class
