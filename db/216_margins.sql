@@ -196,7 +196,7 @@ IF OBJECT_ID('dbo.PROC_MTMSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MT
 GO
 -- clsBusLogic.44 GetMTMReportSummary (mdlReq_MarginData ProcessMTMReportSummary): per client of the login its ledger,
 -- holdings, the day's bought, sold and net values, booked (squared-off) and open MTM and how far the ledger and
--- collateral cover the net exposure; @filter a client code or ''.
+-- collateral cover the net exposure; @filter a client code, or '' / 0 for all.
 CREATE PROCEDURE dbo.PROC_MTMSummaryReport
     @LoginID varchar(20), @filter varchar(20) = ''
 AS
@@ -216,7 +216,7 @@ BEGIN
            ISNULL(MAX(L.LedgerBal), 0) + SUM(P.MTM) + ISNULL((SELECT SUM(H.TotalValueAHC) FROM dbo.vwHolding H WHERE H.ClientCode = P.ClientCode), 0) AS ActualCover,
            ISNULL((SELECT SUM(H.COLL * H.Rate) FROM dbo.vwHolding H WHERE H.ClientCode = P.ClientCode), 0) AS Collateral
     FROM dbo.vwPositionRows P LEFT JOIN dbo.LedgerBalance L ON L.ClientCode = P.ClientCode
-    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND (@filter = '' OR P.ClientCode = @filter)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND (@filter IN ('', '0') OR P.ClientCode = @filter)
     GROUP BY P.BranchID, P.ClientCode ORDER BY P.ClientCode
 END
 GO

@@ -7,7 +7,8 @@ Imports xHawkEyeStructures.clsUtilityStructures
 ''' The report, position, master and utility requests of the client program over a real socket (ServerRequestTests'
 ''' client), one table of message codes per request family. The rows they answer from go in once: a client through the
 ''' client master request, e-mail settings and a voucher through their save requests, and the day's trades, BOD position,
-''' ledger balance, position limit and zone lists (written by the imports and the server's forms) through clsADO.
+''' scrip rates, holding, margins, ledger balance, limits, exchange figures, ban and zone lists (written by the imports, the
+''' SPAN calculation and the server's forms) through clsADO.
 ''' Each case finds in its reply the text and the number the procedures computed from those rows.
 ''' </summary>
 Public Class ReportRequestTests
@@ -23,7 +24,13 @@ Public Class ReportRequestTests
                 "DELETE FROM Trades WHERE ClientCode = 'CLRPT1'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT1'",
                 "DELETE FROM LedgerBalance WHERE ClientCode = 'CLRPT1'", "DELETE FROM MarketWidePosnLimit WHERE Symbol = 'RPTSCRIP'",
                 "DELETE FROM ZoneId WHERE LoginID = 'CLIENT1'", "DELETE FROM ZoneRmrk WHERE Remarks = 'FUNDS AWAITED'",
-                "DELETE FROM Util_VoucherTransaction WHERE BranchId = 'BRRPT'", "DELETE FROM ScripMaster WHERE ScripCode = 99011",
+                "DELETE FROM Util_VoucherTransaction WHERE BranchId = 'BRRPT'", "DELETE FROM ScripMaster WHERE ScripCode IN (9901, 99011)",
+                "DELETE FROM ClientHolding WHERE ClientCode = 'CLRPT1'", "DELETE FROM SPANExposureMgn WHERE ClientCode = 'CLRPT1'",
+                "DELETE FROM ExchScripStats WHERE Symbol = 'RPTSCRIP'", "DELETE FROM FOBanScrips WHERE Symbol = 'RPTSCRIP'",
+                "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, LastRate, PreviousClose, AllowedInMaster) VALUES ('N', 'C', 9901, 'RPTSCRIP', 1, 110, 100, 'Y')",
+                "INSERT INTO ClientHolding (ClientCode, ScripCode, Symbol, DP, HairCut) VALUES ('CLRPT1', '9901', 'RPTSCRIP', 20, 25)",
+                "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('CLRPT1', 'RPTSCRIP', 9000, 3000, 8000, 3000)",
+                "INSERT INTO ExchScripStats (Exch, Symbol, ExchQty) VALUES ('N', 'RPTSCRIP', 440)", "INSERT INTO FOBanScrips (Symbol) VALUES ('RPTSCRIP')",
                 "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, LastRate, AllowedInMaster) VALUES ('N', 'D', 99011, 'RPTSCRIP', 50, 1482000000, 210, 'Y')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'B', 10, 100, 1000, '101', '1001')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'S', 4, 110, 440, '102', '1001')",
@@ -210,5 +217,32 @@ Public Class ReportRequestTests
         Dim stReq As New ClientPositionDataRequest
         stReq.LoginID = "CLIENT1" : stReq.ClientCode = "CLRPT1" : stReq.Segment = sSegment : stReq.Filter = "" : stReq.IsBod = 1
         AssertReply(MessageCodes.ClientwiseCashPosition, stReq, ReplyCd, sText, dNumber)
+    End Sub
+
+    ''' <summary>mdlReq_CSS: the client service screen reads the client's details, holding (20 at 110, 25% haircut) and margin.</summary>
+    <Theory>
+    <InlineData(MessageCodes.GET_CSSCLIENTDETAILS, MessageCodes.CSS_CLIENTDETAILS, "rpt@example.com", 0)>
+    <InlineData(MessageCodes.CSS_HoldingDATA, MessageCodes.CSS_HoldingDATA, "RPTSCRIP", 165000)>
+    <InlineData(MessageCodes.CSS_CLIENTMGN_REQ, MessageCodes.CSS_CLIENTMGN_REQ, "", 900000)>
+    Public Sub CSS_ClientScreenFromItsRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        Dim stReq As New xHawkEyeStructures.clsDashBoardStructures.stClientRequest
+        stReq.ClientCode = "CLRPT1" : stReq.LoginID = "CLIENT1"
+        AssertReply(MsgCd, stReq, ReplyCd, sText, dNumber)
+    End Sub
+
+    ''' <summary>
+    ''' mdlReq_MoreReports, mdlReq_MarginData and mdlReq_mYReports: long futures per scrip, the stake in the exchange's
+    ''' 440 traded (11, 2.5% sent as 250), the ban scrips traded, the F&amp;O M2M summary (50 futures at 210), the MTM summary's ledger
+    ''' and the equity RMS report's buying (both sent times 100).
+    ''' </summary>
+    <Theory>
+    <InlineData(MessageCodes.ReqScripwise_Futures_Option_Posns, MessageCodes.ReqScripwise_Futures_Option_Posns_Res, "RPTSCRIP", 50)>
+    <InlineData(MessageCodes.reqstakereport, MessageCodes.EMSG_STAKE_REPORT, "CLRPT1", 250)>
+    <InlineData(MessageCodes.Reqbanscrip_BGN_SM, MessageCodes.REQ_BANSCRIPS_TRD, "RPTSCRIP", 0)>
+    <InlineData(CType(190, MessageCodes), CType(190, MessageCodes), "CLRPT1", 1050000)>
+    <InlineData(CType(19283, MessageCodes), CType(19283, MessageCodes), "CLRPT1", 250000)>
+    <InlineData(MessageCodes.MSG_CODE_EQRMS_REQ, MessageCodes.MSG_CODE_EQRMS_REQ, "CLRPT1", 100000)>
+    Public Sub MoreAndMarginReports_ComputedFromTheRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        AssertReply(MsgCd, If(CInt(MsgCd) = 190, CObj(New TradesRequest), PosnRequest("CLIENT1")), ReplyCd, sText, dNumber)
     End Sub
 End Class
