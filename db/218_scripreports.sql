@@ -188,7 +188,7 @@ GO
 IF OBJECT_ID('dbo.PROC_CrossTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CrossTrades
 GO
 -- clsBusLogic.17 GetCrossTradesData (mdlReq_MoreReports.2): the equity cross trades of the login's clients; @Type C cash,
--- F F&O, '' both; @Filter a client code, @BranchFilter a branch.
+-- F F&O, '' both; @Filter a client code, @BranchFilter a branch ('' or 0 all).
 CREATE PROCEDURE dbo.PROC_CrossTrades
     @Type varchar(10) = '', @LoginID varchar(20) = '', @Filter varchar(20) = '', @BranchFilter varchar(20) = ''
 AS
@@ -196,7 +196,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwCrossTrades
     WHERE Exch IN ('N', 'B') AND ExchType IN ('C', 'D') AND (@Type NOT IN ('C', 'F') OR (@Type = 'C' AND ExchType = 'C') OR (@Type = 'F' AND ExchType = 'D'))
-      AND (@Filter = '' OR Clientcode = @Filter OR OClientcode = @Filter) AND (@BranchFilter = '' OR BranchId = @BranchFilter OR OBranchId = @BranchFilter)
+      AND (@Filter IN ('', '0') OR Clientcode = @Filter OR OClientcode = @Filter) AND (@BranchFilter IN ('', '0') OR BranchId = @BranchFilter OR OBranchId = @BranchFilter)
       AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
     ORDER BY TradeTime
 END
@@ -211,7 +211,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwCrossTrades
-    WHERE (Exch = 'M' OR ExchType = 'X') AND (@Type = '' OR Exchange = @Type) AND (@Filter = '' OR Clientcode = @Filter OR OClientcode = @Filter)
+    WHERE (Exch = 'M' OR ExchType = 'X') AND (@Type = '' OR Exchange = @Type) AND (@Filter IN ('', '0') OR Clientcode = @Filter OR OClientcode = @Filter)
       AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
     ORDER BY TradeTime
 END
@@ -225,7 +225,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwCrossTrades
-    WHERE ExchType = 'U' AND (@Filter = '' OR Clientcode = @Filter OR OClientcode = @Filter) AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+    WHERE ExchType = 'U' AND (@Filter IN ('', '0') OR Clientcode = @Filter OR OClientcode = @Filter) AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
     ORDER BY TradeTime
 END
 GO
