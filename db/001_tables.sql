@@ -440,15 +440,17 @@ CREATE TABLE dbo.ZoneRmrk (
 GO
 IF OBJECT_ID('dbo.AUTOSAVETIME') IS NOT NULL DROP TABLE dbo.AUTOSAVETIME
 GO
--- How often (minutes) the client saves each report (frmAutoSaveUpdate edits Time; PROC_AutoSaveTime sends it at login).
+-- How often (minutes) the client saves each report (frmAutoSaveUpdate shows Srno and edits Time by Report;
+-- PROC_AutoSaveTime sends it at login).
 CREATE TABLE dbo.AUTOSAVETIME (
-    Report varchar(100) NOT NULL PRIMARY KEY,
+    Srno int NOT NULL PRIMARY KEY,
+    Report varchar(100) NOT NULL,
     Time int NOT NULL DEFAULT 5
 )
 GO
-INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Client Position', 5)
+INSERT INTO dbo.AUTOSAVETIME (Srno, Report, Time) VALUES (1, 'Client Position', 5)
 GO
-INSERT INTO dbo.AUTOSAVETIME (Report, Time) VALUES ('Margin', 5)
+INSERT INTO dbo.AUTOSAVETIME (Srno, Report, Time) VALUES (2, 'Margin', 5)
 GO
 IF OBJECT_ID('dbo.FOBanScrips') IS NOT NULL DROP TABLE dbo.FOBanScrips
 GO

@@ -7,13 +7,6 @@
 -- A login sees the clients of its branch, a head-office login (LoginMaster.ISHO 1) or an empty login all of them.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
-IF OBJECT_ID('dbo.FOBanScrips') IS NOT NULL DROP TABLE dbo.FOBanScrips
-GO
--- The F&O symbols in the exchange's ban period (Proc_BanScripDetails).
-CREATE TABLE dbo.FOBanScrips (
-    Symbol varchar(50) NOT NULL PRIMARY KEY
-)
-GO
 IF OBJECT_ID('dbo.DashTargets') IS NOT NULL DROP TABLE dbo.DashTargets
 GO
 -- The targets the MIS grids measure against, set by the broker: EntityType RM, BM (branch manager), DEALER or SPERSON
