@@ -174,4 +174,33 @@ Public Class ServerRequestTests
             Loop
         End Using
     End Sub
+
+    ''' <summary>
+    ''' The trade book: its request carries a date (an OLE date on the wire, as Mono can marshal it), reaches its handler
+    ''' and is answered with the client's net quantity per scrip, from the day's trades.
+    ''' </summary>
+    <Fact>
+    Public Sub TradeBookRequest_AnswersTheNetQuantityOfTheTrades()
+        Dim oADO As New ClassLibrary.clsADO
+        Dim sConn As String = DatabaseTests.ConnStr()
+        For Each sSql As String In {"DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'TB01'", "DELETE FROM Trades WHERE ClientCode = 'TB01'",
+                                    "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('TB01', 'Trade Book Client', 'BR01')",
+                                    "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'TB01', 'BR01', '1594', 'INFY', 'EQ', 'B', 30, 1500, 45000)",
+                                    "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'TB01', 'BR01', '1594', 'INFY', 'EQ', 'S', 10, 1510, 15100)"}
+            Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
+        Next
+        Using oClient As TcpClient = Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Assert.True(Login(ns, "CLIENT@123").Success)
+            Dim stReq As New TradesRequest
+            stReq.ClientCode = "TB01"
+            stReq.SymbolSeries = ""
+            stReq.Datadt = Today
+            SendMsg(ns, MessageCodes.TradeBook, ClientServer.mdlCommon.Struct2Bytes(stReq))
+            Dim stRes As TradesResponse = CType(ClientServer.mdlCommon.Bytes2Struct(ReadUntil(ns, MessageCodes.tradeBook), GetType(TradesResponse)), TradesResponse)
+            Assert.Equal("1594", stRes.ScripCode)
+            Assert.Equal("CNC", stRes.TradeFileData(0).Exchange)
+            Assert.Equal(20, stRes.TradeFileData(0).Qty)
+        End Using
+    End Sub
 End Class
