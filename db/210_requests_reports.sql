@@ -74,17 +74,6 @@ CREATE TABLE dbo.ZoneRemarks (
     EntryTime datetime NULL
 )
 GO
-IF OBJECT_ID('dbo.ClientRemarks') IS NOT NULL DROP TABLE dbo.ClientRemarks
-GO
--- Remarks a user puts on a client of a segment (clsBusLogic.ClientRemarks).
-CREATE TABLE dbo.ClientRemarks (
-    ClientCode varchar(20) NOT NULL,
-    Remark varchar(500) NULL,
-    LoginID varchar(20) NULL,
-    Segment varchar(10) NULL,
-    EntryTime datetime NULL
-)
-GO
 
 IF OBJECT_ID('dbo.PROC_GetUserDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_GetUserDetails
 GO
