@@ -413,7 +413,8 @@ GO
 -- clsbuslogic.40 EquityRMSGalroria (mdlReq_mYReports ProcessEquityRMSReport): per client of the login its ledger,
 -- holdings (approved: collateral, unapproved: the rest), the day's equity buying, selling and short selling, margins and
 -- M2M per segment, its debit by age, and the risk: debit as a percent of its approved holdings and the shortfall;
--- @Filter 1 only clients with a shortfall, @Percent only those whose risk reaches it.
+-- FO 1 for a client with F&O margin or M2M (the reply's colour flag); @Filter 1 only clients with a shortfall, @Percent
+-- only those whose risk reaches it.
 CREATE PROCEDURE dbo.Proc_PELVODOR_EQRMSReport
     @LoginID varchar(20), @Filter int = 0, @Percent int = 0, @Filter1 int = 0
 AS
@@ -427,7 +428,7 @@ BEGIN
            CASE WHEN Collateral <> 0 AND LedgerBal < 0 THEN -LedgerBal * 100 / Collateral ELSE 0 END AS RiskPerc,
            CASE WHEN LedgerBal + HoldingAHC + M2MCash < 0 THEN -(LedgerBal + HoldingAHC + M2MCash) ELSE 0 END AS ShortFall,
            CASE WHEN LedgerBal + HoldingAHC < SpanMgn + ExposureMgn THEN SpanMgn + ExposureMgn - LedgerBal - HoldingAHC ELSE 0 END AS MarginShortFall,
-           SpanMgn + ExposureMgn + M2MFO AS FO, CASE WHEN Holding <> 0 THEN Collateral * 100 / Holding ELSE 0 END AS AppPercentage,
+           CASE WHEN SpanMgn + ExposureMgn <> 0 OR M2MFO <> 0 THEN 1 ELSE 0 END AS FO, CASE WHEN Holding <> 0 THEN Collateral * 100 / Holding ELSE 0 END AS AppPercentage,
            CASE WHEN Holding <> 0 THEN (Holding - Collateral) * 100 / Holding ELSE 0 END AS UnAppPercentage
     FROM dbo.vwClientRisk
     WHERE (LedgerBal <> 0 OR Holding <> 0 OR EQBuy + EQSell <> 0) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
