@@ -63,8 +63,8 @@ Public Class ReportRequestTests
     ''' <summary>
     ''' Sends a request and reads until the reply with ReplyCd, which it returns as text (Latin-1, one character a byte);
     ''' an error message on the way fails the test unless it is the awaited reply or holds sNote (the utilities send their
-    ''' "saved" note as an error message). With bCompressed the reply is a table
-    ''' sent as FileData packets, and the text is its rows' values.
+    ''' "saved" note as an error message). With bCompressed the reply is a table (sent in the dynamic reports' ByteDatanew
+    ''' packet or in FileData packets), and the text is its rows' values.
     ''' </summary>
     Private Shared Function Request(ByVal ns As NetworkStream, ByVal MsgCd As MessageCodes, ByVal oReq As Object, ByVal ReplyCd As MessageCodes, Optional ByVal bCompressed As Boolean = False, Optional ByVal sNote As String = "") As Byte()
         If oReq IsNot Nothing Then ServerRequestTests.SendMsg(ns, MsgCd, If(TypeOf oReq Is Byte(), CType(oReq, Byte()), ClientServer.mdlCommon.Struct2Bytes(oReq)))
@@ -78,12 +78,17 @@ Public Class ReportRequestTests
             End If
             If stHdr.MsgCd <> CUShort(ReplyCd) Then Continue Do
             If Not bCompressed Then Return aPayLoad
-            Dim stFile As ClientServer.mdlCustom.FileData = CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ClientServer.mdlCustom.FileData)), ClientServer.mdlCustom.FileData)
-            aTable.AddRange(stFile.FileContent.Take(stFile.NoOfBytes))
-            If stFile.DownloadComplete Then
-                Dim dt As DataTable = New ClassLibrary.clsFileIO().DecompressDataTable(aTable.Take(stFile.FileSize).ToArray)
-                Return Text.Encoding.GetEncoding(28591).GetBytes(String.Join("|", dt.Rows.Cast(Of DataRow).SelectMany(Function(r) r.ItemArray).Select(Function(o) o.ToString)))
+            Dim dt As DataTable = Nothing
+            If ReplyCd = MessageCodes.MENU_DYNAMICREPORTS Then
+                Dim oRecv As New ClassLibrary.clsSendRecvDT
+                oRecv.Add(CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ByteDatanew)), ByteDatanew).oByteData)
+                dt = oRecv.GetDT(True)
+            Else
+                Dim stFile As ClientServer.mdlCustom.FileData = CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ClientServer.mdlCustom.FileData)), ClientServer.mdlCustom.FileData)
+                aTable.AddRange(stFile.FileContent.Take(stFile.NoOfBytes))
+                If stFile.DownloadComplete Then dt = New ClassLibrary.clsFileIO().DecompressDataTable(aTable.Take(stFile.FileSize).ToArray)
             End If
+            If dt IsNot Nothing Then Return Text.Encoding.GetEncoding(28591).GetBytes(String.Join("|", dt.Rows.Cast(Of DataRow).SelectMany(Function(r) r.ItemArray).Select(Function(o) o.ToString)))
         Loop
     End Function
 
@@ -119,6 +124,8 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GET_EMAIL_DETAILS, "smtp.reports.test", 0)>
     <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GETCLIENTDETAILSDATA, "Report Client", 9800011111.0)>
     <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GETCLIENTDETAILSDATA3, "CLRPT1", 2500)>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.GETALLEXPIRYDATA, "N", 1482000000)>
+    <InlineData(MessageCodes.LOGIN_REQUEST, MessageCodes.MENU_DYNAMICREPORTS, "Client List", 0)>
     <InlineData(MessageCodes.VALIDATE_ENTITY, MessageCodes.VALIDATE_ENTITY, "Report Client", 0)>
     <InlineData(MessageCodes.REQ_GET_REMARKS, MessageCodes.REQ_GET_REMARKS, "FUNDS AWAITED", 0)>
     <InlineData(MessageCodes.REQ_ZONE_REMARKS_VALIDATE, MessageCodes.RES_ZONE_REMARKS_VALIDATE, "ÿ", 0)>
@@ -142,7 +149,7 @@ Public Class ReportRequestTests
                 stReq.LoginID = "CLIENT1"
                 oReq = stReq
         End Select
-        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber)
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber, ReplyCd = MessageCodes.MENU_DYNAMICREPORTS)
     End Sub
 
     ''' <summary>mdlReq_Masters: the client master and the mail settings read back what their save requests stored.</summary>
