@@ -53,20 +53,21 @@ GO
 IF OBJECT_ID('dbo.PROC_TotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TotalTurnOver
 GO
 -- clsBusLogic.7 GetTotalTurnOver (mdlReq_xHawkEyeServer.ProcessTotalTurnOverRequest, Notifier.SendMessagetoClients reads
--- the first three rows): the day's turnover, trade count and last trade time (D2N) of BSE cash, NSE cash and NSE F&O.
+-- the first three rows, of one branch, @BranchCode): the day's turnover, trade count and last trade time (D2N) of BSE
+-- cash, NSE cash and NSE F&O.
 CREATE PROCEDURE dbo.PROC_TotalTurnOver
-    @LoginID varchar(20) = '', @StrikePriceOpt smallint = 0, @Filter smallint = 0
+    @LoginID varchar(20) = '', @StrikePriceOpt smallint = 0, @Filter smallint = 0, @BranchCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT 'BSE Cash' AS Segment, ISNULL(SUM(Value), 0) AS TotalTurnOver, COUNT(*) AS TotalTrades, ISNULL(MAX(dbo.dton(Ordertime)), 0) AS LastTradeTime
-    FROM dbo.vwTradeRows WHERE Exch = 'B' AND ExchType = 'C' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+    FROM dbo.vwTradeRows WHERE Exch = 'B' AND ExchType = 'C' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND (@BranchCode = '' OR BranchId = @BranchCode)
     UNION ALL
     SELECT 'NSE Cash', ISNULL(SUM(Value), 0), COUNT(*), ISNULL(MAX(dbo.dton(Ordertime)), 0)
-    FROM dbo.vwTradeRows WHERE Exch = 'N' AND ExchType = 'C' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+    FROM dbo.vwTradeRows WHERE Exch = 'N' AND ExchType = 'C' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND (@BranchCode = '' OR BranchId = @BranchCode)
     UNION ALL
     SELECT 'NSE FNO', ISNULL(SUM(Value), 0), COUNT(*), ISNULL(MAX(dbo.dton(Ordertime)), 0)
-    FROM dbo.vwTradeRows WHERE Exch = 'N' AND ExchType = 'D' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+    FROM dbo.vwTradeRows WHERE Exch = 'N' AND ExchType = 'D' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND (@BranchCode = '' OR BranchId = @BranchCode)
 END
 GO
 IF OBJECT_ID('dbo.Proc_ScripSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripSummary
