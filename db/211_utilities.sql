@@ -305,3 +305,16 @@ BEGIN
             DATEDIFF(second, '1980-01-01', GETDATE()))
 END
 GO
+IF OBJECT_ID('dbo.Proc_Util_ChqImage') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_ChqImage
+GO
+-- clsBusLogic_Part SaveImage2DB (a payment request with its cheque, SUTIL_SAVEREQUESTWITHCHQ): keeps the cheque image
+-- of the request (@ReqId = PUSrNo); Util_GetchqImg reads it back.
+CREATE PROCEDURE dbo.Proc_Util_ChqImage
+    @ReqId bigint, @Image image
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.Util_ChqImg WHERE iPSrno = @ReqId
+    INSERT INTO dbo.Util_ChqImg (iPSrno, ImgData) VALUES (@ReqId, @Image)
+END
+GO
