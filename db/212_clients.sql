@@ -1,7 +1,8 @@
 -- The client lists a client program gets at login and the client master requests (004 mdlRequestProcessing,
 -- mdlReq_Masters, mdlReq_CSS; 005 clsBusLogic.vb, .47, .48, clsDashBoard): clients, branches, families, ledger balances
 -- and expiry dates of the login, the client master's add/modify/delete and its RMS settings, non-stock collateral, and the
--- client service screen. Clients come from CUSTOMERMASTER (db/001), scrips from the scrip masters (050, 070).
+-- client service screen. Clients come from CUSTOMERMASTER and ledgers from Ledger (db/001), scrips from the scrip
+-- masters (050, 070).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
 IF OBJECT_ID('dbo.LoginSeesClient') IS NOT NULL DROP FUNCTION dbo.LoginSeesClient
@@ -17,29 +18,30 @@ BEGIN
     RETURN 0
 END
 GO
-IF OBJECT_ID('dbo.LedgerBalance') IS NOT NULL DROP TABLE dbo.LedgerBalance
+IF OBJECT_ID('dbo.LedgerBalance') IS NOT NULL DROP VIEW dbo.LedgerBalance
 GO
--- A client's ledger balances per segment and their ageing (the back office's balance file): LedgerBal is the total,
--- CurrBal today's, T_4 ... T_30 the part older than that many days, Cheques/Unclr_Cheques cheques deposited and not yet
--- cleared, Bncd_Chq_30_days cheques bounced in 30 days.
-CREATE TABLE dbo.LedgerBalance (
-    ClientCode varchar(20) NOT NULL PRIMARY KEY,
-    LedgerBal float NOT NULL DEFAULT 0,
-    CashLedBal float NOT NULL DEFAULT 0,
-    FNOLedBal float NOT NULL DEFAULT 0,
-    CurrLedBal float NOT NULL DEFAULT 0,
-    MCXLedBal float NOT NULL DEFAULT 0,
-    NCDEXLedBal float NOT NULL DEFAULT 0,
-    MCXCurrLedBal float NOT NULL DEFAULT 0,
-    CurrBal float NOT NULL DEFAULT 0,
-    T_4 float NOT NULL DEFAULT 0,
-    T_7 float NOT NULL DEFAULT 0,
-    T_15 float NOT NULL DEFAULT 0,
-    T_30 float NOT NULL DEFAULT 0,
-    Cheques float NOT NULL DEFAULT 0,
-    Unclr_Cheques float NOT NULL DEFAULT 0,
-    Bncd_Chq_30_days float NOT NULL DEFAULT 0
-)
+-- A client's ledger balances (credit positive) from the back office's vouchers (db/001 Ledger), per exchange code of
+-- the voucher: NSE/BSE cash, NFO F&O, CDS currency, MCX, NCDEX, MCXCD MCX currency; CurrBal the whole balance and
+-- T_4 ... T_30 the part booked more than that many days ago; Cheques the cheques credited in 30 days, Unclr_Cheques
+-- those dated after today (not yet cleared), Bncd_Chq_30_days the bounced cheques debited in 30 days.
+CREATE VIEW dbo.LedgerBalance AS
+SELECT ClientCode, SUM(CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END) AS LedgerBal,
+       SUM(CASE WHEN ISNULL(Exchange, '') IN ('NSE', 'BSE', '') AND Segment = 'EQUITY' THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS CashLedBal,
+       SUM(CASE WHEN Exchange = 'NFO' THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS FNOLedBal,
+       SUM(CASE WHEN Exchange = 'CDS' THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS CurrLedBal,
+       SUM(CASE WHEN Exchange = 'MCX' THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS MCXLedBal,
+       SUM(CASE WHEN Exchange = 'NCDEX' THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS NCDEXLedBal,
+       SUM(CASE WHEN Exchange = 'MCXCD' THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS MCXCurrLedBal,
+       SUM(CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END) AS CurrBal,
+       SUM(CASE WHEN DATEDIFF(day, VoucherDate, GETDATE()) > 4 THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS T_4,
+       SUM(CASE WHEN DATEDIFF(day, VoucherDate, GETDATE()) > 7 THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS T_7,
+       SUM(CASE WHEN DATEDIFF(day, VoucherDate, GETDATE()) > 15 THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS T_15,
+       SUM(CASE WHEN DATEDIFF(day, VoucherDate, GETDATE()) > 30 THEN CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END ELSE 0 END) AS T_30,
+       SUM(CASE WHEN DrCr = 'C' AND Narration LIKE '%CHEQUE%' AND DATEDIFF(day, VoucherDate, GETDATE()) <= 30 THEN Amount ELSE 0 END) AS Cheques,
+       SUM(CASE WHEN DrCr = 'C' AND Narration LIKE '%CHEQUE%' AND VoucherDate > GETDATE() THEN Amount ELSE 0 END) AS Unclr_Cheques,
+       SUM(CASE WHEN DrCr = 'D' AND Narration LIKE '%BOUNCE%' AND DATEDIFF(day, VoucherDate, GETDATE()) <= 30 THEN Amount ELSE 0 END) AS Bncd_Chq_30_days
+FROM dbo.Ledger
+GROUP BY ClientCode
 GO
 IF OBJECT_ID('dbo.tmp_RMSCheckDtls') IS NOT NULL DROP TABLE dbo.tmp_RMSCheckDtls
 GO

@@ -7,7 +7,7 @@ Imports xHawkEyeStructures.clsUtilityStructures
 ''' The report, position, master and utility requests of the client program over a real socket (ServerRequestTests'
 ''' client), one table of message codes per request family. The rows they answer from go in once: a client through the
 ''' client master request, e-mail settings and a voucher through their save requests, and the day's trades, BOD position,
-''' scrip rates, holding, margins, ledger balance, limits, exchange figures, ban and zone lists (written by the imports, the
+''' scrip rates, holding, margins, ledger vouchers, limits, exchange figures, ban and zone lists (written by the imports, the
 ''' SPAN calculation and the server's forms) through clsADO.
 ''' Each case finds in its reply the text and the number the procedures computed from those rows.
 ''' </summary>
@@ -22,7 +22,7 @@ Public Class ReportRequestTests
             Dim sConn As String = DatabaseTests.ConnStr()
             For Each sSql As String In New String() {
                 "DELETE FROM Trades WHERE ClientCode = 'CLRPT1'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT1'",
-                "DELETE FROM LedgerBalance WHERE ClientCode = 'CLRPT1'", "DELETE FROM MarketWidePosnLimit WHERE Symbol = 'RPTSCRIP'",
+                "DELETE FROM Ledger WHERE ClientCode = 'CLRPT1'", "DELETE FROM MarketWidePosnLimit WHERE Symbol = 'RPTSCRIP'",
                 "DELETE FROM ZoneId WHERE LoginID = 'CLIENT1'", "DELETE FROM ZoneRmrk WHERE Remarks = 'FUNDS AWAITED'",
                 "DELETE FROM Util_VoucherTransaction WHERE BranchId = 'BRRPT'", "DELETE FROM ScripMaster WHERE ScripCode IN (9901, 99011)",
                 "DELETE FROM ClientHolding WHERE ClientCode = 'CLRPT1'", "DELETE FROM SPANExposureMgn WHERE ClientCode = 'CLRPT1'",
@@ -36,7 +36,8 @@ Public Class ReportRequestTests
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'S', 4, 110, 440, '102', '1001')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Expiry, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (2, 'N', 'D', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '99011', 'RPTSCRIP', 1482000000, 'B', 50, 200, 10000, '103', '1001')",
                 "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, NetQty, Rate) VALUES ('CLRPT1', 1, 'N', 'C', '9901', 'RPTSCRIP', 'EQ', 5, 90)",
-                "INSERT INTO LedgerBalance (ClientCode, LedgerBal, CashLedBal) VALUES ('CLRPT1', 2500, 1500)",
+                "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NSE', 'EQUITY', GETDATE(), 1500, 'C')",
+                "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NFO', 'EQUITY', GETDATE(), 1000, 'C')",
                 "INSERT INTO MarketWidePosnLimit (Symbol, MWPL, LimitQty, FOLimitQty) VALUES ('RPTSCRIP', 1000, 44, 500)",
                 "INSERT INTO ZoneId (LoginID) VALUES ('CLIENT1')", "INSERT INTO ZoneRmrk (Remarks) VALUES ('FUNDS AWAITED')"}
                 Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
