@@ -1,26 +1,24 @@
 -- The client service screen (004 mdlReq_CSS, mdlReq_Dorlalix, mdlReq_DashBoard(New); 005 clsDashBoard, clsBusLogic.43):
 -- a client's details, positions, trades, holdings, margins, limits and ledger, and the naked short sales, read from the
--- client master, the positions and trades of db/213 and db/214, the ledger balances of db/212 and the holdings below.
+-- client master, the positions and trades of db/213 and db/214, the ledger balances of db/212 and the holdings of the
+-- depository holding file (HoldingData).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
-IF OBJECT_ID('dbo.ClientHolding') IS NOT NULL DROP TABLE dbo.ClientHolding
+IF OBJECT_ID('dbo.ClientHolding') IS NOT NULL DROP VIEW dbo.ClientHolding
 GO
--- A client's shares (the back office's holding file): DP in the client's demat account, BEN in the broker's beneficiary
--- account, COLL given as collateral, SR sold and not yet delivered, VB bought and not yet received, Funded bought on
--- funding; HairCut in percent.
-CREATE TABLE dbo.ClientHolding (
-    ClientCode varchar(20) NOT NULL,
-    ScripCode varchar(20) NOT NULL,
-    Symbol varchar(50) NULL,
-    ISIN varchar(20) NULL,
-    DP int NOT NULL DEFAULT 0,
-    BEN int NOT NULL DEFAULT 0,
-    COLL int NOT NULL DEFAULT 0,
-    SR int NOT NULL DEFAULT 0,
-    VB int NOT NULL DEFAULT 0,
-    Funded int NOT NULL DEFAULT 0,
-    HairCut float NOT NULL DEFAULT 0
-)
+-- A client's shares per scrip from the depository holding file (HoldingData, the server's holding import): DP in the
+-- client's demat account, BEN in the broker's beneficiary account, COLL given as collateral (COLL and the pool, DPF),
+-- SR sold and not yet delivered, VB bought and not yet received, Funded bought on funding (NBFC); Symbol the scrip's
+-- name in the cash master (HoldingData.ScripCode is the BSE code or the NSE symbol), HairCut its haircut (%).
+CREATE VIEW dbo.ClientHolding AS
+SELECT H.ClientCode, H.ScripCode,
+       ISNULL((SELECT MAX(M.Name) FROM dbo.ScripMaster M WHERE M.ExchType = 'C' AND (CAST(M.ScripCode AS varchar(20)) = H.ScripCode OR M.Name = H.ScripCode)), H.ScripCode) AS Symbol,
+       MAX(H.ISIN) AS ISIN, SUM(CASE WHEN H.HoldingType = 'DP' THEN H.Qty ELSE 0 END) AS DP, SUM(CASE WHEN H.HoldingType = 'BEN' THEN H.Qty ELSE 0 END) AS BEN,
+       SUM(CASE WHEN H.HoldingType IN ('COLL', 'DPF') THEN H.Qty ELSE 0 END) AS COLL, SUM(CASE WHEN H.HoldingType = 'SR' THEN H.Qty ELSE 0 END) AS SR,
+       SUM(CASE WHEN H.HoldingType = 'VB' THEN H.Qty ELSE 0 END) AS VB, SUM(CASE WHEN H.HoldingType = 'NBFC' THEN H.Qty ELSE 0 END) AS Funded,
+       ISNULL((SELECT MAX(D.HairCut) FROM dbo.ScripMasterDetails D WHERE D.ExchType = 'C' AND CAST(D.ScripCode AS varchar(20)) = H.ScripCode), 0) AS HairCut
+FROM dbo.HoldingData H
+GROUP BY H.ClientCode, H.ScripCode
 GO
 IF OBJECT_ID('dbo.vwHolding') IS NOT NULL DROP VIEW dbo.vwHolding
 GO
