@@ -434,18 +434,18 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeAllocation') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeAllocation
 GO
--- clsBusLogic.48 GetPledgeAllocation (mdlReq_MarginData ProcessPledgeAllocation): per client and scrip of the login the
--- collateral shares, the part found pledged and the rest, valued at the last rate.
+-- clsBusLogic.48 GetPledgeAllocation (mdlReq_MarginData ProcessPledgeAllocation): the debits of the login's clients that
+-- the server's pledge process covered from each pledge company (PledgeAllocation), with the client's ledger.
 CREATE PROCEDURE dbo.Proc_PledgeAllocation
     @LoginID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT H.ClientCode, H.Symbol AS ScripCodeNse, H.COLL AS CollQty, ISNULL(R.Qty, 0) AS PledgedQty, H.COLL - ISNULL(R.Qty, 0) AS UnPledgedQty,
-           H.Rate, ISNULL(R.Qty, 0) * H.Rate AS PledgedValue
-    FROM dbo.vwHolding H INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = H.ClientCode
-    LEFT JOIN dbo.ReconcileQty R ON R.ClientCode = H.ClientCode AND R.ScripName = H.Symbol
-    WHERE H.COLL <> 0 AND dbo.LoginSeesClient(@LoginID, C.BranchID) = 1
-    ORDER BY H.ClientCode, H.Symbol
+    SELECT A.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(A.CompanyName, '') AS CompanyName, A.Source, A.Amount,
+           ISNULL(L.LedgerBal, 0) AS LedgerBal, A.AllocatedOn
+    FROM dbo.PledgeAllocation A INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = A.ClientCode
+    LEFT JOIN dbo.LedgerBalance L ON L.ClientCode = A.ClientCode
+    WHERE dbo.LoginSeesClient(@LoginID, C.BranchID) = 1
+    ORDER BY A.ClientCode, A.CompanyName
 END
 GO
