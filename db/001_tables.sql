@@ -74,12 +74,14 @@ GO
 -- imports: the core tables (see the list at the top).
 IF OBJECT_ID('dbo.CreateTables') IS NOT NULL DROP PROCEDURE dbo.CreateTables
 GO
--- This script's helper: creates afresh each table of the comma-separated @Names with the same columns, @Cols or, with
--- @ColCount, Col0..Col(@ColCount - 1) varchar(100) (the trade readers' DataTable columns, bulk copied by position).
+-- The schema scripts' helper: creates afresh each table of the comma-separated @Names with the same columns: @Cols,
+-- or Col0..Col(@ColCount - 1) varchar(100) (the trade readers' DataTable columns, bulk copied by position), or each
+-- name of the comma-separated @ColNames as a varchar(100) column (the scrip master readers' staging tables).
 CREATE PROCEDURE dbo.CreateTables
     @Names varchar(4000),
-    @Cols varchar(4000) = '',
-    @ColCount int = 0
+    @Cols varchar(8000) = '',
+    @ColCount int = 0,
+    @ColNames varchar(8000) = ''
 AS
 BEGIN
     DECLARE @i int, @n varchar(100), @sql varchar(8000)
@@ -89,6 +91,7 @@ BEGIN
         SET @Cols = @Cols + CASE WHEN @i > 0 THEN ', ' ELSE '' END + 'Col' + CAST(@i AS varchar(10)) + ' varchar(100) NULL'
         SET @i = @i + 1
     END
+    IF @ColNames <> '' SET @Cols = REPLACE(@ColNames, ',', ' varchar(100) NULL,') + ' varchar(100) NULL'
     SET @Names = @Names + ','
     WHILE CHARINDEX(',', @Names) > 0
     BEGIN
@@ -120,7 +123,8 @@ GO
 -- Qty in units (lots x lot size where the file counts lots), Value = Qty x Rate. ScripCode is the exchange's code or token
 -- (ScripMaster.ScripCode as text) where the file or the scrip master gives one, else the symbol. Expiry is a D2N time
 -- (0 for cash), OptionType CE/PE/CA/PA ('' for futures and cash). TerminalID is the exchange user id, DealerID the
--- CTCL/dealer id, BranchID the client's branch (CUSTOMERMASTER) at upload. UploadType is the eUploadType of the file.
+-- CTCL/dealer id, BranchID the client's branch (CUSTOMERMASTER) at upload. UploadType is the eUploadType of the file;
+-- Exported 1 once the trade is in an exported trade file.
 CREATE TABLE dbo.Trades (
     TradeID int IDENTITY(1,1) PRIMARY KEY,
     Seg int NOT NULL, Exch varchar(2) NOT NULL, ExchType varchar(2) NOT NULL,
@@ -130,7 +134,7 @@ CREATE TABLE dbo.Trades (
     Expiry int NOT NULL DEFAULT 0, StrikePrice float NOT NULL DEFAULT 0, OptionType varchar(2) NOT NULL DEFAULT '',
     BuySell char(1) NOT NULL, Qty int NOT NULL, Rate float NOT NULL, Value float NOT NULL,
     TradeNo varchar(30) NULL, OrderNo varchar(30) NULL, TerminalID varchar(20) NULL, DealerID varchar(20) NULL,
-    UploadType int NULL, UploadedOn datetime NULL DEFAULT GETDATE()
+    UploadType int NULL, UploadedOn datetime NULL DEFAULT GETDATE(), Exported bit NOT NULL DEFAULT 0
 )
 GO
 IF OBJECT_ID('dbo.TradeNseFNOOrder') IS NOT NULL DROP TABLE dbo.TradeNseFNOOrder

@@ -4,12 +4,64 @@ Imports ClassLibrary
 Imports xHawkEyeServer
 Imports xHawkEyeServer.mdlCommon
 
-<Collection("Imports")>
+<Collection("xSPAN tables")>
 Public Class ImportTests
 
     Private Shared Function Rows(ByVal sSql As String) As DataTable
         Return New clsADO().GetDataTable(sSql, DatabaseTests.ConnStr())
     End Function
+
+    ''' <summary>A line of iFields fields joined by sSep, the fields given as "index=value;..." and the rest empty.</summary>
+    Private Shared Function Line(ByVal iFields As Integer, ByVal sSep As String, ByVal sValues As String) As String
+        Dim asField(iFields - 1) As String
+        For Each sPair As String In sValues.Split(";"c)
+            asField(CInt(sPair.Split("="c)(0))) = sPair.Split("="c)(1)
+        Next
+        Return String.Join(sSep, asField.Select(Function(x) If(x, "")))
+    End Function
+
+    ''' <summary>The 25th of next month, the expiry the test files give, and its D2N time.</summary>
+    Private Shared ReadOnly Expiry As Date = New Date(Today.Year, Today.Month, 25).AddMonths(1)
+    Private Shared ReadOnly ExpiryN As Integer = CInt((Expiry - #1/1/1980#).TotalSeconds)
+
+    ''' <summary>
+    ''' A scrip master file of its own through the scrip master import (006 ProcessScripMasterUpdate, as frmMasterImport
+    ''' runs it) for a segment: its reader stages the contract and the segment's procedure carries it into the master.
+    ''' {N} is the expiry in seconds from 1980 (NSE files), {D} as MCX and BSE write it.
+    ''' </summary>
+    <Theory>
+    <InlineData(2, "NEATFO|1", "|", 64, "0=880001;2=FUTIDX;3=NIFTY;4=XX;6={N};7=-1;8=XX;14=1;31=50;32=5;63=1", "ScripMaster WHERE Exch = 'N' AND ExchType = 'D'", 880001, "NIFTY", 50, 0.05)>
+    <InlineData(4, "MCX contracts", ",", 66, "1=FUTCOM;2=880002;4=GOLDM;5=GOLD;9={D};18=10;19=1;44=N", "ScripMasterMCX WHERE Exch = 'M' AND ExchType = 'M'", 880002, "GOLDM", 10, 1.0)>
+    <InlineData(18, "3,1.0.0", ",", 9, "0=880003;1=CRUDEOIL;2=FUTCOM;3=XX;4={D};5=0;6=XX;7=100;8=0.1", "ScripMaster WHERE Exch = 'B' AND ExchType = 'M'", 880003, "CRUDEOIL", 100, 0.1)>
+    Public Sub ScripMasterFileCarriesIntoTheMaster(ByVal iSeg As Integer, ByVal sHeader As String, ByVal sSep As String, ByVal iFields As Integer,
+                                                   ByVal sValues As String, ByVal sMaster As String, ByVal iToken As Integer, ByVal sName As String,
+                                                   ByVal iLot As Integer, ByVal dTick As Double)
+        ImportMaster(iSeg, sHeader, Line(iFields, sSep, sValues.Replace("{N}", ExpiryN.ToString).Replace("{D}", Expiry.ToString("ddMMMyyyy").ToUpper)))
+        Dim dt As DataTable = Rows("SELECT Name, MktLot, TickSize, Expiry, AllowedInMaster FROM " & sMaster & " AND ScripCode = " & iToken)
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(sName, dt.Rows(0)("Name").ToString)
+        Assert.Equal(iLot, CInt(dt.Rows(0)("MktLot")))
+        Assert.Equal(dTick, CDbl(dt.Rows(0)("TickSize")), 3)
+        Assert.Equal(ExpiryN, CInt(dt.Rows(0)("Expiry")))
+        Assert.Equal("Y", dt.Rows(0)("AllowedInMaster").ToString)
+    End Sub
+
+    ''' <summary>The scrip master import of a two-line file (header, one contract), modal boxes answered No.</summary>
+    Private Shared Sub ImportMaster(ByVal iSeg As Integer, ByVal sHeader As String, ByVal sLine As String)
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "master_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllLines(sFile, New String() {sHeader, sLine})
+        Dim tmrAnswer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+        tmrAnswer.Start()
+        Try
+            Dim oScrip As New MasterUpdates.clsScripMasterUpdate
+            oScrip.ConnectionString = DatabaseTests.ConnStr()
+            MasterUpdates.mdlCommon.ProcessScripMasterUpdate(iSeg, sFile, "")
+        Finally
+            tmrAnswer.Dispose()
+            File.Delete(sFile)
+        End Try
+    End Sub
 
     ''' <summary>
     ''' One trade line of each layout read by clsReadTrdFile (the trade import's reader) from a file of its own, staged and
