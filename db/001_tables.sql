@@ -17,6 +17,7 @@
 --   SPAN_RiskArray, SPAN_Spread (and *Temp)  risk arrays and spread rates of the SPAN files.
 --   ExposureMargin, ExposureMarginBSE, ExposureMarginNSECurr, ExposureMarginMCX, ExposureMarginNCDEX, ExposureMarginnew
 --                               exposure (ELM) and additional margin rates per scrip of each exchange.
+--   ScripNseBseMapping          the NSE symbol and BSE code of each ISIN.
 --   SPANExposureMgn*            margins per client and underlying of a segment code (xSPAN writes them after each import).
 -- Dates: Expiry of Trades, ClientPositionDaily and the scrip masters, and RecordUpdatedOn, are D2N times (seconds from 1980-01-01, dbo.ntod gives the datetime);
 -- TradeDate is the trade's day (time 00:00). Seg is an ExchSegment (0 NSE cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency,
@@ -116,6 +117,24 @@ SET @Cols =
     'Segment int NOT NULL DEFAULT 0, PreSP varchar(100) NULL DEFAULT '''', PostSP varchar(100) NULL DEFAULT '''', ' +
     'IgnoreFooter bit NOT NULL DEFAULT 0, Fields varchar(1000) NULL DEFAULT ''*'', DBName varchar(50) NULL DEFAULT '''''
 EXEC dbo.CreateTables 'FileImport, FileImportnew', @Cols
+GO
+-- The files of the import screens: the SPAN files of frmScripMastImport (group MASTERUPDATE, TableName the reader's
+-- type), and the configured uploads (frmFileImport, frmFileImport1, clsUploadData) with the table each loads.
+INSERT INTO dbo.FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, PreSP, Segment)
+VALUES ('MASTERUPDATE', 'SPANFO', '', 'SN', 'NSE F&O SPAN file', 0, '*.spn|*.zip', 1, '', 2),
+    ('MASTERUPDATE', 'SPANCU', '', 'SC', 'NSE currency SPAN file', 0, '*.spn|*.zip', 2, '', 3),
+    ('MASTERUPDATE', 'SPANMC', '', 'MC', 'MCX SPAN file', 0, '*.spn|*.zip', 3, '', 4),
+    ('MASTERUPDATE', 'SPANTX', '', 'TX', 'MCX-SX currency SPAN file', 0, '*.spn|*.zip', 4, '', 5),
+    ('MASTERUPDATE', 'SPANDX', '', 'NX', 'NCDEX SPAN file', 0, '*.spn|*.zip', 5, '', 6),
+    ('MASTERUPDATE', 'SPANBF', '', 'BF', 'BSE F&O SPAN file', 0, '*.spn|*.zip', 6, '', 8),
+    ('MASTERUPDATE', 'SPANBU', '', 'BU', 'BSE currency SPAN file', 0, '*.spn|*.zip', 7, '', 16),
+    ('MASTERUPDATE', 'SPANDG', '', 'DG', 'DGCX SPAN file', 0, '*.spn|*.zip', 8, '', 15),
+    ('MASTERUPDATE', 'SPANNM', '', 'NG', 'NSE commodity SPAN file', 0, '*.spn|*.zip', 9, '', 17),
+    ('MASTERUPDATE', 'SPANBM', '', 'BM', 'BSE commodity SPAN file', 0, '*.spn|*.zip', 10, '', 18),
+    ('ExpMgn', 'ExpMgn', '', 'EXPOSUREMARGIN', 'NSE F&O exposure margin', 1, '*.csv', 1, 'PROC_TRUNCATETEMPTABLE', 2),
+    ('CustMast', 'CustMast', '', 'CUSTOMERMASTERUPLOAD', 'Client master', 1, '*.csv', 1, 'PROC_TRUNCATETEMPTABLE', 0),
+    ('NSEBSEMapping', 'NSEBSEMapping', '', 'ScripNseBseMapping', 'NSE BSE scrip mapping', 1, '*.csv', 1, '', 0),
+    ('TradenseFNO', 'TradenseFNO', '', 'TradeNSEFNOUpload', 'NSE F&O trades', 0, '*.csv|*.txt', 1, '', 2)
 GO
 IF OBJECT_ID('dbo.Trades') IS NOT NULL DROP TABLE dbo.Trades
 GO
@@ -238,9 +257,20 @@ CREATE TABLE dbo.SpanHolidayDate (
 GO
 IF OBJECT_ID('dbo.ExposureMargin') IS NOT NULL DROP TABLE dbo.ExposureMargin
 GO
--- NSE F&O exposure (ELM) and additional exposure margin per underlying, percent of the contract value (clsDAL getExpMgn).
+-- NSE F&O exposure (ELM) and additional exposure margin per underlying, percent of the contract value (clsDAL getExpMgn),
+-- as the exchange's ELM file gives them (configured upload EXPOSUREMARGIN, fields by position after a header line).
 CREATE TABLE dbo.ExposureMargin (
-    ScripName varchar(50) NOT NULL, ExposureMgn float NULL DEFAULT 0, AddExpMgn float NULL DEFAULT 0
+    SrNo varchar(10) NULL, ScripName varchar(50) NULL, InstType varchar(10) NULL, ExposureMgn float NULL DEFAULT 0,
+    AddExpMgn float NULL DEFAULT 0, TotalExpMgn float NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ScripNseBseMapping') IS NOT NULL DROP TABLE dbo.ScripNseBseMapping
+GO
+-- The NSE symbol and BSE code of each ISIN (configured upload NSEBSEMapping, Proc_UpdateISINMasterXML); LDCode is the
+-- back office's scrip code (frmProcess), Active 'Y'/'N', AorZCat the BSE group.
+CREATE TABLE dbo.ScripNseBseMapping (
+    ISIN varchar(20) NOT NULL, NSESymbol varchar(50) NULL, Series varchar(10) NULL, BSESymbol varchar(50) NULL,
+    ScripCode varchar(20) NULL, Active varchar(5) NULL, AorZCat varchar(5) NULL, LDCode varchar(20) NULL
 )
 GO
 -- BSE F&O (clsDAL getExpMgnBSE) and NSE currency (SpanFile.vb) exposure margin per underlying, percent.

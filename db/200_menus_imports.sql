@@ -1081,3 +1081,189 @@ BEGIN
                 THEN 1 ELSE 0 END ISValid
 END
 GO
+IF OBJECT_ID('dbo.XmlField') IS NOT NULL DROP FUNCTION dbo.XmlField
+GO
+-- The text of element <@Tag> in one row of a DataTable's XML (004 SaveThruXML: DataTable.WriteXml), unescaped; ''
+-- where the row has no such element (WriteXml leaves out empty values).
+CREATE FUNCTION dbo.XmlField (@Row nvarchar(4000), @Tag varchar(100))
+RETURNS nvarchar(1000)
+AS
+BEGIN
+    DECLARE @p int, @e int
+    SET @p = CHARINDEX('<' + @Tag + '>', @Row)
+    IF @p = 0 RETURN ''
+    SET @p = @p + LEN(@Tag) + 2
+    SET @e = CHARINDEX('</' + @Tag + '>', @Row, @p)
+    IF @e = 0 RETURN ''
+    RETURN REPLACE(REPLACE(REPLACE(SUBSTRING(@Row, @p, @e - @p), '&lt;', '<'), '&gt;', '>'), '&amp;', '&')
+END
+GO
+IF OBJECT_ID('dbo.Proc_UpdateISINMasterXML') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateISINMasterXML
+GO
+-- 004 frmFileImport1 btnImport_Click (group NSEBSEMapping): the mapping file's rows as XML (elements ISINMasterData);
+-- each ISIN's row in ScripNseBseMapping is replaced by the file's.
+CREATE PROCEDURE dbo.Proc_UpdateISINMasterXML
+    @ISINMasterData nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @x nvarchar(max), @r nvarchar(4000), @e int
+    SET @x = @ISINMasterData
+    CREATE TABLE #R (ISIN varchar(20), NSESymbol varchar(50), Series varchar(10), BSESymbol varchar(50), ScripCode varchar(20),
+        Active varchar(5), AorZCat varchar(5), LDCode varchar(20))
+    WHILE CHARINDEX('<ISINMasterData>', @x) > 0
+    BEGIN
+        SET @x = SUBSTRING(@x, CHARINDEX('<ISINMasterData>', @x) + 16, LEN(@x))
+        SET @e = CHARINDEX('</ISINMasterData>', @x)
+        SET @r = LEFT(@x, @e - 1)
+        INSERT INTO #R VALUES (dbo.XmlField(@r, 'ISIN'), dbo.XmlField(@r, 'NSESymbol'), dbo.XmlField(@r, 'Series'),
+            dbo.XmlField(@r, 'BSESymbol'), dbo.XmlField(@r, 'ScripCode'), dbo.XmlField(@r, 'Active'), dbo.XmlField(@r, 'AorZCat'),
+            dbo.XmlField(@r, 'LDCode'))
+    END
+    DELETE FROM #R WHERE LTRIM(ISIN) = ''
+    DELETE FROM dbo.ScripNseBseMapping WHERE ISIN IN (SELECT ISIN FROM #R)
+    INSERT INTO dbo.ScripNseBseMapping (ISIN, NSESymbol, Series, BSESymbol, ScripCode, Active, AorZCat, LDCode)
+    SELECT ISIN, NSESymbol, Series, BSESymbol, ScripCode, Active, AorZCat, LDCode FROM #R
+    DROP TABLE #R
+END
+GO
+IF OBJECT_ID('dbo.Proc_UpdateTradesFNOXML') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateTradesFNOXML
+GO
+-- 004 frmFileImport1 btnImport_Click (group TradenseFNO): an NSE F&O trade file's rows as XML (elements TradesFNOData,
+-- the columns of TradeNSEFNOUpload), staged and moved into Trades as the trade reader's pass is (Proc_TradeNSEFNOUpload).
+CREATE PROCEDURE dbo.Proc_UpdateTradesFNOXML
+    @TradesFNOData nvarchar(max)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @x nvarchar(max), @r nvarchar(4000), @e int
+    SET @x = @TradesFNOData
+    TRUNCATE TABLE dbo.TradeNSEFNOUpload
+    WHILE CHARINDEX('<TradesFNOData>', @x) > 0
+    BEGIN
+        SET @x = SUBSTRING(@x, CHARINDEX('<TradesFNOData>', @x) + 15, LEN(@x))
+        SET @e = CHARINDEX('</TradesFNOData>', @x)
+        SET @r = LEFT(@x, @e - 1)
+        INSERT INTO dbo.TradeNSEFNOUpload (TradeNo, TradeStatus, InstType, ScripID, Expiry, StrikePrice, OptType, ScripName, BuySell,
+            TradeQty, TrdPrice, ProClient, TradersAccNo, UserId, TradeTime, OrderNo, CTCLID)
+        VALUES (dbo.XmlField(@r, 'TradeNo'), dbo.XmlField(@r, 'TradeStatus'), dbo.XmlField(@r, 'InstType'), dbo.XmlField(@r, 'ScripID'),
+            dbo.XmlField(@r, 'Expiry'), dbo.XmlField(@r, 'StrikePrice'), dbo.XmlField(@r, 'OptType'), dbo.XmlField(@r, 'ScripName'),
+            dbo.XmlField(@r, 'BuySell'), dbo.XmlField(@r, 'TradeQty'), dbo.XmlField(@r, 'TrdPrice'), dbo.XmlField(@r, 'ProClient'),
+            dbo.XmlField(@r, 'TradersAccNo'), dbo.XmlField(@r, 'UserId'), dbo.XmlField(@r, 'TradeTime'), dbo.XmlField(@r, 'OrderNo'),
+            dbo.XmlField(@r, 'CTCLID'))
+    END
+    EXEC dbo.Proc_TradeNSEFNOUpload
+END
+GO
+IF OBJECT_ID('dbo.PROC_TRUNCATETEMPTABLE') IS NOT NULL DROP PROCEDURE dbo.PROC_TRUNCATETEMPTABLE
+GO
+-- The pre-step of a configured upload (004 clsUploadData, frmFileImport, frmBODProcess DoPreSPProcess): the table the
+-- file is loaded into is emptied first.
+CREATE PROCEDURE dbo.PROC_TRUNCATETEMPTABLE
+    @TableName varchar(100)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @sql varchar(300)
+    SET @sql = 'TRUNCATE TABLE dbo.' + @TableName
+    EXEC (@sql)
+END
+GO
+IF OBJECT_ID('dbo.PROC_EXPOSUREMARGINUploadNew') IS NOT NULL DROP PROCEDURE dbo.PROC_EXPOSUREMARGINUploadNew
+GO
+-- The configured upload of the NSE ELM file (clsUploadFile.FileToTableNew, table EXPOSUREMARGIN): returns the lines that
+-- give no underlying or no rate and takes them out; each row's total is its exposure plus additional exposure margin.
+CREATE PROCEDURE dbo.PROC_EXPOSUREMARGINUploadNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SrNo, ScripName, InstType, ExposureMgn, AddExpMgn FROM dbo.ExposureMargin
+    WHERE LTRIM(ISNULL(ScripName, '')) = '' OR ExposureMgn IS NULL
+    DELETE FROM dbo.ExposureMargin WHERE LTRIM(ISNULL(ScripName, '')) = '' OR ExposureMgn IS NULL
+    UPDATE dbo.ExposureMargin SET ScripName = LTRIM(RTRIM(ScripName)), AddExpMgn = ISNULL(AddExpMgn, 0),
+        TotalExpMgn = ExposureMgn + ISNULL(AddExpMgn, 0)
+END
+GO
+IF OBJECT_ID('dbo.PROC_CUSTOMERMASTERUPLOADUploadNew') IS NOT NULL DROP PROCEDURE dbo.PROC_CUSTOMERMASTERUPLOADUploadNew
+GO
+-- The configured upload of the client master file (clsUploadFile, table CUSTOMERMASTERUPLOAD): each client of the file
+-- replaces its CUSTOMERMASTER row; returns the lines without a client code, which are not taken.
+CREATE PROCEDURE dbo.PROC_CUSTOMERMASTERUPLOADUploadNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.CUSTOMERMASTERUPLOAD WHERE LTRIM(ISNULL(ClientCode, '')) = ''
+    DELETE FROM dbo.CUSTOMERMASTER WHERE ClientCode IN (SELECT LTRIM(RTRIM(ClientCode)) FROM dbo.CUSTOMERMASTERUPLOAD)
+    INSERT INTO dbo.CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, SubBrokerCode, DealerCode, ProductCode,
+        BusinessType, ExposureLimit, MarginLimit, Active, Mobile, Email, PAN)
+    SELECT DISTINCT LTRIM(RTRIM(ClientCode)), ClientName, BranchID, GroupCode, FamilyCode, SubBrokerCode, DealerCode,
+        CASE WHEN ISNUMERIC(ProductCode) = 1 THEN CONVERT(int, ProductCode) ELSE 1 END, ISNULL(NULLIF(BusinessType, ''), 'E'),
+        CASE WHEN ISNUMERIC(ExposureLimit) = 1 THEN CONVERT(float, ExposureLimit) ELSE 0 END,
+        CASE WHEN ISNUMERIC(MarginLimit) = 1 THEN CONVERT(float, MarginLimit) ELSE 0 END, ISNULL(NULLIF(Active, ''), 'Y'), Mobile, Email, PAN
+    FROM dbo.CUSTOMERMASTERUPLOAD
+    WHERE LTRIM(ISNULL(ClientCode, '')) <> ''
+END
+GO
+IF OBJECT_ID('dbo.PROC_CheckCustomer') IS NOT NULL DROP PROCEDURE dbo.PROC_CheckCustomer
+GO
+-- 004 clsUploadFile.FileToTableNew before a client master upload: during market hours (09:00 to 15:30) of a day that
+-- already has trades it returns that day's trade count, and the upload is refused; otherwise no result.
+CREATE PROCEDURE dbo.PROC_CheckCustomer
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF CONVERT(varchar(8), GETDATE(), 108) BETWEEN '09:00:00' AND '15:30:00'
+        AND EXISTS (SELECT 1 FROM dbo.Trades WHERE TradeDate = CONVERT(date, GETDATE()))
+        SELECT COUNT(*) TradesToday FROM dbo.Trades WHERE TradeDate = CONVERT(date, GETDATE())
+END
+GO
+IF OBJECT_ID('dbo.Proc_FileUploadLogs') IS NOT NULL DROP PROCEDURE dbo.Proc_FileUploadLogs
+GO
+-- 004 clsUploadFile.FileToTableNew after a configured upload (@FileName: the upload's description): today's upload log
+-- lines of that upload, written into its log file.
+CREATE PROCEDURE dbo.Proc_FileUploadLogs
+    @FileName varchar(300)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT U.FileName, U.FileType, U.Status, dbo.ntod(U.UploadedOn) UploadedOn
+    FROM dbo.UploadLog U
+    WHERE (U.FileName = @FileName OR U.FileType = @FileName
+           OR U.FileType IN (SELECT F.FileType FROM dbo.FileImport F WHERE F.Description = @FileName))
+      AND U.UploadedOn >= DATEDIFF(second, '1980-01-01', CONVERT(date, GETDATE()))
+    ORDER BY U.UploadedOn
+END
+GO
+IF OBJECT_ID('dbo.PROC_AfterFilesUploadDaily') IS NOT NULL DROP PROCEDURE dbo.PROC_AfterFilesUploadDaily
+GO
+-- 001 clsUploadFile.FileToTable, after each daily file's own procedure: the carried-forward positions take their net
+-- quantity and value, and their exchange from the back office's segment code where the file gave none.
+CREATE PROCEDURE dbo.PROC_AfterFilesUploadDaily
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE dbo.ClientPositionDaily SET NetQty = ISNULL(BuyQty, 0) - ISNULL(SellQty, 0)
+    WHERE ISNULL(BuyQty, 0) <> 0 OR ISNULL(SellQty, 0) <> 0
+    UPDATE dbo.ClientPositionDaily SET Value = ISNULL(NetQty, 0) * ISNULL(Rate, 0),
+        Exch = ISNULL(Exch, CASE WHEN Type IN ('B', 'TB') THEN 'B' ELSE 'N' END),
+        ExchType = ISNULL(ExchType, CASE WHEN Type IN ('F', 'TD') THEN 'D' ELSE 'C' END)
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetFileImportNew') IS NOT NULL DROP PROCEDURE dbo.Proc_GetFileImportNew
+GO
+-- 003 clsFileImporter.New: the configured uploads of a download (@Key: its process name, or a file group), with what
+-- the download gives them (file saved, upload category, dated name).
+CREATE PROCEDURE dbo.Proc_GetFileImportNew
+    @Key varchar(100)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT F.FileName, F.Fields, F.Segment, F.Separator ColSeparator, CHAR(13) + CHAR(10) LineSeparator, F.Extensions EXTENSIONS,
+        F.TableName, F.Description, F.IgnoreFirstLine HdrLines2Ignore, CONVERT(int, F.IgnoreFooter) FtrLines2Ignore, F.FileGroup,
+        F.PreSP, F.PostSP, F.FileType, ISNULL(A.SaveTo, F.FileName) File2Upload, ISNULL(A.UpdCat, 0) UpdCat,
+        ISNULL(A.HasDate, 0) HasDate, ISNULL(A.username, '') USERID
+    FROM dbo.FileImportnew F LEFT JOIN dbo.autodownload A ON A.processname = F.FileType
+    WHERE F.FileType = @Key OR F.FileGroup = @Key
+    ORDER BY F.sequence
+END
+GO

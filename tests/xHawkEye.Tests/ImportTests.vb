@@ -112,4 +112,91 @@ Public Class ImportTests
         Assert.Equal(Today, CDate(dr("TradeDate")).Date)
         Assert.Equal(If(iSeg = 0, 0, CInt((dtExpiry - #1/1/1980#).TotalSeconds)), CInt(dr("Expiry")))
     End Sub
+
+    ''' <summary>
+    ''' A configured upload (group sGroup of FileImport) of a file of its own through its class (004 clsUploadData, as
+    ''' frmFileImport and the automatic uploads run it), the upload's settings read from its FileImport row.
+    ''' </summary>
+    Private Shared Function UploadFile(ByVal sGroup As String, ByVal sFileName As String, ByVal asLines() As String) As Boolean
+        g_sConnStr = DatabaseTests.ConnStr()
+        g_oDAL = New xHawkEyeDataLayer.clsDAL(g_sConnStr)
+        g_oBusLogic.ConnectionString = g_sConnStr
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "upload_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sDir)
+        File.WriteAllLines(Path.Combine(sDir, sFileName), asLines)
+        Try
+            Dim dr As DataRow = Rows("SELECT * FROM FileImport WHERE FileGroup = '" & sGroup & "'").Rows(0)
+            Dim oUpload As New clsUploadData
+            oUpload.Update(Path.Combine(sDir, sFileName).Replace("/"c, "\"c))
+            oUpload.TableName = dr("TableName").ToString.ToUpper
+            oUpload.Description = dr("Description").ToString
+            oUpload.IgnoreFirstLine = CBool(dr("IgnoreFirstLine"))
+            oUpload.FileGroup = dr("FileType").ToString
+            oUpload.FileType = dr("FileType").ToString
+            oUpload.Filter = dr("Extensions").ToString
+            oUpload.Separator = dr("Separator").ToString
+            oUpload.PreSP = dr("PreSP").ToString
+            oUpload.DBName = dr("DBName").ToString
+            oUpload.Seg = CType(CInt(dr("Segment")), xHawkEyeStructures.Custom.ExchSegment)
+            Return New clsUploadData().UploadData(oUpload, sFileName, oUpload.Description)
+        Finally
+            Directory.Delete(sDir, True)
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' The configured upload of the exchange's exposure margin (ELM) file: the table is emptied, the file's lines loaded
+    ''' and its procedure keeps the lines with an underlying and a rate, each with its total.
+    ''' </summary>
+    <Fact>
+    Public Sub ConfiguredUploadLoadsTheExposureMarginFile()
+        Assert.True(UploadFile("ExpMgn", "ael_" & Format(Today, "ddMMyyyy") & ".csv", New String() {
+            "Sr No,Symbol,Instrument Type,Normal ELM Margin,Additional ELM Margin,Total",
+            "1,ELMIDX,OTHIDX,3,1,4", "2,ELMSTK,OTHSTK,5,0,5", "3,,OTHSTK,5,0,5"}))
+        Dim dt As DataTable = Rows("SELECT ScripName, ExposureMgn, AddExpMgn, TotalExpMgn FROM ExposureMargin ORDER BY ScripName")
+        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal("ELMIDX", dt.Rows(0)("ScripName").ToString)
+        Assert.Equal(4.0, CDbl(dt.Rows(0)("TotalExpMgn")), 3)
+        Assert.Equal("ELMSTK", dt.Rows(1)("ScripName").ToString)
+        Assert.Equal(0.0, CDbl(dt.Rows(1)("AddExpMgn")), 3)
+        Assert.Equal(5.0, CDbl(dt.Rows(1)("TotalExpMgn")), 3)
+        Assert.Equal("Success", Rows("SELECT Status FROM UploadLog WHERE FileName LIKE 'ael_%' ORDER BY UploadedOn DESC").Rows(0)(0).ToString)
+    End Sub
+
+    ''' <summary>
+    ''' An NSE F&amp;O SPAN file of its own through the server's SPAN reader (004 clsReadSpan, as the SPAN import runs it),
+    ''' after the contract's scrip master and exposure margin files: Proc_SPANImportNew gives the contract its lot (25),
+    ''' its exposure (3 %) and additional exposure (1 %) per lot at the close of 1000, and its total per lot.
+    ''' </summary>
+    <Fact>
+    Public Sub SpanFileGivesMarginsPerLot()
+        ImportMaster(2, "NEATFO|1", Line(64, "|", "0=880011;2=FUTIDX;3=SPANIDX;4=XX;6=" & ExpiryN & ";7=-1;8=XX;14=1;31=25;32=5;63=1"))
+        Assert.True(UploadFile("ExpMgn", "ael_" & Format(Today, "ddMMyyyy") & ".csv", New String() {"Sr No,Symbol", "1,SPANIDX,OTHIDX,3,1,4"}))
+        Dim sRA As String = "<ra><r>1</r>" & String.Concat(Enumerable.Range(0, 16).Select(Function(i) "<a>" & If(i Mod 2 = 0, 80, -80) & "</a>")) & "<d>1</d></ra>"
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "span_" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Dim sFile As String = Path.Combine(sDir, "nsccl." & Format(Today, "yyyyMMdd") & ".i1.spn")
+        File.WriteAllText(sFile, "<spanFile><pointInTime><clearingOrg><ec>NSCCL</ec><phyPf><pfCode>SPANIDX</pfCode><phy><p>990</p></phy></phyPf>" &
+                          "<futPf><pfCode>SPANIDX</pfCode><fut><pe>" & Expiry.ToString("yyyyMMdd") & "</pe><p>1000</p>" & sRA &
+                          "</fut></futPf></clearingOrg></pointInTime></spanFile>")
+        Try
+            Dim oRead As New clsReadSpan
+            oRead.FilePath = sFile.Replace("/"c, "\"c)
+            oRead.Segment = "SN"
+            oRead.ConStr = g_sConnStr
+            oRead.Seg = xHawkEyeStructures.Custom.ExchSegment.NSEFO
+            oRead.StartReadingSpan(Nothing)
+        Finally
+            Directory.Delete(sDir, True)
+        End Try
+        Dim dt As DataTable = Rows("SELECT LotSize, SPANMgnPerLot, ExpMgnPerLot, AddExpMgnPerLot, NonSpreadMarginLot, Total FROM SPAN WHERE ScripName = 'SPANIDX'")
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal(25, CInt(dt.Rows(0)("LotSize")))
+        Assert.Equal(80.0, CDbl(dt.Rows(0)("SPANMgnPerLot")), 3)
+        Assert.Equal(750.0, CDbl(dt.Rows(0)("ExpMgnPerLot")), 3)
+        Assert.Equal(250.0, CDbl(dt.Rows(0)("AddExpMgnPerLot")), 3)
+        Assert.Equal(2000.0, CDbl(dt.Rows(0)("NonSpreadMarginLot")), 3)
+        Assert.Equal(3000.0, CDbl(dt.Rows(0)("Total")), 3)
+        Assert.Equal(Path.GetFileName(sFile), Rows("SELECT TOP 1 FName FROM UploadFileName WHERE FType = 'SPAN' ORDER BY DataDt DESC").Rows(0)(0).ToString)
+    End Sub
 End Class
