@@ -269,10 +269,10 @@ CREATE TABLE dbo.ExposureMargin (
 GO
 IF OBJECT_ID('dbo.ScripNseBseMapping') IS NOT NULL DROP TABLE dbo.ScripNseBseMapping
 GO
--- The NSE symbol and BSE code of each ISIN (configured upload NSEBSEMapping, Proc_UpdateISINMasterXML); LDCode is the
+-- The NSE symbol and BSE code of each ISIN (configured upload NSEBSEMapping, Proc_UpdateISINMasterXML; Proc_MapNseBse); LDCode is the
 -- back office's scrip code (frmProcess), Active 'Y'/'N', AorZCat the BSE group.
 CREATE TABLE dbo.ScripNseBseMapping (
-    ISIN varchar(20) NOT NULL, NSESymbol varchar(50) NULL, Series varchar(10) NULL, BSESymbol varchar(50) NULL,
+    ISIN varchar(20) NULL, NSESymbol varchar(50) NULL, Series varchar(10) NULL, BSESymbol varchar(50) NULL,
     ScripCode varchar(20) NULL, Active varchar(5) NULL, AorZCat varchar(5) NULL, LDCode varchar(20) NULL
 )
 GO

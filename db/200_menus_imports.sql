@@ -25,11 +25,29 @@ CREATE TABLE dbo.Orders (
 )
 GO
 
+IF OBJECT_ID('dbo.ExpiryN') IS NOT NULL DROP FUNCTION dbo.ExpiryN
+GO
+-- An expiry as a file gives it, as a D2N time (seconds from 1980-01-01): '' or 0 none (0); a number other than 8
+-- digits already seconds from 1980 (NSE contract files); 8 digits yyyyMMdd or ddMMyyyy; 25DEC2026; else a date text.
+CREATE FUNCTION dbo.ExpiryN (@s varchar(50))
+RETURNS int
+AS
+BEGIN
+    SET @s = LTRIM(RTRIM(ISNULL(@s, '')))
+    IF @s = '' OR @s = '0' RETURN 0
+    IF ISNUMERIC(@s) = 1 AND LEN(@s) <> 8 RETURN CONVERT(int, CONVERT(float, @s))
+    IF ISNUMERIC(@s) = 1 AND LEFT(@s, 2) IN ('19', '20') RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, @s, 112))
+    IF ISNUMERIC(@s) = 1 RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, RIGHT(@s, 4) + '-' + SUBSTRING(@s, 3, 2) + '-' + LEFT(@s, 2), 23))
+    IF LEN(@s) = 9 AND ISNUMERIC(LEFT(@s, 2)) = 1
+        RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, LEFT(@s, 2) + ' ' + SUBSTRING(@s, 3, 3) + ' ' + RIGHT(@s, 4), 106))
+    RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, @s))
+END
+GO
 IF OBJECT_ID('dbo.Proc_MoveUploadedTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_MoveUploadedTrades
 GO
 -- The body the trade upload procedures share: moves the rows of a trade staging table (@Source) into Trades. @Fields
 -- lists the source's expressions for TradeNo, ClientCode, ScripCode ('' = from ScripMaster), Symbol, Series, InstType,
--- Expiry (text: 25DEC2026 or a date), StrikePrice, OptionType, BuySell (1/B buy), Qty, Rate, TradeTime, OrderNo,
+-- Expiry (as the file writes it, dbo.ExpiryN), StrikePrice, OptionType, BuySell (1/B buy), Qty, Rate, TradeTime, OrderNo,
 -- TerminalID, DealerID; @Where filters the source. A trade already in Trades (segment, day, trade number, side) is
 -- not added again (a file read again from its start).
 CREATE PROCEDURE dbo.Proc_MoveUploadedTrades
@@ -56,10 +74,7 @@ BEGIN
     INSERT INTO #New
     SELECT CONVERT(date, CONVERT(datetime, TradeTime)), CONVERT(datetime, TradeTime), LTRIM(RTRIM(ClientCode)),
         NULLIF(LTRIM(RTRIM(ScripCode)), ''), LTRIM(RTRIM(Symbol)), ISNULL(LTRIM(RTRIM(Series)), ''), ISNULL(LTRIM(RTRIM(InstType)), ''),
-        CASE WHEN LTRIM(ISNULL(ExpiryText, '')) = '' THEN 0
-             WHEN LEN(ExpiryText) = 9 AND ISNUMERIC(LEFT(ExpiryText, 2)) = 1 AND ISNUMERIC(RIGHT(ExpiryText, 4)) = 1
-                  THEN DATEDIFF(second, '1980-01-01', CONVERT(datetime, LEFT(ExpiryText, 2) + ' ' + SUBSTRING(ExpiryText, 3, 3) + ' ' + RIGHT(ExpiryText, 4), 106))
-             ELSE DATEDIFF(second, '1980-01-01', CONVERT(datetime, ExpiryText)) END,
+        dbo.ExpiryN(ExpiryText),
         CASE WHEN ISNUMERIC(StrikePrice) = 1 THEN CONVERT(float, StrikePrice) ELSE 0 END,
         CASE WHEN UPPER(LTRIM(RTRIM(OptionType))) IN ('CE', 'PE', 'CA', 'PA') THEN UPPER(LTRIM(RTRIM(OptionType))) ELSE '' END,
         CASE WHEN UPPER(LTRIM(RTRIM(BuySell))) IN ('1', 'B', 'BUY') THEN 'B' ELSE 'S' END,
@@ -730,24 +745,6 @@ CREATE TABLE dbo.scripmasterdgcxtemp (
     Description varchar(100) NULL
 )
 GO
-IF OBJECT_ID('dbo.ExpiryN') IS NOT NULL DROP FUNCTION dbo.ExpiryN
-GO
--- An expiry as a file gives it, as a D2N time (seconds from 1980-01-01): '' or 0 none (0); a number other than 8
--- digits already seconds from 1980 (NSE contract files); 8 digits yyyyMMdd or ddMMyyyy; 25DEC2026; else a date text.
-CREATE FUNCTION dbo.ExpiryN (@s varchar(50))
-RETURNS int
-AS
-BEGIN
-    SET @s = LTRIM(RTRIM(ISNULL(@s, '')))
-    IF @s = '' OR @s = '0' RETURN 0
-    IF ISNUMERIC(@s) = 1 AND LEN(@s) <> 8 RETURN CONVERT(int, CONVERT(float, @s))
-    IF ISNUMERIC(@s) = 1 AND LEFT(@s, 2) IN ('19', '20') RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, @s, 112))
-    IF ISNUMERIC(@s) = 1 RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, RIGHT(@s, 4) + SUBSTRING(@s, 3, 2) + LEFT(@s, 2), 112))
-    IF LEN(@s) = 9 AND ISNUMERIC(LEFT(@s, 2)) = 1
-        RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, LEFT(@s, 2) + ' ' + SUBSTRING(@s, 3, 3) + ' ' + RIGHT(@s, 4), 106))
-    RETURN DATEDIFF(second, '1980-01-01', CONVERT(datetime, @s))
-END
-GO
 IF OBJECT_ID('dbo.Proc_ScripMasterMerge') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripMasterMerge
 GO
 -- The body the scrip master upload procedures share: @Select (a select list and FROM over a staging table) gives
@@ -1258,7 +1255,7 @@ CREATE PROCEDURE dbo.Proc_GetFileImportNew
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT F.FileName, F.Fields, F.Segment, F.Separator ColSeparator, CHAR(13) + CHAR(10) LineSeparator, F.Extensions EXTENSIONS,
+    SELECT F.FileName, F.Fields, F.Segment, F.Separator ColSeparator, CHAR(13) + '' + CHAR(10) LineSeparator, F.Extensions EXTENSIONS,
         F.TableName, F.Description, F.IgnoreFirstLine HdrLines2Ignore, CONVERT(int, F.IgnoreFooter) FtrLines2Ignore, F.FileGroup,
         F.PreSP, F.PostSP, F.FileType, ISNULL(A.SaveTo, F.FileName) File2Upload, ISNULL(A.UpdCat, 0) UpdCat,
         ISNULL(A.HasDate, 0) HasDate, ISNULL(A.username, '') USERID

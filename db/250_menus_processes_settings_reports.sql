@@ -362,16 +362,7 @@ CREATE TABLE dbo.Stock (
     DPF1 int NOT NULL DEFAULT 0
 )
 GO
-IF OBJECT_ID('dbo.ScripNseBseMapping') IS NOT NULL DROP TABLE dbo.ScripNseBseMapping
-GO
--- The NSE symbol and BSE code of each ISIN (Proc_MapNseBse); LDCode is the back-office code (the BSE code).
-CREATE TABLE dbo.ScripNseBseMapping (
-    LDCode varchar(20) NOT NULL,
-    ScripCode varchar(20) NULL,
-    NSESymbol varchar(50) NULL,
-    ISIN varchar(20) NULL
-)
-GO
+-- ScripNseBseMapping (the NSE symbol and BSE code of each ISIN, Proc_MapNseBse) is in 001_tables.sql.
 IF OBJECT_ID('dbo.ScripNseBseMappingBak') IS NOT NULL DROP TABLE dbo.ScripNseBseMappingBak
 GO
 CREATE TABLE dbo.ScripNseBseMappingBak (

@@ -19,7 +19,7 @@ Public Class ColInfo
         Dim sArgs As String = ""
         Dim p = s.IndexOf("("c)
         If p >= 0 Then
-            sArgs = s.Substring(p + 1).TrimEnd(")"c, " "c)
+            sArgs = s.Substring(p + 1).TrimEnd(")"c, " "c).Trim()
             s = s.Substring(0, p).Trim()
         End If
         s = s.Replace(" collate nocase", "").Trim()
