@@ -93,7 +93,16 @@ CREATE TABLE dbo.ScripMasterImport (
 )
 GO
 INSERT INTO dbo.ScripMasterImport (FileGroup, FileType, FileName, Segment, TableName, Description, Fields, IgnoreFirstLine, Separator, PreSP, PostSP, Sequence)
-VALUES ('Masters', 'NSE Cash Master', 'Masters\security.txt', 0, 'scripmastertempnc', 'NSE cash security file (NEATCM|)', '', 1, '|', '', 'Proc_scripMasterUploadNC', 1)
+VALUES ('Masters', 'NSE Cash Master', 'Masters\security.txt', 0, 'scripmastertempnc', 'NSE cash security file (NEATCM|)', '', 1, '|', '', 'Proc_scripMasterUploadNC', 1),
+    ('Masters', 'BSE Cash Master', 'Masters\SCRIP.dat', 1, 'scripmastertemp', 'BSE cash scrip file', '', 0, '|', '', 'Proc_scripMasterUploadBCNew', 2),
+    ('Masters', 'NSE F&O Master', 'Masters\contract.txt', 2, 'scripmastertempfno', 'NSE F&O contract file (NEATFO|)', '', 1, '|', '', 'Proc_scripMasterUploadFNO', 3),
+    ('Masters', 'NSE Currency Master', 'Masters\cd_contract.txt', 3, 'scripmastertemp', 'NSE currency contract file', '', 1, '|', '', 'Proc_scripMasterUploadNSECurr', 4),
+    ('Masters', 'MCX Master', 'Masters\MCXScrip.csv', 4, 'MCXScripMaster', 'MCX contract file', '', 1, ',', '', 'Proc_scripMasterUploadMCX', 5),
+    ('Masters', 'MCX Currency Master', 'Masters\MCXCurrScrip.csv', 5, 'MCXScripMaster', 'MCX-SX currency contract file', '', 1, ',', '', 'Proc_scripMasterUploadMCXCurr', 6),
+    ('Masters', 'NCDEX Master', 'Masters\NCDEXScrip.txt', 6, 'ScripMastertempNCDEX', 'NCDEX contract file', '', 1, '|', '', 'PROC_ScripMasterUploadNCDEX', 7),
+    ('Masters', 'BSE Derivatives Master', 'Masters\BSEContract.csv', 8, 'bsecontMasternew', 'BSE scrip file (comma-separated)', '', 1, ',', '', 'Proc_scripMasterUploadBCOnew', 8),
+    ('Masters', 'BSE Currency Master', 'Masters\BSECurr.txt', 16, 'ScripMasterBSESX', 'BSE currency contract file', '', 1, '|', '', 'Proc_scripMasterUploadBSECurr', 9),
+    ('Masters', 'BSE Commodity Master', 'Masters\BSEComm.csv', 18, 'ScripMasterTempBseComm', 'BSE commodity contract file', '', 1, ',', 'Proc_ScripMasterUploadnew_PRE', 'Proc_scripMasterUploadBseComm', 10)
 GO
 IF OBJECT_ID('dbo.PROC_GetAllScripMasters') IS NOT NULL DROP PROCEDURE dbo.PROC_GetAllScripMasters
 GO
