@@ -13,7 +13,9 @@ CREATE TABLE dbo.TradeFileInfo (
     colNo int NOT NULL
 )
 GO
-INSERT INTO dbo.TradeFileInfo (UploadType, colNo) VALUES (0, 2), (1, 3), (2, 3), (6, 3), (8, 4), (9, 3), (10, 3), (26, 3), (27, 4)
+INSERT INTO dbo.TradeFileInfo (UploadType, colNo) VALUES (0, 2), (1, 3), (2, 3), (5, 4), (6, 3), (8, 4), (9, 3), (10, 3), (11, 7), (12, -1),
+    (13, -1), (14, 4), (15, -1), (16, 5), (17, 3), (18, 4), (19, 4), (20, 3), (21, 3), (22, 2), (23, 5), (24, -1), (25, -1),
+    (26, 3), (27, 4), (51, -1)
 GO
 IF OBJECT_ID('dbo.Orders') IS NOT NULL DROP TABLE dbo.Orders
 GO
