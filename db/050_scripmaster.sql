@@ -102,7 +102,8 @@ VALUES ('Masters', 'NSE Cash Master', 'Masters\security.txt', 0, 'scripmastertem
     ('Masters', 'NCDEX Master', 'Masters\NCDEXScrip.txt', 6, 'ScripMastertempNCDEX', 'NCDEX contract file', '', 1, '|', '', 'PROC_ScripMasterUploadNCDEX', 7),
     ('Masters', 'BSE Derivatives Master', 'Masters\BSEContract.csv', 8, 'bsecontMasternew', 'BSE scrip file (comma-separated)', '', 1, ',', '', 'Proc_scripMasterUploadBCOnew', 8),
     ('Masters', 'BSE Currency Master', 'Masters\BSECurr.txt', 16, 'ScripMasterBSESX', 'BSE currency contract file', '', 1, '|', '', 'Proc_scripMasterUploadBSECurr', 9),
-    ('Masters', 'BSE Commodity Master', 'Masters\BSEComm.csv', 18, 'ScripMasterTempBseComm', 'BSE commodity contract file', '', 1, ',', 'Proc_ScripMasterUploadnew_PRE', 'Proc_scripMasterUploadBseComm', 10)
+    ('Masters', 'BSE Commodity Master', 'Masters\BSEComm.csv', 18, 'ScripMasterTempBseComm', 'BSE commodity contract file', '', 1, ',', 'Proc_ScripMasterUploadnew_PRE', 'Proc_scripMasterUploadBseComm', 10),
+    ('Masters', 'NSE Commodity Master', 'Masters\NSEComm.txt', 17, 'ScripMasterTempNseComm', 'NSE commodity contract file (NEATCO|)', '', 1, '|', 'Proc_ScripMasterUploadnew_PRE', 'Proc_scripMasterUploadNseComm', 11)
 GO
 IF OBJECT_ID('dbo.PROC_GetAllScripMasters') IS NOT NULL DROP PROCEDURE dbo.PROC_GetAllScripMasters
 GO

@@ -132,7 +132,7 @@ GO
 -- NSE commodity trades (clsReadTrdFile NseComm), the NSE F&O layout: into Trades.
 CREATE PROCEDURE dbo.Proc_TradeNseCommUpload
 AS
-    EXEC dbo.Proc_MoveUploadedTrades 'TradeNseCommUpload', 17, 'N', 'M', 26,
+    EXEC dbo.Proc_MoveUploadedTrades 'TradeNseCommUpload', 17, 'N', 'G', 26,
         'TradeNo, TradersAccNo, '''', ScripID, '''', InstType, Expiry, StrikePrice, OptType, BuySell, TradeQty, TrdPrice, TradeTime, OrderNo, UserId, CTCLID'
 GO
 IF OBJECT_ID('dbo.Proc_TradesMCXUpload') IS NOT NULL DROP PROCEDURE dbo.Proc_TradesMCXUpload
@@ -422,7 +422,7 @@ GO
 -- The NSE F&O SPAN file (SPAN.vb UpdateSPAN2DB "SN" and UpdateSPANData, SPANNEW.vb UpdateScripMaster, SpanFile.vb
 -- ReadSpanMaster): SPAN's rows get their lot (ScripMaster N/D), exposure and additional exposure margin per lot
 -- (ExposureMargin) and the columns frmDisplayData shows (margin per share, per lot, percent, total per lot). The
--- commodity files (@Type NG, BM: SPANNEW) take their lot from ScripMaster (N/B, M) and the rate from ExposureMarginnew.
+-- commodity files (@Type NG, BM: SPANNEW) take their lot from ScripMaster (N/G, B/M) and the rate from ExposureMarginnew.
 -- @Spread 1: the call after the risk arrays and spreads are stored, the same work again.
 CREATE PROCEDURE dbo.Proc_SPANImportNew
     @FName varchar(200),
@@ -435,7 +435,7 @@ BEGIN
     IF @Type IN ('NG', 'BM')
     BEGIN
         EXEC dbo.Proc_SPANImportRows 'SPANNEW', @Seg, 'SPANNEW', @FName,
-            'SELECT MAX(M.MktLot) FROM dbo.ScripMaster M WHERE M.ExchType = ''M'' AND M.Name = SPANNEW.ScripName',
+            'SELECT MAX(M.MktLot) FROM dbo.ScripMaster M WHERE M.ExchType IN (''M'', ''G'') AND M.Name = SPANNEW.ScripName',
             'SELECT MAX(E.ExposureMgn) FROM dbo.ExposureMarginnew E WHERE E.ScripName = SPANNEW.ScripName AND E.seg = SPANNEW.Seg'
         RETURN
     END
@@ -862,10 +862,10 @@ GO
 IF OBJECT_ID('dbo.Proc_scripMasterUploadNseComm') IS NOT NULL DROP PROCEDURE dbo.Proc_scripMasterUploadNseComm
 GO
 -- clsCommonMasterUpdate.ReadMaster (NSE commodity, NEATCO|; also the post step of configured uploads):
--- ScripMasterTempNseComm, strike and tick in paise: into ScripMaster (N/M).
+-- ScripMasterTempNseComm, strike and tick in paise: into ScripMaster (N/G).
 CREATE PROCEDURE dbo.Proc_scripMasterUploadNseComm
 AS
-    EXEC dbo.Proc_ScripMasterMerge 'ScripMaster', 'N', 'M',
+    EXEC dbo.Proc_ScripMasterMerge 'ScripMaster', 'N', 'G',
         'Token, Symbol, Series, ExpiryDate, OptionType, CASE WHEN ISNUMERIC(StrikePrice) = 1 THEN CONVERT(float,
         StrikePrice) / 100 ELSE 0 END, BoardLotQuantity, CASE WHEN ISNUMERIC(TickSize) = 1 THEN CONVERT(float,
         TickSize) / 100 ELSE 0 END, CASE PermittedToTrade WHEN ''1'' THEN ''Y'' ELSE ''N'' END, Symbol FROM
@@ -1023,7 +1023,7 @@ BEGIN
     SET @sql = 'DELETE FROM dbo.' + @TempTableName
     EXEC (@sql)
     DELETE FROM dbo.ScripMaster
-    WHERE Exch = CASE @Seg WHEN 18 THEN 'B' ELSE 'N' END AND ExchType = 'M' AND Expiry > 0 AND dbo.ntod(Expiry) < GETDATE()
+    WHERE Exch = CASE @Seg WHEN 18 THEN 'B' ELSE 'N' END AND ExchType = CASE @Seg WHEN 18 THEN 'M' ELSE 'G' END AND Expiry > 0 AND dbo.ntod(Expiry) < GETDATE()
 END
 GO
 IF OBJECT_ID('dbo.proc_GetExch') IS NOT NULL DROP PROCEDURE dbo.proc_GetExch

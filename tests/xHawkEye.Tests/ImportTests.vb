@@ -27,12 +27,12 @@ Public Class ImportTests
     ''' <summary>
     ''' A scrip master file of its own through the scrip master import (006 ProcessScripMasterUpdate, as frmMasterImport
     ''' runs it) for a segment: its reader stages the contract and the segment's procedure carries it into the master.
-    ''' {N} is the expiry in seconds from 1980 (NSE files), {D} as MCX and BSE write it.
+    ''' {N} is the expiry in seconds from 1980 (NSE files), {D} as MCX writes it.
     ''' </summary>
     <Theory>
     <InlineData(2, "NEATFO|1", "|", 64, "0=880001;2=FUTIDX;3=NIFTY;4=XX;6={N};7=-1;8=XX;14=1;31=50;32=5;63=1", "ScripMaster WHERE Exch = 'N' AND ExchType = 'D'", 880001, "NIFTY", 50, 0.05)>
     <InlineData(4, "MCX contracts", ",", 66, "1=FUTCOM;2=880002;4=GOLDM;5=GOLD;9={D};18=10;19=1;44=N", "ScripMasterMCX WHERE Exch = 'M' AND ExchType = 'M'", 880002, "GOLDM", 10, 1.0)>
-    <InlineData(18, "3,1.0.0", ",", 9, "0=880003;1=CRUDEOIL;2=FUTCOM;3=XX;4={D};5=0;6=XX;7=100;8=0.1", "ScripMaster WHERE Exch = 'B' AND ExchType = 'M'", 880003, "CRUDEOIL", 100, 0.1)>
+    <InlineData(17, "NEATCO|1", "|", 33, "0=880003;2=FUTCOM;3=CRUDEOIL;4=XX;6={N};7=0;8=XX;14=1;31=100;32=10", "ScripMaster WHERE Exch = 'N' AND ExchType = 'G'", 880003, "CRUDEOIL", 100, 0.1)>
     Public Sub ScripMasterFileCarriesIntoTheMaster(ByVal iSeg As Integer, ByVal sHeader As String, ByVal sSep As String, ByVal iFields As Integer,
                                                    ByVal sValues As String, ByVal sMaster As String, ByVal iToken As Integer, ByVal sName As String,
                                                    ByVal iLot As Integer, ByVal dTick As Double)
