@@ -770,17 +770,17 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_settlementratebase') IS NOT NULL DROP PROCEDURE dbo.Proc_settlementratebase
 GO
--- mdlCommon.nsefnofileupload, after the settlement prices are bulk copied: stamps the upload and sets each F&O scrip's
--- previous close to its settlement price.
+-- mdlCommon.nsefnofileupload, after the settlement prices are bulk copied: stamps the upload and sets each NSE F&O
+-- scrip's previous close to the settlement price of its underlying and expiry (the file's dd-Mon-yyyy).
 CREATE PROCEDURE dbo.Proc_settlementratebase
 AS
 BEGIN
     SET NOCOUNT ON
     UPDATE dbo.settlementratebase SET UpdatedOn = GETDATE() WHERE UpdatedOn IS NULL
-    UPDATE dbo.ScripMaster SET PreviousClose = (SELECT MAX(S.SettlementPrice) FROM dbo.settlementratebase S
-        WHERE S.Underlying = ScripMaster.Name AND dbo.ntod(ScripMaster.Expiry) = CONVERT(datetime, S.ExpiryDate))
-    WHERE Exch = 'N' AND ExchType = 'D' AND EXISTS (SELECT 1 FROM dbo.settlementratebase S
-        WHERE S.Underlying = ScripMaster.Name AND dbo.ntod(ScripMaster.Expiry) = CONVERT(datetime, S.ExpiryDate))
+    UPDATE M SET PreviousClose = S.SettlementPrice
+    FROM dbo.ScripMaster M INNER JOIN dbo.settlementratebase S ON S.Underlying = M.Name
+        AND REPLACE(S.ExpiryDate, '-', ' ') = CONVERT(varchar(11), dbo.ntod(M.Expiry), 106)
+    WHERE M.Exch = 'N' AND M.ExchType = 'D'
 END
 GO
 IF OBJECT_ID('dbo.Proc_GetTickData') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTickData

@@ -19,7 +19,6 @@ Public Class frmFNOSettlementRate
             ' Disabled so repeated clicks cannot start overlapping reloads.
             btnReload.Enabled = False
             nsefnodownloadfile()
-            nsefnofileupload()
             btnReload.Enabled = True
 
         Catch ex As Exception

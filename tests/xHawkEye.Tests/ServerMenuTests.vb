@@ -454,4 +454,27 @@ Public Class ServerMenuTests
         Assert.StartsWith("Risk alerts", sMsg)
         Assert.Contains("Menu test : CL99 over limit", sMsg)
     End Sub
+    ''' <summary>
+    ''' Tools > FNO Settlement Rate, Reload: the settlement price file is downloaded from the address of the setting (a local
+    ''' HTTP server here), loaded, and the F&O scrip of its underlying and expiry takes the price as its previous close.
+    ''' </summary>
+    <Fact>
+    Public Sub FNOSettlementRate_SetsThePreviousCloseOfTheContract()
+        Exec("DELETE FROM ScripMaster WHERE ScripCode = 49910",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType) VALUES ('N', 'D', 49910, 'STTEST', 50, DATEDIFF(second, '1980-01-01', '2026-12-31'), '')")
+        Directory.CreateDirectory(Path.Combine(Application.StartupPath, "Downloads"))
+        NeedMdi()
+        Using oHttp As New LocalHttpServer
+            oHttp.Files("/FOSett_prce.csv") = Text.Encoding.ASCII.GetBytes("DATE,INSTRUMENT,UNDERLYING,EXPIRY DATE,MTM SETTLEMENT PRICE" & vbCrLf & "14-Dec-2026,FUTSTK,STTEST,31-Dec-2026,123.45" & vbCrLf)
+            Exec("UPDATE SettlementFileSetting SET webadd = '" & oHttp.BaseUrl & "FOSett_prce.csv'")
+            Try
+                Using frm As New xHawkEyeServer.frmFNOSettlementRate
+                    ClickIn(frm, "btnReload")
+                    Assert.True(ServerStartTests.WaitFor(Function() Convert.ToDouble(Scalar("SELECT PreviousClose FROM ScripMaster WHERE ScripCode = 49910")) = 123.45))
+                End Using
+            Finally
+                Exec("UPDATE SettlementFileSetting SET webadd = 'http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv'")
+            End Try
+        End Using
+    End Sub
 End Class
