@@ -68,31 +68,6 @@ CREATE TABLE dbo.PledgeSetting (
 GO
 INSERT INTO dbo.PledgeSetting (ClientAbove, MinimumStockValue, DPStock) VALUES ('0', '0', 0)
 GO
-IF OBJECT_ID('dbo.AUTOSAVETIME') IS NOT NULL DROP TABLE dbo.AUTOSAVETIME
-GO
--- frmAutoSaveUpdate: the minutes between the automatic saves of each report (its grid updates Time by Report).
-CREATE TABLE dbo.AUTOSAVETIME (
-    Srno int NOT NULL PRIMARY KEY,
-    Report varchar(100) NOT NULL,
-    Time int NOT NULL DEFAULT 1
-)
-GO
-INSERT INTO dbo.AUTOSAVETIME (Srno, Report, Time) VALUES (1, 'Client Position', 5)
-INSERT INTO dbo.AUTOSAVETIME (Srno, Report, Time) VALUES (2, 'Margin Report', 10)
-GO
-IF OBJECT_ID('dbo.ZoneId') IS NOT NULL DROP TABLE dbo.ZoneId
-GO
--- frmZoneDALNELIX: the logins of the zone (replaced as a whole: TRUNCATE + bulk copy) and the zone remarks.
-CREATE TABLE dbo.ZoneId (
-    LoginID varchar(20) NULL
-)
-GO
-IF OBJECT_ID('dbo.ZoneRmrk') IS NOT NULL DROP TABLE dbo.ZoneRmrk
-GO
-CREATE TABLE dbo.ZoneRmrk (
-    Remarks varchar(200) NULL
-)
-GO
 IF OBJECT_ID('dbo.SymbolChangeLog') IS NOT NULL DROP TABLE dbo.SymbolChangeLog
 GO
 -- frmChgSym: one row per symbol change (Seg is the mask of the segments changed).
@@ -228,7 +203,7 @@ CREATE PROCEDURE dbo.PROC_GETAUTOSAVETIME
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT Srno, Report, Time FROM dbo.AUTOSAVETIME WITH (NOLOCK) ORDER BY Srno
+    SELECT Report, Time FROM dbo.AUTOSAVETIME WITH (NOLOCK) ORDER BY Report
 END
 GO
 IF OBJECT_ID('dbo.PROC_ZONEIDVALIDATION') IS NOT NULL DROP PROCEDURE dbo.PROC_ZONEIDVALIDATION
@@ -338,19 +313,6 @@ GO
 -- Back-office data the day processes read (each filled by its file import through FileImport, frmFileImport/frmBODProcess)
 -- =====================================================================================================================
 
-IF OBJECT_ID('dbo.Ledger') IS NOT NULL DROP TABLE dbo.Ledger
-GO
--- The back-office ledger: one row per voucher; DrCr D debit, C credit; Segment EQUITY or COMMODITY, Exchange NSE/BSE/MCX/...
-CREATE TABLE dbo.Ledger (
-    ClientCode varchar(20) NOT NULL,
-    Exchange varchar(10) NULL,
-    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
-    VoucherDate datetime NULL,
-    Amount float NOT NULL,
-    DrCr char(1) NOT NULL,
-    Narration varchar(200) NULL
-)
-GO
 IF OBJECT_ID('dbo.DERLedBal') IS NOT NULL DROP TABLE dbo.DERLedBal
 GO
 -- Day end RMS: each client's ledger balance (credit positive), from Ledger (Proc_UpdateLedBal; frmProcess AMR reads it).
