@@ -313,6 +313,13 @@ GO
 -- Back-office data the day processes read (each filled by its file import through FileImport, frmFileImport/frmBODProcess)
 -- =====================================================================================================================
 
+-- The back-office files of File > BOD Process (frmBODProcess, Proc_GetBODProcessData), by group: each is loaded into its
+-- table by position (clsUploadFile.FileToTableNew), then its PROC_<table>UploadNew turns the rows into what the processes read.
+INSERT INTO dbo.FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Separator, Segment, PreSP, PostSP, IgnoreFooter, Fields, DBName)
+SELECT 'HoldingData', 'Holding File', 'Masters\holding.csv', 'HoldingData', 'Depository holdings (client, scrip, ISIN, quantity, BEN/DPF)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
+UNION ALL SELECT 'LedgerFiles', 'Ledger File', 'Masters\ledger.csv', 'Ledger', 'Back-office ledger (client, exchange, segment, date, amount, D/C)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
+UNION ALL SELECT 'OtherDailyFiles', 'Cheque File', 'Masters\cheques.csv', 'ChequeUpload', 'Cheques received (client, cheque no, amount)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
+GO
 IF OBJECT_ID('dbo.DERLedBal') IS NOT NULL DROP TABLE dbo.DERLedBal
 GO
 -- Day end RMS: each client's ledger balance (credit positive), from Ledger (Proc_UpdateLedBal; frmProcess AMR reads it).
@@ -538,6 +545,46 @@ BEGIN
     SET NOCOUNT ON
     SELECT ClientCode, Exchange, Amount, DrCr FROM dbo.Ledger WITH (NOLOCK)
     WHERE Segment = @Segment ORDER BY ClientCode, Exchange, VoucherDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_HoldingDataUploadNew') IS NOT NULL DROP PROCEDURE dbo.PROC_HoldingDataUploadNew
+GO
+-- clsUploadFile.FileToTableNew after the holding file (BOD Process, Holding Data): returns the lines without a client, scrip
+-- or quantity and takes them out; the file of today replaces the earlier ones and becomes the clients' stock.
+CREATE PROCEDURE dbo.PROC_HoldingDataUploadNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.HoldingData WHERE LTRIM(ISNULL(ClientCode, '')) = '' OR LTRIM(ISNULL(ScripCode, '')) = '' OR Qty IS NULL
+    DELETE FROM dbo.HoldingData WHERE LTRIM(ISNULL(ClientCode, '')) = '' OR LTRIM(ISNULL(ScripCode, '')) = '' OR Qty IS NULL
+        OR DATEDIFF(day, UploadedOn, GETDATE()) > 0
+    EXEC dbo.Proc_UpdateStock
+END
+GO
+IF OBJECT_ID('dbo.PROC_LedgerUploadNew') IS NOT NULL DROP PROCEDURE dbo.PROC_LedgerUploadNew
+GO
+-- clsUploadFile.FileToTableNew after the ledger file (BOD Process, Ledger Files): returns the lines that are neither debit
+-- nor credit and takes them out; the clients' ledger balances follow.
+CREATE PROCEDURE dbo.PROC_LedgerUploadNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.Ledger WHERE ISNULL(DrCr, '') NOT IN ('D', 'C')
+    DELETE FROM dbo.Ledger WHERE ISNULL(DrCr, '') NOT IN ('D', 'C')
+    EXEC dbo.Proc_UpdateLedBal
+END
+GO
+IF OBJECT_ID('dbo.PROC_ChequeUploadUploadNew') IS NOT NULL DROP PROCEDURE dbo.PROC_ChequeUploadUploadNew
+GO
+-- clsUploadFile.FileToTableNew after the cheque file (BOD Process, Other Daily Files): returns the lines without an amount
+-- and takes them out; the cheques are credited to the ledger.
+CREATE PROCEDURE dbo.PROC_ChequeUploadUploadNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.ChequeUpload WHERE ISNULL(Amount, 0) <= 0
+    DELETE FROM dbo.ChequeUpload WHERE ISNULL(Amount, 0) <= 0
+    EXEC dbo.PROC_ChequeUpload
 END
 GO
 IF OBJECT_ID('dbo.PROC_ChequeUpload') IS NOT NULL DROP PROCEDURE dbo.PROC_ChequeUpload

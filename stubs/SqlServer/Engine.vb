@@ -72,7 +72,7 @@ Partial Public Class Engine
                        "CREATE VIEW IF NOT EXISTS sys_tables AS SELECT object_id, name FROM sys_objects WHERE type = 'U'",
                        "CREATE VIEW IF NOT EXISTS sys_procedures AS SELECT object_id, name FROM sys_objects WHERE type = 'P'",
                        "CREATE VIEW IF NOT EXISTS sys_parameters AS SELECT 1000000 + proc_id AS object_id, name, ordinal AS parameter_id, is_output FROM sys_proc_params_",
-                       "CREATE VIEW IF NOT EXISTS information_schema_tables AS SELECT 'xHawkEye' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name AS TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE FROM sqlite_master WHERE type IN ('table','view')",
+                       "CREATE VIEW IF NOT EXISTS information_schema_tables AS SELECT 'xHawkEye' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, name COLLATE NOCASE AS TABLE_NAME, CASE type WHEN 'view' THEN 'VIEW' ELSE 'BASE TABLE' END AS TABLE_TYPE FROM sqlite_master WHERE type IN ('table','view')",
                        "CREATE VIEW IF NOT EXISTS information_schema_columns AS SELECT 'xHawkEye' AS TABLE_CATALOG, 'dbo' AS TABLE_SCHEMA, m.name AS TABLE_NAME, p.name AS COLUMN_NAME, p.cid + 1 AS ORDINAL_POSITION, p.type AS DATA_TYPE FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table'",
                        "CREATE VIEW IF NOT EXISTS information_schema_routines AS SELECT name AS ROUTINE_NAME, 'PROCEDURE' AS ROUTINE_TYPE FROM sys_procs_"}
             NonQuery(s, Nothing)

@@ -38,9 +38,11 @@ Public Class ServerMenuTests
     End Function
 
     ''' <summary>
-    ''' The MDI window the forms' closing and the morning process touch (its menus), made as the start makes it.
+    ''' The MDI window the forms' closing and the morning process touch (its menus), made as the start makes it, and the
+    ''' login's user.
     ''' </summary>
     Private Shared Sub NeedMdi()
+        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
         If xHawkEyeServer.mdlCommon.g_oMDIRiskPert Is Nothing OrElse xHawkEyeServer.mdlCommon.g_oMDIRiskPert.IsDisposed Then
             xHawkEyeServer.mdlCommon.g_oMDIRiskPert = New xHawkEyeServer.MDIRiskPert
         End If
@@ -305,7 +307,6 @@ Public Class ServerMenuTests
         Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot) VALUES ('N', 'C', 49908, 'SYTEST', 'EQ', 1)")
         xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
-        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
         xHawkEyeServer.mdlCommon.g_oNotifierTest = New xHawkEyeServer.clsxNotifier
         NeedMdi()
         Dim aCases = {
@@ -476,5 +477,25 @@ Public Class ServerMenuTests
                 Exec("UPDATE SettlementFileSetting SET webadd = 'http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv'")
             End Try
         End Using
+    End Sub
+    ''' <summary>
+    ''' File > BOD Process, Holding Data: the group's file (a holding file written here, named in the file's setting) is
+    ''' imported into its table and its post procedure turns it into the clients' stock.
+    ''' </summary>
+    <Fact>
+    Public Sub BODProcess_ImportsTheHoldingFileIntoTheClientsStock()
+        ' The form takes the file's folder and name apart at the last backslash, as the setting writes them.
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeBOD")
+        Directory.CreateDirectory(sDir)
+        Dim sFile As String = sDir & "\holding.csv"
+        File.WriteAllText(sFile, "ClientCode,ScripCode,ISIN,Qty,HoldingType" & vbCrLf & "BD01,59911,INBDTEST0001,12,DPF" & vbCrLf)
+        Exec("DELETE FROM HoldingData WHERE ClientCode = 'BD01'", "UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'HoldingData'")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmBODProcess
+            ClickIn(frm, "btnHoldingDataImport")
+            Assert.Equal("Holding File", CStr(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1fgUploadData")(1, 1)))
+            ClickIn(frm, "btnImport")
+        End Using
+        Assert.Equal(12, CInt(Scalar("SELECT DPF FROM Stock WHERE CCode = 'BD01' AND SCode = '59911'")))
     End Sub
 End Class
