@@ -498,4 +498,30 @@ Public Class ServerMenuTests
         End Using
         Assert.Equal(12, CInt(Scalar("SELECT DPF FROM Stock WHERE CCode = 'BD01' AND SCode = '59911'")))
     End Sub
+    ''' <summary>
+    ''' File Export > Mcx Trade File Export, Start: the MCX trades of the day go to the export's file once; a second run adds
+    ''' only the trades that came since.
+    ''' </summary>
+    <Fact>
+    Public Sub McxTradeExport_AppendsEachTradeOnce()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeMCX")
+        If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        Directory.CreateDirectory(sDir)
+        Exec("DELETE FROM Trades WHERE Exch = 'M'",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'B', 1, 70000, 70000, 3, 'MXT1')")
+        NeedMdi()
+        ServerStartTests.MenuItem("mnuFileEXport_McxTrade").PerformClick()
+        Using frm As Form = xHawkEyeServer.mdlCommon.g_ofrmexport
+            ' What btnOpenFile does once its save dialog returns the file chosen.
+            Dim tp As Type = GetType(xHawkEyeServer.FrmExport)
+            tp.GetProperty("FilePath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, sDir & "\MCXTrades.csv")
+            tp.GetMethod("UpdateXtbTag", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {New xHawkEyeServer.clsUploadData})
+            tp.GetField("objUploadData", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Ctl(Of Control)(frm, "xtbFileName").Tag)
+            ClickIn(frm, "btnImport")
+            Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'S', 1, 70100, 70100, 3, 'MXT2')")
+            ClickIn(frm, "btnImport")
+        End Using
+        Dim sText As String = File.ReadAllText(Path.Combine(sDir, "MCXTrades.csv"))
+        Assert.Equal({1, 1}, {"MXT1", "MXT2"}.Select(Function(t) sText.Split({t}, StringSplitOptions.None).Length - 1).ToArray)
+    End Sub
 End Class
