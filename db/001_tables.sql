@@ -19,9 +19,10 @@
 --                               exposure (ELM) and additional margin rates per scrip of each exchange.
 --   ScripNseBseMapping          the NSE symbol and BSE code of each ISIN.
 --   SPANExposureMgn*            margins per client and underlying of a segment code (xSPAN writes them after each import).
--- Dates: Expiry of Trades, ClientPositionDaily and the scrip masters, and RecordUpdatedOn, are D2N times (seconds from 1980-01-01, dbo.ntod gives the datetime);
--- TradeDate is the trade's day (time 00:00). Seg is an ExchSegment (0 NSE cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency,
--- 4 MCX, 5 MCX-SX currency, 6 NCDEX, 8 BSE F&O, 16 BSE currency, 17 NSE commodity, 18 BSE commodity, ...);
+-- Dates: Expiry of Trades, ClientPositionDaily and the scrip masters, and RecordUpdatedOn, are D2N times (seconds from
+-- 1980-01-01, dbo.ntod gives the datetime); TradeDate is the trade's day (time 00:00). Seg is an ExchSegment (0 NSE
+-- cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency, 4 MCX, 5 MCX-SX currency, 6 NCDEX, 8 BSE F&O, 16 BSE currency, 17 NSE
+-- commodity, 18 BSE commodity, ...);
 -- Exch/ExchType as in ScripMaster (N/B/M..., C cash, D derivatives, U currency, M commodity, G NSE commodity, X NCDEX).
 
 IF OBJECT_ID('dbo.ServerUsers') IS NOT NULL DROP TABLE dbo.ServerUsers
