@@ -795,12 +795,13 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_scripMasterUploadFNO') IS NOT NULL DROP PROCEDURE dbo.Proc_scripMasterUploadFNO
 GO
--- 006 clsNDMasterUpdate.ReadFNOMaster: the NSE F&O contracts (scripmastertempfno): into ScripMaster (N/D).
+-- 006 clsNDMasterUpdate.ReadFNOMaster: the NSE F&O contracts (scripmastertempfno), the instrument (FUTIDX, OPTSTK, ...)
+-- as their series: into ScripMaster (N/D).
 CREATE PROCEDURE dbo.Proc_scripMasterUploadFNO
 AS
     EXEC dbo.Proc_ScripMasterMerge 'ScripMaster', 'N', 'D',
-        'scripcode, name, series, expiry, cptype, strikerate, mktlot, ticksize, allowedtotrade, NULL FROM
-        dbo.scripmastertempfno'
+        'scripcode, name, InstrumentName, expiry, cptype, strikerate, mktlot, ticksize, allowedtotrade, NULL
+        FROM dbo.scripmastertempfno'
 GO
 IF OBJECT_ID('dbo.Proc_scripMasterUploadNSECurr') IS NOT NULL DROP PROCEDURE dbo.Proc_scripMasterUploadNSECurr
 GO
@@ -1044,13 +1045,15 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_GetScripDetails
 GO
--- 005 clsBusLogic.GetScripMasterDetails (004 clsOrders, clsTrades): the scrip master rows of a scrip code (or name).
+-- 005 clsBusLogic.GetScripMasterDetails (004 clsOrders, clsTrades): the scrip master rows of a scrip code (or name);
+-- InstrumentName is the derivative's series (FUTIDX, OPTSTK, ...).
 CREATE PROCEDURE dbo.Proc_GetScripDetails
     @ScripCode varchar(50)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT Exch, ExchType, ScripCode, Name, Series, MktLot, Expiry, CPType, StrikeRate, LastRate, PreviousClose, TickSize, ISIN
+    SELECT Exch, ExchType, ScripCode, Name, Series, Series InstrumentName, MktLot, Expiry, CPType, StrikeRate, LastRate, PreviousClose,
+        TickSize, ISIN
     FROM dbo.ScripMaster WITH (NOLOCK)
     WHERE CONVERT(varchar(20), ScripCode) = LTRIM(RTRIM(@ScripCode)) OR Name = LTRIM(RTRIM(@ScripCode))
     ORDER BY Exch, ExchType, ScripCode
