@@ -227,7 +227,7 @@ Public Class clsMasterUpdates
                     If IsNothing(oclsMCXSXFNOMasterUpdate) = True Then oclsMCXSXFNOMasterUpdate = New clsMCXSXFNOMasterUpdate
                     UpdateMaster = oclsMCXSXFNOMasterUpdate.ReadMaster(FileNamePath, ConnectionString)
 
-                ElseIf (Exch = "B" AndAlso ExchType = "M") OrElse (Exch = "N" AndAlso ExchType = "G") Then
+                ElseIf (Exch = "B" OrElse Exch = "N") AndAlso (ExchType = "M" OrElse ExchType = "G") Then
                     If IsNothing(oclsCommonMasterUpdate) = True Then oclsCommonMasterUpdate = New clsCommonMasterUpdate
                     UpdateMaster = oclsCommonMasterUpdate.ReadMaster(FileNamePath, ConnectionString, seg)
 
