@@ -434,6 +434,9 @@ BEGIN
     SET NOCOUNT ON
     IF @Type IN ('NG', 'BM')
     BEGIN
+        -- SPANNEW.vb's rows give the segment before the expiry, SPAN.vb's after it: the segment goes back to Seg.
+        UPDATE dbo.SPANNEW SET Seg = CONVERT(int, Expirydt), Expirydt = CONVERT(varchar(20), Seg)
+        WHERE LEN(Expirydt) <= 2 AND Seg > 100
         EXEC dbo.Proc_SPANImportRows 'SPANNEW', @Seg, 'SPANNEW', @FName,
             'SELECT MAX(M.MktLot) FROM dbo.ScripMaster M WHERE M.ExchType IN (''M'', ''G'') AND M.Name = SPANNEW.ScripName',
             'SELECT MAX(E.ExposureMgn) FROM dbo.ExposureMarginnew E WHERE E.ScripName = SPANNEW.ScripName AND E.seg = SPANNEW.Seg'
