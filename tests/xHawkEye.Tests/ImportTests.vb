@@ -36,7 +36,7 @@ Public Class ImportTests
     Public Sub ScripMasterFileCarriesIntoTheMaster(ByVal iSeg As Integer, ByVal sHeader As String, ByVal sSep As String, ByVal iFields As Integer,
                                                    ByVal sValues As String, ByVal sMaster As String, ByVal iToken As Integer, ByVal sName As String,
                                                    ByVal iLot As Integer, ByVal dTick As Double)
-        ImportMaster(iSeg, sHeader, Line(iFields, sSep, sValues.Replace("{N}", ExpiryN.ToString).Replace("{D}", Expiry.ToString("ddMMMyyyy").ToUpper)))
+        ImportMaster(iSeg, sHeader, Line(iFields, sSep, sValues.Replace("{N}", ExpiryN.ToString).Replace("{D}", Expiry.ToString("ddMMMyyyy", Globalization.CultureInfo.InvariantCulture).ToUpper)))
         Dim dt As DataTable = Rows("SELECT Name, MktLot, TickSize, Expiry, AllowedInMaster FROM " & sMaster & " AND ScripCode = " & iToken)
         Assert.Equal(1, dt.Rows.Count)
         Assert.Equal(sName, dt.Rows(0)("Name").ToString)
@@ -81,9 +81,8 @@ Public Class ImportTests
         g_sConnStr = DatabaseTests.ConnStr()
         xSPAN.mdlCommon.g_sSpanConnStr = g_sConnStr
         If gblVar.ClientType Is Nothing Then gblVar.ClientType = "STD"
-        Dim dtExpiry As Date = New Date(Today.Year, Today.Month, 25).AddMonths(1)
         Dim sFile As String = Path.Combine(Path.GetTempPath(), "trades_" & Guid.NewGuid.ToString("N") & ".txt")
-        File.WriteAllText(sFile, sLine.Replace("{T}", Format(Now, "dd MMM yyyy") & " 10:15:20").Replace("{E}", dtExpiry.ToString("ddMMMyyyy").ToUpper) & vbCrLf)
+        File.WriteAllText(sFile, sLine.Replace("{T}", Today.ToString("dd MMM yyyy", Globalization.CultureInfo.InvariantCulture) & " 10:15:20").Replace("{E}", Expiry.ToString("ddMMMyyyy", Globalization.CultureInfo.InvariantCulture).ToUpper) & vbCrLf)
         Dim bAutoSpan As Boolean = g_bisAutoSpanRunning
         Try
             Assert.True(New clsADO().ExecuteNonQuery("DELETE FROM Trades WHERE ClientCode = '" & sClient & "'", g_sConnStr))
@@ -110,7 +109,7 @@ Public Class ImportTests
         Assert.Equal(sOptType, dr("OptionType").ToString)
         Assert.Equal(dStrike, CDbl(dr("StrikePrice")), 2)
         Assert.Equal(Today, CDate(dr("TradeDate")).Date)
-        Assert.Equal(If(iSeg = 0, 0, CInt((dtExpiry - #1/1/1980#).TotalSeconds)), CInt(dr("Expiry")))
+        Assert.Equal(If(iSeg = 0, 0, ExpiryN), CInt(dr("Expiry")))
     End Sub
 
     ''' <summary>
