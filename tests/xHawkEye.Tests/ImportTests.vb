@@ -74,6 +74,8 @@ Public Class ImportTests
                 "IMPC02", 2, "NIFTY", "S", 50, 6012.5, "CE", 24000.0)>
     <InlineData(2, "3001,11,FUTCUR,USDINR,{E},0,XX,USDINR FUT,1,RL,1,12345,1,1,1000,83.5,1,IMPC03,PART1,OPEN,UNCOVER,{T},{T},3000000001,0,{T},CTCL3",
                 "IMPC03", 3, "USDINR", "B", 1000, 83500.0, "", 0.0)>
+    <InlineData(8, "4001,11,,FUTCOM,GOLD,{E},,0,XX,GOLD FUT,1,,,U1,,1,2,70000,,IMPC04,,,,,{T}",
+                "IMPC04", 4, "GOLD", "B", 2, 140000.0, "", 0.0)>
     Public Sub TradeFileLineBecomesATrade(ByVal iType As Integer, ByVal sLine As String, ByVal sClient As String, ByVal iSeg As Integer,
                                           ByVal sSymbol As String, ByVal sBuySell As String, ByVal iQty As Integer, ByVal dValue As Double,
                                           ByVal sOptType As String, ByVal dStrike As Double)
@@ -86,7 +88,7 @@ Public Class ImportTests
         Dim bAutoSpan As Boolean = g_bisAutoSpanRunning
         Try
             Assert.True(New clsADO().ExecuteNonQuery("DELETE FROM Trades WHERE ClientCode = '" & sClient & "'", g_sConnStr))
-            g_iNCLinesRead = 0 : g_iNDLinesRead = 0 : g_iCULinesRead = 0
+            g_iNCLinesRead = 0 : g_iNDLinesRead = 0 : g_iCULinesRead = 0 : g_iMXLinesRead = 0
             ' The F&O pass would start the console's SPAN process, which runs on its own once a day.
             g_bisAutoSpanRunning = True
             Dim oRead As New clsReadTrdFile("", 0)
