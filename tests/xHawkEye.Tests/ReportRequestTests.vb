@@ -36,7 +36,7 @@ Public Class ReportRequestTests
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'B', 10, 100, 1000, '101', '1001')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'N', 'C', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '9901', 'RPTSCRIP', 'EQ', 'S', 4, 110, 440, '102', '1001')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Expiry, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (2, 'N', 'D', GETDATE(), GETDATE(), 'CLRPT1', 'BRRPT', '99011', 'RPTSCRIP', 1482000000, 'B', 50, 200, 10000, '103', '1001')",
-                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, NetQty, Rate) VALUES ('CLRPT1', 1, 'N', 'C', '9901', 'RPTSCRIP', 'EQ', 5, 90)",
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, NetQty, Rate) VALUES ('CLRPT1', 0, 'N', 'C', '9901', 'RPTSCRIP', 'EQ', 5, 90)",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NSE', 'EQUITY', GETDATE(), 1500, 'C')",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NFO', 'EQUITY', GETDATE(), 1000, 'C')",
                 "INSERT INTO MarketWidePosnLimit (Symbol, MWPL, LimitQty, FOLimitQty) VALUES ('RPTSCRIP', 1000, 44, 500)",
@@ -47,7 +47,7 @@ Public Class ReportRequestTests
                 Dim ns As NetworkStream = oClient.GetStream
                 Dim stClient As New ClientMasterRequest
                 stClient.ClientCode = "CLRPT1" : stClient.ClientName = "Report Client" : stClient.BranchCode = "BRRPT"
-                stClient.FamilyCode = "FMRPT" : stClient.RegionCode = "RGRPT" : stClient.CPCode = "CPRPT" : stClient.MobNo = "9800011111" : stClient.EmailId = "rpt@example.com"
+                stClient.FamilyCode = "FMRPT" : stClient.RegionCode = "RGRPT" : stClient.CPCode = "CPRPT" : stClient.TradingCode = "DLRPT" : stClient.MobNo = "9800011111" : stClient.EmailId = "rpt@example.com"
                 stClient.AMDFlag = eAMDFlag.Added
                 Request(ns, MessageCodes.eClientMasterReq, stClient, MessageCodes.eClientMasterReq, True)
                 Dim stMail As New EmailSettings
@@ -164,7 +164,7 @@ Public Class ReportRequestTests
         If MsgCd = MessageCodes.eClientMasterReq Then
             Dim stReq As New ClientMasterRequest
             stReq.ClientCode = "CLRPT1" : stReq.ClientName = "Report Client" : stReq.BranchCode = "BRRPT" : stReq.FamilyCode = "FMRPT"
-            stReq.RegionCode = "RGRPT" : stReq.CPCode = "CPRPT" : stReq.MobNo = "9800011111" : stReq.EmailId = "rpt@example.com" : stReq.AMDFlag = AMDFlag
+            stReq.RegionCode = "RGRPT" : stReq.CPCode = "CPRPT" : stReq.TradingCode = "DLRPT" : stReq.MobNo = "9800011111" : stReq.EmailId = "rpt@example.com" : stReq.AMDFlag = AMDFlag
             oReq = stReq
         Else
             Dim stReq As New EmailSettings
@@ -219,13 +219,25 @@ Public Class ReportRequestTests
         AssertReply(MsgCd, PosnRequest("CLIENT1"), ReplyCd, sText, dNumber)
     End Sub
 
-    ''' <summary>mdlReq_ClientPosition: a client's position nets the BOD 5 with the day's 10 bought and 4 sold (11 at the last 110: 1210, sent as 12100000).</summary>
+    ''' <summary>
+    ''' mdlReq_ClientPosition(s) and mdlReq_ClientData: a client's position nets the BOD 5 with the day's 10 bought and 4
+    ''' sold (11 at the last 110: 1210, sent as 12100000), 61 across cash and the 50 futures, the dealer's F&amp;O turnover
+    ''' (10000, sent times 100) and the segment's BOD exchanges.
+    ''' </summary>
     <Theory>
-    <InlineData("C", MessageCodes.MSG_CLIENT_POSITIONDATA_RESP_BOD_C, "RPTSCRIP", 12100000)>
-    Public Sub ClientPosition_NetsBODAndTrades(ByVal sSegment As String, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
-        Dim stReq As New ClientPositionDataRequest
-        stReq.LoginID = "CLIENT1" : stReq.ClientCode = "CLRPT1" : stReq.Segment = sSegment : stReq.Filter = "" : stReq.IsBod = 1
-        AssertReply(MessageCodes.ClientwiseCashPosition, stReq, ReplyCd, sText, dNumber)
+    <InlineData(MessageCodes.ClientwiseCashPosition, MessageCodes.MSG_CLIENT_POSITIONDATA_RESP_BOD_C, "RPTSCRIP", 12100000)>
+    <InlineData(MessageCodes.ArbitrageAllSegmentPosition1, MessageCodes.ArbAllSegmentPosnRes, "RPTSCRIP", 61)>
+    <InlineData(MessageCodes.ArbitReport3Request, MessageCodes.ArbitrageR3, "CLRPT1", 61)>
+    <InlineData(MessageCodes.DealerwisePositionRequest, MessageCodes.DEALER_WISE_TURNOVER_RESPONSE, "DLRPT", 1000000)>
+    <InlineData(MessageCodes.GetClientBOSegment, MessageCodes.GET_CLIENT_BO_SEGMENT, "NSE", 0)>
+    Public Sub ClientPositions_NetBODAndTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+        Dim oReq As Object = PosnRequest("CLIENT1")
+        If MsgCd = MessageCodes.ClientwiseCashPosition Then
+            Dim stReq As New ClientPositionDataRequest
+            stReq.LoginID = "CLIENT1" : stReq.ClientCode = "CLRPT1" : stReq.Segment = "C" : stReq.Filter = "" : stReq.IsBod = 1
+            oReq = stReq
+        End If
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber)
     End Sub
 
     ''' <summary>mdlReq_CSS: the client service screen reads the client's details, holding (20 at 110, 25% haircut) and margin.</summary>
