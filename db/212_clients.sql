@@ -100,7 +100,8 @@ GO
 IF OBJECT_ID('dbo.PROC_ClientDetailsData') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientDetailsData
 GO
 -- clsBusLogic.GetClientDetailsData (mdlRequestProcessing.SendClientDetailsData, after the login): @sData CL the login's
--- clients, BR their branches, FM their families, LB their ledger balances.
+-- clients (parent and lineage from the entity tree, EntityMaster), BR their branches (named there), FM their families,
+-- LB their ledger balances.
 CREATE PROCEDURE dbo.PROC_ClientDetailsData
     @LOGINID varchar(20),
     @sData varchar(2)
@@ -110,11 +111,12 @@ BEGIN
     IF @sData = 'CL'
         SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchCode,
                ISNULL(C.Email, '') AS EmailID, CASE WHEN ISNUMERIC(C.Mobile) = 1 THEN CAST(C.Mobile AS bigint) ELSE 0 END AS ContactNo,
-               ISNULL(C.BranchID, '') AS ParentID, '\' + ISNULL(C.BranchID, '') + '\' + C.ClientCode + '\' AS Lineage
-        FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+               ISNULL(E.ParentId, ISNULL(C.BranchID, '')) AS ParentID, ISNULL(E.Lineage, '\' + ISNULL(C.BranchID, '') + '\' + C.ClientCode + '\') AS Lineage
+        FROM dbo.CUSTOMERMASTER C WITH (NOLOCK) LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.ClientCode
         WHERE dbo.LoginSeesClient(@LOGINID, C.BranchID) = 1 ORDER BY C.ClientCode
     ELSE IF @sData = 'BR'
-        SELECT DISTINCT C.BranchID, C.BranchID AS BranchName FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
+        SELECT DISTINCT C.BranchID, ISNULL((SELECT MAX(E.EntityName) FROM dbo.EntityMaster E WHERE E.EntityId = C.BranchID), C.BranchID) AS BranchName
+        FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)
         WHERE ISNULL(C.BranchID, '') <> '' AND dbo.LoginSeesClient(@LOGINID, C.BranchID) = 1 ORDER BY C.BranchID
     ELSE IF @sData = 'FM'
         SELECT DISTINCT C.FamilyCode, C.FamilyCode AS FamilyName FROM dbo.CUSTOMERMASTER C WITH (NOLOCK)

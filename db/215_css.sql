@@ -47,13 +47,15 @@ GO
 IF OBJECT_ID('dbo.Proc_CSS_ClientDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_ClientDetails
 GO
 -- clsDashBoard.GetClientPersonalDetails (mdlReq_CSS ProcessClientDetailsRequest, ProcessClientPersonalDetailsRequest):
--- the client master's row; what the master does not hold (DP, bank, introducer) is blank.
+-- the client master's row with its branch's name (EntityMaster); what the master does not hold (DP, bank, introducer)
+-- is blank.
 CREATE PROCEDURE dbo.Proc_CSS_ClientDetails
     @ClientCode varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, ISNULL(ClientName, '') AS ClientName, ISNULL(BranchID, '') AS BranchId, ISNULL(BranchID, '') AS BranchName,
+    SELECT ClientCode, ISNULL(ClientName, '') AS ClientName, ISNULL(BranchID, '') AS BranchId,
+           ISNULL((SELECT MAX(E.EntityName) FROM dbo.EntityMaster E WHERE E.EntityId = BranchID), ISNULL(BranchID, '')) AS BranchName,
            ISNULL(FamilyCode, '') AS FamilyCode, ISNULL(Email, '') AS EmailId, ISNULL(PAN, '') AS PanNo, ISNULL(Mobile, '') AS MobileNumber,
            ISNULL(GroupCode, '') AS Category, '' AS DPId, '' AS DPCode, '' AS Introducer, '' AS BankAccNo, '' AS BankAccType,
            '' AS IsDP, '' AS POA, '' AS LAS, '\' + ISNULL(BranchID, '') + '\' + ClientCode + '\' AS Lineage, ClientCode AS BackOfficeCode
