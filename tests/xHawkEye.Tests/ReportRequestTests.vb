@@ -154,11 +154,15 @@ Public Class ReportRequestTests
         AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber, ReplyCd = MessageCodes.MENU_DYNAMICREPORTS)
     End Sub
 
-    ''' <summary>mdlReq_Masters: the client master and the mail settings read back what their save requests stored.</summary>
+    ''' <summary>
+    ''' mdlReq_Masters: the client master and the mail settings read back what their save requests stored; an exchange
+    ''' added answers with the segment's exchanges.
+    ''' </summary>
     <Theory>
     <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.VIEW, MessageCodes.Error_Msg, "CLRPT1 Report Client BRRPT")>
     <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.MODIFY, MessageCodes.eClientMasterReq, "rpt@example.com")>
     <InlineData(MessageCodes.eGetSMTPSettings, eAMDFlag.Added, MessageCodes.eGetSMTPSettings, "risk@reports.test")>
+    <InlineData(MessageCodes.eExchangeMasterReq, eAMDFlag.Added, MessageCodes.eExchangeMasterReq, "XRPT|Report Exchange")>
     Public Sub Masters_ReadBackWhatWasSaved(ByVal MsgCd As MessageCodes, ByVal AMDFlag As eAMDFlag, ByVal ReplyCd As MessageCodes, ByVal sText As String)
         Dim oReq As Object
         If MsgCd = MessageCodes.eClientMasterReq Then
@@ -166,12 +170,16 @@ Public Class ReportRequestTests
             stReq.ClientCode = "CLRPT1" : stReq.ClientName = "Report Client" : stReq.BranchCode = "BRRPT" : stReq.FamilyCode = "FMRPT"
             stReq.RegionCode = "RGRPT" : stReq.CPCode = "CPRPT" : stReq.TradingCode = "DLRPT" : stReq.MobNo = "9800011111" : stReq.EmailId = "rpt@example.com" : stReq.AMDFlag = AMDFlag
             oReq = stReq
+        ElseIf MsgCd = MessageCodes.eExchangeMasterReq Then
+            Dim stReq As New MasterRequest
+            stReq.Code = "XRPT" : stReq.Name = "Report Exchange" : stReq.Desc = "" : stReq.Status = 1 : stReq.AMDFlag = AMDFlag
+            oReq = stReq
         Else
             Dim stReq As New EmailSettings
             stReq.AMDFlag = AMDFlag
             oReq = stReq
         End If
-        AssertReply(MsgCd, oReq, ReplyCd, sText, 0, ReplyCd = MessageCodes.eClientMasterReq)
+        AssertReply(MsgCd, oReq, ReplyCd, sText, 0, ReplyCd = MessageCodes.eClientMasterReq OrElse ReplyCd = MessageCodes.eExchangeMasterReq)
     End Sub
 
     ''' <summary>mdlReq_Utilities: a saved entry shows in the pending list the save answers with; the voucher number counts on.</summary>
