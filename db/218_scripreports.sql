@@ -239,7 +239,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT T.ClientCode AS Clientcode, MAX(T.BranchId) AS BranchId, CASE WHEN T.Exch = 'B' THEN 'BSE' ELSE 'NSE' END AS Exchange,
-           CONVERT(varchar(10), MAX(T.Ordertime), 103) AS DealDate, MAX(T.ScripCode) AS ScripCode, T.ScripCodeNse AS ScripName, T.Buysell AS BuySell,
+           MAX(T.Ordertime) AS DealDate, MAX(T.ScripCode) AS ScripCode, T.ScripCodeNse AS ScripName, T.Buysell AS BuySell,
            SUM(T.Value) / SUM(T.TradeQty) AS TrdPrice, SUM(T.TradeQty) AS TradeQty
     FROM dbo.vwTradeRows T INNER JOIN dbo.ExchScripStats E ON E.Exch = T.Exch AND E.Symbol = T.ScripCodeNse
     WHERE T.ExchType = 'C' AND dbo.LoginSeesClient(@BranchCode, T.BranchId) = 1

@@ -596,13 +596,13 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TotalSecurities') IS NOT NULL DROP PROCEDURE dbo.Proc_TotalSecurities
 GO
--- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract the day's bought and
--- sold values, net quantity and M2M (absolute too), and the open values.
+-- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract (expiry as D2N)
+-- the day's bought and sold values, net quantity and M2M (absolute too), and the open values.
 CREATE PROCEDURE dbo.Proc_TotalSecurities
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT T.TerminalID, CASE WHEN T.OptionType = '' THEN 'FUT' ELSE 'OPT' END AS Instrument, CONVERT(varchar(11), dbo.ntod(T.Expiry), 106) AS ExpiryDt,
+    SELECT T.TerminalID, CASE WHEN T.OptionType = '' THEN 'FUT' ELSE 'OPT' END AS Instrument, T.Expiry AS ExpiryDt,
            T.Symbol, T.OptionType, T.StrikePrice, SUM(CASE WHEN T.BuySell = 'B' THEN T.Value ELSE 0 END) AS TradedBuyValue,
            SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE 0 END) AS TradedSellValue, SUM(CASE WHEN T.BuySell = 'B' THEN T.Qty ELSE -T.Qty END) AS NetQty,
            SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE -T.Value END) + SUM(CASE WHEN T.BuySell = 'B' THEN T.Qty ELSE -T.Qty END) * ISNULL(MAX(S.LastRate), MAX(T.Rate)) AS M2M,
