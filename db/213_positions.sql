@@ -26,12 +26,14 @@ END
 GO
 IF OBJECT_ID('dbo.vwPositionLegs') IS NOT NULL DROP VIEW dbo.vwPositionLegs
 GO
--- One row per client and contract: the BOD quantity and value carried in, and the day's bought and sold quantities and
--- values.
+-- One row per client and contract: the BOD quantity and value carried in, the day's bought and sold quantities and
+-- values, and the contract's last traded rate (its latest trade of the day, else the BOD rate).
 CREATE VIEW dbo.vwPositionLegs AS
 SELECT ClientCode, Exch, ExchType, ScripCode, MAX(Symbol) AS Symbol, MAX(Series) AS Series, Expiry, StrikePrice, OptionType,
        SUM(BOD) AS BOD, SUM(BODValue) AS BODValue, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue,
-       SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue, MAX(LastTradeRate) AS LastTradeRate
+       SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue,
+       ISNULL((SELECT TOP 1 T.Rate FROM dbo.Trades T WHERE T.Exch = L.Exch AND T.ExchType = L.ExchType AND T.ScripCode = L.ScripCode
+               AND T.Expiry = L.Expiry AND T.StrikePrice = L.StrikePrice AND T.OptionType = L.OptionType ORDER BY T.TradeID DESC), MAX(LastTradeRate)) AS LastTradeRate
 FROM (
     SELECT ClientCode, ISNULL(Exch, 'N') AS Exch, ISNULL(ExchType, 'C') AS ExchType, ScripCode, ISNULL(ScripCodeNse, ScripCode) AS Symbol,
            ISNULL(Series, '') AS Series, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
@@ -41,7 +43,7 @@ FROM (
     UNION ALL
     SELECT ClientCode, Exch, ExchType, ScripCode, Symbol, ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 0, 0,
            CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
-           CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, Rate
+           CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, 0
     FROM dbo.Trades
 ) L
 GROUP BY ClientCode, Exch, ExchType, ScripCode, Expiry, StrikePrice, OptionType
@@ -49,7 +51,7 @@ GO
 IF OBJECT_ID('dbo.vwClientPosition') IS NOT NULL DROP VIEW dbo.vwClientPosition
 GO
 -- The position of a client in a contract with its client's branch, family and group (CUSTOMERMASTER), the scrip's last
--- rate (scrip master, else the day's last trade or BOD rate) and lot, the net quantity and value and the MTM
+-- rate (scrip master, else the contract's last trade or BOD rate) and lot, the net quantity and value and the MTM
 -- (sold - bought - BOD value + net quantity at the last rate); Booked the profit of the day's quantity bought and sold
 -- back (the smaller of the two at the difference of the average rates).
 CREATE VIEW dbo.vwClientPosition AS
