@@ -108,11 +108,19 @@ GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataMCXSX
 GO
 -- clsBusLogic.2 GetClientPositionMCXSXFNOData, clsBusLogic.30 getClientMCXSXFNOQTYPosition (mdlReq_MCXSX,
--- mdlReq_ClientPosition.3): as Proc_ClientPositionData, for the segment the request names.
+-- mdlReq_ClientPosition.3): as Proc_ClientPositionData, for MCX-SX (Exch M, ExchType C cash, D F&O): @Segment C cash,
+-- F/FQ F&O, CF and '' both.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataMCXSX
     @ClientCode varchar(20) = '', @IsBOD smallint = 1, @Segment varchar(10) = '', @LoginID varchar(20) = ''
 AS
-EXEC dbo.Proc_ClientPositionData @ClientCode, @IsBOD, @Segment, @LoginID
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwPositionRows
+    WHERE Exch = 'M' AND ((ExchType = 'C' AND @Segment IN ('', 'CF', 'C', 'CQ')) OR (ExchType = 'D' AND @Segment IN ('', 'CF', 'F', 'FQ')))
+      AND (@ClientCode = '' OR ClientCode = @ClientCode) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
+      AND ((@IsBOD = 1 AND (BOD <> 0 OR BuyQty <> 0 OR SellQty <> 0)) OR BuyQty <> 0 OR SellQty <> 0)
+    ORDER BY ClientCode, Symbol, Expiry, StrikePrice
+END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFNew') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFNew
 GO
