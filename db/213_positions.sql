@@ -8,7 +8,8 @@ IF OBJECT_ID('dbo.SegMatches') IS NOT NULL DROP FUNCTION dbo.SegMatches
 GO
 -- 1 when a row of exchange @Exch and type @ExchType (C cash, D derivatives, U currency, M MCX commodity, X NCDEX) belongs
 -- to the segment a request names: '' / ALL every segment, CF and EQ equity cash and F&O, C/CT/ST/NB cash of both
--- exchanges, N and B one exchange's cash, F/FQ F&O, CU currency, MCX and NCDEX commodities.
+-- exchanges, N and B one exchange's cash, F/FQ F&O, CU currency, MCX and NCDEX commodities (MCX-SX, Exch M with
+-- ExchType C or D, has its own procedures).
 CREATE FUNCTION dbo.SegMatches (@Segment varchar(10), @Exch varchar(2), @ExchType varchar(2))
 RETURNS int
 AS
@@ -17,9 +18,9 @@ BEGIN
     IF @Segment IN ('CF', 'EQ') AND @ExchType IN ('C', 'D') AND @Exch IN ('N', 'B') RETURN 1
     IF @Segment IN ('C', 'CT', 'ST', 'NB', 'CQ') AND @ExchType = 'C' AND @Exch IN ('N', 'B') RETURN 1
     IF @Segment = @Exch AND @ExchType = 'C' RETURN 1
-    IF @Segment IN ('F', 'FQ', 'FO') AND @ExchType = 'D' RETURN 1
+    IF @Segment IN ('F', 'FQ', 'FO') AND @ExchType = 'D' AND @Exch IN ('N', 'B') RETURN 1
     IF @Segment IN ('CU', 'U') AND @ExchType = 'U' AND @Exch IN ('N', 'B') RETURN 1
-    IF @Segment IN ('MCX', 'M') AND @Exch = 'M' RETURN 1
+    IF @Segment IN ('MCX', 'M') AND @Exch = 'M' AND @ExchType = 'M' RETURN 1
     IF @Segment IN ('NCDEX', 'X') AND @ExchType = 'X' RETURN 1
     RETURN 0
 END
@@ -81,7 +82,7 @@ GO
 CREATE VIEW dbo.vwPositionRows AS
 SELECT P.ClientCode, P.ClientName, P.BranchID, P.BranchID AS BranchCode, P.Category, P.Series AS AZCat, P.FamilyCode, P.DealerCode,
        P.Exch, P.ExchType, CASE WHEN P.ExchType = 'X' THEN 'NCDEX' WHEN P.Exch = 'N' THEN 'NSE' WHEN P.Exch = 'B' THEN 'BSE'
-       WHEN P.Exch = 'M' THEN 'MCX' ELSE P.Exch END AS Exchange, P.ScripCode, P.Symbol AS ScripCodeNSE, P.Symbol, P.SymbolSeries,
+       WHEN P.Exch = 'M' AND P.ExchType IN ('C', 'D') THEN 'MCXSX' WHEN P.Exch = 'M' THEN 'MCX' ELSE P.Exch END AS Exchange, P.ScripCode, P.Symbol AS ScripCodeNSE, P.Symbol, P.SymbolSeries,
        P.Series, P.Expiry, P.StrikePrice, P.OptionType, P.OptionType AS Inst, P.BOD, P.Rate, P.BODValue, P.BuyQty, P.BuyAvgRate,
        P.BuyValue, P.SellQty, P.SellAvgRate, P.SellValue, P.DayNetQty, P.DayNetQty AS IntraDayQty, P.NetQty, P.LastRate, P.MktLot,
        P.NetValue, P.MTM, P.Booked, P.BuyValue + P.SellValue AS Turnover, ISNULL(M.SpanMgn, 0) AS SPANMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn
