@@ -673,7 +673,8 @@ CREATE PROCEDURE dbo.PROC_GetClientBOSegment
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT DISTINCT CASE WHEN ExchType = 'X' THEN 'NCDEX' WHEN Exch = 'N' THEN 'NSE' WHEN Exch = 'B' THEN 'BSE' WHEN Exch = 'M' THEN 'MCX' ELSE Exch END AS Exchange
+    SELECT DISTINCT CASE WHEN ExchType = 'X' THEN 'NCDEX' WHEN Exch = 'N' THEN 'NSE' WHEN Exch = 'B' THEN 'BSE' WHEN Exch = 'M' AND ExchType IN ('C', 'D') THEN 'MCXSX'
+                         WHEN Exch = 'M' THEN 'MCX' ELSE Exch END AS Exchange
     FROM dbo.ClientPositionDaily WITH (NOLOCK) WHERE Seg = @Segment ORDER BY 1
 END
 GO
