@@ -392,12 +392,16 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_LongShortRatio') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_LongShortRatio
 GO
--- clsDashBoard.GetLongShortRatio: the share (%) of the open F&O lots that are long and short.
+-- clsDashBoard.GetLongShortRatio (mdlReq_DashBoard Send2Clients_LSRatio): the share (%) of the open F&O quantity that is
+-- long and short, and the clients' F&O M2M.
 CREATE PROCEDURE dbo.Proc_CDB_LongShortRatio
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_CDB_LongShortRatioNew @Segment = 'NF'
+    SELECT ISNULL(SUM(CASE WHEN NetQty > 0 THEN NetQty ELSE 0 END) * 100.0 / NULLIF(SUM(ABS(NetQty)), 0), 0) AS Long,
+           ISNULL(SUM(CASE WHEN NetQty < 0 THEN -NetQty ELSE 0 END) * 100.0 / NULLIF(SUM(ABS(NetQty)), 0), 0) AS Short,
+           ISNULL(SUM(M2M), 0) AS FNOM2M
+    FROM dbo.DashPosition WHERE Segment = 'NF'
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_LongShortRatioNew') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_LongShortRatioNew
@@ -591,7 +595,8 @@ IF OBJECT_ID('dbo.Proc_CDB_TotalTONew') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_
 GO
 -- clsDashBoard.GetDashBoardCEOLoadDataSegNew (Turnover) and GetDashBoardCEORefreshNew (REFRESH_CEO_BOARD): per segment
 -- the turnover, trades, trading clients, long and short share (%) of the open quantity, M2M in crores, pay-in (-) or
--- pay-out (+) in crores (sales less purchases) and the clients' share (%) of the trades (the rest being PRO).
+-- pay-out (+) in crores (sales less purchases), the clients' share (%) of the trades (the rest being PRO), and the
+-- turnover, M2M and pay-in/out in words (crores).
 CREATE PROCEDURE dbo.Proc_CDB_TotalTONew
 AS
 BEGIN
@@ -601,7 +606,10 @@ BEGIN
            ISNULL((SELECT SUM(CASE WHEN P.NetQty < 0 THEN -P.NetQty ELSE 0 END) * 100.0 / SUM(ABS(P.NetQty)) FROM dbo.DashPosition P WHERE P.Segment = T.Segment AND P.NetQty <> 0), 0) AS Short,
            ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.Segment = T.Segment), 0) / 10000000.0 AS M2MCrore,
            SUM(CASE WHEN T.BuySell = 2 THEN T.TradeValue ELSE -T.TradeValue END) / 10000000.0 AS PayInOut,
-           SUM(CASE WHEN T.ProCli = 'PRO' THEN 0 ELSE 1 END) * 100 / COUNT(*) AS Client
+           SUM(CASE WHEN T.ProCli = 'PRO' THEN 0 ELSE 1 END) * 100 / COUNT(*) AS Client,
+           CONVERT(varchar(30), ROUND(SUM(T.TradeValue) / 10000000.0, 2)) + ' Cr' AS TurnOverWords,
+           CONVERT(varchar(30), ROUND(ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.Segment = T.Segment), 0) / 10000000.0, 2)) + ' Cr' AS M2MWords,
+           CONVERT(varchar(30), ROUND(SUM(CASE WHEN T.BuySell = 2 THEN T.TradeValue ELSE -T.TradeValue END) / 10000000.0, 2)) + ' Cr' AS PayInOutWords
     FROM dbo.DashTrades T GROUP BY T.Segment ORDER BY T.Segment
 END
 GO
@@ -615,7 +623,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     CREATE TABLE #TO (Segment varchar(10), TurnOver float, TotalTrades int, ActiveClients int, Long float, Short float,
-        M2MCrore float, PayInOut float, Client int)
+        M2MCrore float, PayInOut float, Client int, TurnOverWords varchar(40), M2MWords varchar(40), PayInOutWords varchar(40))
     INSERT INTO #TO EXEC dbo.Proc_CDB_TotalTONew
     SELECT T.Segment, T.TurnOver, T.TotalTrades, T.ActiveClients AS TradedClients, (SELECT COUNT(*) FROM dbo.DashClients) AS ActiveClients,
            T.Long, T.Short, T.M2MCrore, T.PayInOut, T.Client,

@@ -45,8 +45,9 @@ Public Class DashboardRequestTests
     End Sub
 
     ''' <summary>A request structure with its string properties empty and the given "name=value;..." set.</summary>
-    Private Shared Function Request(ByVal tReq As Type, ByVal sFields As String) As Object
-        Dim oReq As Object = Activator.CreateInstance(tReq)
+    Private Shared Function Request(ByVal tReq As Type, ByVal sFields As String) As ValueType
+        ' Held as ValueType: an Object variable would hand SetValue a copy of the boxed structure.
+        Dim oReq As ValueType = CType(Activator.CreateInstance(tReq), ValueType)
         For Each oProp As PropertyInfo In tReq.GetProperties
             If oProp.CanWrite AndAlso oProp.PropertyType Is GetType(String) AndAlso oProp.GetIndexParameters.Length = 0 Then oProp.SetValue(oReq, "")
         Next
@@ -95,5 +96,36 @@ Public Class DashboardRequestTests
     Public Sub DashBoard_CEOReports(ByVal iReport As Integer, ByVal eRes As MessageCodes, ByVal sPath As String, ByVal sExpected As String)
         Dim tRes As Type = If(eRes = MessageCodes.msgResDashBCEOCTGNTrades, GetType(stCDBData), GetType(stCDBDataResponse))
         Assert.Equal(sExpected, Ask(MessageCodes.msgReqDashBCEO, GetType(DataReqStruct), "iReport=" & iReport, eRes, tRes, sPath))
+    End Sub
+
+    ''' <summary>mdlReq_DashBoardNew: the intraday and CEO dashboards' requests of one client (DSH01) or all.</summary>
+    <Theory>
+    <InlineData(MessageCodes.REFRESH_CEO_BOARD, "", MessageCodes.REFRESH_CEO_BOARD, GetType(stCDBDataResponse), "stRespData(1).TotalClients", "2")>
+    <InlineData(MessageCodes.CLIENT_DETAILS_REQ_FOR_DB, "ClientCode=DSH01;LoginID=DASHRM", MessageCodes.INTRA_CLIENT_DETAILS_REQ, GetType(ClientDetResponse), "ClDetails(0).RMName", "North RM")>
+    <InlineData(MessageCodes.CLIENT_SUMMARY_REQ, "ClientCode=DSH01;LoginID=DASHRM", MessageCodes.INTRA_DASHBOARD_SUMMARY_REQ, GetType(ClientIntraDetResponse), "ClDetails(0).LedBal", "40000000")>
+    <InlineData(MessageCodes.CLIENTDBBOD_REQ, "ClientCode=DSH01;LoginID=DASHRM;iReport=4", MessageCodes.CLIENTDATA_RES, GetType(ClientDBBODResponse), "RealTimeClientData(0).BuyQty", "50")>
+    <InlineData(MessageCodes.INTRA_DASHBOARD_CLIENT_REQ, "ClientCode=DSH01;LoginID=DASHRM", MessageCodes.DBClientLedger, GetType(stClientPositionResponse), "stClientPosnRespData(1).BuyQty", "100")>
+    Public Sub DashBoardNew_Requests(ByVal eReq As MessageCodes, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal tRes As Type, ByVal sPath As String, ByVal sExpected As String)
+        Dim tReq As Type = If(eReq = MessageCodes.REFRESH_CEO_BOARD, GetType(DataReqStruct), GetType(stClientRequest))
+        Assert.Equal(sExpected, Ask(eReq, tReq, sFields, eRes, tRes, sPath))
+    End Sub
+
+    ''' <summary>mdlReqRMDashBoard: the RM dashboard's segment figures, a client's holdings and the login's debtors.</summary>
+    <Theory>
+    <InlineData(MessageCodes.MsgCd_RMDashBoard, "", MessageCodes.MsgCd_RMDashBoard, GetType(stCDBDataResponse), "stRespData(0).Intraday", "4800000")>
+    <InlineData(MessageCodes.MsgCd_RMDBAssetDetailReq, "ClientCode=DSH01;LoginID=DASHRM", MessageCodes.MsgCd_RMDBAssetDetailReq, GetType(stCSSClPosnDataRespone), "stCSSData(0).BENQty", "50")>
+    <InlineData(MessageCodes.MsgCd_RMCLSummData, "ClientCode=DSH01;LoginID=DASHRM", MessageCodes.MsgCd_RMTopDebClientReq, GetType(stClSummaryDataResponse), "stSummData(0).ClientCode", "DSH02")>
+    Public Sub RMDashBoard_Requests(ByVal eReq As MessageCodes, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal tRes As Type, ByVal sPath As String, ByVal sExpected As String)
+        Dim tReq As Type = If(eReq = MessageCodes.MsgCd_RMDashBoard, GetType(DataReqStruct), GetType(stClientRequest))
+        Assert.Equal(sExpected, Ask(eReq, tReq, sFields, eRes, tRes, sPath))
+    End Sub
+
+    ''' <summary>mdlRMDashBoardNew: the sales MIS dashboard of the login DASHRM (brokerage at RM01's 0.05 %).</summary>
+    <Theory>
+    <InlineData(MessageCodes.GetIntradaySnapShot, "UserID=DASHRM", MessageCodes.GETINTRADAYSNAPSHOT, "stRespData(0).TradedClients", "1")>
+    <InlineData(MessageCodes.GETRMBMPERF, "UserID=DASHRM;StrValue1=RM01", MessageCodes.GETRMBMPERF, "stRespData(0).ActBrok", "1029.5")>
+    <InlineData(MessageCodes.GetMISTurnoverReq, "UserID=DASHRM", MessageCodes.GetMISTurnoverReq, "stRespData(0).Group", "DSHBR")>
+    Public Sub RMDashBoardNew_Requests(ByVal eReq As MessageCodes, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal sPath As String, ByVal sExpected As String)
+        Assert.Equal(sExpected, Ask(eReq, GetType(mdlStructureSalesMisEVNOBEX.DataReqStructNew), sFields, eRes, GetType(mdlStructureSalesMisEVNOBEX.stCDBDataResponseNew), sPath))
     End Sub
 End Class
