@@ -1130,8 +1130,8 @@ BEGIN
     CREATE TABLE #MIS ([Group] varchar(15), ClientName varchar(100), TotalClients int, ClientsTraded int, AvgAum float, AvgRev float,
         AvgRevPerClient float, ActLevPer float, Level float, ClientTrades int, TurnOver float, IntradayTO float, DeliveryTO float)
     INSERT INTO #MIS EXEC dbo.Proc_DashMIS @Loginid, '', @From, @TO
-    SELECT SUM(TotalClients) AS TOTCLIENTS, SUM(TotalClients) AS TotalClients, SUM(DeliveryTO) AS Delivery, SUM(IntradayTO) AS Intraday,
-           SUM(DeliveryTO) AS DeliveryTO, SUM(IntradayTO) AS IntradayTO
+    SELECT ISNULL(SUM(TotalClients), 0) AS TOTCLIENTS, ISNULL(SUM(TotalClients), 0) AS TotalClients, ISNULL(SUM(DeliveryTO), 0) AS Delivery,
+           ISNULL(SUM(IntradayTO), 0) AS Intraday, ISNULL(SUM(DeliveryTO), 0) AS DeliveryTO, ISNULL(SUM(IntradayTO), 0) AS IntradayTO
     FROM #MIS
     DROP TABLE #MIS
 END

@@ -205,7 +205,7 @@ CREATE PROCEDURE dbo.Proc_ALM_FNOReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.BranchName, R.Category AS ID,
+    SELECT R.ClientCode, R.BranchName, CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS ID,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedgerBalance,
            R.LedgerBal AS LedBalFNO, R.CollValue AS Collateral, R.CashM2M AS BPLM2M, R.FNOM2M, R.CurrM2M, R.CashM2M,
            R.TotalM2M AS NetM2M, R.OptBuyPrem, R.OptSellPrem, R.OptSellPrem - R.OptBuyPrem AS Optbrok,
@@ -213,7 +213,8 @@ BEGIN
            R.FNOSpan AS CurrSpnMg, R.FNOExp AS CurrExpMgn, R.CurrInitMgn AS PrevSPANMgnCURR,
            R.CurrInitMgn AS PrevExpMgnCURR, R.CurrSpan AS CurrSpnMgnCurr, R.CurrExp AS CurrExpMgnCurr, R.RMName,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue, R.M2MPerc,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortage, R.MarginPerc AS FNOShortagePerc, R.POA
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortage, R.MarginPerc AS FNOShortagePerc,
+           CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
     ORDER BY R.ClientCode
@@ -295,7 +296,7 @@ BEGIN
            R.SubBrokerCode AS SubBroker, R.CurrSpan + R.CurrExp AS MCXSXMargin, R.CurrM2M AS MCXSXM2M,
            R.MCXSpan + R.MCXExp AS MCXCOMMMGN, R.MCXM2M AS MCXCOMMM2M, R.NCDEXSpan + R.NCDEXExp AS NCDEXCOMMMGN,
            R.NCDEXM2M AS NCDEXCOMMM2M, R.TotalMgn AS TotalMargin, R.LedgerBal AS CombLedBal,
-           CAST(0 AS float) AS CombNOofTime, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS CombAlert,
+           CAST(0 AS float) AS CombNOofTime, CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS CombAlert,
            R.LedgerBal AS NBFCLedger, R.HoldValue AS NBFCValue, R.HoldAHC AS NBFCAfterAHC, R.DPAHC, R.BenAHC
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -399,7 +400,8 @@ BEGIN
     SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.CollValue AS Collateral,
            R.DPValue AS DPholding, R.CashBuyValue AS BuyValue, R.CashSellValue AS SellValue,
            R.CashSellValue - R.CashBuyValue AS NetValue, R.TurnOver, R.TotalM2M AS BkdM2M,
-           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetledBal, R.POA,
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetledBal,
+           CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
@@ -418,9 +420,9 @@ CREATE PROCEDURE dbo.PROC_Consortium_Consolidate
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.BranchID, R.Category AS ClientType, R.POA, R.LedgerBal AS BODLedger,
-           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedger, R.CollValue AS Collateral,
-           R.CollAHC AS CollateralAHC, R.ShortSell, R.TotalMgn,
+    SELECT R.ClientCode, R.BranchID, R.Category AS ClientType, CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA,
+           R.LedgerBal AS BODLedger, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedger,
+           R.CollValue AS Collateral, R.CollAHC AS CollateralAHC, R.ShortSell, R.TotalMgn,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS MgnShortFall, R.MarginPerc AS MarginUtilPerc,
            R.DPAHC AS DPHoldingAHC, R.ZCat, R.InitTotalMgn AS PrevDayMargin, R.ChequeRecd AS ChequesRecd,
@@ -453,7 +455,8 @@ BEGIN
            R.MCXSpan + R.MCXExp AS MCXMargin, R.CurrSpan + R.CurrExp AS CurrencyMargin,
            R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem, R.TotalMgn AS TotalExposure,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
-           R.CollAHC AS CollateralAHC, R.DPValue, R.DPAHC AS DPValueAHC, R.OptionValue, R.POA,
+           R.CollAHC AS CollateralAHC, R.DPValue, R.DPAHC AS DPValueAHC, R.OptionValue,
+           CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercAHC,
@@ -477,7 +480,7 @@ CREATE PROCEDURE dbo.Proc_Consortium_MarginReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.BranchName, R.Category AS ID, R.LedgerBal AS LedBalFNO,
+    SELECT R.ClientCode, R.BranchName, CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS ID, R.LedgerBal AS LedBalFNO,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedBal, R.CollAHC AS CollateralAHC,
            R.DPValue AS DPHolding, R.CashM2M, R.FNOM2M, R.MCXM2M, R.CurrM2M AS CurrencyM2M, R.OptBuyPrem, R.OptSellPrem,
            R.OptSellPrem - R.OptBuyPrem AS TotalOptBSPrem, R.OptionValue, R.FNOInitSpan + R.FNOInitExp AS PrevFNOMgn,
@@ -486,8 +489,8 @@ BEGIN
            R.FNOSpan + R.FNOExp AS TotalFNOMgn, R.MCXSpan + R.MCXExp AS TotalMCXMgn,
            R.CurrSpan + R.CurrExp AS TotalCurrencyMgn, R.FNOSpan AS TotalSPANMgn, R.FNOExp AS TotalExpMgn,
            R.TotalMgn AS TotalMargin, R.M2MPerc, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FNOShortage,
-           R.MarginPerc AS FNOShortagePerc, R.POA, R.FNOBuyValue AS fnobuy, R.FNOSellValue AS fnosell,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
+           R.MarginPerc AS FNOShortagePerc, CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA, R.FNOBuyValue AS fnobuy,
+           R.FNOSellValue AS fnosell, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
     FROM dbo.DashClientRisk R
     WHERE (@iRad = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
       AND (@sMTMPerC = '' OR R.M2MPerc >= CAST(@sMTMPerC AS float))
@@ -562,8 +565,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS CovDebtAmt,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CovDebtPerc,
            R.TotalMgn AS CurrTotalMgn, CAST(0 AS float) AS EODCum, CAST(0 AS float) AS EODFNO, R.FamilyCode AS GroupID,
-           GETDATE() AS VDate, R.NetFund AS ExcessBalance,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Flag
+           GETDATE() AS VDate, R.NetFund AS ExcessBalance, CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -593,7 +595,7 @@ BEGIN
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
            R.TotalMgn AS CurrTotalMgn, CAST(0 AS float) AS EODCum, CAST(0 AS float) AS EODFNO, R.FamilyCode AS GROUPID,
            GETDATE() AS DisplayDate, R.NetFund AS ExcessBalance, R.DPValue AS DPHolding,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Flag,
+           CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetDayOSObligation,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortageAmount,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.CurrInitMgn AS InitTotalMgncds,
@@ -650,7 +652,7 @@ BEGIN
            R.FNOSpan - R.FNOInitSpan AS IncDecSPANMgn, R.FNOExp - R.FNOInitExp AS IncDecExposureMgn,
            R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
-           R.OptionValue AS OptLiquidateVal, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Flag, R.OptM2M
+           R.OptionValue AS OptLiquidateVal, CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag, R.OptM2M
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -674,7 +676,7 @@ BEGIN
            R.CashM2M AS IntradayM2M, R.CashSellValue - R.CashBuyValue AS CashM2MObligation,
            R.HoldValue AS NetHoldingValue,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS CoveredUncovered
+           CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS CoveredUncovered
     FROM dbo.DashClientRisk R
     WHERE (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
     ORDER BY R.ClientCode
@@ -959,7 +961,8 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, CAST(0 AS float) AS K2xLimit,
            CAST(0 AS float) AS K3xLimit, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS K10Exp,
            CAST(0 AS float) AS K2xClients, CAST(0 AS float) AS K3xClients, R.TotalMgn AS SumExchMgn,
-           CAST(0 AS float) AS AddlNum1, CAST(0 AS float) AS AddlNum2, CAST(0 AS float) AS Addlnum3
+           CAST(0 AS float) AS AddlNum1, CAST(0 AS float) AS AddlNum2, CAST(0 AS float) AS Addlnum3,
+           R.FamilyCode AS AddlChar1, R.FamilyCode AS AddlChar2, R.FamilyCode AS AddlChar3
     FROM dbo.DashClientRisk R
     WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
     ORDER BY R.ClientCode
@@ -1045,7 +1048,7 @@ BEGIN
     SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS DebitAmount,
            CAST(0 AS float) AS BCashTurnOver, R.CashBuyValue + R.CashSellValue AS NCashTurnOver,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS Netobligation,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClearedNotCleared
+           CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS ClearedNotCleared
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
     ORDER BY R.ClientCode
@@ -1210,7 +1213,7 @@ BEGIN
            R.OptBuyPrem, R.OptSellPrem, R.OptSellPrem - R.OptBuyPrem AS OptBSPrem, R.FNOSpan AS TodaysSPANMgn,
            R.FNOExp AS TodaysExposureMgn, R.TotalMgn AS TodaysTotalMgn, R.OptionValue AS OptLiquidateVal, R.OptM2M,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FOShortage,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Risk, R.NetFund,
+           CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Risk, R.NetFund,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remark, R.M2MPerc,
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommodityMgn, R.MCXM2M + R.NCDEXM2M AS CommodityM2M,
            R.CurrSpan + R.CurrExp AS CurrencyMgn, R.CurrM2M AS CurrencyM2M
@@ -1267,11 +1270,11 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallExch, R.DPValue AS DPBHC,
            R.DPValue AS DPBroker, R.DPValue AS DPExch, R.CollValue AS COLLBHC, R.CollValue AS CollBroker,
            R.CollValue AS COLLExch, CAST(0 AS float) AS TotalExch, CAST(0 AS float) AS TotalBroker,
-           R.ChequeRecd AS ChequeRecev, R.POA, R.BranchID AS BranchCode, R.ClientName, CAST(0 AS float) AS PenaltyAmt,
-           R.TotalM2M AS MTM, R.MarginPerc AS MgnShortfallPer, R.CurrSpan AS CurrencySpan,
-           R.OptSellPrem - R.OptBuyPrem AS Premium, R.LedgerBal AS T1Ledger, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
-           R.CurrSpan AS CurrenySpan, R.LedgerBal AS LedBalCurrency, R.CurrM2M AS CurrencyMTM,
-           R.OptSellPrem - R.OptBuyPrem AS NetPremium, CAST(0 AS float) AS EPIStock,
+           R.ChequeRecd AS ChequeRecev, CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA, R.BranchID AS BranchCode,
+           R.ClientName, CAST(0 AS float) AS PenaltyAmt, R.TotalM2M AS MTM, R.MarginPerc AS MgnShortfallPer,
+           R.CurrSpan AS CurrencySpan, R.OptSellPrem - R.OptBuyPrem AS Premium, R.LedgerBal AS T1Ledger,
+           R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.CurrSpan AS CurrenySpan, R.LedgerBal AS LedBalCurrency,
+           R.CurrM2M AS CurrencyMTM, R.OptSellPrem - R.OptBuyPrem AS NetPremium, CAST(0 AS float) AS EPIStock,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue AS OPTLIQUIDVALUE
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -1319,7 +1322,7 @@ GO
 CREATE PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
     @LoginID varchar(50),
     @ClientCode varchar(50),
-    @LiqValFilter varchar(50)
+    @LiqValFilter varchar(50) = ''
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1560,7 +1563,7 @@ BEGIN
            R.CollValue AS Collateral, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS OverallDrCr,
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS SPANReq, CAST(0 AS float) AS ExpNoOfTimes,
            R.TotalM2M AS M2M, R.M2MPerc, R.MCXSpan + R.MCXExp AS SREMCXMgn, R.NCDEXSpan + R.NCDEXExp AS SRENCDEXMgn,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS SecuredUnSecured
+           CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS SecuredUnSecured
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode

@@ -372,8 +372,9 @@ GO
 -- clsBusLogic.13.GetClWiseScripWisePortfolioData (mdlReq_Globe, one scrip by @Scrip or all) and clsBusLogic.44
 -- GetScripConcentrationReport (@Amt, @percent): each holding of the login's clients with the client's net ledger, the
 -- holding's value before and after haircut, its share (%) of the net ledger and of the client's holdings, the cover the
--- other holdings give (ConcCover, OthScripsVal) and the overall cover (%); the concentration report lists the holdings
--- worth at least @Amt that make at least @percent % of the client's holdings.
+-- other holdings give (ConcCover, OthScripsVal) and the overall cover (%), the scrip's move (%) and the day's cash
+-- purchases and sales of it; the concentration report lists the holdings worth at least @Amt that make at least
+-- @percent % of the client's holdings.
 CREATE PROCEDURE dbo.PROC_ClientWiseScripWisePortFolio
     @LoginID varchar(20) = '',
     @Scrip varchar(50) = '',
@@ -382,13 +383,21 @@ CREATE PROCEDURE dbo.PROC_ClientWiseScripWisePortFolio
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT H.ClientCode, R.ClientName, H.ScripName AS Scripname, R.LedgerBal + R.ChequeRecd AS NetLedger, H.TotalQty AS BOD, H.Rate AS LastRate,
+    SELECT H.ClientCode, R.BranchID, R.ClientName, H.ScripName AS Scripname, R.LedgerBal + R.ChequeRecd AS NetLedger, H.TotalQty AS BOD, H.Rate AS LastRate,
            H.Haircut AS HairCut, H.TotalQty * H.Rate AS Scripvalue,
            CASE WHEN R.LedgerBal + R.ChequeRecd = 0 THEN 0 ELSE H.TotalQty * H.Rate * 100 / ABS(R.LedgerBal + R.ChequeRecd) END AS [%NetledgerScripvalue],
            R.HoldAHC - H.TotalQty * H.Rate * (100 - H.Haircut) / 100 AS ConcCover, R.HoldValue - H.TotalQty * H.Rate AS OthScripsVal,
            CASE WHEN R.LedgerBal >= 0 THEN 100 ELSE R.HoldAHC * 100 / -R.LedgerBal END AS OverallCoverPer,
            CASE WHEN R.HoldValue = 0 THEN 0 ELSE H.TotalQty * H.Rate * 100 / R.HoldValue END AS Risk_ConcPer,
-           CASE WHEN R.HoldValue = 0 OR R.LedgerBal >= 0 THEN 0 ELSE -R.LedgerBal * 100 / R.HoldValue END AS LTV, R.Category AS ADBCard
+           CASE WHEN R.HoldValue = 0 OR R.LedgerBal >= 0 THEN 0 ELSE -R.LedgerBal * 100 / R.HoldValue END AS LTV, R.Category AS ADBCard,
+           R.LedgerBal AS CurrLedBal, H.TotalQty AS NetQty, H.TotalQty * H.Rate * (100 - H.Haircut) / 100 AS LiqValue, R.HoldValue AS TotalStockVal,
+           CASE WHEN R.HoldValue = 0 THEN 0 ELSE H.TotalQty * H.Rate * 100 / R.HoldValue END AS StockPerC,
+           CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE H.TotalQty * H.Rate * (100 - H.Haircut) / -R.LedgerBal END AS DebtPerC,
+           ISNULL((SELECT MAX((M.LastRate - M.PreviousClose) * 100 / M.PreviousClose) FROM dbo.ScripMaster M
+                   WHERE M.ExchType = 'C' AND M.LastRate > 0 AND M.PreviousClose > 0 AND (M.ScripCode = H.ScripCode OR M.Name = H.ScripCode)), 0) AS MktMovementPerc,
+           ISNULL((SELECT SUM(P.BuyValue) FROM dbo.DashPosition P WHERE P.ClientCode = H.ClientCode AND P.Segment IN ('NC', 'BC') AND P.ScripName = H.ScripName), 0) AS BuyValue,
+           ISNULL((SELECT SUM(P.SellValue) FROM dbo.DashPosition P WHERE P.ClientCode = H.ClientCode AND P.Segment IN ('NC', 'BC') AND P.ScripName = H.ScripName), 0) AS SellValue,
+           R.LedgerBal AS LedBal, R.NetFund AS SafetyCover, R.MarginPerc AS RiskPerc, R.ChequeRecd AS ChequeRec
     FROM dbo.DashHolding H JOIN dbo.DashClientRisk R ON R.ClientCode = H.ClientCode
     WHERE (@Scrip = '' OR H.ScripName = @Scrip) AND H.TotalQty * H.Rate >= @Amt
       AND (@percent = 0 OR (R.HoldValue > 0 AND H.TotalQty * H.Rate * 100 / R.HoldValue >= @percent))
@@ -642,13 +651,13 @@ GO
 IF OBJECT_ID('dbo.PROC_Globe_SmsReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_SmsReport
 GO
 -- clsBusLogic.25.GlobeSmsReportData (mdlReq_Globe): per client of the login and segment with an open position the side
--- of its net position, the margin added since the start of the day and the loss (negative M2M).
+-- of its net position (1 long, 2 short), the margin added since the start of the day and the loss (negative M2M).
 CREATE PROCEDURE dbo.PROC_Globe_SmsReport
     @LoginID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT P.ClientCode, P.Segment, CASE WHEN SUM(P.NetQty) >= 0 THEN 'Buy' ELSE 'Sell' END AS BuySell,
+    SELECT P.ClientCode, P.Segment, CASE WHEN SUM(P.NetQty) >= 0 THEN 1 ELSE 2 END AS BuySell,
            ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn - M.InitSpanMgn - M.InitExpMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS MarginIncrement,
            CASE WHEN SUM(P.M2M) < 0 THEN -SUM(P.M2M) ELSE 0 END AS LossIncrement
     FROM dbo.DashPosition P

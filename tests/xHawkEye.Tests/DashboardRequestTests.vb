@@ -64,15 +64,22 @@ Public Class DashboardRequestTests
         Return oReq
     End Function
 
-    ''' <summary>The value at a path such as "stRespData(0).TurnOver" of a reply, as text.</summary>
+    ''' <summary>
+    ''' The value at a path of a reply, as text: "stRespData(0).TurnOver" takes an element by index, "XM2MData[ClientCode=DSH01].SMgn"
+    ''' the element whose field has that value.
+    ''' </summary>
     Private Shared Function ValueAt(ByVal oRes As Object, ByVal sPath As String) As String
         Dim oCur As Object = oRes
         For Each sPart As String In sPath.Split("."c)
-            Dim sName As String = sPart.Split("("c)(0)
+            Dim sName As String = sPart.Split("("c, "["c)(0)
             Dim t As Type = oCur.GetType
             Dim oProp As PropertyInfo = t.GetProperty(sName)
             oCur = If(oProp IsNot Nothing, oProp.GetValue(oCur), t.GetField(sName, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(oCur))
             If sPart.Contains("(") Then oCur = CType(oCur, Array).GetValue(CInt(sPart.Split("("c)(1).TrimEnd(")"c)))
+            If sPart.Contains("[") Then
+                Dim sSel() As String = sPart.Split("["c)(1).TrimEnd("]"c).Split("="c)
+                oCur = CType(oCur, Array).Cast(Of Object).First(Function(o) ValueAt(o, sSel(0)) = sSel(1))
+            End If
         Next
         Return Convert.ToString(oCur, Globalization.CultureInfo.InvariantCulture).Trim
     End Function
@@ -127,5 +134,31 @@ Public Class DashboardRequestTests
     <InlineData(MessageCodes.GetMISTurnoverReq, "UserID=DASHRM", MessageCodes.GetMISTurnoverReq, "stRespData(0).Group", "DSHBR")>
     Public Sub RMDashBoardNew_Requests(ByVal eReq As MessageCodes, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal sPath As String, ByVal sExpected As String)
         Assert.Equal(sExpected, Ask(eReq, GetType(mdlStructureSalesMisEVNOBEX.DataReqStructNew), sFields, eRes, GetType(mdlStructureSalesMisEVNOBEX.stCDBDataResponseNew), sPath))
+    End Sub
+
+    ''' <summary>
+    ''' The client-specific families (mdlReq_ClientSpecific): one request of each module for the login DASHRM, and one
+    ''' figure of DSH01 (ledger 400000, cash 24000 bought, SPAN 150000 + exposure 30000) or DSH02 (ledger -25000, cheque
+    ''' 15000, SPAN 50000 + 10000) in hundredths where the reply carries them so.
+    ''' </summary>
+    <Theory>
+    <InlineData("Lanvira", MessageCodes.INT_ReqLanviraM2M, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.INT_ReqLanviraM2M, GetType(stAlmM2MResponse), "AlmM2MData[ClientCode=DSH01].GrossLedBal", "40000000")>
+    <InlineData("DALNELIX", MessageCodes.MSG_DALNELIX_RISK_MONITORING_SUMMARY, GetType(stClientPosnRequestNew), "LoginID=DASHRM", MessageCodes.MSG_DALNELIX_RISK_MONITORING_SUMMARY, GetType(stXM2MResponse), "XM2MData[ClientCode=DSH02].SMgn", "5000000")>
+    <InlineData("MINEZO", MessageCodes.MINEZOShortMarginReport, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.MINEZOShortMarginReport, GetType(stMINEZOShortMargin), "MINEZOShortMargindata[ClientCode=DSH01].SPANMargin", "15000000")>
+    <InlineData("Galroria", MessageCodes.SHILPASUMMARYREP, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.SHILPASUMMARYREP, GetType(stSummaryReportRepsonse), "SummaryData[ClientCode=DSH01].BuyValue", "2400000")>
+    <InlineData("Galvetro", MessageCodes.OMS_GET_CLIENTTO, GetType(mdlStructureSalesMis.BrokGridDataReq), "UserID=DASHRM", MessageCodes.OMS_GET_CLIENTTO, GetType(mdlStructureSalesMis.BrokGridData), "Data[EntityID=DSH01].TOVer", "205900000")>
+    <InlineData("Synergy", MessageCodes.cs_FO_GET_JOBBER_DETAILS, GetType(SynDataReqStructNew), "UserID=DASHRM", MessageCodes.cs_FO_GET_JOBBER_DETAILS, GetType(stSynJobberDashBoard), "stRespData[JobberCode=DSH01].SpanMgn", "15000000")>
+    <InlineData("SRE", MessageCodes.ReqCommodityMarginSummaryII_SRE, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ReqCommodityMarginSummaryII_SRE, GetType(mdlStructMCX.stSRECommodityMarginSummaryResponse), "stSREMgnSummData[ClientCode=DSH02].UncLear", "1500000")>
+    <InlineData("Enrich", MessageCodes.ENRICH_M2M_REPORT, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ENRICH_M2M_REPORT, GetType(stXM2MResponse), "XM2MData[ClientCode=DSH01].CashBuyValue", "2400000")>
+    <InlineData("Alvomex", MessageCodes.ALVOMEXSENDCOMBM2MREPORTREQUEST, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ALVOMEXSENDCOMBM2MREPORTREQUEST, GetType(stAlvomexCombinedM2MReportResponse), "stAlvomexCombM2MDt[ClientCode=DSH01].FNOMargin", "180000")>
+    <InlineData("Consortium", CType(442, MessageCodes), GetType(ClientPosnRequest), "LoginID=DASHRM", CType(442, MessageCodes), GetType(stCONCashSummaryResponse), "stSummData[ClientCode=DSH02].LedgerBal", "-2500000")>
+    <InlineData("Dorlalix", MessageCodes.DORLALIX_SUMM_REQ, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.DORLALIX_SUMM_REQ, GetType(stVenSummResponse), "SummData[ClientCode=DSH02].LedBal", "-2500000")>
+    <InlineData("Globe", MessageCodes.REQ_GLOBE_COMBINEDSUMM_DATA, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.REQ_GLOBE_COMBINEDSUMM_DATA, GetType(stGlobeCombinedSummaryRes), "stCombSummData[ClientCode=DSH01].TotalMargin", "18000000")>
+    <InlineData("EVNOBEX", MessageCodes.REQ_EVNOBEX_DEALER, GetType(stEVNOBEXDataRequest), "LoginID=DASHRM", MessageCodes.REQ_EVNOBEX_DEALER, GetType(stEVNOBEXDealerMaster), "Data(0).DealerID", "D01")>
+    <InlineData("EvlaLia", MessageCodes.stReqElmeVexCashFNOMgnCover, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.stReqElmeVexCashFNOMgnCover, GetType(stElmeVexCashFNOMgnCoverResponse), "stElmeVexCashFNOMgnCover[ClientCode=DSH01].ClientName", "Dash One")>
+    <InlineData("Raldavel", MessageCodes.RALDAVEL_OPTION_FNO_M2M, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.RALDAVEL_OPTION_FNO_M2M, GetType(stRaldavelOptionM2MResponse), "stRaldavelOptionM2MDt[ClientCode=DSH02].LedBal", "-25000")>
+    <InlineData("EvdeRia", MessageCodes.REQ_ALL_SEG_SMRY, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.REQ_ALL_SEG_SMRY, GetType(stClSummaryDataResponse), "stSummData[ClientCode=DSH01].SPAN", "15000000")>
+    Public Sub ClientFamilies_Reports(ByVal sFamily As String, ByVal eReq As MessageCodes, ByVal tReq As Type, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal tRes As Type, ByVal sPath As String, ByVal sExpected As String)
+        Assert.Equal(sExpected, Ask(eReq, tReq, sFields, eRes, tRes, sPath))
     End Sub
 End Class
