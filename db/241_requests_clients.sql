@@ -7,9 +7,10 @@
 
 IF OBJECT_ID('dbo.DashPosnClient') IS NOT NULL DROP VIEW dbo.DashPosnClient
 GO
--- Each client's day by segment: cash purchases and sales, M2M per segment, futures and options M2M, option premium
--- bought and sold, the open option value, turnover, cash short sales (open net sales at the last rate) and the F&O
--- exposure (open quantity at the last rate).
+-- Each client's day by segment: cash purchases and sales (all, of A category scrips), M2M per segment, futures and
+-- options M2M, option premium bought and sold, the open option value, turnover, cash short sales (open net sales at the
+-- last rate), the F&O exposure (open quantity at the last rate) and net position, the cash BOD and net quantity and the
+-- cash value at risk (open value x haircut).
 CREATE VIEW dbo.DashPosnClient AS
 SELECT ClientCode,
        SUM(CASE WHEN Segment IN ('NC', 'BC') THEN BuyQty ELSE 0 END) AS CashBuyQty, SUM(CASE WHEN Segment IN ('NC', 'BC') THEN BuyValue ELSE 0 END) AS CashBuyValue,
@@ -26,6 +27,11 @@ SELECT ClientCode,
        SUM(CASE WHEN Segment = 'NCU' THEN BuyValue + SellValue ELSE 0 END) AS CurrTO, SUM(CASE WHEN Segment IN ('MCX', 'NCDEX') THEN BuyValue + SellValue ELSE 0 END) AS CommTO,
        SUM(CASE WHEN Segment IN ('NC', 'BC') AND NetQty < 0 THEN -NetQty * LTP ELSE 0 END) AS ShortSell,
        SUM(CASE WHEN Segment IN ('NF', 'BF') THEN ABS(NetQty) * LTP ELSE 0 END) AS FNOExposure,
+       SUM(CASE WHEN Segment IN ('NF', 'BF') THEN NetQty ELSE 0 END) AS FNONetQty, SUM(CASE WHEN Segment IN ('NF', 'BF') THEN NetQty * LTP ELSE 0 END) AS FNONetValue,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') THEN BODQty ELSE 0 END) AS CashBODQty, SUM(CASE WHEN Segment IN ('NC', 'BC') THEN NetQty ELSE 0 END) AS CashNetQty,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') THEN ABS(NetQty) * LTP * Haircut / 100 ELSE 0 END) AS CashVaR,
+       SUM(CASE WHEN Segment = 'NC' THEN BuyValue + SellValue ELSE 0 END) AS NSECashTO, SUM(CASE WHEN Segment = 'BC' THEN BuyValue + SellValue ELSE 0 END) AS BSECashTO,
+       SUM(CASE WHEN Segment IN ('NC', 'BC') AND AZCat = 'A' THEN BuyValue ELSE 0 END) AS CashBuyA, SUM(CASE WHEN Segment IN ('NC', 'BC') AND AZCat = 'A' THEN SellValue ELSE 0 END) AS CashSellA,
        SUM(BuyValue + SellValue) AS TurnOver, SUM(M2M) AS TotalM2M
 FROM dbo.DashPosition GROUP BY ClientCode
 GO
@@ -61,9 +67,10 @@ FROM dbo.DashHolding GROUP BY ClientCode
 GO
 IF OBJECT_ID('dbo.DashClientRisk') IS NOT NULL DROP VIEW dbo.DashClientRisk
 GO
--- One row per client of the master: its details, ledger (equity, commodity, all), cheques received and not yet posted
--- (ChequeUpload), the day's figures, margins (TotalMgn now, InitTotalMgn at the start of the day) and holdings, and
--- what they leave: NetFund = ledger + cheques + holdings after haircut + M2M - margin - short sales.
+-- One row per client of the master: its details and limits, ledger (equity, commodity, all, today's entries, age in days
+-- of the oldest entry), cheques received and not yet posted (ChequeUpload), the day's figures, margins (TotalMgn now,
+-- InitTotalMgn at the start of the day) and holdings, and what they leave: NetFund = ledger + cheques + holdings after
+-- haircut + M2M - margin - short sales.
 CREATE VIEW dbo.DashClientRisk AS
 SELECT R.*, R.LedgerBal + R.ChequeRecd + R.HoldAHC + R.TotalM2M - R.TotalMgn - R.ShortSell AS NetFund,
        CASE WHEN R.LedgerBal + R.ChequeRecd + R.HoldAHC <= 0 THEN 0 ELSE R.TotalMgn * 100 / (R.LedgerBal + R.ChequeRecd + R.HoldAHC) END AS MarginPerc,
@@ -80,7 +87,13 @@ FROM (SELECT C.ClientCode, C.ClientName, C.BranchID, ISNULL(B.BranchName, C.Bran
              ISNULL(P.OptBuyPrem, 0) AS OptBuyPrem, ISNULL(P.OptSellPrem, 0) AS OptSellPrem, ISNULL(P.OptionValue, 0) AS OptionValue,
              ISNULL(P.BODOptionValue, 0) AS BODOptionValue, ISNULL(P.FNOBuyValue, 0) AS FNOBuyValue, ISNULL(P.FNOSellValue, 0) AS FNOSellValue,
              ISNULL(P.CurrTO, 0) AS CurrTO, ISNULL(P.CommTO, 0) AS CommTO, ISNULL(P.ShortSell, 0) AS ShortSell, ISNULL(P.FNOExposure, 0) AS FNOExposure,
-             ISNULL(P.TurnOver, 0) AS TurnOver, ISNULL(P.TotalM2M, 0) AS TotalM2M,
+             ISNULL(P.TurnOver, 0) AS TurnOver, ISNULL(P.TotalM2M, 0) AS TotalM2M, ISNULL(P.FNONetQty, 0) AS FNONetQty,
+             ISNULL(P.FNONetValue, 0) AS FNONetValue, ISNULL(P.CashBODQty, 0) AS CashBODQty, ISNULL(P.CashNetQty, 0) AS CashNetQty,
+             ISNULL(P.CashVaR, 0) AS CashVaR, ISNULL(P.NSECashTO, 0) AS NSECashTO, ISNULL(P.BSECashTO, 0) AS BSECashTO,
+             ISNULL(P.CashBuyA, 0) AS CashBuyA, ISNULL(P.CashSellA, 0) AS CashSellA, C.ExposureLimit, C.MarginLimit,
+             ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = C.ClientCode
+                     AND DATEDIFF(day, L.VoucherDate, GETDATE()) = 0), 0) AS LedToday,
+             ISNULL((SELECT MAX(DATEDIFF(day, L.VoucherDate, GETDATE())) FROM dbo.Ledger L WHERE L.ClientCode = C.ClientCode), 0) AS LedAgeDays,
              ISNULL(M.FNOSpan, 0) AS FNOSpan, ISNULL(M.FNOExp, 0) AS FNOExp, ISNULL(M.FNOInitSpan, 0) AS FNOInitSpan, ISNULL(M.FNOInitExp, 0) AS FNOInitExp,
              ISNULL(M.CurrSpan, 0) AS CurrSpan, ISNULL(M.CurrExp, 0) AS CurrExp, ISNULL(M.CurrInitMgn, 0) AS CurrInitMgn,
              ISNULL(M.MCXSpan, 0) AS MCXSpan, ISNULL(M.MCXExp, 0) AS MCXExp, ISNULL(M.MCXInitMgn, 0) AS MCXInitMgn,
@@ -134,13 +147,13 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.BranchID, R.BranchName, R.ClientName, R.ClientCode, R.RMName, R.BranchName AS Region,
            R.Category AS Products, R.CashBuyValue AS BuyValue, R.CashSellValue AS SellValue,
-           CAST(0 AS float) AS BOCurrency, CAST(0 AS float) AS BOMXU, CAST(0 AS float) AS BOMCX,
-           CAST(0 AS float) AS BONCDEX, R.TotalM2M AS ProfitLoss, R.TurnOver AS NetTurnOver, R.TurnOver AS TotalTurnOver,
+           CAST(0 AS float) AS BOCurrency, CAST(0 AS float) AS BOMXU, R.LedComm AS BOMCX, CAST(0 AS float) AS BONCDEX,
+           R.TotalM2M AS ProfitLoss, R.TurnOver AS NetTurnOver, R.TurnOver AS TotalTurnOver,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetLedBal, R.FNOSpan AS SpanMgn,
            R.FNOExp AS ExposureMgn, R.CollValue AS Collateral, R.FNOSpan - R.FNOInitSpan AS SpanIncDec,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SpanShortFall, R.TotalM2M AS LedgerMTM,
-           CAST(0 AS float) AS OP, R.OptBuyPrem AS BuyOptPrem, R.OptSellPrem AS SellOptPrem,
+           R.FNOExposure AS OP, R.OptBuyPrem AS BuyOptPrem, R.OptSellPrem AS SellOptPrem,
            R.OptSellPrem - R.OptBuyPrem AS BSOptPrem, R.OptionValue AS OptValLTP, R.OptM2M, R.HoldAHC AS CollAHCExch,
            R.HoldValue AS CollGrossVal, R.ChequeRecd AS UnclearedCheques
     FROM dbo.DashClientRisk R
@@ -313,9 +326,9 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.ClientCode, R.LedgerBal AS BodLedbal,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS UpdatedLedBal, R.ACat AS ApprovedStockVal,
-           R.HoldValue - R.ACat AS NonApprovedstockVal, R.CashBuyValue AS TodayApprovedBuy,
-           CAST(0 AS float) AS TodayNonApprovedBuy, R.CashSellValue AS TodayApprovedSell,
-           CAST(0 AS float) AS TodayNonApprovedsell
+           R.HoldValue - R.ACat AS NonApprovedstockVal, R.CashBuyA AS TodayApprovedBuy,
+           R.CashBuyValue - R.CashBuyA AS TodayNonApprovedBuy, R.CashSellA AS TodayApprovedSell,
+           R.CashSellValue - R.CashSellA AS TodayNonApprovedsell
     FROM dbo.DashClientRisk R
     WHERE (@Loginid = '' OR R.BranchID = @Loginid OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid))
     ORDER BY R.ClientCode
@@ -332,8 +345,8 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.BranchName, R.ClientCode AS AccCode, R.ClientName AS AccName, R.FamilyCode AS FamilyName,
            R.FamilyCode AS GroupCode, R.RMCode, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS EqActualRisk,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS EqProjectedRisk, CAST(0 AS float) AS EqCollection,
-           CAST(0 AS float) AS EqMargin,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS EqProjectedRisk, R.ChequeRecd AS EqCollection,
+           R.FNOSpan + R.FNOExp AS EqMargin,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS EqPayinout,
            CAST(0 AS float) AS CommActualRisk, CAST(0 AS float) AS CommProjectedRisk, CAST(0 AS float) AS CommCollection,
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommMargin,
@@ -342,7 +355,7 @@ BEGIN
            R.TotalMgn AS CurrMargin,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS CurrPayinout,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotActualRisk,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotProjectedRisk, CAST(0 AS float) AS TotCollection,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotProjectedRisk, R.ChequeRecd AS TotCollection,
            R.TotalMgn AS TotMargin,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS TotPayinout,
            R.DPValue AS DPHolding, R.CashSellValue - R.CashBuyValue AS Adjst
@@ -534,7 +547,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.ClientCode, R.LedgerBal AS LedBal, R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal,
            R.OptionValue AS OptLiqValue, R.HoldValue AS Holding, R.CashBuyValue AS CashBuy, R.CashSellValue AS CashSell,
-           R.CashSellValue - R.CashBuyValue AS NetCash, CAST(0 AS float) AS NetFNO, R.ShortSell AS NakedSell,
+           R.CashSellValue - R.CashBuyValue AS NetCash, R.FNOM2M AS NetFNO, R.ShortSell AS NakedSell,
            R.HoldValue AS NetHolding, R.NetFund AS NetBalance, R.TotalM2M AS BkdM2M,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CashCoverPerC,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS FNOCoverPerC,
@@ -564,8 +577,11 @@ BEGIN
            R.HoldValue AS NetHolding, R.NetFund AS NetAvalBalance,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS CovDebtAmt,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CovDebtPerc,
-           R.TotalMgn AS CurrTotalMgn, CAST(0 AS float) AS EODCum, CAST(0 AS float) AS EODFNO, R.FamilyCode AS GroupID,
-           GETDATE() AS VDate, R.NetFund AS ExcessBalance, CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag
+           R.TotalMgn AS CurrTotalMgn,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS EODCum,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS EODFNO,
+           R.FamilyCode AS GroupID, GETDATE() AS VDate, R.NetFund AS ExcessBalance,
+           CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -593,8 +609,10 @@ BEGIN
            R.HoldValue AS NetHolding, R.NetFund AS NetAvailBalance,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS CovDebtAmt,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
-           R.TotalMgn AS CurrTotalMgn, CAST(0 AS float) AS EODCum, CAST(0 AS float) AS EODFNO, R.FamilyCode AS GROUPID,
-           GETDATE() AS DisplayDate, R.NetFund AS ExcessBalance, R.DPValue AS DPHolding,
+           R.TotalMgn AS CurrTotalMgn,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS EODCum,
+           R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS EODFNO,
+           R.FamilyCode AS GROUPID, GETDATE() AS DisplayDate, R.NetFund AS ExcessBalance, R.DPValue AS DPHolding,
            CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetDayOSObligation,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortageAmount,
@@ -623,14 +641,14 @@ CREATE PROCEDURE dbo.PROC_Dorlalix_CommodityCombinedM2M
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.BranchID, R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit,
-           CAST(0 AS float) AS AddSubDeposit, R.LedgerBal AS NetDeposit, R.TotalM2M AS M2M, R.M2MPerc,
-           R.TotalM2M AS BookedPL, R.TotalMgn AS TotalMargin,
+    SELECT R.BranchID, R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit, R.ChequeRecd AS AddSubDeposit,
+           R.LedgerBal AS NetDeposit, R.TotalM2M AS M2M, R.M2MPerc, R.TotalM2M AS BookedPL, R.TotalMgn AS TotalMargin,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal,
            R.MarginPerc AS MgnToNetDepositPerc, R.Mobile AS ClientMb, R.Mobile AS BranchMb, R.EmailId AS ClientEmailid,
            R.Category AS ProductType, R.MCXSpan + R.MCXExp AS TotMgnUtiMCX, R.NCDEXSpan + R.NCDEXExp AS TotMgnUtiNCDEX,
-           CAST(0 AS float) AS Charges, R.TurnOver AS TotalTO, CAST(0 AS float) AS Upto5, CAST(0 AS float) AS TillEOD,
-           CAST(0 AS float) AS TotSession, CAST(0 AS float) AS Upto9PM, R.OptM2M AS OptMTM
+           CAST(0 AS float) AS Charges, R.TurnOver AS TotalTO, CAST(0 AS float) AS Upto5,
+           R.MCXM2M + R.NCDEXM2M AS TillEOD, CAST(0 AS float) AS TotSession, CAST(0 AS float) AS Upto9PM,
+           R.OptM2M AS OptMTM
     FROM dbo.DashClientRisk R
     WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
     ORDER BY R.ClientCode
@@ -695,8 +713,11 @@ BEGIN
            R.LedgerBal AS CurBal, R.FNOSpan AS SPAN, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NetDebit,
            R.DPValue AS ActHld, R.BenValue AS POAHld, R.MarginPerc AS PctStock, R.HoldValue AS TotalStk,
            R.ShortSell AS NakedDr, R.Category AS CAT, R.RMName AS HandledBy, R.FamilyCode AS GroupId,
-           CAST(0 AS float) AS Total, CAST(0 AS float) AS T4, CAST(0 AS float) AS T7, CAST(0 AS float) AS T15,
-           CAST(0 AS float) AS T30
+           CASE WHEN R.LedgerBal < 0 THEN -R.LedgerBal ELSE 0 END AS Total,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 4 THEN -R.LedgerBal ELSE 0 END AS T4,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 7 THEN -R.LedgerBal ELSE 0 END AS T7,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 15 THEN -R.LedgerBal ELSE 0 END AS T15,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 30 THEN -R.LedgerBal ELSE 0 END AS T30
     FROM dbo.DashClientRisk R
     WHERE (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
@@ -733,8 +754,12 @@ BEGIN
     SELECT R.ClientCode, R.ClientName, R.FamilyCode, R.FamilyCode AS FamilyName, R.BranchID AS MainBranchCode,
            R.BranchID AS BranchCode, R.SubBrokerCode AS Introducer, R.Category AS Cat, R.RMName AS Handle,
            R.FamilyCode AS GroupID, CAST(0 AS float) AS TtoT, R.LedgerBal AS CurrentBalance, R.FNOSpan AS SpanMargin,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NetDr, CAST(0 AS float) AS T4, CAST(0 AS float) AS T5,
-           CAST(0 AS float) AS T7, CAST(0 AS float) AS T15, CAST(0 AS float) AS T30, R.DPValue AS ActHold,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NetDr,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 4 THEN -R.LedgerBal ELSE 0 END AS T4,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 5 THEN -R.LedgerBal ELSE 0 END AS T5,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 7 THEN -R.LedgerBal ELSE 0 END AS T7,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 15 THEN -R.LedgerBal ELSE 0 END AS T15,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 30 THEN -R.LedgerBal ELSE 0 END AS T30, R.DPValue AS ActHold,
            R.BenValue AS POAHold, R.HoldValue AS TotalStock,
            CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE R.HoldValue * 100 / -R.LedgerBal END AS PercentStock,
            R.ZCat AS TZStockValue, R.ZCat AS XtoZStock,
@@ -842,11 +867,12 @@ BEGIN
            CAST(0 AS float) AS Expenses, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ActualRisk,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ProjectedRisk, R.HoldValue AS CollectionValue,
-           R.ChequeRecd AS UnclearChq, CAST(0 AS float) AS BODRMSLmt, R.DPValue AS DPHolding,
+           R.ChequeRecd AS UnclearChq, R.ExposureLimit AS BODRMSLmt, R.DPValue AS DPHolding,
            R.TotalMgn - R.InitTotalMgn AS IncrDecMargin, R.NetFund AS AvailableMgn, R.CashSellValue AS DeliverySellVal,
            R.CashM2M AS CashMTM, R.CashSellValue - R.CashBuyValue AS Adjst, R.LedgerBal AS NBFCLedger,
-           R.CollAHC AS NBFCCollateral, CAST(0 AS float) AS DebitGreater5Days, R.HoldAHC AS TotalHoldingAHC,
-           R.LedgerBal AS MTFLedger, R.HoldValue AS MTFHolding, R.HoldAHC AS MTFHoldingAHC
+           R.CollAHC AS NBFCCollateral,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 5 THEN -R.LedgerBal ELSE 0 END AS DebitGreater5Days,
+           R.HoldAHC AS TotalHoldingAHC, R.LedgerBal AS MTFLedger, R.HoldValue AS MTFHolding, R.HoldAHC AS MTFHoldingAHC
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
       AND (@TradedToday <> 1 OR R.TurnOver > 0)
@@ -866,7 +892,8 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedgerBal AS Ledger, R.CollValue,
            CAST(0 AS float) AS Expenses, R.TotalMgn AS Exposure,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NPA, CAST(0 AS float) AS FinalCollReq,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS NPA,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FinalCollReq,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedgerBal, R.FNOM2M AS FNOBooked,
            R.FNOM2M, R.FNOM2M AS FNOM2MBkdPL, R.TotalMgn - R.InitTotalMgn AS IncrDecMargin, R.OptM2M AS OptionM2M,
            R.FNOExp AS PExposure, R.OptSellPrem - R.OptBuyPrem AS PremiumDrCr, R.FNOInitSpan AS PSpan,
@@ -892,7 +919,8 @@ BEGIN
     SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedComm AS MCXLedBal,
            R.MCXInitMgn AS PrevMCXSPANMgn, R.MCXSpan + R.MCXExp AS TodaysMCXSPANMgn,
            R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.MCXM2M AS MCXBooked, R.MCXM2M, R.MCXM2M AS MCXBkdM2M,
-           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal, CAST(0 AS float) AS FinalCollReq
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FinalCollReq
     FROM dbo.DashClientRisk R
     WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
       AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -913,7 +941,8 @@ BEGIN
     SELECT R.BranchName, R.FamilyCode AS FamilyName, R.ClientCode, R.ClientName, R.LedComm AS NCDEXLedBal,
            R.NCDEXInitMgn AS PrevNCDEXSPANMgn, R.NCDEXSpan + R.NCDEXExp AS TodaysNCDEXSPANMgn,
            R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.NCDEXM2M AS NCDEXBooked, R.NCDEXM2M, R.NCDEXM2M AS NCDEXBkdM2M,
-           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal, CAST(0 AS float) AS FinalCollReq
+           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalLedBal,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FinalCollReq
     FROM dbo.DashClientRisk R
     WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
       AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -951,12 +980,12 @@ BEGIN
            R.MCXSpan + R.MCXExp AS DervExpMCX, R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CurrDervExpTot,
            R.NCDEXSpan + R.NCDEXExp AS CurrDervExpNCDEX, R.MCXSpan + R.MCXExp AS CurrDervExpMCX,
            R.FNOInitSpan AS InitMgnReversal, R.FNOInitExp AS ExpMgnReversal, R.AddMgn AS AddMgnReversal,
-           CAST(0 AS float) AS SpreadMargin, CAST(0 AS float) AS CurrTotMargin,
+           CAST(0 AS float) AS SpreadMargin, R.CurrSpan + R.CurrExp AS CurrTotMargin,
            R.NCDEXSpan + R.NCDEXExp AS CurrNCDEXMargin, R.MCXSpan + R.MCXExp AS CurrMCXMargin, R.LedgerBal AS Ledger,
-           R.TotalM2M AS NetLedgerMTM, R.HoldValue AS SecurityB, CAST(0 AS float) AS OtherMgn,
+           R.TotalM2M AS NetLedgerMTM, R.HoldValue AS SecurityB, R.AddMgn + R.SpecialMgn + R.TendMgn AS OtherMgn,
            CAST(0 AS float) AS MutualFund, R.HoldValue AS PledgeStock, R.HoldAHC AS NLV, R.MarginPerc,
            R.ChequeRecd AS UnclearCheques, R.CurrM2M AS CurrMTM, R.AddMgn AS AddMgnCPRS, R.FNOExp AS AddExp,
-           R.TotalMgn AS RevisedMgn, CAST(0 AS float) AS RevisedExp, R.MarginPerc AS RevisedMgnPerc,
+           R.TotalMgn AS RevisedMgn, R.FNOExp AS RevisedExp, R.MarginPerc AS RevisedMgnPerc,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, CAST(0 AS float) AS K2xLimit,
            CAST(0 AS float) AS K3xLimit, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS K10Exp,
@@ -977,7 +1006,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.HoldValue AS BODValue,
-           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue, CAST(0 AS float) AS DiffVal,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue, R.HoldValue - R.HoldAHC AS DiffVal,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CLPercOnBODval,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CLPercOnLiqVal
     FROM dbo.DashClientRisk R
@@ -1045,8 +1074,8 @@ CREATE PROCEDURE dbo.PROC_Globe_DebitCheck
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS DebitAmount,
-           CAST(0 AS float) AS BCashTurnOver, R.CashBuyValue + R.CashSellValue AS NCashTurnOver,
+    SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS DebitAmount, R.BSECashTO AS BCashTurnOver,
+           R.NSECashTO AS NCashTurnOver,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS Netobligation,
            CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS ClearedNotCleared
     FROM dbo.DashClientRisk R
@@ -1107,7 +1136,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.ClientCode, R.ClientName, R.LedgerBal AS CurrLedBal, R.ACat AS ApprovedStock,
            R.HoldValue - R.ACat AS NonApprovedStock, R.MarginPerc AS MarginPercApprovedStk,
-           CAST(0 AS float) AS ApprovedStockReq, R.NetFund AS ApprovedStockRelease,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ApprovedStockReq, R.NetFund AS ApprovedStockRelease,
            R.HoldValue - R.ACat AS NonApprovedStockRelease
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
@@ -1142,15 +1171,16 @@ CREATE PROCEDURE dbo.PROC_JMCashReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode AS CPCode, R.ClientCode, R.ClientName, R.BranchName, CAST(0 AS float) AS BFNetQty, R.HoldValue,
-           CAST(0 AS float) AS OP, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
+    SELECT R.ClientCode AS CPCode, R.ClientCode, R.ClientName, R.BranchName, R.CashBODQty AS BFNetQty, R.HoldValue,
+           R.FNOExposure AS OP, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SpanShortfall, R.TotalM2M AS LedgerMTM,
            R.CashBuyQty AS DayBuyQty, R.CashBuyValue AS DayBuyValue, R.CashSellQty AS DaySellQty,
-           R.CashSellValue AS DaySellValue, CAST(0 AS float) AS DayNetQty,
-           R.CashSellValue - R.CashBuyValue AS DayNetValue, CAST(0 AS float) AS NetQty,
-           R.CashSellValue - R.CashBuyValue AS NetValue, CAST(0 AS float) AS VarMargin, R.CashM2M AS DayM2M, R.TotalM2M,
-           CAST(0 AS float) AS NetExposure, R.LedgerBal AS Ledger, R.CollValue AS Collateral, R.HoldAHC AS AHCMargin,
-           R.HoldValue AS BHCMargin, CAST(0 AS float) AS AHCMarginPerc, CAST(0 AS float) AS BHCMarginPerc
+           R.CashSellValue AS DaySellValue, R.CashBuyQty - R.CashSellQty AS DayNetQty,
+           R.CashSellValue - R.CashBuyValue AS DayNetValue, R.CashNetQty AS NetQty,
+           R.CashSellValue - R.CashBuyValue AS NetValue, R.CashVaR AS VarMargin, R.CashM2M AS DayM2M, R.TotalM2M,
+           R.FNOExposure AS NetExposure, R.LedgerBal AS Ledger, R.CollValue AS Collateral, R.HoldAHC AS AHCMargin,
+           R.HoldValue AS BHCMargin, R.MarginPerc AS AHCMarginPerc,
+           CASE WHEN R.LedgerBal + R.ChequeRecd + R.HoldValue <= 0 THEN 0 ELSE R.TotalMgn * 100 / (R.LedgerBal + R.ChequeRecd + R.HoldValue) END AS BHCMarginPerc
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -1165,7 +1195,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT R.ClientCode AS CustCode, R.ClientCode, R.ClientName, R.BranchName, R.LedgerBal AS LedBal,
-           R.CollValue AS FNOCollateral, CAST(0 AS float) AS OP,
+           R.CollValue AS FNOCollateral, R.FNOExposure AS OP,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SpanShortfall, R.TotalM2M AS LedgerMTM,
            R.FNOSpan - R.FNOInitSpan AS SpanIncDec, R.FNOInitSpan AS InitSpanMgn, R.FNOInitExp AS InitExpMgn,
@@ -1177,8 +1207,9 @@ BEGIN
            R.BranchName AS Region, R.ChequeRecd AS UnclearedCheques, R.SubBrokerCode AS SubBroker, R.RMName, R.Category,
            R.Category AS Products, R.OptionValue AS OptValLTP, R.OptM2M, R.HoldAHC AS CollAHCExch,
            R.HoldValue AS CollGrossVal, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientsRemarks,
-           R.HoldAHC AS CollAHCPreviousClose, R.ChequeRecd AS FundTransfer, CAST(0 AS float) AS UnsettledBills,
-           CAST(0 AS float) AS SEBIMTFMargins, CAST(0 AS float) AS SEBIMTFCashColateral
+           R.HoldAHC AS CollAHCPreviousClose, R.ChequeRecd AS FundTransfer,
+           R.CashSellValue - R.CashBuyValue AS UnsettledBills, CAST(0 AS float) AS SEBIMTFMargins,
+           CAST(0 AS float) AS SEBIMTFCashColateral
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -1240,15 +1271,15 @@ BEGIN
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValBHCPer,
            R.HoldAHC AS RealTmTotStkAHC, R.NetFund AS CoverValAHC,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
-           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM,
-           CAST(0 AS float) AS ApprovedUncoveredLimit, R.RMName AS ApprovedBy,
-           CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, GETDATE() AS ValidityDate,
+           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM, R.MarginLimit AS ApprovedUncoveredLimit,
+           R.RMName AS ApprovedBy, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks,
+           GETDATE() AS ValidityDate,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
-           CAST(0 AS float) AS ExpUnderlying, R.CurrM2M AS TodaysCURRMTM, R.CurrSpan + R.CurrExp AS SpanExpCurrMgnApp,
+           R.FNOExposure AS ExpUnderlying, R.CurrM2M AS TodaysCURRMTM, R.CurrSpan + R.CurrExp AS SpanExpCurrMgnApp,
            R.ChequeRecd AS RemarksAmt, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ZoneRemarks,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS MgnShortFall, R.ShortSell AS OSSales,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS SBNetBalAmt, R.RMName AS ContactPerson,
-           CAST(0 AS float) AS Ageing, R.FamilyCode, R.HoldAHC AS RealTmTotStkAHCLKP, R.HoldAHC AS MutualFundValAHC,
+           R.LedAgeDays AS Ageing, R.FamilyCode, R.HoldAHC AS RealTmTotStkAHCLKP, R.HoldAHC AS MutualFundValAHC,
            R.HoldValue AS MutualFundValBHC, R.FNOSpan AS SPANMgn, R.FNOExp AS EXPMgn
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -1269,12 +1300,12 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallBroker,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS SPANShortFallExch, R.DPValue AS DPBHC,
            R.DPValue AS DPBroker, R.DPValue AS DPExch, R.CollValue AS COLLBHC, R.CollValue AS CollBroker,
-           R.CollValue AS COLLExch, CAST(0 AS float) AS TotalExch, CAST(0 AS float) AS TotalBroker,
+           R.CollValue AS COLLExch, R.FNOSpan + R.FNOExp AS TotalExch, R.LedgerBal + R.HoldAHC AS TotalBroker,
            R.ChequeRecd AS ChequeRecev, CASE WHEN R.POA = 'Y' THEN 1 ELSE 0 END AS POA, R.BranchID AS BranchCode,
            R.ClientName, CAST(0 AS float) AS PenaltyAmt, R.TotalM2M AS MTM, R.MarginPerc AS MgnShortfallPer,
            R.CurrSpan AS CurrencySpan, R.OptSellPrem - R.OptBuyPrem AS Premium, R.LedgerBal AS T1Ledger,
            R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.CurrSpan AS CurrenySpan, R.LedgerBal AS LedBalCurrency,
-           R.CurrM2M AS CurrencyMTM, R.OptSellPrem - R.OptBuyPrem AS NetPremium, CAST(0 AS float) AS EPIStock,
+           R.CurrM2M AS CurrencyMTM, R.OptSellPrem - R.OptBuyPrem AS NetPremium, R.PoolValue AS EPIStock,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue AS OPTLIQUIDVALUE
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -1308,7 +1339,8 @@ BEGIN
            R.FNOSpan + R.FNOExp AS FNOMargin, R.FNOM2M AS FNOPL, R.OptSellPrem - R.OptBuyPrem AS OptBuySellPrem,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS RealTimeLedBal, R.CollValue AS Collateral,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS LiquidateValue, R.NetFund AS MarginAvailOnLTP,
-           R.NetFund AS NetMarginAvail, R.FNOSpan AS SPANMgn, CAST(0 AS float) AS TotalShortMgn
+           R.NetFund AS NetMarginAvail, R.FNOSpan AS SPANMgn,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotalShortMgn
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
@@ -1365,7 +1397,7 @@ CREATE PROCEDURE dbo.Proc_NBFCRiskReport
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.ClientCode, R.ClientName, CAST(0 AS float) AS LoanLim, R.LedgerBal AS FCHLed, R.LedgerBal AS FCSLLed,
+    SELECT R.ClientCode, R.ClientName, R.MarginLimit AS LoanLim, R.LedgerBal AS FCHLed, R.LedgerBal AS FCSLLed,
            R.LedgerBal AS CombinedLed, R.HoldValue AS FCHHoldValue, R.HoldValue AS GrossHolding, R.HoldAHC AS AfterHCVal,
            R.NetFund AS MarginSafety, CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS Shortage,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS Funding, R.CashBuyValue AS TodayBuying,
@@ -1467,7 +1499,7 @@ BEGIN
            R.FNOSpan AS SMgn, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks,
            R.RMName AS ContPerson, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS SBNetBalAmt,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerc,
-           CAST(0 AS float) AS Ageing, CAST(0 AS float) AS ExpUnderlying,
+           R.LedAgeDays AS Ageing, R.FNOExposure AS ExpUnderlying,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ZoneRemarks, R.ChequeRecd AS RemarksAmt,
            R.CurrSpan + R.CurrExp AS SpanExpCurr
     FROM dbo.DashClientRisk R
@@ -1495,8 +1527,8 @@ BEGIN
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValBHCPer,
            R.HoldAHC AS RealTmTotStkAHC, R.NetFund AS CoverValAHC,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
-           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM, CAST(0 AS float) AS ExcessMgnUtilised,
-           R.FamilyCode
+           R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM,
+           CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ExcessMgnUtilised, R.FamilyCode
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
@@ -1524,8 +1556,9 @@ BEGIN
            R.HoldAHC AS RealTmTotStkAHC, R.NetFund AS CoverValAHC,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverValAHCPer,
            R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM, R.LedgerBal AS PrevDayLedWOSpnMgn,
-           CAST(0 AS float) AS PrevDayCoverValBHC, CAST(0 AS float) AS DiffPrevCurrDayLed,
-           CAST(0 AS float) AS DiffPrevCurrDayCoverBHC, CAST(0 AS float) AS DebitAboveT90
+           R.HoldValue AS PrevDayCoverValBHC, R.LedToday AS DiffPrevCurrDayLed,
+           CAST(0 AS float) AS DiffPrevCurrDayCoverBHC,
+           CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 90 THEN -R.LedgerBal ELSE 0 END AS DebitAboveT90
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
@@ -1561,8 +1594,9 @@ BEGIN
     SELECT R.BranchID, R.ClientCode, R.ClientName, R.LedComm AS MCXDrCr, R.LedComm AS NCDEXDrCr,
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS FinalDrCr, R.ChequeRecd AS UncLear,
            R.CollValue AS Collateral, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS OverallDrCr,
-           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS SPANReq, CAST(0 AS float) AS ExpNoOfTimes,
-           R.TotalM2M AS M2M, R.M2MPerc, R.MCXSpan + R.MCXExp AS SREMCXMgn, R.NCDEXSpan + R.NCDEXExp AS SRENCDEXMgn,
+           R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS SPANReq,
+           CASE WHEN R.LedgerBal > 0 THEN R.TotalMgn / R.LedgerBal ELSE 0 END AS ExpNoOfTimes, R.TotalM2M AS M2M,
+           R.M2MPerc, R.MCXSpan + R.MCXExp AS SREMCXMgn, R.NCDEXSpan + R.NCDEXExp AS SRENCDEXMgn,
            CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS SecuredUnSecured
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
@@ -1579,8 +1613,9 @@ BEGIN
     SET NOCOUNT ON
     SELECT R.BranchName, R.ClientCode, R.ClientName, R.LedgerBal AS Deposit, R.FutM2M AS FutMTM,
            R.OptSellPrem - R.OptBuyPrem AS OptBSPrem, R.OptionValue AS OptLiqVal, R.NetFund,
-           CAST(0 AS float) AS BullBearRat, CAST(0 AS float) AS BullBearQty, CAST(0 AS float) AS BullBearV,
-           CAST(0 AS float) AS BullBearVal, CAST(0 AS float) AS StressPt, R.FNOSpan AS SpanMgn
+           CASE WHEN R.FNONetQty >= 0 THEN 1 ELSE -1 END AS BullBearRat, R.FNONetQty AS BullBearQty,
+           R.FNONetValue AS BullBearV, R.FNONetValue AS BullBearVal,
+           CASE WHEN R.FNOExposure = 0 THEN 0 ELSE R.NetFund * 100 / R.FNOExposure END AS StressPt, R.FNOSpan AS SpanMgn
     FROM dbo.DashClientRisk R
     WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY R.ClientCode
@@ -1616,10 +1651,9 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT R.ClientCode, R.ClientName, R.BranchID AS BranchCode, R.LedgerBal AS CashLedBal,
-           CAST(0 AS float) AS StockReceivable,
-           R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetCMBal, R.LedgerBal AS FNOLedBal,
-           R.CollAHC AS CollaterAHC, R.ChequeRecd AS PayReceived, R.DPAHC, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
-           R.OptionValue AS NetOptValue,
+           R.CashBuyValue AS StockReceivable, R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS NetCMBal,
+           R.LedgerBal AS FNOLedBal, R.CollAHC AS CollaterAHC, R.ChequeRecd AS PayReceived, R.DPAHC,
+           R.TotalMgn - R.InitTotalMgn AS IncDecMargin, R.OptionValue AS NetOptValue,
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
            R.FNOExp AS CurrExpMgn, R.FNOSpan AS CurrSpanMgn, R.NetFund AS MgnAvailable,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall, CAST(0 AS float) AS PenaltyAmt
