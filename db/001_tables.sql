@@ -472,3 +472,24 @@ CREATE TABLE dbo.MorningLiquidation (
     Shortfall float NOT NULL DEFAULT 0
 )
 GO
+-- dashboards/clients: the broker's base capital per segment, which no job writes (frmBaseCapitalUpdate shows it; the CEO
+-- dashboards read a segment's, mdlReq_DashBoardNew Send2Clients_BaseCapital); TD is the total.
+IF OBJECT_ID('dbo.BaseCapital') IS NOT NULL DROP TABLE dbo.BaseCapital
+GO
+CREATE TABLE dbo.BaseCapital (
+    Segment varchar(10) NOT NULL,
+    Exch varchar(20) NOT NULL,
+    BaseCapital money NULL,
+    EarlyPayIn money NULL,
+    AmountIn money NULL,
+    MarginBlocked money NULL
+)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('NC', 'NSE', 50000000, 0, 0, 0)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('BC', 'BSE', 20000000, 0, 0, 0)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('NF', 'NSE FO', 100000000, 0, 0, 0)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('TD', 'ALL', 170000000, 0, 0, 0)
+GO

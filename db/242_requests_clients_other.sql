@@ -54,6 +54,20 @@ CREATE TABLE dbo.DorlalixDualSMS (
 )
 GO
 
+IF OBJECT_ID('dbo.DisplayDataSMS') IS NOT NULL DROP TABLE dbo.DisplayDataSMS
+GO
+-- The reports the SMS / e-mail screen offers (EvdeRia DISPLAY_DATA_Sms lists the active ones; GET_Sms_Email_Data runs the
+-- DisplayProcName of the chosen SrNo, clsBusLogic.10 GetDt). Set by the broker; no job writes it.
+CREATE TABLE dbo.DisplayDataSMS (
+    SrNo int NOT NULL PRIMARY KEY,
+    Displayname varchar(100) NOT NULL,
+    DisplayProcName varchar(100) NOT NULL,
+    IsActive int NOT NULL DEFAULT 1
+)
+GO
+INSERT INTO dbo.DisplayDataSMS (SrNo, Displayname, DisplayProcName, IsActive) VALUES (1, 'Clients'' turnover against ledger and holdings', 'Proc_dspPMLA', 1)
+GO
+
 -- ===== Per branch, terminal and dealer =====
 
 IF OBJECT_ID('dbo.Proc_AllSegBranchWiseTO') IS NOT NULL DROP PROCEDURE dbo.Proc_AllSegBranchWiseTO
@@ -273,6 +287,24 @@ GO
 
 -- ===== Per position and scrip =====
 
+IF OBJECT_ID('dbo.Proc_GrossMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_GrossMargin
+GO
+-- clsBusLogic.13.GetGrossMarginData (mdlReq_Alvomex SENDGROSSMARGINREQUEST): per segment of BaseCapital the broker's
+-- capital, the margin of the login's clients there (TD: all segments) and the margin as a share (%) of the capital.
+CREATE PROCEDURE dbo.Proc_GrossMargin
+    @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT B.Segment, B.BaseCapital AS Capital,
+           ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn) FROM dbo.DashMargin M WHERE (B.Segment = 'TD' OR M.Segment = B.Segment)
+                   AND (@LoginID = '' OR M.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))), 0) AS Margin,
+           CASE WHEN ISNULL(B.BaseCapital, 0) = 0 THEN 0
+                ELSE ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn) FROM dbo.DashMargin M WHERE (B.Segment = 'TD' OR M.Segment = B.Segment)
+                      AND (@LoginID = '' OR M.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))), 0) * 100 / B.BaseCapital END AS GrossExpperc
+    FROM dbo.BaseCapital B ORDER BY B.Segment
+END
+GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_NakedShortSell') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_NakedShortSell
 GO
 -- clsBusLogic.22.GetNakedShortSellData (mdlReq_Dorlalix NAKED_SHORTSELL_REQ): the login's clients' cash positions sold
