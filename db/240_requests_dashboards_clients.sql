@@ -132,10 +132,11 @@ FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
 GO
 IF OBJECT_ID('dbo.DashPosnSum') IS NOT NULL DROP VIEW dbo.DashPosnSum
 GO
--- Each client's position per segment and scrip: the BOD position (ClientPositionDaily) and the day's buys and sells.
+-- Each client's position per segment and contract (scrip code, expiry, strike, option type): the BOD position
+-- (ClientPositionDaily) and the day's buys and sells.
 CREATE VIEW dbo.DashPosnSum AS
 SELECT ClientCode, Seg, MAX(Exch) AS Exch, MAX(ExchType) AS ExchType, ScripCode, MAX(Symbol) AS Symbol, MAX(Series) AS Series,
-       MAX(Expiry) AS Expiry, MAX(StrikePrice) AS StrikePrice, MAX(OptionType) AS OptionType, SUM(BODQty) AS BODQty,
+       Expiry, StrikePrice, OptionType, SUM(BODQty) AS BODQty,
        MAX(BODRate) AS BODRate, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue
 FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS ExchType, ScripCode, ISNULL(ScripCodeNse, SymbolSeries) AS Symbol,
              ISNULL(Series, '') AS Series, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
@@ -146,7 +147,7 @@ FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS 
              CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
              CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END
       FROM dbo.Trades) R
-GROUP BY ClientCode, Seg, ScripCode
+GROUP BY ClientCode, Seg, ScripCode, Expiry, StrikePrice, OptionType
 GO
 IF OBJECT_ID('dbo.DashPosition') IS NOT NULL DROP VIEW dbo.DashPosition
 GO

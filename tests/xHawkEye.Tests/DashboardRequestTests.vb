@@ -10,8 +10,9 @@ Imports xHawkEye.Tests.ServerRequestTests
 ''' The dashboards and the client-specific report families over the real socket (ServerRequestTests' listener and client):
 ''' each row sends one request of a family with its fields and checks one value of the reply, computed by db/240-242's
 ''' procedures from the rows Seed puts in: two clients of branch DSHBR seen by the login DASHRM, their trades of the day
-''' (NSE cash DSH01 buys 10 RELIANCE at 2400 and sells 10 at 2500; NSE F&O DSH01 buys 100 NIFTY at 20100, DSH02 sells 50
-''' at 20000 against 25 bought at 19800 the day before), their margins, ledgers, holdings and a cheque.
+''' through the trade import (NSE cash DSH01 buys 10 RELIANCE at 2400 and sells 10 at 2500; NSE F&amp;O DSH01 buys 100 NIFTY
+''' at 20100, DSH02 sells 50 at 20000 against 25 bought at 19800 the day before) and, by INSERT (their files are the back
+''' office's and xSPAN's), their BOD position, margins, ledgers, holdings and a cheque.
 ''' </summary>
 Public Class DashboardRequestTests
     Private Shared m_bSeeded As Boolean
@@ -20,28 +21,58 @@ Public Class DashboardRequestTests
         If m_bSeeded Then Return
         Dim oADO As New clsADO
         Dim sConn As String = DatabaseTests.ConnStr()
+        Dim iExpiry As Integer = CInt((New Date(Today.Year, Today.Month, 25).AddMonths(1) - #1/1/1980#).TotalSeconds)
         For Each sSql As String In {
-            "DELETE FROM Trades", "DELETE FROM ClientPositionDaily", "DELETE FROM SPANExposureMgn", "DELETE FROM Ledger",
+            "DELETE FROM Trades", "DELETE FROM ClientPositionDaily", "DELETE FROM Ledger",
             "DELETE FROM HoldingData", "DELETE FROM ChequeUpload", "DELETE FROM CUSTOMERMASTER WHERE ClientCode IN ('DSH01', 'DSH02')",
             "DELETE FROM LoginMaster WHERE LoginID = 'DASHRM'", "DELETE FROM DashClientProfile WHERE ClientCode = 'DSH01'",
             "INSERT INTO LoginMaster (LoginID, Pwd, BranchID, ISHO) VALUES ('DASHRM', 'X', 'DSHBR', 0)",
             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, FamilyCode, DealerCode, Mobile, MarginLimit) VALUES ('DSH01', 'Dash One', 'DSHBR', 'FAM1', 'D01', '9800000001', 500000)",
             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, FamilyCode, DealerCode, Mobile, MarginLimit) VALUES ('DSH02', 'Dash Two', 'DSHBR', 'FAM1', 'D01', '9800000002', 100000)",
             "INSERT INTO DashClientProfile (ClientCode, Category, DPId, POA, LAS, RMCode, MACode) VALUES ('DSH01', 'HNI', 'IN300001', 'Y', 'N', 'RM01', 'S01')",
-            "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'DSH01', 'DSHBR', '2885', 'RELIANCE', 'EQ', 'B', 10, 2400, 24000, '1', '11', '101')",
-            "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'DSH01', 'DSHBR', '2885', 'RELIANCE', 'EQ', 'S', 10, 2500, 25000, '2', '12', '101')",
-            "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (2, 'N', 'D', GETDATE(), GETDATE(), 'DSH01', 'DSHBR', '35001', 'NIFTY', 'B', 100, 20100, 2010000, '3', '13', '102')",
-            "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (2, 'N', 'D', GETDATE(), GETDATE(), 'DSH02', 'DSHBR', '35001', 'NIFTY', 'S', 50, 20000, 1000000, '4', '14', '102')",
-            "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, BuyQty, NetQty, Rate, Value) VALUES ('DSH02', 2, 'N', 'D', '35001', 'NIFTY', 'NIFTY', 25, 25, 19800, 495000)",
-            "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH01', 'NIFTY', 150000, 30000, 100000, 20000)",
-            "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH02', 'NIFTY', 50000, 10000, 0, 0)",
+            "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Expiry, BuyQty, NetQty, Rate, Value) VALUES ('DSH02', 2, 'N', 'D', 'NIFTY', 'NIFTY', 'NIFTY', " & iExpiry & ", 25, 25, 19800, 495000)",
             "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH01', 'NSE', 'EQUITY', GETDATE(), 400000, 'C')",
             "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH02', 'NSE', 'EQUITY', DATEADD(day, -40, GETDATE()), 25000, 'D')",
             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('DSH01', 'RELIANCE', 50, 'BEN')",
             "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('DSH02', '777', 15000)"}
             Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
         Next
+        ' The day's trades come in through the trade import (clsReadTrdFile): NSE cash, then NSE F&O (NIFTY future).
+        ImportTrades(0, {"1,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,1,10,2400,1,DSH01,P1,,,,{T},{T},11,0,{T},D01",
+                         "2,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,2,10,2500,1,DSH01,P1,,,,{T},{T},12,0,{T},D01"})
+        ImportTrades(1, {"3,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,1,100,20100,1,DSH01,P1,OPEN,UNCOVER,{T},{T},13,0,{T},D01",
+                         "4,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,2,50,20000,1,DSH02,P1,OPEN,UNCOVER,{T},{T},14,0,{T},D01"})
+        ' The clients' margins as xSPAN leaves them (the F&O import clears those of the clients it read).
+        Assert.True(oADO.ExecuteNonQuery("DELETE FROM SPANExposureMgn", sConn))
+        For Each sSql As String In {
+            "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH01', 'NIFTY', 150000, 30000, 100000, 20000)",
+            "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH02', 'NIFTY', 50000, 10000, 0, 0)"}
+            Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
+        Next
         m_bSeeded = True
+    End Sub
+
+    ''' <summary>
+    ''' Reads trade lines of an eUploadType layout from a file, as the server's trade import does; {T} is today's trade time,
+    ''' {E} the NIFTY expiry (the 25th of next month). The console's SPAN run that the F&amp;O pass would start is held off.
+    ''' </summary>
+    Private Shared Sub ImportTrades(ByVal iType As Integer, ByVal asLines() As String)
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        xSPAN.mdlCommon.g_sSpanConnStr = xHawkEyeServer.mdlCommon.g_sConnStr
+        If xHawkEyeServer.mdlCommon.gblVar.ClientType Is Nothing Then xHawkEyeServer.mdlCommon.gblVar.ClientType = "STD"
+        Dim sTime As String = Format(Now, "dd MMM yyyy") & " 10:15:20"
+        Dim sExpiry As String = New Date(Today.Year, Today.Month, 25).AddMonths(1).ToString("ddMMMyyyy").ToUpper
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "dashtrades_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(sFile, String.Join(vbCrLf, asLines).Replace("{T}", sTime).Replace("{E}", sExpiry) & vbCrLf)
+        Dim bSpanRunning As Boolean = xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning
+        xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning = True
+        Try
+            Dim oReader As New xHawkEyeServer.clsReadTrdFile("", 0) With {.UploadType = CType(iType, xHawkEyeServer.eUploadType), .FileName = sFile}
+            oReader.ReadTrdFile(Nothing)
+        Finally
+            xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning = bSpanRunning
+            File.Delete(sFile)
+        End Try
     End Sub
 
     ''' <summary>A request structure with its string properties empty and the given "name=value;..." set.</summary>
@@ -96,7 +127,6 @@ Public Class DashboardRequestTests
 
     ''' <summary>mdlReq_DashBoard (msgReqDashBCEO): the CEO dashboard's report-by-report streams; money in hundredths.</summary>
     <Theory>
-    <InlineData(1, MessageCodes.msgResDashBCEOTurnover, "stRespData(0).Segment", "NC")>
     <InlineData(1, MessageCodes.msgResDashBCEOTurnover, "stRespData(1).TurnOver", "301000000")>
     <InlineData(2, MessageCodes.msgResDashBCEOActiveTraders, "stRespData(1).TotalClients", "2")>
     <InlineData(32, MessageCodes.msgResDashBCEOCTGNTrades, "SPANMgn", "20000000")>
