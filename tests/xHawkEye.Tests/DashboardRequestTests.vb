@@ -60,8 +60,8 @@ Public Class DashboardRequestTests
         xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
         xSPAN.mdlCommon.g_sSpanConnStr = xHawkEyeServer.mdlCommon.g_sConnStr
         If xHawkEyeServer.mdlCommon.gblVar.ClientType Is Nothing Then xHawkEyeServer.mdlCommon.gblVar.ClientType = "STD"
-        Dim sTime As String = Format(Now, "dd MMM yyyy") & " 10:15:20"
-        Dim sExpiry As String = New Date(Today.Year, Today.Month, 25).AddMonths(1).ToString("ddMMMyyyy").ToUpper
+        Dim sTime As String = Today.ToString("dd MMM yyyy", Globalization.CultureInfo.InvariantCulture) & " 10:15:20"
+        Dim sExpiry As String = New Date(Today.Year, Today.Month, 25).AddMonths(1).ToString("ddMMMyyyy", Globalization.CultureInfo.InvariantCulture).ToUpper
         Dim sFile As String = Path.Combine(Path.GetTempPath(), "dashtrades_" & Guid.NewGuid.ToString("N") & ".txt")
         File.WriteAllText(sFile, String.Join(vbCrLf, asLines).Replace("{T}", sTime).Replace("{E}", sExpiry) & vbCrLf)
         Dim bSpanRunning As Boolean = xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning
