@@ -99,17 +99,16 @@ GO
 IF OBJECT_ID('dbo.Proc_DashTerminalTO') IS NOT NULL DROP PROCEDURE dbo.Proc_DashTerminalTO
 GO
 -- Shared by the PROC_TMTOver family: per exchange terminal (TMCode) of the segments in @Segments (a list such as
--- ',NC,BC,') the trades, turnover and share (%) of the turnover of the login's clients (@Segment narrows to one).
+-- ',NC,BC,') the trades, turnover and share (%) of the turnover of the login's clients.
 CREATE PROCEDURE dbo.Proc_DashTerminalTO
     @LoginID varchar(20),
-    @Segment varchar(10),
     @Segments varchar(50)
 AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Total float
     SELECT T.TerminalID, T.DealerID, T.TradeValue INTO #TO FROM dbo.DashTrades T
-    WHERE CHARINDEX(',' + T.Segment + ',', @Segments) > 0 AND (@Segment = '' OR T.Segment = @Segment)
+    WHERE CHARINDEX(',' + T.Segment + ',', @Segments) > 0
       AND (@LoginID = '' OR T.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     SELECT @Total = SUM(TradeValue) FROM #TO
     SELECT TerminalID AS TMCode, MAX(DealerID) AS TMName, COUNT(*) AS TotalTrades, SUM(TradeValue) AS TOver,
@@ -120,8 +119,9 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOver
 GO
--- clsBusLogic.9.GetTMTOver (mdlReq_Globe Req_TMTurnOver_NSE): the equity terminals' turnover of the login's clients
--- (@Segment one segment, empty all; @BranchCode narrows to a branch when given).
+-- clsBusLogic.9.GetTMTOver (mdlReq_Globe Req_TMTurnOver_*, REQ_TMTURNOVER_COMM*): the terminals' turnover of the login's
+-- clients (@BranchCode narrows to a branch when given) in the segment the request names: @Segment N NSE cash, B BSE
+-- cash, F NSE F&O, C / CF commodity; another value takes the equity segments.
 CREATE PROCEDURE dbo.PROC_TMTOver
     @LoginID varchar(20),
     @Segment varchar(10),
@@ -130,26 +130,32 @@ CREATE PROCEDURE dbo.PROC_TMTOver
 AS
 BEGIN
     SET NOCOUNT ON
-    DECLARE @Login varchar(20)
+    DECLARE @Login varchar(20), @Segments varchar(50)
     SET @Login = CASE WHEN @BranchCode = '' THEN @LoginID ELSE @BranchCode END
-    EXEC dbo.Proc_DashTerminalTO @Login, @Segment, ',NC,BC,NF,BF,'
+    SET @Segments = CASE @Segment WHEN 'N' THEN ',NC,' WHEN 'B' THEN ',BC,' WHEN 'F' THEN ',NF,' WHEN 'C' THEN ',MCX,NCDEX,'
+                    WHEN 'CF' THEN ',MCX,NCDEX,' ELSE ',NC,BC,NF,BF,' END
+    EXEC dbo.Proc_DashTerminalTO @Login, @Segments
 END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCommodity
 GO
--- clsBusLogic.9.GetCustTMCommTOver (mdlReq_Globe): the commodity terminals' turnover.
+-- clsBusLogic.9.GetCustTMCommTOver (mdlReq_Globe REQ_TMCOMMTURNOVER_*): the commodity terminals' turnover, @Segment M
+-- MCX and NCDEX, N the NSE commodity segment (17).
 CREATE PROCEDURE dbo.PROC_TMTOverCommodity
     @LoginID varchar(20),
     @Segment varchar(10)
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segment, ',MCX,NCDEX,'
+    DECLARE @Segments varchar(50)
+    SET @Segments = CASE @Segment WHEN 'N' THEN ',S17,' ELSE ',MCX,NCDEX,' END
+    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments
 END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCurrency') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCurrency
 GO
--- clsBusLogic.9.GetTMNSECurrTO (mdlReq_Globe): the currency terminals' turnover.
+-- clsBusLogic.9.GetTMNSECurrTO (mdlReq_Globe REQ_TMTURNOVER_CURR*): the currency terminals' turnover, @Segment N NSE
+-- currency, M MCX-SX currency (5).
 CREATE PROCEDURE dbo.PROC_TMTOverCurrency
     @LoginID varchar(20),
     @Segment varchar(10),
@@ -157,7 +163,9 @@ CREATE PROCEDURE dbo.PROC_TMTOverCurrency
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segment, ',NCU,'
+    DECLARE @Segments varchar(50)
+    SET @Segments = CASE @Segment WHEN 'M' THEN ',S5,' ELSE ',NCU,' END
+    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments
 END
 GO
 IF OBJECT_ID('dbo.Proc_GalvetroDealerwiseReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroDealerwiseReport

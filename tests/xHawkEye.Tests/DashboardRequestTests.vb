@@ -188,6 +188,12 @@ Public Class DashboardRequestTests
     <InlineData("EvlaLia", MessageCodes.stReqElmeVexCashFNOMgnCover, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.stReqElmeVexCashFNOMgnCover, GetType(stElmeVexCashFNOMgnCoverResponse), "stElmeVexCashFNOMgnCover[ClientCode=DSH01].ClientName", "Dash One")>
     <InlineData("Raldavel", MessageCodes.RALDAVEL_OPTION_FNO_M2M, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.RALDAVEL_OPTION_FNO_M2M, GetType(stRaldavelOptionM2MResponse), "stRaldavelOptionM2MDt[ClientCode=DSH02].LedBal", "-25000")>
     <InlineData("EvdeRia", MessageCodes.REQ_ALL_SEG_SMRY, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.REQ_ALL_SEG_SMRY, GetType(stClSummaryDataResponse), "stSummData[ClientCode=DSH01].SPAN", "15000000")>
+    <InlineData("Globe", MessageCodes.Req_TMTurnOver_NSE, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.Req_TMTurnOver_NSE, GetType(TradePositionRes), "TradePos[ClientCode=101].TradeNo", "4900000")>
+    <InlineData("Dorlalix", MessageCodes.EVNOBEX_ALLSEG_BRANCHTO_REQ, GetType(stEVNOBEXDataRequest), "LoginID=DASHRM", MessageCodes.EVNOBEX_ALLSEG_BRANCHTO_REQ, GetType(stAllSegmentBranchwiseTO), "Data[BranchID=DSHBR].NSEFO", "301000000")>
+    <InlineData("EVNOBEX", MessageCodes.REQ_EVNOBEX_NSECASH, GetType(stEVNOBEXDataRequest), "LoginID=DASHRM", MessageCodes.REQ_EVNOBEX_NSECASH, GetType(stNFNOSegResponse), "NFNOSegment[ClientCode=DSH01].CashLedBal", "40000000")>
+    <InlineData("Alvomex", MessageCodes.SENDGROSSMARGINREQUEST, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.SENDGROSSMARGINREQUEST, GetType(stAlvomexGrossMargin), "stAlvomexGrossMarginDt[Segment=NF].Margin", "240000")>
+    <InlineData("EvdeRia", MessageCodes.GET_JOBSTATUS, GetType(stEVNOBEXDataRequest), "LoginID=DASHRM;SymbolSeries=NSE", MessageCodes.GET_JOBSTATUS, GetType(stOptionGreekResponse), "OptionGreek(0).ClientCode", "1")>
+    <InlineData("Raldavel", MessageCodes.RALDAVEL_REAL_TIME_RISK, GetType(ClientPositionDataRequest), "LoginID=DASHRM", MessageCodes.RALDAVEL_REAL_TIME_RISK, GetType(stRealTimeRiskDataResponse), "stSRealTime[ClientCode=DSH02].BODLedger", "-25000")>
     Public Sub ClientFamilies_Reports(ByVal sFamily As String, ByVal eReq As MessageCodes, ByVal tReq As Type, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal tRes As Type, ByVal sPath As String, ByVal sExpected As String)
         Assert.Equal(sExpected, Ask(eReq, tReq, sFields, eRes, tRes, sPath))
     End Sub
