@@ -3,7 +3,8 @@
 -- M2M, position in lots, client details and holdings, and the RM / sales MIS grids.
 -- They read the day's trades and positions through the views DashTrades and DashPosition below (over the imports'
 -- trade, BOD position, client master and scrip master tables), the client margins of SPANExposureMgn, the ledger
--- balances and holdings. Segment codes: NC NSE cash, BC BSE cash, NF NSE F&O, NCU NSE currency, MCX, NCDEX.
+-- balances and holdings. Segment codes: NC NSE cash, BC BSE cash, NF NSE F&O, BF BSE F&O, NCU NSE currency, MCXU MCX-SX
+-- currency, MCX, NCDEX, and S<n> for another ExchSegment n.
 -- A login sees the clients of its branch, a head-office login (LoginMaster.ISHO 1) or an empty login all of them.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
@@ -122,7 +123,7 @@ GO
 -- for a trade on an account that is not a client of the master (the broker's own).
 CREATE VIEW dbo.DashTrades AS
 SELECT T.ClientCode, ISNULL(C.BranchID, ISNULL(T.BranchID, '')) AS BranchID,
-       CASE T.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), T.Seg) END AS Segment,
+       CASE T.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), T.Seg) END AS Segment,
        CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exch,
        T.ScripCode, ISNULL(T.Symbol, T.ScripCode) AS ScripName, ISNULL(T.Series, '') AS Series, T.Expiry, T.StrikePrice, T.OptionType,
        CASE WHEN T.BuySell = 'S' THEN 2 ELSE 1 END AS BuySell, T.Qty, T.Rate, T.Value AS TradeValue, ISNULL(T.TradeNo, '') AS TradeNo,
@@ -157,7 +158,7 @@ GO
 CREATE VIEW dbo.DashPosition AS
 SELECT P.*, P.SellValue - P.BuyValue + P.NetQty * P.LTP - P.BODQty * P.BODRate AS M2M
 FROM (SELECT S.ClientCode, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.Category, '') AS Category,
-             CASE S.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), S.Seg) END AS Segment,
+             CASE S.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), S.Seg) END AS Segment,
              S.ScripCode, S.Symbol AS ScripName, S.Series, S.Expiry, S.StrikePrice, S.OptionType AS CPType,
              ISNULL(NULLIF(M.MktLot, 0), 1) AS MktLot, S.BODQty, S.BODRate, S.BuyQty, S.BuyValue, S.SellQty, S.SellValue,
              S.BODQty + S.BuyQty - S.SellQty AS NetQty,
@@ -184,6 +185,12 @@ SELECT 'MCX', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) 
 UNION ALL
 SELECT 'NCDEX', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
        ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnNCDEX
+UNION ALL
+SELECT 'BF', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
+       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnBSE
+UNION ALL
+SELECT 'MCXU', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
+       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnMCXCurr
 GO
 IF OBJECT_ID('dbo.DashHolding') IS NOT NULL DROP VIEW dbo.DashHolding
 GO
@@ -444,7 +451,7 @@ BEGIN
            ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS ExposureMgn,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = P.ClientCode), 0) AS Ledger
     FROM dbo.DashPosition P
-    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'NCU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
+    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
       AND (@LoginID = '' OR P.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY P.Segment, P.ScripName
 END
@@ -463,7 +470,7 @@ BEGIN
            P.BODQty AS BOD, P.BODRate AS Rate, P.BuyQty, CASE WHEN P.BuyQty = 0 THEN 0 ELSE P.BuyValue / P.BuyQty END AS BuyAvgRate,
            P.SellQty, CASE WHEN P.SellQty = 0 THEN 0 ELSE P.SellValue / P.SellQty END AS SellAvgRate, P.LTP AS LastRate, P.Haircut
     FROM dbo.DashPosition P
-    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'NCU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
+    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
       AND (P.BuyQty <> 0 OR P.SellQty <> 0)
       AND (@LoginID = '' OR P.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY P.Segment, P.ScripName
@@ -808,7 +815,7 @@ BEGIN
            T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.OrderNo, T.TradeTime AS Ordertime, T.TradeNo,
            T.TerminalID, T.Segment AS Exchange
     FROM dbo.DashTrades T
-    WHERE T.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'NCU', 'MCX', 'NCDEX') OR T.Segment = @Segment)
+    WHERE T.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX') OR T.Segment = @Segment)
       AND (@LoginID = '' OR T.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY T.TradeTime, T.TradeNo
 END

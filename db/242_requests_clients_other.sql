@@ -164,7 +164,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Segments varchar(50)
-    SET @Segments = CASE @Segment WHEN 'M' THEN ',S5,' ELSE ',NCU,' END
+    SET @Segments = CASE @Segment WHEN 'M' THEN ',MCXU,' ELSE ',NCU,' END
     EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments
 END
 GO
