@@ -98,6 +98,26 @@ CREATE TABLE dbo.DashClientProfile (
 )
 GO
 
+IF OBJECT_ID('dbo.DashSegIn') IS NOT NULL DROP FUNCTION dbo.DashSegIn
+GO
+-- 1 when a row of segment @Segment (the codes above) falls in the segment a request names (@Code): the same code, a
+-- letter or name of it (N/NSE cash, B/BSE cash, F/FO F&O, U/CU currency, M/C/CF commodity), or no segment's code at all
+-- ('', TD, TN, OA and the like: every segment).
+CREATE FUNCTION dbo.DashSegIn (@Code varchar(10), @Segment varchar(10))
+RETURNS int
+AS
+BEGIN
+    SET @Code = UPPER(RTRIM(ISNULL(@Code, '')))
+    IF @Code = @Segment RETURN 1
+    IF @Code IN ('N', 'NSE') AND @Segment = 'NC' RETURN 1
+    IF @Code IN ('B', 'BSE') AND @Segment = 'BC' RETURN 1
+    IF @Code IN ('F', 'FO') AND @Segment = 'NF' RETURN 1
+    IF @Code IN ('U', 'CU') AND @Segment IN ('NCU', 'MCXU') RETURN 1
+    IF @Code IN ('M', 'C', 'CF') AND @Segment IN ('MCX', 'NCDEX') RETURN 1
+    IF @Code IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX', 'N', 'NSE', 'B', 'BSE', 'F', 'FO', 'U', 'CU', 'M', 'C', 'CF') RETURN 0
+    RETURN 1
+END
+GO
 IF OBJECT_ID('dbo.DashClients') IS NOT NULL DROP VIEW dbo.DashClients
 GO
 -- The clients (CUSTOMERMASTER) with their profile: the RM, dealer and MA each grid groups by, the category and flags,
@@ -277,7 +297,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 ScripName, SUM(TradeValue) AS TurnOver, COUNT(DISTINCT ClientCode) AS NoOfClients
-    FROM dbo.DashTrades WHERE RTRIM(@Seg) = 'TN' OR Segment = RTRIM(@Seg)
+    FROM dbo.DashTrades WHERE dbo.DashSegIn(@Seg, Segment) = 1
     GROUP BY ScripName ORDER BY SUM(TradeValue) DESC
 END
 GO
@@ -354,7 +374,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 ClientCode, SUM(M2M) AS M2M
-    FROM dbo.DashPosition WHERE @Segment = 'OA' OR Segment = @Segment
+    FROM dbo.DashPosition WHERE dbo.DashSegIn(@Segment, Segment) = 1
     GROUP BY ClientCode
     HAVING (@IsLoss = 0 AND SUM(M2M) > 0) OR (@IsLoss = 1 AND SUM(M2M) < 0)
     ORDER BY CASE WHEN @IsLoss = 1 THEN SUM(M2M) ELSE -SUM(M2M) END
@@ -373,7 +393,7 @@ BEGIN
     SELECT P.BranchID AS BranchId, ISNULL(B.BranchName, P.BranchID) AS BranchName, SUM(P.M2M) AS M2M,
            SUM(P.BuyValue + P.SellValue) AS TurnOver
     FROM dbo.DashPosition P LEFT JOIN dbo.BranchMaster B ON B.BranchID = P.BranchID
-    WHERE @Segment = 'OA' OR P.Segment = @Segment
+    WHERE dbo.DashSegIn(@Segment, P.Segment) = 1
     GROUP BY P.BranchID, B.BranchName
     ORDER BY CASE WHEN @IsLoss = 1 THEN SUM(P.M2M) ELSE -SUM(P.M2M) END
 END
@@ -389,7 +409,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 M.ClientCode AS Clientcode, SUM(M.SpanMgn + M.ExposureMgn) AS TotalMgn,
            ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.ClientCode = M.ClientCode), 0) AS M2M
-    FROM dbo.DashMargin M WHERE @Seg = '' OR @Seg = 'TD' OR M.Segment = @Seg
+    FROM dbo.DashMargin M WHERE dbo.DashSegIn(@Seg, M.Segment) = 1
     GROUP BY M.ClientCode ORDER BY SUM(M.SpanMgn + M.ExposureMgn) DESC
 END
 GO
@@ -420,7 +440,7 @@ BEGIN
     DECLARE @Short float
     SELECT @Long = ISNULL(SUM(CASE WHEN NetQty > 0 THEN NetQty ELSE 0 END), 0),
            @Short = ISNULL(SUM(CASE WHEN NetQty < 0 THEN -NetQty ELSE 0 END), 0)
-    FROM dbo.DashPosition WHERE @Segment = '' OR @Segment = 'TD' OR Segment = @Segment
+    FROM dbo.DashPosition WHERE dbo.DashSegIn(@Segment, Segment) = 1
     IF @Long + @Short = 0
         SELECT CAST(0 AS float) AS Long, CAST(0 AS float) AS Short
     ELSE
@@ -451,7 +471,7 @@ BEGIN
            ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS ExposureMgn,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = P.ClientCode), 0) AS Ledger
     FROM dbo.DashPosition P
-    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
+    WHERE P.ClientCode = @ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1
       AND (@LoginID = '' OR P.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY P.Segment, P.ScripName
 END
@@ -470,7 +490,7 @@ BEGIN
            P.BODQty AS BOD, P.BODRate AS Rate, P.BuyQty, CASE WHEN P.BuyQty = 0 THEN 0 ELSE P.BuyValue / P.BuyQty END AS BuyAvgRate,
            P.SellQty, CASE WHEN P.SellQty = 0 THEN 0 ELSE P.SellValue / P.SellQty END AS SellAvgRate, P.LTP AS LastRate, P.Haircut
     FROM dbo.DashPosition P
-    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
+    WHERE P.ClientCode = @ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1
       AND (P.BuyQty <> 0 OR P.SellQty <> 0)
       AND (@LoginID = '' OR P.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY P.Segment, P.ScripName
@@ -647,11 +667,11 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Span float, @Exp float
     SELECT @Span = ISNULL(SUM(SpanMgn), 0), @Exp = ISNULL(SUM(ExposureMgn), 0)
-    FROM dbo.DashMargin WHERE RTRIM(@Segment) = 'TD' OR Segment = RTRIM(@Segment)
+    FROM dbo.DashMargin WHERE dbo.DashSegIn(@Segment, Segment) = 1
     SELECT @Span AS SpanMgn, @Exp AS ExposureMgn, ISNULL(SUM(InitSpanMgn), 0) AS initSpanMgn, ISNULL(SUM(InitExpMgn), 0) AS initExpMgn,
            CASE WHEN @Span + @Exp = 0 THEN 0 ELSE @Span * 100 / (@Span + @Exp) END AS BASEPERC,
            CONVERT(varchar(30), ROUND((@Span + @Exp) / 100000.0, 2)) + ' Lakhs' AS AmtInWords
-    FROM dbo.DashMargin WHERE RTRIM(@Segment) = 'TD' OR Segment = RTRIM(@Segment)
+    FROM dbo.DashMargin WHERE dbo.DashSegIn(@Segment, Segment) = 1
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_TopScripsNew') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_TopScripsNew
@@ -665,7 +685,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 ScripName, SUM(TradeValue) AS TurnOver, COUNT(DISTINCT ClientCode) AS NoOfClients,
            CONVERT(varchar(30), ROUND(SUM(TradeValue) / 100000.0, 2)) + ' Lakhs' AS AmtInWords
-    FROM dbo.DashTrades WHERE @Seg = '' OR @Seg = 'TN' OR Segment = @Seg
+    FROM dbo.DashTrades WHERE dbo.DashSegIn(@Seg, Segment) = 1
     GROUP BY ScripName ORDER BY SUM(TradeValue) DESC
 END
 GO
@@ -693,7 +713,7 @@ BEGIN
            ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS ClientMgn,
            (SELECT SUM(ABS(Q.NetQty) * Q.LTP) FROM dbo.DashPosition Q WHERE Q.ClientCode = P.ClientCode AND Q.Segment = P.Segment) AS ClientValue
     INTO #Mgn
-    FROM dbo.DashPosition P WHERE P.NetQty <> 0 AND (@Seg = '' OR @Seg = 'TD' OR P.Segment = @Seg)
+    FROM dbo.DashPosition P WHERE P.NetQty <> 0 AND dbo.DashSegIn(@Seg, P.Segment) = 1
     SELECT TOP 10 ScripName, SUM(CASE WHEN ClientValue = 0 THEN 0 ELSE ClientMgn * OpenValue / ClientValue END) AS TotalMgn,
            COUNT(DISTINCT ClientCode) AS NoOfClients
     FROM #Mgn GROUP BY ScripName ORDER BY TotalMgn DESC
@@ -733,7 +753,7 @@ BEGIN
     SELECT TOP 10 M.ClientCode AS ScripName, SUM(M.SpanMgn + M.ExposureMgn) AS TotalMgn,
            ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.ClientCode = M.ClientCode), 0) AS M2M,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = M.ClientCode), 0) AS Ledger
-    FROM dbo.DashMargin M WHERE @Seg = '' OR @Seg = 'TD' OR M.Segment = @Seg
+    FROM dbo.DashMargin M WHERE dbo.DashSegIn(@Seg, M.Segment) = 1
     GROUP BY M.ClientCode ORDER BY SUM(M.SpanMgn + M.ExposureMgn) DESC
 END
 GO
@@ -772,7 +792,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT CASE WHEN @ByBranch = 1 THEN BranchID ELSE ClientCode END AS Code, SUM(M2M) AS M2M, SUM(BuyValue + SellValue) AS TurnOver
-    INTO #M2M FROM dbo.DashPosition WHERE @Segment = '' OR @Segment = 'OA' OR Segment = @Segment
+    INTO #M2M FROM dbo.DashPosition WHERE dbo.DashSegIn(@Segment, Segment) = 1
     GROUP BY CASE WHEN @ByBranch = 1 THEN BranchID ELSE ClientCode END
     SELECT TOP 10 ROW_NUMBER() OVER (ORDER BY M2M DESC) AS Rn, Code, M2M, TurnOver INTO #Pft FROM #M2M WHERE M2M > 0 ORDER BY M2M DESC
     SELECT TOP 10 ROW_NUMBER() OVER (ORDER BY M2M) AS Rn, Code, M2M, TurnOver INTO #Los FROM #M2M WHERE M2M < 0 ORDER BY M2M
@@ -797,7 +817,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT ISNULL(SUM(CASE WHEN ProCli = 'PRO' THEN TradeValue ELSE 0 END) * 100 / SUM(TradeValue), 0) AS PROP,
            ISNULL(SUM(CASE WHEN ProCli = 'PRO' THEN 0 ELSE TradeValue END) * 100 / SUM(TradeValue), 0) AS Client
-    FROM dbo.DashTrades WHERE @Segment = '' OR @Segment = 'TD' OR Segment = @Segment
+    FROM dbo.DashTrades WHERE dbo.DashSegIn(@Segment, Segment) = 1
 END
 GO
 IF OBJECT_ID('dbo.Proc_CSSRM_CurrencyTradesDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CSSRM_CurrencyTradesDetails
@@ -815,7 +835,7 @@ BEGIN
            T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.OrderNo, T.TradeTime AS Ordertime, T.TradeNo,
            T.TerminalID, T.Segment AS Exchange
     FROM dbo.DashTrades T
-    WHERE T.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX') OR T.Segment = @Segment)
+    WHERE T.ClientCode = @ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1
       AND (@LoginID = '' OR T.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY T.TradeTime, T.TradeNo
 END
@@ -1043,12 +1063,12 @@ BEGIN
     SELECT C.ClientCode, C.ClientName, C.BranchID,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = C.ClientCode), 0)
              + ISNULL((SELECT SUM(H.TotalQty * H.Rate) FROM dbo.DashHolding H WHERE H.ClientCode = C.ClientCode), 0) AS Aum,
-           ISNULL((SELECT SUM(T.TradeValue) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND (@Segment = '' OR T.Segment = @Segment)
+           ISNULL((SELECT SUM(T.TradeValue) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1
                    AND (@From = 0 OR T.TradeTime >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeTime <= dbo.ntod(@TO))), 0) AS TurnOver,
-           ISNULL((SELECT COUNT(*) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND (@Segment = '' OR T.Segment = @Segment)
+           ISNULL((SELECT COUNT(*) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1
                    AND (@From = 0 OR T.TradeTime >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeTime <= dbo.ntod(@TO))), 0) AS Trades,
            ISNULL((SELECT SUM(CASE WHEN P.BuyValue < P.SellValue THEN P.BuyValue ELSE P.SellValue END) * 2 FROM dbo.DashPosition P
-                   WHERE P.ClientCode = C.ClientCode AND (@Segment = '' OR P.Segment = @Segment)), 0) AS IntradayTO
+                   WHERE P.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1), 0) AS IntradayTO
     INTO #Cl FROM dbo.DashClients C
     WHERE @Loginid = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid)
     SELECT @AllTO = SUM(TurnOver) FROM #Cl

@@ -655,7 +655,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT C.ClientCode, C.ClientName,
-           CASE WHEN EXISTS (SELECT 1 FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND (@Segment = '' OR T.Segment = @Segment)) THEN 'Y' ELSE 'N' END AS Traded
+           CASE WHEN EXISTS (SELECT 1 FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1) THEN 'Y' ELSE 'N' END AS Traded
     FROM dbo.DashClients C
     WHERE @LoginId = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY C.ClientCode
@@ -718,7 +718,7 @@ BEGIN
     SELECT P.ClientCode, MAX(C.ClientName) + ' ' + MAX(C.Mobile) AS ClientData,
            'Dear client, your sales today exceed your holdings by Rs ' + CONVERT(varchar(20), ROUND(SUM(-P.NetQty * P.LTP), 2)) + '. Please arrange delivery.' AS MsgData
     FROM dbo.DashPosition P JOIN dbo.DashClients C ON C.ClientCode = P.ClientCode
-    WHERE P.Segment IN ('NC', 'BC') AND (@Segment = '' OR P.Segment = @Segment) AND P.NetQty < 0
+    WHERE P.Segment IN ('NC', 'BC') AND dbo.DashSegIn(@Segment, P.Segment) = 1 AND P.NetQty < 0
       AND P.NetQty + ISNULL((SELECT SUM(H.TotalQty) FROM dbo.DashHolding H WHERE H.ClientCode = P.ClientCode AND H.ScripName = P.ScripName), 0) < 0
       AND (@ClientType <> 1 OR C.Mobile <> '')
     GROUP BY P.ClientCode ORDER BY P.ClientCode
