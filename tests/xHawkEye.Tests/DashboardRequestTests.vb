@@ -167,7 +167,7 @@ Public Class DashboardRequestTests
     End Sub
 
     ''' <summary>
-    ''' The client-specific families (mdlReq_ClientSpecific): one request of each module for the login DASHRM, and one
+    ''' The client-specific families (mdlReq_ClientSpecific): one or two requests of each module for the login DASHRM, and a
     ''' figure of DSH01 (ledger 400000, cash 24000 bought, SPAN 150000 + exposure 30000) or DSH02 (ledger -25000, cheque
     ''' 15000, SPAN 50000 + 10000) in hundredths where the reply carries them so.
     ''' </summary>
