@@ -413,7 +413,8 @@ GO
 -- clsbuslogic.40 EquityRMSGalroria (mdlReq_mYReports ProcessEquityRMSReport): per client of the login its ledger,
 -- holdings (approved: collateral, unapproved: the rest), the day's equity buying, selling and short selling, margins and
 -- M2M per segment, its debit by age, and the risk: debit as a percent of its approved holdings and the shortfall;
--- @Filter 1 only clients with a shortfall, @Percent only those whose risk reaches it.
+-- FO 1 for a client with F&O margin or M2M (the reply's colour flag); @Filter 1 only clients with a shortfall, @Percent
+-- only those whose risk reaches it.
 CREATE PROCEDURE dbo.Proc_PELVODOR_EQRMSReport
     @LoginID varchar(20), @Filter int = 0, @Percent int = 0, @Filter1 int = 0
 AS
@@ -427,7 +428,7 @@ BEGIN
            CASE WHEN Collateral <> 0 AND LedgerBal < 0 THEN -LedgerBal * 100 / Collateral ELSE 0 END AS RiskPerc,
            CASE WHEN LedgerBal + HoldingAHC + M2MCash < 0 THEN -(LedgerBal + HoldingAHC + M2MCash) ELSE 0 END AS ShortFall,
            CASE WHEN LedgerBal + HoldingAHC < SpanMgn + ExposureMgn THEN SpanMgn + ExposureMgn - LedgerBal - HoldingAHC ELSE 0 END AS MarginShortFall,
-           SpanMgn + ExposureMgn + M2MFO AS FO, CASE WHEN Holding <> 0 THEN Collateral * 100 / Holding ELSE 0 END AS AppPercentage,
+           CASE WHEN SpanMgn + ExposureMgn <> 0 OR M2MFO <> 0 THEN 1 ELSE 0 END AS FO, CASE WHEN Holding <> 0 THEN Collateral * 100 / Holding ELSE 0 END AS AppPercentage,
            CASE WHEN Holding <> 0 THEN (Holding - Collateral) * 100 / Holding ELSE 0 END AS UnAppPercentage
     FROM dbo.vwClientRisk
     WHERE (LedgerBal <> 0 OR Holding <> 0 OR EQBuy + EQSell <> 0) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
@@ -595,13 +596,13 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TotalSecurities') IS NOT NULL DROP PROCEDURE dbo.Proc_TotalSecurities
 GO
--- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract the day's bought and
--- sold values, net quantity and M2M (absolute too), and the open values.
+-- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract (expiry as D2N)
+-- the day's bought and sold values, net quantity and M2M (absolute too), and the open values.
 CREATE PROCEDURE dbo.Proc_TotalSecurities
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT T.TerminalID, CASE WHEN T.OptionType = '' THEN 'FUT' ELSE 'OPT' END AS Instrument, CONVERT(varchar(11), dbo.ntod(T.Expiry), 106) AS ExpiryDt,
+    SELECT T.TerminalID, CASE WHEN T.OptionType = '' THEN 'FUT' ELSE 'OPT' END AS Instrument, T.Expiry AS ExpiryDt,
            T.Symbol, T.OptionType, T.StrikePrice, SUM(CASE WHEN T.BuySell = 'B' THEN T.Value ELSE 0 END) AS TradedBuyValue,
            SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE 0 END) AS TradedSellValue, SUM(CASE WHEN T.BuySell = 'B' THEN T.Qty ELSE -T.Qty END) AS NetQty,
            SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE -T.Value END) + SUM(CASE WHEN T.BuySell = 'B' THEN T.Qty ELSE -T.Qty END) * ISNULL(MAX(S.LastRate), MAX(T.Rate)) AS M2M,

@@ -54,6 +54,20 @@ CREATE TABLE dbo.DorlalixDualSMS (
 )
 GO
 
+IF OBJECT_ID('dbo.DisplayDataSMS') IS NOT NULL DROP TABLE dbo.DisplayDataSMS
+GO
+-- The reports the SMS / e-mail screen offers (EvdeRia DISPLAY_DATA_Sms lists the active ones; GET_Sms_Email_Data runs the
+-- DisplayProcName of the chosen SrNo, clsBusLogic.10 GetDt). Set by the broker; no job writes it.
+CREATE TABLE dbo.DisplayDataSMS (
+    SrNo int NOT NULL PRIMARY KEY,
+    Displayname varchar(100) NOT NULL,
+    DisplayProcName varchar(100) NOT NULL,
+    IsActive int NOT NULL DEFAULT 1
+)
+GO
+INSERT INTO dbo.DisplayDataSMS (SrNo, Displayname, DisplayProcName, IsActive) VALUES (1, 'Clients'' turnover against ledger and holdings', 'Proc_dspPMLA', 1)
+GO
+
 -- ===== Per branch, terminal and dealer =====
 
 IF OBJECT_ID('dbo.Proc_AllSegBranchWiseTO') IS NOT NULL DROP PROCEDURE dbo.Proc_AllSegBranchWiseTO
@@ -85,17 +99,16 @@ GO
 IF OBJECT_ID('dbo.Proc_DashTerminalTO') IS NOT NULL DROP PROCEDURE dbo.Proc_DashTerminalTO
 GO
 -- Shared by the PROC_TMTOver family: per exchange terminal (TMCode) of the segments in @Segments (a list such as
--- ',NC,BC,') the trades, turnover and share (%) of the turnover of the login's clients (@Segment narrows to one).
+-- ',NC,BC,') the trades, turnover and share (%) of the turnover of the login's clients.
 CREATE PROCEDURE dbo.Proc_DashTerminalTO
     @LoginID varchar(20),
-    @Segment varchar(10),
     @Segments varchar(50)
 AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Total float
     SELECT T.TerminalID, T.DealerID, T.TradeValue INTO #TO FROM dbo.DashTrades T
-    WHERE CHARINDEX(',' + T.Segment + ',', @Segments) > 0 AND (@Segment = '' OR T.Segment = @Segment)
+    WHERE CHARINDEX(',' + T.Segment + ',', @Segments) > 0
       AND (@LoginID = '' OR T.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     SELECT @Total = SUM(TradeValue) FROM #TO
     SELECT TerminalID AS TMCode, MAX(DealerID) AS TMName, COUNT(*) AS TotalTrades, SUM(TradeValue) AS TOver,
@@ -106,8 +119,9 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOver
 GO
--- clsBusLogic.9.GetTMTOver (mdlReq_Globe Req_TMTurnOver_NSE): the equity terminals' turnover of the login's clients
--- (@Segment one segment, empty all; @BranchCode narrows to a branch when given).
+-- clsBusLogic.9.GetTMTOver (mdlReq_Globe Req_TMTurnOver_*, REQ_TMTURNOVER_COMM*): the terminals' turnover of the login's
+-- clients (@BranchCode narrows to a branch when given) in the segment the request names: @Segment N NSE cash, B BSE
+-- cash, F NSE F&O, C / CF commodity; another value takes the equity segments.
 CREATE PROCEDURE dbo.PROC_TMTOver
     @LoginID varchar(20),
     @Segment varchar(10),
@@ -116,26 +130,32 @@ CREATE PROCEDURE dbo.PROC_TMTOver
 AS
 BEGIN
     SET NOCOUNT ON
-    DECLARE @Login varchar(20)
+    DECLARE @Login varchar(20), @Segments varchar(50)
     SET @Login = CASE WHEN @BranchCode = '' THEN @LoginID ELSE @BranchCode END
-    EXEC dbo.Proc_DashTerminalTO @Login, @Segment, ',NC,BC,NF,BF,'
+    SET @Segments = CASE @Segment WHEN 'N' THEN ',NC,' WHEN 'B' THEN ',BC,' WHEN 'F' THEN ',NF,' WHEN 'C' THEN ',MCX,NCDEX,'
+                    WHEN 'CF' THEN ',MCX,NCDEX,' ELSE ',NC,BC,NF,BF,' END
+    EXEC dbo.Proc_DashTerminalTO @Login, @Segments
 END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCommodity
 GO
--- clsBusLogic.9.GetCustTMCommTOver (mdlReq_Globe): the commodity terminals' turnover.
+-- clsBusLogic.9.GetCustTMCommTOver (mdlReq_Globe REQ_TMCOMMTURNOVER_*): the commodity terminals' turnover, @Segment M
+-- MCX and NCDEX, N the NSE commodity segment (17).
 CREATE PROCEDURE dbo.PROC_TMTOverCommodity
     @LoginID varchar(20),
     @Segment varchar(10)
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segment, ',MCX,NCDEX,'
+    DECLARE @Segments varchar(50)
+    SET @Segments = CASE @Segment WHEN 'N' THEN ',S17,' ELSE ',MCX,NCDEX,' END
+    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments
 END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCurrency') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCurrency
 GO
--- clsBusLogic.9.GetTMNSECurrTO (mdlReq_Globe): the currency terminals' turnover.
+-- clsBusLogic.9.GetTMNSECurrTO (mdlReq_Globe REQ_TMTURNOVER_CURR*): the currency terminals' turnover, @Segment N NSE
+-- currency, M MCX-SX currency (5).
 CREATE PROCEDURE dbo.PROC_TMTOverCurrency
     @LoginID varchar(20),
     @Segment varchar(10),
@@ -143,7 +163,9 @@ CREATE PROCEDURE dbo.PROC_TMTOverCurrency
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segment, ',NCU,'
+    DECLARE @Segments varchar(50)
+    SET @Segments = CASE @Segment WHEN 'M' THEN ',MCXU,' ELSE ',NCU,' END
+    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments
 END
 GO
 IF OBJECT_ID('dbo.Proc_GalvetroDealerwiseReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroDealerwiseReport
@@ -273,6 +295,24 @@ GO
 
 -- ===== Per position and scrip =====
 
+IF OBJECT_ID('dbo.Proc_GrossMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_GrossMargin
+GO
+-- clsBusLogic.13.GetGrossMarginData (mdlReq_Alvomex SENDGROSSMARGINREQUEST): per segment of BaseCapital the broker's
+-- capital, the margin of the login's clients there (TD: all segments) and the margin as a share (%) of the capital.
+CREATE PROCEDURE dbo.Proc_GrossMargin
+    @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT B.Segment, B.BaseCapital AS Capital,
+           ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn) FROM dbo.DashMargin M WHERE (B.Segment = 'TD' OR M.Segment = B.Segment)
+                   AND (@LoginID = '' OR M.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))), 0) AS Margin,
+           CASE WHEN ISNULL(B.BaseCapital, 0) = 0 THEN 0
+                ELSE ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn) FROM dbo.DashMargin M WHERE (B.Segment = 'TD' OR M.Segment = B.Segment)
+                      AND (@LoginID = '' OR M.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))), 0) * 100 / B.BaseCapital END AS GrossExpperc
+    FROM dbo.BaseCapital B ORDER BY B.Segment
+END
+GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_NakedShortSell') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_NakedShortSell
 GO
 -- clsBusLogic.22.GetNakedShortSellData (mdlReq_Dorlalix NAKED_SHORTSELL_REQ): the login's clients' cash positions sold
@@ -372,8 +412,9 @@ GO
 -- clsBusLogic.13.GetClWiseScripWisePortfolioData (mdlReq_Globe, one scrip by @Scrip or all) and clsBusLogic.44
 -- GetScripConcentrationReport (@Amt, @percent): each holding of the login's clients with the client's net ledger, the
 -- holding's value before and after haircut, its share (%) of the net ledger and of the client's holdings, the cover the
--- other holdings give (ConcCover, OthScripsVal) and the overall cover (%); the concentration report lists the holdings
--- worth at least @Amt that make at least @percent % of the client's holdings.
+-- other holdings give (ConcCover, OthScripsVal) and the overall cover (%), the scrip's move (%) and the day's cash
+-- purchases and sales of it; the concentration report lists the holdings worth at least @Amt that make at least
+-- @percent % of the client's holdings.
 CREATE PROCEDURE dbo.PROC_ClientWiseScripWisePortFolio
     @LoginID varchar(20) = '',
     @Scrip varchar(50) = '',
@@ -382,13 +423,21 @@ CREATE PROCEDURE dbo.PROC_ClientWiseScripWisePortFolio
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT H.ClientCode, R.ClientName, H.ScripName AS Scripname, R.LedgerBal + R.ChequeRecd AS NetLedger, H.TotalQty AS BOD, H.Rate AS LastRate,
+    SELECT H.ClientCode, R.BranchID, R.ClientName, H.ScripName AS Scripname, R.LedgerBal + R.ChequeRecd AS NetLedger, H.TotalQty AS BOD, H.Rate AS LastRate,
            H.Haircut AS HairCut, H.TotalQty * H.Rate AS Scripvalue,
            CASE WHEN R.LedgerBal + R.ChequeRecd = 0 THEN 0 ELSE H.TotalQty * H.Rate * 100 / ABS(R.LedgerBal + R.ChequeRecd) END AS [%NetledgerScripvalue],
            R.HoldAHC - H.TotalQty * H.Rate * (100 - H.Haircut) / 100 AS ConcCover, R.HoldValue - H.TotalQty * H.Rate AS OthScripsVal,
            CASE WHEN R.LedgerBal >= 0 THEN 100 ELSE R.HoldAHC * 100 / -R.LedgerBal END AS OverallCoverPer,
            CASE WHEN R.HoldValue = 0 THEN 0 ELSE H.TotalQty * H.Rate * 100 / R.HoldValue END AS Risk_ConcPer,
-           CASE WHEN R.HoldValue = 0 OR R.LedgerBal >= 0 THEN 0 ELSE -R.LedgerBal * 100 / R.HoldValue END AS LTV, R.Category AS ADBCard
+           CASE WHEN R.HoldValue = 0 OR R.LedgerBal >= 0 THEN 0 ELSE -R.LedgerBal * 100 / R.HoldValue END AS LTV, R.Category AS ADBCard,
+           R.LedgerBal AS CurrLedBal, H.TotalQty AS NetQty, H.TotalQty * H.Rate * (100 - H.Haircut) / 100 AS LiqValue, R.HoldValue AS TotalStockVal,
+           CASE WHEN R.HoldValue = 0 THEN 0 ELSE H.TotalQty * H.Rate * 100 / R.HoldValue END AS StockPerC,
+           CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE H.TotalQty * H.Rate * (100 - H.Haircut) / -R.LedgerBal END AS DebtPerC,
+           ISNULL((SELECT MAX((M.LastRate - M.PreviousClose) * 100 / M.PreviousClose) FROM dbo.ScripMaster M
+                   WHERE M.ExchType = 'C' AND M.LastRate > 0 AND M.PreviousClose > 0 AND (M.ScripCode = H.ScripCode OR M.Name = H.ScripCode)), 0) AS MktMovementPerc,
+           ISNULL((SELECT SUM(P.BuyValue) FROM dbo.DashPosition P WHERE P.ClientCode = H.ClientCode AND P.Segment IN ('NC', 'BC') AND P.ScripName = H.ScripName), 0) AS BuyValue,
+           ISNULL((SELECT SUM(P.SellValue) FROM dbo.DashPosition P WHERE P.ClientCode = H.ClientCode AND P.Segment IN ('NC', 'BC') AND P.ScripName = H.ScripName), 0) AS SellValue,
+           R.LedgerBal AS LedBal, R.NetFund AS SafetyCover, R.MarginPerc AS RiskPerc, R.ChequeRecd AS ChequeRec
     FROM dbo.DashHolding H JOIN dbo.DashClientRisk R ON R.ClientCode = H.ClientCode
     WHERE (@Scrip = '' OR H.ScripName = @Scrip) AND H.TotalQty * H.Rate >= @Amt
       AND (@percent = 0 OR (R.HoldValue > 0 AND H.TotalQty * H.Rate * 100 / R.HoldValue >= @percent))
@@ -606,7 +655,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT C.ClientCode, C.ClientName,
-           CASE WHEN EXISTS (SELECT 1 FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND (@Segment = '' OR T.Segment = @Segment)) THEN 'Y' ELSE 'N' END AS Traded
+           CASE WHEN EXISTS (SELECT 1 FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1) THEN 'Y' ELSE 'N' END AS Traded
     FROM dbo.DashClients C
     WHERE @LoginId = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY C.ClientCode
@@ -642,13 +691,13 @@ GO
 IF OBJECT_ID('dbo.PROC_Globe_SmsReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_SmsReport
 GO
 -- clsBusLogic.25.GlobeSmsReportData (mdlReq_Globe): per client of the login and segment with an open position the side
--- of its net position, the margin added since the start of the day and the loss (negative M2M).
+-- of its net position (1 long, 2 short), the margin added since the start of the day and the loss (negative M2M).
 CREATE PROCEDURE dbo.PROC_Globe_SmsReport
     @LoginID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT P.ClientCode, P.Segment, CASE WHEN SUM(P.NetQty) >= 0 THEN 'Buy' ELSE 'Sell' END AS BuySell,
+    SELECT P.ClientCode, P.Segment, CASE WHEN SUM(P.NetQty) >= 0 THEN 1 ELSE 2 END AS BuySell,
            ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn - M.InitSpanMgn - M.InitExpMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS MarginIncrement,
            CASE WHEN SUM(P.M2M) < 0 THEN -SUM(P.M2M) ELSE 0 END AS LossIncrement
     FROM dbo.DashPosition P
@@ -669,7 +718,7 @@ BEGIN
     SELECT P.ClientCode, MAX(C.ClientName) + ' ' + MAX(C.Mobile) AS ClientData,
            'Dear client, your sales today exceed your holdings by Rs ' + CONVERT(varchar(20), ROUND(SUM(-P.NetQty * P.LTP), 2)) + '. Please arrange delivery.' AS MsgData
     FROM dbo.DashPosition P JOIN dbo.DashClients C ON C.ClientCode = P.ClientCode
-    WHERE P.Segment IN ('NC', 'BC') AND (@Segment = '' OR P.Segment = @Segment) AND P.NetQty < 0
+    WHERE P.Segment IN ('NC', 'BC') AND dbo.DashSegIn(@Segment, P.Segment) = 1 AND P.NetQty < 0
       AND P.NetQty + ISNULL((SELECT SUM(H.TotalQty) FROM dbo.DashHolding H WHERE H.ClientCode = P.ClientCode AND H.ScripName = P.ScripName), 0) < 0
       AND (@ClientType <> 1 OR C.Mobile <> '')
     GROUP BY P.ClientCode ORDER BY P.ClientCode

@@ -38,9 +38,11 @@ Public Class ServerMenuTests
     End Function
 
     ''' <summary>
-    ''' The MDI window the forms' closing and the morning process touch (its menus), made as the start makes it.
+    ''' The MDI window the forms' closing and the morning process touch (its menus), made as the start makes it, and the
+    ''' login's user.
     ''' </summary>
     Private Shared Sub NeedMdi()
+        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
         If xHawkEyeServer.mdlCommon.g_oMDIRiskPert Is Nothing OrElse xHawkEyeServer.mdlCommon.g_oMDIRiskPert.IsDisposed Then
             xHawkEyeServer.mdlCommon.g_oMDIRiskPert = New xHawkEyeServer.MDIRiskPert
         End If
@@ -305,7 +307,6 @@ Public Class ServerMenuTests
         Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot) VALUES ('N', 'C', 49908, 'SYTEST', 'EQ', 1)")
         xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
-        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
         xHawkEyeServer.mdlCommon.g_oNotifierTest = New xHawkEyeServer.clsxNotifier
         NeedMdi()
         Dim aCases = {
@@ -453,5 +454,74 @@ Public Class ServerMenuTests
         Dim sMsg As String = oAlert.GetndSendData()
         Assert.StartsWith("Risk alerts", sMsg)
         Assert.Contains("Menu test : CL99 over limit", sMsg)
+    End Sub
+    ''' <summary>
+    ''' Tools > FNO Settlement Rate, Reload: the settlement price file is downloaded from the address of the setting (a local
+    ''' HTTP server here), loaded, and the F&O scrip of its underlying and expiry takes the price as its previous close.
+    ''' </summary>
+    <Fact>
+    Public Sub FNOSettlementRate_SetsThePreviousCloseOfTheContract()
+        Exec("DELETE FROM ScripMaster WHERE ScripCode = 49910",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType) VALUES ('N', 'D', 49910, 'STTEST', 50, DATEDIFF(second, '1980-01-01', '2026-12-31'), '')")
+        Directory.CreateDirectory(Path.Combine(Application.StartupPath, "Downloads"))
+        NeedMdi()
+        Using oHttp As New LocalHttpServer
+            oHttp.Files("/FOSett_prce.csv") = Text.Encoding.ASCII.GetBytes("DATE,INSTRUMENT,UNDERLYING,EXPIRY DATE,MTM SETTLEMENT PRICE" & vbCrLf & "14-Dec-2026,FUTSTK,STTEST,31-Dec-2026,123.45" & vbCrLf)
+            Exec("UPDATE SettlementFileSetting SET webadd = '" & oHttp.BaseUrl & "FOSett_prce.csv'")
+            Try
+                Using frm As New xHawkEyeServer.frmFNOSettlementRate
+                    ClickIn(frm, "btnReload")
+                    Assert.True(ServerStartTests.WaitFor(Function() Convert.ToDouble(Scalar("SELECT PreviousClose FROM ScripMaster WHERE ScripCode = 49910")) = 123.45))
+                End Using
+            Finally
+                Exec("UPDATE SettlementFileSetting SET webadd = 'http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv'")
+            End Try
+        End Using
+    End Sub
+    ''' <summary>
+    ''' File > BOD Process, Holding Data: the group's file (a holding file written here, named in the file's setting) is
+    ''' imported into its table and its post procedure turns it into the clients' stock.
+    ''' </summary>
+    <Fact>
+    Public Sub BODProcess_ImportsTheHoldingFileIntoTheClientsStock()
+        ' The form takes the file's folder and name apart at the last backslash, as the setting writes them.
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeBOD")
+        Directory.CreateDirectory(sDir)
+        Dim sFile As String = sDir & "\holding.csv"
+        File.WriteAllText(sFile, "ClientCode,ScripCode,ISIN,Qty,HoldingType" & vbCrLf & "BD01,59911,INBDTEST0001,12,DPF" & vbCrLf)
+        Exec("DELETE FROM HoldingData WHERE ClientCode = 'BD01'", "UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'HoldingData'")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmBODProcess
+            ClickIn(frm, "btnHoldingDataImport")
+            Assert.Equal("Holding File", CStr(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1fgUploadData")(1, 1)))
+            ClickIn(frm, "btnImport")
+        End Using
+        Assert.Equal(12, CInt(Scalar("SELECT DPF FROM Stock WHERE CCode = 'BD01' AND SCode = '59911'")))
+    End Sub
+    ''' <summary>
+    ''' File Export > Mcx Trade File Export, Start: the MCX trades of the day go to the export's file once; a second run adds
+    ''' only the trades that came since.
+    ''' </summary>
+    <Fact>
+    Public Sub McxTradeExport_AppendsEachTradeOnce()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeMCX")
+        If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        Directory.CreateDirectory(sDir)
+        Exec("DELETE FROM Trades WHERE Exch = 'M'",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'B', 1, 70000, 70000, 3, 'MXT1')")
+        NeedMdi()
+        ServerStartTests.MenuItem("mnuFileEXport_McxTrade").PerformClick()
+        Using frm As Form = xHawkEyeServer.mdlCommon.g_ofrmexport
+            ' What btnOpenFile does once its save dialog returns the file chosen.
+            Dim tp As Type = GetType(xHawkEyeServer.FrmExport)
+            tp.GetProperty("FilePath", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, sDir & "\MCXTrades.csv")
+            tp.GetMethod("UpdateXtbTag", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {New xHawkEyeServer.clsUploadData})
+            tp.GetField("objUploadData", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Ctl(Of Control)(frm, "xtbFileName").Tag)
+            ClickIn(frm, "btnImport")
+            Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'S', 1, 70100, 70100, 3, 'MXT2')")
+            ClickIn(frm, "btnImport")
+        End Using
+        Dim sText As String = File.ReadAllText(Path.Combine(sDir, "MCXTrades.csv"))
+        Assert.Equal({1, 1}, {"MXT1", "MXT2"}.Select(Function(t) sText.Split({t}, StringSplitOptions.None).Length - 1).ToArray)
     End Sub
 End Class
