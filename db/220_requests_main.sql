@@ -146,13 +146,15 @@ END
 GO
 IF OBJECT_ID('dbo.vwMainLoginClients') IS NOT NULL DROP VIEW dbo.vwMainLoginClients
 GO
--- The clients each login of the client program sees (all of them for a head-office login, else its branch's; LoginMaster)
--- and the clients under each entity (branch, zone, head office) of the entity tree (EntityMaster Lineage), as requests
--- name either.
+-- The clients each login of the client program sees (all of them for a head-office login, else its branch's; LoginMaster),
+-- the clients under each entity (branch, zone, head office) of the entity tree (EntityMaster Lineage), as requests name
+-- either, and every client for the server's own forms, which pass no login ('').
 CREATE VIEW dbo.vwMainLoginClients AS
 SELECT L.LoginID, C.ClientCode FROM dbo.LoginMaster L JOIN dbo.CUSTOMERMASTER C ON L.ISHO = 1 OR C.BranchID = L.BranchID OR C.BranchID = L.LoginID
 UNION
 SELECT E.EntityId, C.ClientCode FROM dbo.EntityMaster E JOIN dbo.EntityMaster B ON B.Lineage LIKE '%\' + E.EntityId + '\%' JOIN dbo.CUSTOMERMASTER C ON C.BranchID = B.EntityId
+UNION
+SELECT '', ClientCode FROM dbo.CUSTOMERMASTER
 GO
 IF OBJECT_ID('dbo.vwMainClients') IS NOT NULL DROP VIEW dbo.vwMainClients
 GO
@@ -2513,7 +2515,7 @@ GO
 IF OBJECT_ID('dbo.PROC_AgeingData') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingData
 GO
 -- clsBusLogic.37 GetAgeingReportData, frmAgeing SubmitRequest (mdlReq_xHawkEye.31 ProcessAgeingReport): the clients whose
--- ledger is in debit (@BalanceType 1), in credit (2) or either, by more than @BalanceRs, whose oldest open voucher is more
+-- ledger is in debit (@BalanceType 0, the form's first choice), in credit (1) or either, by more than @BalanceRs, whose oldest open voucher is more
 -- than @BalanceInfo days old and who have not traded for @TradesInfo days; Datadt that voucher's day (D2N). @ClientType
 -- 1 only the clients with a position, 2 only those without; @ColData names no filter of its own here.
 CREATE PROCEDURE dbo.PROC_AgeingData @BalanceType int, @ClientType int, @BalanceInfo int, @TradesInfo int, @BalanceRs decimal(18, 2), @ColData varchar(500)
@@ -2523,7 +2525,7 @@ BEGIN
     SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal AS LedBal,
            DATEDIFF(second, '1980-01-01', (SELECT MIN(L.VoucherDate) FROM dbo.Ledger L WHERE L.ClientCode = S.ClientCode)) AS Datadt
     FROM dbo.vwMainClientSumm S
-    WHERE (@BalanceType <> 1 OR S.LedgerBal < 0) AND (@BalanceType <> 2 OR S.LedgerBal > 0) AND ABS(S.LedgerBal) > @BalanceRs
+    WHERE (@BalanceType <> 0 OR S.LedgerBal < 0) AND (@BalanceType <> 1 OR S.LedgerBal > 0) AND ABS(S.LedgerBal) > @BalanceRs
       AND ISNULL(DATEDIFF(day, (SELECT MIN(L.VoucherDate) FROM dbo.Ledger L WHERE L.ClientCode = S.ClientCode), GETDATE()), 0) >= @BalanceInfo
       AND ISNULL(DATEDIFF(day, (SELECT MAX(T.TradeDate) FROM dbo.Trades T WHERE T.ClientCode = S.ClientCode), GETDATE()), 99999) >= @TradesInfo
       AND (@ClientType <> 1 OR S.NoOfScrips > 0) AND (@ClientType <> 2 OR S.NoOfScrips = 0)

@@ -1,4 +1,6 @@
 Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Windows.Forms
 Imports ClassLibrary
 Imports xHawkEyeStructures.mdlStructures
 
@@ -9,13 +11,14 @@ Imports xHawkEyeStructures.mdlStructures
 ''' computed from those rows.
 ''' </summary>
 Public Class MainRequestTests
+    Implements IDisposable
     Private Const cClient As String = "MR01"
     Private Shared ReadOnly m_oLock As New Object
     Private Shared m_bRows As Boolean
 
     ''' <summary>
     ''' Client MR01 (branch BR01) holds 10 TCS from yesterday (BOD at 3500), buys 100 RELIANCE at 2400 and sells 40 at 2460
-    ''' on NSE cash, and has 50000 credit in the ledger. No job of the server writes trades or the ledger from a socket
+    ''' on NSE cash, and has 50000 credit in the ledger; client MR02 holds 100 TCS (BOD at 3500) and owes 400000. No job of the server writes trades or the ledger from a socket
     ''' request, so the rows go in as the imports leave them.
     ''' </summary>
     Private Shared Sub AddRows()
@@ -31,6 +34,10 @@ Public Class MainRequestTests
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR01', 'BR01', '2885', 'RELIANCE', 'EQ', 'B', 100, 2400, 240000, '9001', '8001', '333')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR01', 'BR01', '2885', 'RELIANCE', 'EQ', 'S', 40, 2460, 98400, '9002', '8002', '333')",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR01', 'NSE', 'EQUITY', 50000, 'C')",
+                "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MR02'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MR02'", "DELETE FROM Ledger WHERE ClientCode = 'MR02'",
+                "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('MR02', 'Debit Client', 'BR01', 'G1', 'F2', 'D1')",
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MR02', 0, 'N', 'C', '11536', 'TCS', 'TCSEQ', 'EQ', 100, 100, 3500, 350000)",
+                "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR02', 'NSE', 'EQUITY', 400000, 'D')",
                 "DELETE FROM ExposureMargin WHERE ScripName = 'RELIANCE'", "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('RELIANCE', 20)"}
             For Each sSql As String In aSql
                 Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
@@ -122,5 +129,67 @@ Public Class MainRequestTests
         Dim stRow As NetMarginBrWiseData = aData.First(Function(x) x.ClientCode = cClient)
         Assert.Equal(5000000L, stRow.LedgerBal)
         Assert.Equal(CLng((50000 + 5430 + 202.5 - 60 * 2450.5 * 0.2) * 100), stRow.NetMargin)
+    End Sub
+    ''' <summary>
+    ''' Each form test leaves no MDI window behind (the listener's start goes on into the console's start when it finds one).
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If xHawkEyeServer.mdlCommon.g_oMDIRiskPert IsNot Nothing Then xHawkEyeServer.mdlCommon.g_oMDIRiskPert.Dispose()
+        xHawkEyeServer.mdlCommon.g_oMDIRiskPert = Nothing
+    End Sub
+
+    ''' <summary>
+    ''' Shows the form as its menu item shows it, as a child of the server's MDI window (which its closing touches).
+    ''' </summary>
+    Private Shared Function Open(ByVal frm As Form) As Form
+        AddRows()
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        xHawkEyeServer.mdlCommon.g_oMDIRiskPert = New xHawkEyeServer.MDIRiskPert
+        frm.Show()
+        Return frm
+    End Function
+
+    ''' <summary>Sets a box and clicks a button of the form, answering each message box the job shows.</summary>
+    Private Shared Sub Click(ByVal frm As Form, ByVal sBox As String, ByVal sText As String, ByVal sButton As String)
+        If sBox <> "" Then frm.Controls.Find(sBox, True)(0).Text = sText
+        Using tmrAnswer As New Timer With {.Interval = 200}
+            AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+            tmrAnswer.Start()
+            Dim oButton As Control = frm.Controls.Find(sButton, True)(0)
+            oButton.GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(oButton, New Object() {EventArgs.Empty})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Tools > Welvinor settings (frmWelvinorSettings): process 1 picks the clients in debit by more than 1000 after M2M,
+    ''' process 2 their positions, process 3 the sell orders that cover the debit: MR02's 100 TCS at 3520.25.
+    ''' </summary>
+    <Fact>
+    Public Sub WelvinorSettings_ProcessesSellOffTheDebitClientsStock()
+        Using frm As Form = Open(New xHawkEyeServer.frmWelvinorSettings)
+            Click(frm, "xtbProc1", "1000", "btnProc1")
+            Click(frm, "", "", "btnProc2")
+            Click(frm, "xtbProc3", "0", "btnProc3")
+            Dim dt As DataTable = New clsADO().GetDataTable("SELECT Stage, Symbol, BuySell, Qty, Rate, DebitAmt FROM MaalPhodoOrders WHERE ClientCode = 'MR02' ORDER BY Stage", DatabaseTests.ConnStr())
+            Assert.Equal(3, dt.Rows.Count)
+            Assert.Equal(400000 - 100 * (3520.25 - 3500), CDbl(dt.Rows(0)("DebitAmt")))
+            Assert.Equal("TCS", dt.Rows(2)("Symbol").ToString)
+            Assert.Equal("S", dt.Rows(2)("BuySell").ToString)
+            Assert.Equal(100, CInt(dt.Rows(2)("Qty")))
+            Assert.Equal(3520.25, CDbl(dt.Rows(2)("Rate")))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' File > Ageing report (frmAgeing): the clients in debit (the first choice), with the debit MR02 owes.
+    ''' </summary>
+    <Fact>
+    Public Sub AgeingReport_ListsTheDebitClients()
+        Using frm As Form = Open(New xHawkEyeServer.frmAgeing)
+            Click(frm, "", "", "btnSubmit")
+            Dim grd As C1.Win.C1FlexGrid.C1FlexGrid = CType(frm.Controls.Find("c1fgAgeingData", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+            Dim iRow As Integer = Enumerable.Range(1, grd.Rows.Count - 1).First(Function(r) grd(r, grd.Cols("ClientCode").Index).ToString = "MR02")
+            Assert.Equal(-400000.0, CDbl(grd(iRow, grd.Cols("LedBal").Index)))
+        End Using
     End Sub
 End Class
