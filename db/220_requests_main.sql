@@ -773,19 +773,19 @@ GO
 -- ---------------------------------------------------------------- net margin, day-end margin and risk summaries
 IF OBJECT_ID('dbo.Proc_AllClients') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClients
 GO
--- clsBusLogic.5 GetAllBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginAllBrWiseRequest, code 206): the net margin of
--- every client login @USERCODE sees.
-CREATE PROCEDURE dbo.Proc_AllClients @USERCODE varchar(20)
+-- clsBusLogic.5 GetAllBranchNetMargin with no login (mdlReq_xHawkEye.5 ProcessNetMarginAllBrWiseRequest, code 206): the
+-- net margin of every client.
+CREATE PROCEDURE dbo.Proc_AllClients
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT * FROM dbo.vwMainMarginReport WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @USERCODE)
-    ORDER BY BranchID, ClientCode
+    SELECT * FROM dbo.vwMainMarginReport ORDER BY BranchID, ClientCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientsRM') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientsRM
 GO
--- clsBusLogic.5 GetAllBranchNetMargin for an RM login: the clients whose dealer (RM) is @USERCODE, else as Proc_AllClients.
+-- clsBusLogic.5 GetAllBranchNetMargin for login @USERCODE (code 206): the net margin of the clients it sees or whose
+-- dealer (RM) it is.
 CREATE PROCEDURE dbo.Proc_AllClientsRM @USERCODE varchar(20)
 AS
 BEGIN
@@ -841,7 +841,7 @@ GO
 -- of every client login @Loginid sees.
 CREATE PROCEDURE dbo.Proc_DayEndReport @Loginid varchar(20)
 AS
-    EXEC dbo.Proc_AllClients @Loginid
+    EXEC dbo.Proc_AllClientsRM @Loginid
 GO
 
 -- ---------------------------------------------------------------- client and branch summaries, turnover
@@ -3037,7 +3037,7 @@ IF OBJECT_ID('dbo.Proc_VenScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Pr
 GO
 -- clsBusLogic.44 getVenScripConc (mdlReq_xHawkEye.34 ProcessVenScripConcReport, sent as a table): the processed scrip
 -- concentrations of scrip @Scrip ('' all) worth @Amt or more and @percent percent or more of the client's stock.
-CREATE PROCEDURE dbo.Proc_VenScripConcentration @LoginID varchar(20), @Scrip varchar(50), @Amt int, @percent int
+CREATE PROCEDURE dbo.Proc_VenScripConcentration @LoginID varchar(20), @Scrip varchar(50) = '', @Amt int, @percent int
 AS
 BEGIN
     SET NOCOUNT ON
