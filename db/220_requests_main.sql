@@ -1652,14 +1652,15 @@ GO
 IF OBJECT_ID('dbo.PROC_GetControlStatementExchWise') IS NOT NULL DROP PROCEDURE dbo.PROC_GetControlStatementExchWise
 GO
 -- clsBusLogic.38 GetControlStatement (mdlReq_xHawkEye.35 ProcessControlStatement): each client's dues per exchange (its
--- ledger there), stock, margin and the final balance; @Exch names one exchange whose clients it lists ('' all).
+-- ledger there), stock, margin and the final balance; @Exch (Equity, Comm or an exchange) picks the clients with a
+-- ledger there ('' all).
 CREATE PROCEDURE dbo.PROC_GetControlStatementExchWise @LoginID varchar(20), @Exch varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
-      AND (ISNULL(@Exch, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Exchange = @Exch))
+      AND (ISNULL(@Exch, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Exchange = @Exch OR Segment = CASE WHEN @Exch = 'Comm' THEN 'COMMODITY' ELSE UPPER(@Exch) END))
     ORDER BY ClientCode
 END
 GO
