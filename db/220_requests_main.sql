@@ -380,7 +380,12 @@ SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS R
        R.FNOMTM - R.OptMTM AS FutureMTM, R.OptMTM AS OptMTMonLtp, R.OptMTM + R.OptSellPrem - R.OptBuyPrem AS OptValuePlusPrem, R.OptSellPrem AS PremtoRecv,
        R.OptBuyPrem AS PremtoPay, R.InitSPANMgn AS PSpan, R.InitExpMgn AS PExposure, R.TotalInitMgn AS PTotalReq, R.SellAmt - R.BuyAmt AS DayNetvalue,
        R.CashValue AS NetValue, R.ExposureMgn AS Cashmargin, 0 AS Splmargin, R.CashM2M AS CashMTM, R.CashM2M AS HoldMTM, R.FNOTurnOver AS FOTurnOver, 0 AS Naked,
-       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc, R.MarginPerc AS PER
+       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc, R.MarginPerc AS PER,
+       R.LedgerBal AS LedBalEquity, R.CommLedgerBal AS LedBalComTrade, R.LedgerBal + R.CommLedgerBal AS LedBalCombined, R.FNOMTM AS FNOPL,
+       R.CommM2M AS COMMPL, R.CURRMTM AS CurrPL, R.TotalMgn - R.CommMgn AS MarginFNO, R.CommMgn AS MarginCOMM, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealtimeLedBalEquity,
+       R.CommLedgerBal + R.CommM2M AS RealTimeLedComm, R.LedgerBal + R.CommLedgerBal + R.M2M AS RealTimeCombined, R.M2M AS TotalM2MExclLed,
+       R.TotalIncDecMgn AS MarginIncDec, R.CashValue AS CollatAHC, R.LedgerBal + R.CommLedgerBal + R.M2M - R.TotalMgn AS NetBal, R.BuyAmt - R.SellAmt AS NetBuy,
+       CASE WHEN R.TotalMgn = 0 THEN 100 ELSE (R.CashValue + R.LedgerBal) * 100 / R.TotalMgn END AS coverPerc
 FROM dbo.vwMainRiskReport R
 GO
 
