@@ -349,12 +349,12 @@ IF OBJECT_ID('dbo.vwMainRiskReport2') IS NOT NULL DROP VIEW dbo.vwMainRiskReport
 GO
 -- vwMainRiskReport under the further names of the X-M2M, risk (FUTCAP), control statement, exposure/uncovered, online
 -- margin and M2M reports: the ledger per exchange (Ledger.Exchange), stock at the last rate as cover, the client's
--- latest remark (ClientRemarks), the cover as a part of the margins (percent).
+-- latest remark (ClientRemarks), the cover as a part of the margins (percent; Cover a fraction).
 CREATE VIEW dbo.vwMainRiskReport2 AS
 SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS Region, 0 AS ChequeRecd, 0 AS ChequeRec,
        R.CashTurnOver AS CashBuyValue, R.SellAmt AS CashSellValue, R.TotalMgn AS FNOMargin, R.M2M AS TotalM2M, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedBal,
        R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedgerBal, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedgerBalance,
-       R.CashValue + R.LedgerBal AS Cover, R.CashValue AS RealTimeTotalStock, R.ExposureMgn AS ExpMgn, R.OptMTM AS OptLiqValue, R.OptMTM AS OptM2M,
+       CASE WHEN R.TotalMgn = 0 THEN 1 ELSE (R.CashValue + R.LedgerBal) / R.TotalMgn END AS Cover, R.CashValue AS RealTimeTotalStock, R.ExposureMgn AS ExpMgn, R.OptMTM AS OptLiqValue, R.OptMTM AS OptM2M,
        R.Holding AS HoldingValue, R.Holding AS HoldValue, R.CashM2M AS CMMTM, R.CashM2M AS CMBPL, R.FNOMTM - R.OptMTM AS FUTMTM,
        R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, 0 AS NBFCLedBal, R.LedgerBal + R.CommLedgerBal AS TotalLedBal, R.BuyAmt AS TodayBuying,
        R.SellAmt AS TodaySelling, R.CashValue AS OSStkVal, CASE WHEN R.LedgerBal < 0 THEN R.CashValue ELSE 0 END AS DebitStkVal, 0 AS POADpVal,
@@ -1324,7 +1324,7 @@ IF OBJECT_ID('dbo.PROC_MainSegSummRows') IS NOT NULL DROP PROCEDURE dbo.PROC_Mai
 GO
 -- The positions of the clients login @LoginID sees summed per segment (Exch + ExchType, e.g. NC, ND, MM) of kind
 -- @ExchType ('' all): quantities, values, pay-in (buys) and pay-out (sells) and their net, margins, M2M, option premium,
--- trades and the last trade's time; the margins as a part of the ledgers and stock (Utilization, percent).
+-- trades and the last trade's time (D2N); the margins as a part of the ledgers and stock (Utilization, percent).
 CREATE PROCEDURE dbo.PROC_MainSegSummRows @LoginID varchar(20), @ExchType varchar(2) = ''
 AS
 BEGIN
@@ -1346,7 +1346,7 @@ BEGIN
            CASE WHEN ISNULL(@Funds, 0) < SUM(P.SPANMgn + P.ExposureMgn) THEN 'Y' ELSE 'N' END AS Alert,
            (SELECT COUNT(*) FROM dbo.vwMainTrades T WHERE T.Exch = P.Exch AND T.ExchType = P.ExchType
               AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)) AS TotalTrades,
-           (SELECT MAX(T.Tradetime) FROM dbo.vwMainTrades T WHERE T.Exch = P.Exch AND T.ExchType = P.ExchType
+           (SELECT DATEDIFF(second, '1980-01-01', MAX(T.Tradetime)) FROM dbo.vwMainTrades T WHERE T.Exch = P.Exch AND T.ExchType = P.ExchType
               AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)) AS LastTradeTime
     FROM dbo.vwMainPosition P
     WHERE P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (ISNULL(@ExchType, '') = '' OR P.ExchType = @ExchType)
