@@ -122,14 +122,16 @@ GO
 IF OBJECT_ID('dbo.fn_MainSeg') IS NOT NULL DROP FUNCTION dbo.fn_MainSeg
 GO
 -- 1 when a row of segment @Seg (ExchSegment), exchange @Exch and type @ExchType is of the segment a request names: ''
--- or ALL for every segment, else the ExchSegment number, Exch + ExchType ('NC', 'ND', ...) or the name (NSECASH, FO, ...).
+-- or ALL for every segment, else the ExchSegment number, Exch + ExchType ('NC', 'ND', ...), the name (NSECASH, FO, ...)
+-- or the client menus' codes (N, B, NB NSE/BSE cash, C cash, F and CFN F&O, CF cash and F&O, CO commodity, CU currency).
 CREATE FUNCTION dbo.fn_MainSeg (@Segment varchar(20), @Seg int, @Exch varchar(2), @ExchType varchar(2))
 RETURNS int
 AS
 BEGIN
     IF @Segment IS NULL OR @Segment = '' OR UPPER(@Segment) = 'ALL' RETURN 1
     IF @Segment = CONVERT(varchar(5), @Seg) OR UPPER(@Segment) = @Exch + '' + @ExchType RETURN 1
-    IF UPPER(@Segment) IN ('CASH', 'CM', 'EQ') AND @ExchType = 'C' RETURN 1
+    IF UPPER(@Segment) IN ('C', 'CASH', 'CM', 'EQ') AND @ExchType = 'C' RETURN 1
+    IF UPPER(@Segment) = 'CF' AND @ExchType IN ('C', 'D') RETURN 1
     IF UPPER(@Segment) IN ('FO', 'FNO', 'F&O', 'DERIVATIVES') AND @ExchType = 'D' RETURN 1
     IF UPPER(@Segment) IN ('CU', 'CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
     IF UPPER(@Segment) IN ('CO', 'COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
@@ -943,7 +945,7 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Seg varchar(20)
     SET @Seg = @Segment
-    IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + @Segment
+    IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + CASE @Segment WHEN 'F' THEN 'D' ELSE @Segment END
     EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, '', '', 1
 END
 GO
@@ -957,7 +959,7 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Seg varchar(20)
     SET @Seg = @Segment
-    IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + @Segment
+    IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + CASE @Segment WHEN 'F' THEN 'D' ELSE @Segment END
     EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, @BranchCode
 END
 GO
