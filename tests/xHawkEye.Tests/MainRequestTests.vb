@@ -131,6 +131,41 @@ Public Class MainRequestTests
         Assert.Equal(CLng((50000 + 5430 + 202.5 - 60 * 2450.5 * 0.2) * 100), stRow.NetMargin)
     End Sub
     ''' <summary>
+    ''' The trade menu's trade boards (mdlReq_TradeData) of one scrip: the buys (TB) and the sells (TN) of the clients the
+    ''' login sees, each on its own reply code, the side as the wire's number (1 buy, 2 sell).
+    ''' </summary>
+    <Theory>
+    <InlineData(MessageCodes.mcReqTradeBoard, MessageCodes.TradesBuySell, 1, 100L)>
+    <InlineData(MessageCodes.mcReqTradeNBoard, MessageCodes.TradesNet, 2, 40L)>
+    Public Sub TradeBoardRequest_AnswersTheScripsTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal iSide As Integer, ByVal lQty As Long)
+        Dim stReq As New ClientPosnRequest
+        stReq.LoginID = "CLIENT1"
+        stReq.ScripName = "RELIANCE"
+        Dim stRes As TradePositionRes = CType(Ask(MsgCd, stReq, ReplyCd, GetType(TradePositionRes)), TradePositionRes)
+        Dim stTrade As TradePosition = stRes.TradePos.Single(Function(x) x.ClientCode = cClient)
+        Assert.Equal(iSide, CInt(stTrade.Buysell))
+        Assert.Equal(lQty, CLng(stTrade.TradedQty))
+    End Sub
+
+    ''' <summary>
+    ''' The position menu's intraday positions of a dealer terminal (mdlReq_ClientPosition): the cash (C) and the cash and
+    ''' F&O (CF) requests both answer with RELIANCE's day (100 bought at 2400, 40 sold at 2460) from terminal 333.
+    ''' </summary>
+    <Theory>
+    <InlineData(MessageCodes.CFClientIntraDayPosition, MessageCodes.DEALER_INTRA_POSN_RESPONSE)>
+    <InlineData(MessageCodes.CFClientDealerPositionRequest, MessageCodes.DEALER_INTRA_POSN_RESPONSE_C_F)>
+    Public Sub IntradayPositionRequest_AnswersTheTerminalsDay(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes)
+        Dim stReq As New stDealerIDRequest
+        stReq.LoginID = "CLIENT1"
+        stReq.DealerID = "333"
+        stReq.BranchCode = "HO"
+        Dim stRes As stClientPositionResponse = CType(Ask(MsgCd, stReq, ReplyCd, GetType(stClientPositionResponse)), stClientPositionResponse)
+        Dim stRel As stClientPosnData = stRes.stClientPosnRespData.First(Function(x) x.NSEScripCode = "RELIANCE")
+        Assert.Equal(100L, CLng(stRel.BuyQty))
+        Assert.Equal(40L, CLng(stRel.SellQty))
+    End Sub
+
+    ''' <summary>
     ''' Each form test leaves no MDI window behind (the listener's start goes on into the console's start when it finds one).
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
