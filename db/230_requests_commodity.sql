@@ -282,7 +282,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SET @Segs = dbo.fn_CommSegs(@Segs)
-    SELECT T.TerminalID, T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.Buysell, T.TradeValue,
+    SELECT T.TerminalID, T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.Exchange, T.Buysell, T.TradeValue,
            CASE WHEN T.Buysell = 1 THEN 1 ELSE -1 END * T.TradeQty * (ISNULL(S.ClosePrice, T.TrdPrice) - T.TrdPrice) AS M2M
     INTO #T
     FROM dbo.vwCommTrades T
@@ -291,12 +291,12 @@ BEGIN
     WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@TerminalID = '' OR CONVERT(varchar(30), T.TerminalID) = @TerminalID)
     IF @TerminalID = ''
-        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches,
+        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches,
                SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE 0 END) AS BuyValue, SUM(CASE WHEN Buysell = 2 THEN TradeValue ELSE 0 END) AS SellValue,
                SUM(TradeValue) AS TotalTurnOver, ABS(SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE -TradeValue END)) AS NetTurnOver, SUM(M2M) AS M2M
         FROM #T GROUP BY TerminalID ORDER BY TerminalID
     ELSE
-        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode,
+        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode,
                MAX(BranchName) AS BranchName, 1 AS NoOfClients, 1 AS NoOfBranches,
                SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE 0 END) AS BuyValue, SUM(CASE WHEN Buysell = 2 THEN TradeValue ELSE 0 END) AS SellValue,
                SUM(TradeValue) AS TotalTurnOver, ABS(SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE -TradeValue END)) AS NetTurnOver, SUM(M2M) AS M2M
@@ -1070,8 +1070,8 @@ BEGIN
     FROM #R R
     SELECT X.*, X.ClientCode AS CustCode, X.BranchID AS BranchCode, X.BranchID AS ZoneCode, X.FamilyCode AS Family, X.Category AS SubFamily,
            X.M2M AS ProfitLoss, X.M2M AS MTM, X.M2M AS TotalMTM, X.M2M AS TotalM2m, X.M2M AS CommodityMTM, X.M2M AS CurrencyMTM, X.M2M AS FNOMTM,
-           X.OptMTM AS OptM2M, X.OptMTM AS OptMTMAHC, X.OptMTM AS OptMTMBHC, X.Booked AS BKDPL, X.SPANMgn AS SpanMgn, X.SPANMgn AS TodaysSPANMgn,
-           X.SPANMgn AS SPANReq, X.SPANMgn AS TotalSpanMgn, X.SPANMgn AS TotalSPAN, X.SPANMgn AS SPANMGNMCX, X.ExposureMgn AS ExpMgn,
+           X.OptMTM AS OptM2M, X.OptMTM AS OptMTMAHC, X.OptMTM AS OptMTMBHC, X.Booked AS BKDPL, X.SPANMgn AS TodaysSPANMgn,
+           X.SPANMgn AS SPANReq, X.SPANMgn AS TotalSpanMgn, X.SPANMgn AS TotalSPAN, X.MCXSPANMgn AS SPANMGNMCX, X.ExposureMgn AS ExpMgn,
            X.ExposureMgn AS TodaysExpMgn, X.ExposureMgn AS ExposureReq, X.TotalMgn AS TodaysTotMgn, X.TotalMgn AS TotalMgnReq, X.TotalMgn AS TotalMargin,
            X.TotalMgn AS MgnBlocked, X.InitSPANMgn + X.InitExpMgn AS InitTotalMgn, X.SPANMgn - X.InitSPANMgn AS IncDecSPANMgn,
            X.ExposureMgn - X.InitExpMgn AS IncDecExpMargin, X.TotalMgn - X.InitTotMgn AS IncDecTotMargin, X.TotalMgn - X.InitTotMgn AS IncDecMgn,
@@ -1087,15 +1087,15 @@ BEGIN
            X.LedBal - X.SPANMgn AS LedgerWOSPNMGN, X.NetAvailable AS netAvlb, X.NetAvailable AS NetCoverAHC, X.NetAvailable AS NetCoverBHC,
            X.NetAvailable AS BalanceMargin, X.NetAvailable AS SafetyCover, X.NetAvailable AS NetLedBal, X.MgnShortfall AS SHORTAGE,
            X.MgnShortfall AS Shortfall, X.MgnShortfall AS ShortMargin, X.MgnShortfall AS SPANShortFall, X.MgnShortfall AS SHORTAGEEXCLUDINGCOLLATERAL,
-           X.MgnShortfall AS MgnShortFall, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossAHC, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossBHC,
-           X.MarginPerc AS MgnPerc, X.MarginPerc AS RiskPerc, X.MarginPerc AS CoverPerc, X.MarginPerc AS MarginPercWOPending, X.M2MPerc AS M2MPerC,
+           CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossAHC, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossBHC,
+           X.MarginPerc AS MgnPerc, X.MarginPerc AS RiskPerc, X.MarginPerc AS CoverPerc, X.MarginPerc AS MarginPercWOPending,
            X.M2MPerc AS MTMPerc, X.M2MPerc AS PendingM2MPerc, CASE WHEN X.LedBal <= 0 THEN 0 ELSE X.NetAvailable * 100 / X.LedBal END AS AvailableBalPerc,
            CASE WHEN X.TotalMgn <= 0 THEN 0 ELSE X.LedBal / X.TotalMgn END AS ExpNoOfTimes, CASE WHEN X.TotalMgn <= 0 THEN 0 ELSE X.LedBal / X.TotalMgn END AS NoofTimes,
            X.LedBal - X.TotalMgn AS ExpAllowed, X.OptSellPrem - X.OptBuyPrem AS OptBSPrem, X.OptBuyPrem AS OptionBuyPremium,
            X.OptSellPrem AS OptionSellPremium, X.OptLiqValue AS OptLiqVal, X.OptLiqValue AS OptionLiqVal, X.ChequeRecd AS ChequeReceived,
            X.ChequeRecd AS ChequesRecd, X.ChequeRecd AS ChequeAmount, X.SPANMgn AS SPANRecd, X.M2M AS M2MIntraday,
            0 AS Collateral, 0 AS CollateralAHC, 0 AS CollAHC, 0 AS CollateralValue, 0 AS CollateralValueAHC, 0 AS COLLATERALMCX,
-           0 AS COLLATERALNCDEX, 0 AS TOTALCOLLATERAL, 0 AS NSELStock, 0 AS UncLear, 0 AS Unclearchq, 0 AS UnclearCheques, 0 AS UnClearChq,
+           0 AS COLLATERALNCDEX, 0 AS TOTALCOLLATERAL, 0 AS NSELStock, 0 AS UncLear, 0 AS Unclearchq, 0 AS UnclearCheques,
            0 AS NetPending, 0 AS ADDMGN, 0 AS TenderMGN, 0 AS TendMgn, 0 AS SpecialMGN, 0 AS ELMMgn, 0 AS OptBrokerage, 0 AS Expense,
            0 AS CTTChrgs, 0 AS TransactionChrgs, CONVERT(bigint, DATEDIFF(second, '1980-01-01', GETDATE())) AS Datadt,
            CASE WHEN X.MgnShortfall > 0 THEN 'Margin Shortfall' WHEN X.M2M < 0 THEN 'M2M Loss' ELSE '' END AS Remarks
@@ -1209,7 +1209,7 @@ BEGIN
            MAX(BranchName) AS BranchName, MAX(BranchID) AS ZoneCode, MAX(CONVERT(varchar(30), TerminalID)) AS TMCode,
            MAX(CONVERT(varchar(30), TerminalID)) AS TMName, MAX(Exchange) AS Segment, COUNT(*) AS TotalTrades, SUM(TOver) AS TOver,
            SUM(TOver) AS TotalTurnOver, SUM(TOver) * 100 / @Total AS PerCen, COUNT(DISTINCT ClientCode) AS NoOfClients,
-           MAX(Tradetime) AS LastTradeTime
+           DATEDIFF(second, '1980-01-01', MAX(Tradetime)) AS LastTradeTime
     FROM #O
     GROUP BY GroupKey
     ORDER BY SUM(TOver) DESC
@@ -1277,7 +1277,7 @@ GO
 IF OBJECT_ID('dbo.Proc_CommMktPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CommMktPosition
 GO
 -- Our position in the market per underlying of the segments @Segs the login sees: bought, sold, our open quantity, its
--- share of the market's open interest (CommPositionLimits), exposure and M2M.
+-- share of the market's open interest (CommPositionLimits), exposure and M2M; Atchk 1 above the market-wide limit.
 CREATE PROCEDURE dbo.Proc_CommMktPosition
     @Segs varchar(60),
     @LoginID varchar(20) = ''
@@ -1289,7 +1289,7 @@ BEGIN
            SUM(P.BuyQty) AS Bought, SUM(P.SellQty) AS Sold, SUM(ABS(P.NetQty)) AS OurQty, SUM(P.BuyQty + P.SellQty) AS Gross,
            MAX(ISNULL(M.OpenInterest, 0)) AS ExchQty, CASE WHEN MAX(ISNULL(M.OpenInterest, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.OpenInterest) END AS PerCen,
            SUM(ABS(P.NetValue)) AS Exposure, SUM(P.M2M) AS M2MPl, SUM(P.Booked) AS Booked,
-           CASE WHEN MAX(ISNULL(M.MWPL, 0)) > 0 AND SUM(ABS(P.NetQty)) > MAX(M.MWPL) THEN 'Y' ELSE 'N' END AS Atchk
+           CASE WHEN MAX(ISNULL(M.MWPL, 0)) > 0 AND SUM(ABS(P.NetQty)) > MAX(M.MWPL) THEN 1 ELSE 0 END AS Atchk
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
