@@ -60,11 +60,14 @@ CREATE TABLE dbo.Details (
     ReloadAllTrades char(1) NULL,
     ReloadAutoSpan char(1) NULL,
     withthreading char(1) NULL,
-    SegAllowed int NOT NULL DEFAULT 0
+    SegAllowed int NOT NULL DEFAULT 0,
+    BaseCapital money NULL,
+    PublicIP varchar(50) NULL, IP varchar(50) NULL, TradePlusIP varchar(50) NULL, TradePlusDBName varchar(100) NULL
 )
 GO
-INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed)
-VALUES ('STD', 'Risk Server', 0, 10, 10, 'N', 'N', 'N', 'N', 'N', 32767)
+INSERT INTO dbo.Details (ClientType, AppName, AutoSpanReload, NoofScansAllowedEQ, NoofScansAllowedCOMM, CalcSpanDealerWise, CalcSpanTMWise, ReloadAllTrades, ReloadAutoSpan, withthreading, SegAllowed,
+    BaseCapital, PublicIP, IP, TradePlusIP, TradePlusDBName)
+VALUES ('STD', 'Risk Server', 0, 10, 10, 'N', 'N', 'N', 'N', 'N', 32767, 10000000, '127.0.0.1', '127.0.0.1', '127.0.0.1', 'TradePlus')
 GO
 -- The one server user: login ADMIN, password ADMIN123 (the login form upper-cases both; its password box takes letters and
 -- digits only). Rights: every menu tag but 9 (File > Database Process), so one tagged menu stays hidden.
@@ -361,4 +364,111 @@ SET @Names =
     'SPANExposureMgnBSECurr, SPANExposureMgnBSECurrTM, SPANExposureMgnDGCX, SPANExposureMgnIPSTA, ' +
     'SPANExposureMgnNEW'
 EXEC dbo.CreateTables @Names, @Cols
+GO
+-- requests_main: the entity tree (branches and their clients), the back-office ledger and the users' remarks on clients,
+-- read by the client reports (mdlReq_xHawkEye) and by other families' SQL (clsLimit, frmDisplayData, ClientRemarks).
+IF OBJECT_ID('dbo.EntityMaster') IS NOT NULL DROP TABLE dbo.EntityMaster
+GO
+-- One row per entity of the hierarchy: Depth 0 the head office (ParentId ''), then zones, branches and clients; Lineage the
+-- path of ids from the top ('\HO\BR01\'), BackOfficeLogin the logins that see it ('\LOGIN1\LOGIN2\').
+CREATE TABLE dbo.EntityMaster (
+    EntityId varchar(20) NOT NULL PRIMARY KEY,
+    EntityName varchar(100) NULL,
+    ParentId varchar(20) NOT NULL DEFAULT '',
+    BusinessType varchar(10) NULL,
+    Lineage varchar(500) NULL,
+    Depth int NOT NULL DEFAULT 0,
+    BackOfficeLogin varchar(500) NULL
+)
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('HO', 'Head Office', '', 'HO', '\HO\', 0, '\CLIENT1\')
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('BR01', 'Mumbai Branch', 'HO', 'BRANCH', '\HO\BR01\', 1, '\CLIENT1\')
+GO
+INSERT INTO dbo.EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('BR02', 'Delhi Branch', 'HO', 'BRANCH', '\HO\BR02\', 1, '\CLIENT1\')
+GO
+IF OBJECT_ID('dbo.Ledger') IS NOT NULL DROP TABLE dbo.Ledger
+GO
+-- The back-office ledger: one row per voucher; DrCr D debit, C credit; Segment EQUITY or COMMODITY, Exchange NSE/BSE/MCX/...
+CREATE TABLE dbo.Ledger (
+    ClientCode varchar(20) NOT NULL,
+    Exchange varchar(10) NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    VoucherDate datetime NULL,
+    Amount float NOT NULL,
+    DrCr char(1) NOT NULL,
+    Narration varchar(200) NULL
+)
+GO
+IF OBJECT_ID('dbo.ClientRemarks') IS NOT NULL DROP TABLE dbo.ClientRemarks
+GO
+-- Remarks a user puts on a client of a segment (clsBusLogic.ClientRemarks, PROC_UpdateRemarks).
+CREATE TABLE dbo.ClientRemarks (
+    ClientCode varchar(20) NOT NULL,
+    Remark varchar(500) NULL,
+    LoginID varchar(20) NULL,
+    Segment varchar(10) NULL,
+    EntryTime datetime NULL
+)
+GO
+
+-- requests_reports: tables that the server's forms write and the client's requests read, and the D2N function of the
+-- code's own SQL text (the utility requests' accept/reject updates, among others).
+IF OBJECT_ID('dbo.dton') IS NOT NULL DROP FUNCTION dbo.dton
+GO
+-- A datetime as a D2N number (seconds from 1980-01-01, ClassLibrary D2N); dbo.ntod reads it back.
+CREATE FUNCTION dbo.dton (@d datetime)
+RETURNS bigint
+AS
+BEGIN
+    RETURN DATEDIFF(second, '1980-01-01', @d)
+END
+GO
+IF OBJECT_ID('dbo.ZoneId') IS NOT NULL DROP TABLE dbo.ZoneId
+GO
+-- Logins that may enter zone remarks (frmZoneDALNELIX saves the list; PROC_ZONERMKRGHT reads it).
+CREATE TABLE dbo.ZoneId (
+    LoginID varchar(20) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.ZoneRmrk') IS NOT NULL DROP TABLE dbo.ZoneRmrk
+GO
+-- The remarks a user picks from (frmZoneDALNELIX saves the list; Proc_GetRemarks reads it).
+CREATE TABLE dbo.ZoneRmrk (
+    Remarks varchar(200) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.AUTOSAVETIME') IS NOT NULL DROP TABLE dbo.AUTOSAVETIME
+GO
+-- How often (minutes) the client saves each report (frmAutoSaveUpdate shows Srno and edits Time by Report;
+-- PROC_AutoSaveTime sends it at login).
+CREATE TABLE dbo.AUTOSAVETIME (
+    Srno int NOT NULL PRIMARY KEY,
+    Report varchar(100) NOT NULL,
+    Time int NOT NULL DEFAULT 5
+)
+GO
+INSERT INTO dbo.AUTOSAVETIME (Srno, Report, Time) VALUES (1, 'Client Position', 5)
+GO
+INSERT INTO dbo.AUTOSAVETIME (Srno, Report, Time) VALUES (2, 'Margin', 5)
+GO
+IF OBJECT_ID('dbo.FOBanScrips') IS NOT NULL DROP TABLE dbo.FOBanScrips
+GO
+-- The F&O symbols in the exchange's ban period (the exchange's ban file; the ban-scrip reports read it).
+CREATE TABLE dbo.FOBanScrips (
+    Symbol varchar(50) NOT NULL PRIMARY KEY
+)
+GO
+-- procs (menus, processes, settings, reports): the morning liquidation of the day end process (250 Proc_DER_MorningLiquidation
+-- writes it, the limit requests update Payouts): each client's ledger, stock value, margin, payouts and shortfall.
+IF OBJECT_ID('dbo.MorningLiquidation') IS NOT NULL DROP TABLE dbo.MorningLiquidation
+GO
+CREATE TABLE dbo.MorningLiquidation (
+    ClientCode varchar(20) NOT NULL,
+    LedBal float NOT NULL DEFAULT 0,
+    HoldingValue float NOT NULL DEFAULT 0,
+    Margin float NOT NULL DEFAULT 0,
+    Payouts float NOT NULL DEFAULT 0,
+    Shortfall float NOT NULL DEFAULT 0
+)
 GO

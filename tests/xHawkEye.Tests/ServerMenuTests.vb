@@ -1,0 +1,457 @@
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports xHawkEyeStructures.mdlStructures
+
+''' <summary>
+''' The server's other menus and the mdlreq_Utils requests, on the procedures of db/250_menus_processes_settings_reports.sql:
+''' each job runs through its own form or class, as its menu item opens it once the login and the licence check are behind
+''' the server (the check itself is never called: its stand-in always refuses), with rows of the test's own, and the test
+''' reads back what the procedures computed from them. The SQL Server stand-in serves the database, as test.sh starts it.
+''' </summary>
+Public Class ServerMenuTests
+    Implements IDisposable
+
+    ''' <summary>
+    ''' Each test leaves no MDI window behind (the listener's start, shared by the request tests, goes on into the console's
+    ''' start when it finds one).
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If xHawkEyeServer.mdlCommon.g_oMDIRiskPert IsNot Nothing Then xHawkEyeServer.mdlCommon.g_oMDIRiskPert.Dispose()
+        xHawkEyeServer.mdlCommon.g_oMDIRiskPert = Nothing
+    End Sub
+
+    Private Shared Function Db() As ClassLibrary.clsADO
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        Return New ClassLibrary.clsADO
+    End Function
+
+    Private Shared Sub Exec(ByVal ParamArray aSQL() As String)
+        Dim oADO As ClassLibrary.clsADO = Db()
+        For Each sSQL As String In aSQL
+            Assert.True(oADO.ExecuteNonQuery(sSQL, DatabaseTests.ConnStr()), sSQL)
+        Next
+    End Sub
+
+    Private Shared Function Scalar(ByVal sSQL As String) As Object
+        Return Db().ExecuteScalarQuery(sSQL, DatabaseTests.ConnStr())
+    End Function
+
+    ''' <summary>
+    ''' The MDI window the forms' closing and the morning process touch (its menus), made as the start makes it.
+    ''' </summary>
+    Private Shared Sub NeedMdi()
+        If xHawkEyeServer.mdlCommon.g_oMDIRiskPert Is Nothing OrElse xHawkEyeServer.mdlCommon.g_oMDIRiskPert.IsDisposed Then
+            xHawkEyeServer.mdlCommon.g_oMDIRiskPert = New xHawkEyeServer.MDIRiskPert
+        End If
+    End Sub
+
+    Private Shared Function Ctl(Of T As Control)(ByVal frm As Form, ByVal sName As String) As T
+        Return CType(frm.Controls.Find(sName, True)(0), T)
+    End Function
+
+    ''' <summary>
+    ''' Answers Yes to each box (the menu processes ask "do you want to continue?" first).
+    ''' </summary>
+    Private Shared Sub AnswerYes(ByVal sender As Object, ByVal e As EventArgs)
+        For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
+            If frm.Modal Then frm.DialogResult = DialogResult.Yes
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Opens the form as its menu item does and clicks the button, answering No to each box the job shows on the way.
+    ''' </summary>
+    Private Shared Sub ClickIn(ByVal frm As Form, ByVal sButton As String)
+        Using tmrAnswer As New Timer With {.Interval = 200}
+            AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+            tmrAnswer.Start()
+            If Not frm.Visible Then frm.Show()
+            CType(frm.Controls.Find(sButton, True)(0), Control).GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.Controls.Find(sButton, True)(0), New Object() {EventArgs.Empty})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The mdlreq_Utils requests over a socket: the fund amount a user saves for a client comes back as the client's amount,
+    ''' a stock update is saved, the scrip names end with the last listed cash scrip, and the ticks of a scrip come back in
+    ''' one packet in quantity order.
+    ''' </summary>
+    <Fact>
+    Public Sub UtilRequests_AnswerFromTheRowsTheySaveAndRead()
+        Exec("DELETE FROM FundUtilization WHERE ClientCode = 'UT01'", "DELETE FROM ClientStock WHERE ClientCode = 'UT01'",
+             "DELETE FROM TickData WHERE ScripCode = 9901",
+             "INSERT INTO TickData (ScripCode, TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low) VALUES (9901, GETDATE(), 101.5, 10, 36000, 20, 101, 102, 100)",
+             "INSERT INTO TickData (ScripCode, TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low) VALUES (9901, GETDATE(), 100.25, 10, 35000, 10, 100.25, 100.25, 100.25)")
+        Dim stRemarks As New stClientRemarksRequest With {.LoginID = "CLIENT1", .ClientCode = "UT01", .Remarks = "5000", .DataDt = "", .Segment = "NSE"}
+        Dim stStock As New stStockUpdate With {.LoginID = "CLIENT1", .ClientCode = "UT01", .ScripName = "RELIANCE", .Type = "BE", .bod = 15, .rate = 2450.5}
+        Dim stTick As New xHawkEyeStructures.Custom.RequestTickData With {.ScripCode = 9901}
+        Dim aCases = {
+            New With {.MsgCd = MessageCodes.FundUtilizationRequest, .Req = CObj(stRemarks), .ResCd = MessageCodes.Error_Msg, .ResType = GetType(ErrorMessage), .Field = "ErrorMessage", .Expected = "Amount is Save Successfully"},
+            New With {.MsgCd = MessageCodes.clientAmountDetailsReq, .Req = CObj(stRemarks), .ResCd = MessageCodes.clientAmountDetailsRes, .ResType = GetType(stClientAmountDetails), .Field = "Remarks", .Expected = "5000"},
+            New With {.MsgCd = MessageCodes.StockUpdateRequest, .Req = CObj(stStock), .ResCd = MessageCodes.Error_Msg, .ResType = GetType(ErrorMessage), .Field = "ErrorMessage", .Expected = "Stock is Update Successfully"},
+            New With {.MsgCd = MessageCodes.getScripNamesReq, .Req = CObj(stRemarks), .ResCd = MessageCodes.getScripNamesRes, .ResType = GetType(stGetScripNames), .Field = "Name", .Expected = "TCS"},
+            New With {.MsgCd = MessageCodes.TickDataStatus, .Req = CObj(stTick), .ResCd = MessageCodes.TickDataCount, .ResType = GetType(xHawkEyeStructures.Custom.TickDataPktsCount), .Field = "pktsCnt", .Expected = "1"}}
+        Using oClient As TcpClient = ServerRequestTests.Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            For Each oCase In aCases
+                ServerRequestTests.SendMsg(ns, oCase.MsgCd, ClientServer.mdlCommon.Struct2Bytes(oCase.Req))
+                Dim oRes As Object = ClientServer.mdlCommon.Bytes2Struct(ServerRequestTests.ReadUntil(ns, oCase.ResCd), oCase.ResType)
+                Dim oMember As MemberInfo = oCase.ResType.GetMember(oCase.Field, BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance)(0)
+                Dim oValue As Object = If(TypeOf oMember Is PropertyInfo, CType(oMember, PropertyInfo).GetValue(oRes), CType(oMember, FieldInfo).GetValue(oRes))
+                Assert.Equal(oCase.Expected, CStr(oValue).Trim)
+            Next
+            ' The ticks follow their count: the two rows, lowest total quantity first, rates in paise.
+            Dim stTicks As xHawkEyeStructures.Custom.TickDataResponse = CType(ClientServer.mdlCommon.Bytes2Struct(ServerRequestTests.ReadUntil(ns, MessageCodes.TickDataResponse), GetType(xHawkEyeStructures.Custom.TickDataResponse)), xHawkEyeStructures.Custom.TickDataResponse)
+            Assert.Equal(2S, stTicks.NoOfRecords)
+            Assert.Equal(CUInt(10025), stTicks.Data(0).LastRate)
+            Assert.Equal(CUInt(10150), stTicks.Data(1).LastRate)
+        End Using
+        Assert.Equal(15L, CLng(Scalar("SELECT BODQty FROM ClientStock WHERE ClientCode = 'UT01' AND ScripName = 'RELIANCE'")))
+    End Sub
+    ''' <summary>
+    ''' File > Morning Process: yesterday's BOD position and yesterday's trade of a client become today's BOD position (the
+    ''' quantities add up, the rate is the value over the quantity), the old trade goes and the run is logged as done.
+    ''' </summary>
+    <Fact>
+    Public Sub MorningProcess_CarriesTheBODAndYesterdaysTradesForward()
+        Exec("DELETE FROM Log_StoredProcedure WHERE Proc_Name = 'Proc_MorningProcess'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MP01'",
+             "DELETE FROM Trades WHERE ClientCode = 'MP01'",
+             "INSERT INTO ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES (DATEADD(day, -1, GETDATE()), 'MP01', 'TN', 0, 'N', 'C', '2885', 'RELIANCE', 'RELIANCE', 'EQ', 10, 10, 2400, 24000)",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', DATEADD(day, -1, GETDATE()), 'MP01', '2885', 'RELIANCE', 'EQ', 'B', 10, 2600, 26000, 0)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmMornProc("MorningProcess")
+            ClickIn(frm, "btnMornProc")
+            Assert.Contains("run earlier at", Ctl(Of Control)(frm, "lblMornProcStatus").Text)
+        End Using
+        Assert.Equal(20, CInt(Scalar("SELECT NetQty FROM ClientPositionDaily WHERE ClientCode = 'MP01'")))
+        Assert.Equal(2500.0, CDbl(Scalar("SELECT Rate FROM ClientPositionDaily WHERE ClientCode = 'MP01'")))
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM Trades WHERE ClientCode = 'MP01'")))
+    End Sub
+
+    ''' <summary>
+    ''' Transaction > Reload Trades > NSE Cash removes today's NSE cash trades (the file is then read again); File > Reset
+    ''' with NSE Cash and BOD checked empties the NSE cash BOD positions; the other segments' rows stay.
+    ''' </summary>
+    <Fact>
+    Public Sub ReloadTradesAndDayReset_EmptyTheirSegmentOnly()
+        Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'RT01'", "DELETE FROM Trades WHERE ClientCode = 'RT01'",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', GETDATE(), 'RT01', '2885', 'RELIANCE', 'B', 1, 2500, 2500, 0)",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (2, 'N', 'D', GETDATE(), 'RT01', '40001', 'NIFTY', 'B', 25, 100, 2500, 1)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, NetQty, Rate, Value) VALUES ('RT01', 'TN', 0, 'N', 'C', '2885', 5, 2500, 12500)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, NetQty, Rate, Value) VALUES ('RT01', 'TD', 2, 'N', 'D', '40001', 25, 100, 2500)")
+        NeedMdi()
+        Assert.True(xHawkEyeServer.mdlCommon.g_oMDIRiskPert.ReloadTrades("TN"))
+        Assert.Equal("40001", CStr(Scalar("SELECT ScripCode FROM Trades WHERE ClientCode = 'RT01'")))
+        Using frm As New xHawkEyeServer.frmDayReset
+            frm.Show()
+            Dim ccbSeg = Ctl(Of CheckComboBoxTest.CheckedComboBox)(frm, "ccbSeg")
+            ccbSeg.SetItemChecked(0, False)
+            ccbSeg.SetItemChecked(1, True)
+            ccbSeg.SelectedIndex = 1
+            Ctl(Of CheckBox)(frm, "chkBOD").Checked = True
+            ClickIn(frm, "btnReset")
+        End Using
+        Assert.Equal("40001", CStr(Scalar("SELECT ScripCode FROM ClientPositionDaily WHERE ClientCode = 'RT01'")))
+    End Sub
+
+    ''' <summary>
+    ''' Tools > Corporate Action: a 2:1 split of an F&O underlying doubles its BOD quantities and halves their rates, and the
+    ''' form's list shows the action.
+    ''' </summary>
+    <Fact>
+    Public Sub CorporateActionSplit_AdjustsTheUnderlyingsBODPositions()
+        Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CA01'", "DELETE FROM CorporateAction WHERE Underlying = 'CATEST'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49901",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType) VALUES ('N', 'D', 49901, 'CATEST', 50, 0, '')",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, BuyQty, NetQty, Rate, Value) VALUES ('CA01', 'TD', 2, 'N', 'D', '49901', 'CATEST', 50, 50, 300, 15000)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmCorporateAction
+            frm.Show()
+            Ctl(Of ComboBox)(frm, "ComboBox2").SelectedItem = "FNO"
+            Dim cmbUnderlying = Ctl(Of ComboBox)(frm, "cmbUnderlying")
+            cmbUnderlying.SelectedIndex = cmbUnderlying.Items.IndexOf("CATEST")
+            Ctl(Of RadioButton)(frm, "rdbSplit").Checked = True
+            Ctl(Of Control)(frm, "xtbRatioFrom").Text = "2"
+            Ctl(Of Control)(frm, "xtbRatioTo").Text = "1"
+            ClickIn(frm, "Button1")
+            Dim dt As DataTable = CType(Ctl(Of DevExpress.XtraGrid.GridControl)(frm, "GridControl1").DataSource, DataTable)
+            Assert.Contains(dt.Rows.Cast(Of DataRow), Function(r) CStr(r("Underlying")) = "CATEST" AndAlso CStr(r("CrpActValue")) = "Split")
+        End Using
+        Assert.Equal(100, CInt(Scalar("SELECT NetQty FROM ClientPositionDaily WHERE ClientCode = 'CA01'")))
+        Assert.Equal(150.0, CDbl(Scalar("SELECT Rate FROM ClientPositionDaily WHERE ClientCode = 'CA01'")))
+    End Sub
+    ''' <summary>
+    ''' Day End RMS > Day End Margin Process: its nine steps run in turn; from a client's ledger, holding file, F&O BOD position
+    ''' and the SPAN and exposure rows, the morning liquidation holds the ledger balance, the stock's value, the SPAN plus
+    ''' exposure margin and the shortfall.
+    ''' </summary>
+    <Fact>
+    Public Sub DayEndProcess_ComputesTheMorningLiquidationFromLedgerStockAndMargin()
+        Exec("DELETE FROM Ledger WHERE ClientCode = 'DE01'", "DELETE FROM HoldingData WHERE ClientCode = 'DE01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'DE01'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49902", "DELETE FROM ScripNseBseMapping WHERE LDCode = '59902'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'DE01'",
+             "DELETE FROM SPAN WHERE ScripName = 'DETEST26DECFUT'", "DELETE FROM ExposureMargin WHERE ScripName = 'DETEST'",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('DE01', 'Day End', 1, 'E', 'Y')",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49902, 'DETEST', 'EQ', 1, 100)",
+             "INSERT INTO ScripNseBseMapping (LDCode, ScripCode, NSESymbol) VALUES ('59902', '59902', 'DETEST')",
+             "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('DE01', 'NSE', 'EQUITY', 10000, 'D')",
+             "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('DE01', 'NSE', 'EQUITY', 4000, 'C')",
+             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('DE01', '59902', 10, 'DPF')",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, BuyQty, NetQty, Rate, Value) VALUES ('DE01', 'TD', 2, 'N', 'D', '49903', 'DETEST', 'DETEST26DECFUT', 50, 50, 100, 5000)",
+             "INSERT INTO SPAN (ScripName, LotSize, SPANMgnPerLot) VALUES ('DETEST26DECFUT', 50, 1000)",
+             "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('DETEST', 5)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmProcess With {.CurrProcess = xHawkEyeServer.frmProcess.ProcessType.DayEndProcess}
+            ClickIn(frm, "btnStartProcess")
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1Process")
+            Assert.Equal(10, c1fg.Rows.Count)
+            Assert.All(Enumerable.Range(1, 9), Sub(i) Assert.EndsWith("done successfully.", CStr(c1fg.Rows(i).Item("Desc"))))
+        End Using
+        Using dt As DataTable = Db().GetDataTable("SELECT LedBal, HoldingValue, Margin, Shortfall FROM MorningLiquidation WHERE ClientCode = 'DE01'", DatabaseTests.ConnStr())
+            Assert.Equal({-6000.0, 1000.0, 1250.0, 6250.0}, dt.Rows(0).ItemArray.Select(Function(o) CDbl(o)).ToArray)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' Tools > Pledge Settings, 1st allocation: after the ledger and stock of Process Validation, a client's debit is covered by
+    ''' the value of its pool stock, from the first company by priority, and the form shows the run.
+    ''' </summary>
+    <Fact>
+    Public Sub PledgeProcess_CoversTheDebitWithTheStocksValue()
+        Exec("DELETE FROM Ledger WHERE ClientCode = 'PL01'", "DELETE FROM HoldingData WHERE ClientCode = 'PL01'", "DELETE FROM XtremLog WHERE LogName = 'PledgeProcess'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49904", "DELETE FROM ScripNseBseMapping WHERE LDCode = '59904'",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49904, 'PLTEST', 'EQ', 1, 100)",
+             "INSERT INTO ScripNseBseMapping (LDCode, ScripCode, NSESymbol) VALUES ('59904', '59904', 'PLTEST')",
+             "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('PL01', 'NSE', 'EQUITY', 5000, 'D')",
+             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('PL01', '59904', 100, 'DPF')")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmProcess With {.CurrProcess = xHawkEyeServer.frmProcess.ProcessType.ValidateProcess}
+            ClickIn(frm, "btnStartProcess")
+        End Using
+        Using frm As New xHawkEyeServer.frmPledgeSettings
+            ClickIn(frm, "btnProc1")
+            Assert.Contains(Now.ToString("dd MMM yyyy"), Ctl(Of Control)(frm, "lblStatus").Text)
+        End Using
+        Assert.Equal(5000.0, CDbl(Scalar("SELECT Amount FROM PledgeAllocation WHERE ClientCode = 'PL01' AND CompanyName = 'Own Funds'")))
+    End Sub
+
+    ''' <summary>
+    ''' Maal Phodo > Online Clients: the client's ledger balance and net margin (ledger plus the mark to market of its
+    ''' positions at the last rate) and its open positions, the cash position first.
+    ''' </summary>
+    <Fact>
+    Public Sub MaalPhodo_ShowsTheNetMarginAndThePositionsToSquareOff()
+        Exec("DELETE FROM DERLedBal WHERE ClientCode = 'MF01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MF01'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MF01'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49905",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49905, 'MFTEST', 'EQ', 1, 120)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('MF01', 'Maal Phodo', 1, 'E', 'Y')",
+             "INSERT INTO DERLedBal (ClientCode, Segment, LedBal) VALUES ('MF01', 'EQUITY', -5000)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MF01', 'TN', 0, 'N', 'C', '49905', 'MFTEST', 'MFTEST', 'EQ', 30, 30, 100, 3000)")
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmMaalPhodo
+            frm.Show()
+            Ctl(Of Control)(frm, "xtbClientCode").Text = "MF01"
+            Ctl(Of Control)(frm, "xtbReqAmt").Text = "1000"
+            Ctl(Of ComboBox)(frm, "cmbTradeTime").SelectedIndex = 0
+            ClickIn(frm, "btnMaalPhodo")
+            Dim sMsg As String = Ctl(Of Control)(frm, "xtbMessages").Text
+            Assert.Contains("LEDGER BALANCE --> -5000", sMsg)
+            Assert.Contains("NET MARGIN --> -4400", sMsg)
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1ActualData")
+            Assert.Equal(2, c1fg.Rows.Count)
+            Assert.Equal({"ScripCodeNSE", "MFTEST"}, {CStr(c1fg(0, 2)), CStr(c1fg(1, 2))})
+        End Using
+    End Sub
+    ''' <summary>
+    ''' The processes File > Holding Import, Cheque Upload, Master Data Import, Masters > NSE BSE Mapping and Day End RMS >
+    ''' Zero Balance Process, each from its menu item, answering Yes: each turns the test's uploaded rows into what the
+    ''' reports read (stock, ledger balance, mapping, zero-balance clients).
+    ''' </summary>
+    <Fact>
+    Public Sub MenuProcesses_TurnTheUploadedRowsIntoStockLedgerAndMapping()
+        Exec("DELETE FROM HoldingData WHERE ClientCode = 'HI01'", "DELETE FROM ChequeUpload WHERE ClientCode = 'CQ01'", "DELETE FROM Ledger WHERE ClientCode IN ('CQ01', 'MD01', 'ZB01')",
+             "DELETE FROM ScripMaster WHERE ScripCode IN (49906, 49907, 59907)", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MD01'",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('N', 'C', 49907, 'NBTEST', 'EQ', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('B', 'C', 59907, 'NBTEST', 'A', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName) VALUES ('MD01', 'Master Data')",
+             "INSERT INTO Log_StoredProcedure (Proc_Name, Remarks) VALUES ('Proc_MorningProcess', 'Done')")
+        Dim aCases = {
+            New With {.Menu = "mnuFile_Holding", .Rows = "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('HI01', '59907', 7, 'DPF')", .Check = "SELECT DPF FROM Stock WHERE CCode = 'HI01'", .Expected = "7"},
+            New With {.Menu = "mnuFile_ChequeUpload", .Rows = "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('CQ01', '000123', 2500)", .Check = "SELECT LedBal FROM DERLedBal WHERE ClientCode = 'CQ01'", .Expected = "2500"},
+            New With {.Menu = "mnuFile_MasterDataImport", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MD01', 'BSE', 'EQUITY', 300, 'D')", .Check = "SELECT LedBal FROM DERLedBal WHERE ClientCode = 'MD01'", .Expected = "-300"},
+            New With {.Menu = "mnuMast_NBMapping", .Rows = "DELETE FROM ScripNseBseMapping WHERE LDCode = '59907'", .Check = "SELECT NSESymbol FROM ScripNseBseMapping WHERE LDCode = '59907'", .Expected = "NBTEST"},
+            New With {.Menu = "mnuDER_ZeroBalProcess", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'D' UNION ALL SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'C'", .Check = "SELECT Exch FROM EquityZeroLedBal WHERE ClientCode = 'ZB01'", .Expected = "NSE"}}
+        NeedMdi()
+        Using tmrAnswer As New Timer With {.Interval = 200}
+            AddHandler tmrAnswer.Tick, AddressOf AnswerYes
+            tmrAnswer.Start()
+            For Each oCase In aCases
+                Exec(oCase.Rows)
+                ServerStartTests.MenuItem(oCase.Menu).PerformClick()
+                Assert.Equal(oCase.Expected, Convert.ToString(Scalar(oCase.Check)))
+            Next
+        End Using
+    End Sub
+    ''' <summary>
+    ''' The Tools settings, each through its form as the server's start leaves it (user ADMIN, the settings file, the console's
+    ''' notifier): Update Symbol renames an NSE cash scrip, Details Table Update saves the base capital after its password,
+    ''' Auto Save Update a report's minutes, Zone Remarks the logins that exist, Pledge Settings 2 its limits, DataBase
+    ''' BackUp its folder; each case reads back what was saved.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsForms_SaveWhatTheUserEntered()
+        Dim sCfg As String = Path.GetTempFileName
+        Dim sBackup As String = Path.Combine(Path.GetTempPath, "xHawkEyeBackup")
+        File.Copy(ServerStartTests.ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
+        Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot) VALUES ('N', 'C', 49908, 'SYTEST', 'EQ', 1)")
+        xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
+        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
+        xHawkEyeServer.mdlCommon.g_oNotifierTest = New xHawkEyeServer.clsxNotifier
+        NeedMdi()
+        Dim aCases = {
+            New With {.Form = CType(Function() New xHawkEyeServer.frmChgSym With {.ConnStr = xHawkEyeServer.mdlCommon.g_sConnStr}, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of CheckComboBoxTest.CheckedComboBox)(f, "ccbSeg").SetItemChecked(1, True)
+                                 Ctl(Of Control)(f, "xtbOldSymbol").Text = "SYTEST"
+                                 Ctl(Of Control)(f, "xtbNewSymbol").Text = "SYTEST2"
+                                 ClickIn(f, "btnChgSym")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT Name FROM ScripMaster WHERE ScripCode = 49908", .Expected = "SYTEST2"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmUpdateDetailTable, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 Ctl(Of Control)(f, "xtbPwd").Text = "DETAIL"
+                                 ClickIn(f, "btnok")
+                                 Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "c1fgServerDetail")(3, 1) = "5000000"
+                                 ClickIn(f, "btnUpdate")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT CONVERT(int, BaseCapital) FROM Details", .Expected = "5000000"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmAutoSaveUpdate, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "cfgAutoSaveUpdate").Rows(1)("Time") = 7
+                                 ClickIn(f, "btnSave")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT Time FROM AUTOSAVETIME WHERE Report = 'Client Position'", .Expected = "7"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmZoneDALNELIX, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of RadioButton)(f, "rdZoneID").Checked = True
+                                 Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "c1fgZone")
+                                 c1fg.Rows.Count = 3
+                                 c1fg(1, 0) = "CLIENT1"
+                                 c1fg(2, 0) = "NOUSER"
+                                 ClickIn(f, "btnSave")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT COUNT(*) FROM ZoneId WHERE LoginID = 'CLIENT1'", .Expected = "1"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmPledgeSettings2, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of Control)(f, "xtbClientDebit").Text = "1000"
+                                 Ctl(Of Control)(f, "xtbMinStock").Text = "500"
+                                 ClickIn(f, "btnSave")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT ClientAbove + '/' + MinimumStockValue FROM PledgeSetting", .Expected = "1000/500"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmDatabaseBackup, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 Ctl(Of Control)(f, "xtbBackupPath").Text = sBackup
+                                 ClickIn(f, "btnBackup")
+                             End Sub, Action(Of Form)),
+                .Check = "SELECT DBPath FROM DatabaseBackup", .Expected = sBackup}}
+        Try
+            For Each oCase In aCases
+                Using frm As Form = oCase.Form.Invoke()
+                    oCase.Act.Invoke(frm)
+                End Using
+                Assert.Equal(oCase.Expected, Convert.ToString(Scalar(oCase.Check)))
+            Next
+            Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM ZoneId WHERE LoginID = 'NOUSER'")))
+        Finally
+            File.Delete(sCfg)
+        End Try
+    End Sub
+    Private Shared Sub SelectText(ByVal cmb As ComboBox, ByVal sText As String)
+        cmb.SelectedIndex = cmb.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList.IndexOf(sText)
+    End Sub
+
+    ''' <summary>
+    ''' Reports and exports, each through its form: File > Export Data writes the rows of the export's procedure, Online SMS
+    ''' File Generation a line per client with a mobile and trades of the day, Day End RMS > Generate Files the limit file,
+    ''' Bulk PortFolio File lists the strikes of an option's expiry; each case looks for the test's values in what it gave.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportsAndExports_GiveTheRowsOfTheirProcedures()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeExports")
+        If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        ' Export Data writes the file under the name the export's setting gives (Output Files\CorporateActions.csv), where the
+        ' program runs.
+        File.Delete("CorporateActions.csv")
+        Directory.CreateDirectory(sDir)
+        Exec("DELETE FROM CorporateAction WHERE Underlying = 'EXTEST'", "DELETE FROM SMSLog", "DELETE FROM Trades WHERE ClientCode = 'SM01'",
+             "DELETE FROM CUSTOMERMASTER WHERE ClientCode IN ('SM01', 'GF01')", "DELETE FROM DERLedBal WHERE ClientCode = 'GF01'", "DELETE FROM ScripMaster WHERE ScripCode = 49909",
+             "INSERT INTO CorporateAction (Underlying, Segment, Exch, RatioFrom, RatioTo, CrpActValue, Datadate, Effdate, Factor) VALUES ('EXTEST', 'EQ', 'All', 1, 1, 'Bonus', 0, 0, 2)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, Mobile, BusinessType, Active) VALUES ('SM01', 'Sms Client', '9800000001', 'E', 'Y')",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', GETDATE(), 'SM01', '2885', 'RELIANCE', 'B', 4, 2500, 10000, 0)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BusinessType, Active) VALUES ('GF01', 'Limit Client', 'E', 'Y')",
+             "INSERT INTO DERLedBal (ClientCode, Segment, LedBal) VALUES ('GF01', 'EQUITY', -700)",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType, StrikeRate) VALUES ('N', 'D', 49909, 'BPTEST', 75, 1500000000, 'CE', 450)")
+        xHawkEyeServer.mdlCommon.gblVar.ClientType = "STD"
+        NeedMdi()
+        Dim sLimitFile As String = Path.Combine(Application.StartupPath, "Output Files", "NEWOMNELIMIT" & Now.ToString("yyyyMMdd") & ".CSV")
+        Dim aCases = {
+            New With {.Form = CType(Function() New xHawkEyeServer.frmExportReport, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of CheckBox)(f, "chkAll").Checked = True
+                                 ClickIn(f, "btnExport")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) File.ReadAllText("CorporateActions.csv"), Func(Of Form, String)), .Expected = "EXTEST,EQ,All"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmSMSFileGeneration, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of Control)(f, "xtbFilePath").Text = sDir
+                                 Ctl(Of CheckComboBoxTest.CheckedComboBox)(f, "ccbSegments").SetItemChecked(0, True)
+                                 Application.DoEvents()
+                                 Ctl(Of Control)(f, "XtbHr").Text = "0"
+                                 Ctl(Of Control)(f, "XtbMin").Text = "30"
+                                 ClickIn(f, "btnStart")
+                                 ClickIn(f, "btnStop")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) File.ReadAllText(Directory.GetFiles(sDir, "LorsaDexSMSWithMobile_*.csv")(0)), Func(Of Form, String)), .Expected = "9800000001,SM01,Dear Sms Client, today you bought Rs 10000"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmProcess With {.CurrProcess = xHawkEyeServer.frmProcess.ProcessType.GenerateFile}, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "c1Process")(2, 0) = True
+                                 ClickIn(f, "btnStartProcess")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) File.ReadAllText(sLimitFile), Func(Of Form, String)), .Expected = "GF01,EQUITY,-700"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmBulkPortfolioFile, Func(Of Form)),
+                .Act = CType(Sub(f As Form)
+                                 f.Show()
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbSegment"), "OPTIONS")
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbScripNames"), "BPTEST")
+                                 Ctl(Of ComboBox)(f, "cmbExpiry").SelectedIndex = 0
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbCallPut"), "CALL")
+                             End Sub, Action(Of Form)),
+                .Result = CType(Function(f As Form) Ctl(Of Control)(f, "txtQty").Text & "|" & String.Join(",", Ctl(Of ComboBox)(f, "cmbStrikePrice").Items.Cast(Of Object)), Func(Of Form, String)), .Expected = "75|450"}}
+        For Each oCase In aCases
+            Using frm As Form = oCase.Form.Invoke()
+                oCase.Act.Invoke(frm)
+                Assert.Contains(oCase.Expected, oCase.Result.Invoke(frm))
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The console's alert (clsxAlert, on its timer): the alerts raised today, under the alert's name.
+    ''' </summary>
+    <Fact>
+    Public Sub Alert_SendsTheAlertsRaisedToday()
+        Exec("DELETE FROM AlertMessages WHERE AlertHeader = 'Menu test'",
+             "INSERT INTO AlertMessages (AlertHeader, Code, AlertTime) VALUES ('Menu test', 'CL99 over limit', DATEDIFF(second, '1980-01-01', GETDATE()))")
+        Dim oAlert As New xHawkEyeServer.clsxAlert With {.SettgName = "Risk alerts"}
+        Dim sMsg As String = oAlert.GetndSendData()
+        Assert.StartsWith("Risk alerts", sMsg)
+        Assert.Contains("Menu test : CL99 over limit", sMsg)
+    End Sub
+End Class
