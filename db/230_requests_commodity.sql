@@ -8,15 +8,13 @@
 -- ISHO 1), else the clients of its branch. An empty client code asks for every client the login sees.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
-IF OBJECT_ID('dbo.CommBanScrips') IS NOT NULL DROP TABLE dbo.CommBanScrips
+IF OBJECT_ID('dbo.CommIlliquidScrips') IS NOT NULL DROP TABLE dbo.CommIlliquidScrips
 GO
--- Scrips of a segment in the exchange's ban period (MWPL above 95 %) and scrips flagged illiquid (Illiquid 'Y'); Segment as
--- the MCX-SX requests name it (FNO, CM).
-CREATE TABLE dbo.CommBanScrips (
+-- The scrips the exchange lists as illiquid, per segment as the MCX-SX requests name it (CM cash, FNO).
+CREATE TABLE dbo.CommIlliquidScrips (
     Segment varchar(10) NOT NULL,
     ScripCode varchar(20) NOT NULL,
-    ScripName varchar(50) NOT NULL,
-    Illiquid char(1) NOT NULL DEFAULT 'N'
+    ScripName varchar(50) NOT NULL
 )
 GO
 IF OBJECT_ID('dbo.CommPositionLimits') IS NOT NULL DROP TABLE dbo.CommPositionLimits
@@ -239,7 +237,7 @@ BEGIN
     SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.Booked AS BookedM2M, P.Booked AS BkdPL,
            P.LastRate AS LTP, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
-           P.ScripCode AS Token, P.ScripCode AS ScripCodeBSE, P.Category AS AZCat, P.BranchID AS BranchCode, P.Exchange AS Exch,
+           CASE WHEN ISNUMERIC(P.ScripCode) = 1 THEN CONVERT(int, P.ScripCode) ELSE 0 END AS Token, P.ScripCode AS CommCode, P.ScripCode AS ScripCodeBSE, P.Category AS AZCat, P.BranchID AS BranchCode, P.Exchange AS Exch,
            P.FamilyCode AS Family, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator, 1 AS General_Numerator,
            1 AS General_Denominator, '' AS PriceUnit, '' AS QuantityUnit, '' AS DelvUnit, 0 AS TenderMGN, 0 AS ADDMGN, 0 AS SpecialMGN,
            0 AS Shortage, 0 AS PrevMTM, 0 AS offlineorders
@@ -272,8 +270,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommTerminal') IS NOT NULL DROP PROCEDURE dbo.Proc_CommTerminal
 GO
--- The day's trades of the segments @Segs per terminal (@TerminalID '') or, for one terminal, per client of it: clients,
--- branches, buy and sell values, turnover and the M2M of the trades at the SPAN file's close price.
+-- The day's trades of the segments @Segs per terminal (@TerminalID ''; the client columns blank) or, for one terminal, per
+-- client of it: clients, branches, buy and sell values, turnover and the M2M of the trades at the SPAN file's close price.
 CREATE PROCEDURE dbo.Proc_CommTerminal
     @Segs varchar(60),
     @TerminalID varchar(30) = '',
@@ -291,7 +289,8 @@ BEGIN
     WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@TerminalID = '' OR CONVERT(varchar(30), T.TerminalID) = @TerminalID)
     IF @TerminalID = ''
-        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches,
+        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, '' AS ClientCode, '' AS ClientName, '' AS BranchCode, '' AS BranchName,
+               COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches,
                SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE 0 END) AS BuyValue, SUM(CASE WHEN Buysell = 2 THEN TradeValue ELSE 0 END) AS SellValue,
                SUM(TradeValue) AS TotalTurnOver, ABS(SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE -TradeValue END)) AS NetTurnOver, SUM(M2M) AS M2M
         FROM #T GROUP BY TerminalID ORDER BY TerminalID
@@ -2056,9 +2055,9 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
 GO
--- MCX-SX positions of the clients the login sees (@LoginID, or @USERCODE from the universal request): @Segment F cash,
--- FQ F&O; one client or ''; the universal request also names the underlying, option type, strike and expiry (D2N, 0 all);
--- @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.4 getAllClientPositionMCXSXCF,
+-- MCX-SX positions of the clients the login sees (@LoginID, or @USERCODE from the universal request; both blank every
+-- client): @Segment C cash, F F&O; one client or ''; the universal request also names the underlying, option type, strike
+-- and expiry (D2N, 0 all); @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.4 getAllClientPositionMCXSXCF,
 -- getAllClientPositionCFMCXSXUni (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
     @Segment varchar(10) = '',
@@ -2074,12 +2073,12 @@ AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Seg int
-    SET @Seg = CASE WHEN @Segment = 'FQ' THEN 14 ELSE 13 END
+    SET @Seg = CASE WHEN @Segment = 'C' THEN 13 ELSE 14 END
     IF @LoginID = '' SET @LoginID = @USERCODE
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = @Seg AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@ScripName = '' OR P.ScripName = @ScripName)
+    WHERE (@LoginID = '' OR EXISTS (SELECT 1 FROM dbo.LoginMaster L WHERE L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)))
+      AND P.Seg = @Seg AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@ScripName = '' OR P.ScripName = @ScripName)
       AND (@OptionType = '' OR P.OptionType = @OptionType) AND (@StrikePrice = 0 OR P.StrikePrice = @StrikePrice)
       AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry) AND (@IsBOD = 1 OR P.NetQty <> 0)
     ORDER BY P.ClientCode, P.ScripName
@@ -2250,26 +2249,25 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BanscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsMCXSX
 GO
--- MCX-SX F&O scrips in the ban period (CommBanScrips): @Segment All every one, Trd those the login's clients traded today.
--- clsBusLogic.18 GetBanScripsMCXSX (mdlReq_MCXSX).
+-- F&O scrips in the ban period (FOBanScrips): @Segment All every one, Trd those the login's clients traded today on
+-- MCX-SX F&O. clsBusLogic.18 GetBanScripsMCXSX (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_BanscripsMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT B.ScripCode, B.ScripName
-    FROM dbo.CommBanScrips B
-    WHERE B.Segment = 'FNO' AND B.Illiquid = 'N'
-      AND (@Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-                                        WHERE T.Seg = 14 AND T.ScripName = B.ScripName))
-    ORDER BY B.ScripName
+    SELECT B.Symbol AS ScripCode, B.Symbol AS ScripName
+    FROM dbo.FOBanScrips B
+    WHERE @Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
+                                       WHERE T.Seg = 14 AND T.ScripName = B.Symbol)
+    ORDER BY B.Symbol
 END
 GO
 IF OBJECT_ID('dbo.Proc_IlliquidscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_IlliquidscripsMCXSX
 GO
--- MCX-SX scrips flagged illiquid (CommBanScrips Illiquid Y) of the cash (@Segment TN) or F&O segment that the login's
--- clients hold or traded: clsBusLogic.18 GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
+-- MCX-SX scrips the exchange lists as illiquid (CommIlliquidScrips) of the cash (@Segment TN) or F&O segment that the
+-- login's clients hold or traded: clsBusLogic.18 GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
 CREATE PROCEDURE dbo.Proc_IlliquidscripsMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -2277,8 +2275,8 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT B.ScripCode, B.ScripName
-    FROM dbo.CommBanScrips B
-    WHERE B.Illiquid = 'Y' AND B.Segment = CASE WHEN @Segment IN ('TN', 'N', 'C', 'CM') THEN 'CM' ELSE 'FNO' END
+    FROM dbo.CommIlliquidScrips B
+    WHERE B.Segment = CASE WHEN @Segment IN ('TN', 'N', 'C', 'CM') THEN 'CM' ELSE 'FNO' END
       AND EXISTS (SELECT 1 FROM dbo.vwCommPosition P JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
                   WHERE P.Seg IN (13, 14) AND P.ScripName = B.ScripName)
     ORDER BY B.ScripName
@@ -2295,7 +2293,7 @@ BEGIN
     SELECT T.*
     FROM dbo.vwCommTrades T
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-    WHERE T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.CommBanScrips B WHERE B.Segment = 'FNO' AND B.Illiquid = 'N' AND B.ScripName = T.ScripName)
+    WHERE T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.FOBanScrips B WHERE B.Symbol = T.ScripName)
     ORDER BY T.Tradetime
 END
 GO
@@ -2314,7 +2312,7 @@ BEGIN
            CASE WHEN ISNULL(M.OpenInterest, 0) = 0 THEN 0 ELSE ABS(P.NetQty) * 100 / M.OpenInterest END AS Perc
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    JOIN dbo.CommBanScrips B ON B.Segment = 'FNO' AND B.Illiquid = 'N' AND B.ScripName = P.ScripName
+    JOIN dbo.FOBanScrips B ON B.Symbol = P.ScripName
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
     WHERE P.Seg = 14 AND (@Holding <> 1 OR P.NetQty <> 0)
     ORDER BY P.ClientCode, P.ScripName

@@ -482,7 +482,7 @@ Partial Public Class clsBusLogic
 
             oSQL.BuildNewSQLCommand("Proc_sp5")
             oSQL.AddParameterToSQLCommand(SqlDbType.VarChar, "@Loginid", ReqStru.LoginID, ParameterDirection.Input)
-            oSQL.AddParameterToSQLCommand(SqlDbType.VarChar, "@ClientCode", ReqStru.LoginID, ParameterDirection.Input)
+            oSQL.AddParameterToSQLCommand(SqlDbType.VarChar, "@ClientCode", ReqStru.ClientCode, ParameterDirection.Input)
 
             dtClientDetails = oSQL.GetDataTableFromSP(ConnectionString)
             oResp.bStatus = False

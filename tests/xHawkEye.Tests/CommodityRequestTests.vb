@@ -25,7 +25,7 @@ Public Class CommodityRequestTests
         Assert.True(New clsADO().ExecuteNonQuery(sSql, DatabaseTests.ConnStr()), sSql)
     End Sub
 
-    Private Shared Sub Seed()
+    Friend Shared Sub Seed()
         SyncLock m_oLock
             If m_bSeeded Then Return
             Dim sConn As String = DatabaseTests.ConnStr()
@@ -73,7 +73,7 @@ Public Class CommodityRequestTests
                     Dim a() As String = sSide.Split(","c)
                     Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, Expiry, " &
                          "BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (" & sSeg & ", 'M', 'M', GETDATE(), GETDATE(), 'CMX01', 'BR01', '" &
-                         sSym & "', '" & sSym & "', 'FUT', " & iExpiry & ", '" & a(0) & "', " & a(1) & ", " & a(2) & ", " & CInt(a(1)) * CInt(a(2)) & ", '" &
+                         (1000 + CInt(sSeg)) & "', '" & sSym & "', 'FUT', " & iExpiry & ", '" & a(0) & "', " & a(1) & ", " & a(2) & ", " & CInt(a(1)) * CInt(a(2)) & ", '" &
                          a(3) & sSeg & "', '" & a(3) & "', '201')")
                 Next
                 Exec("DELETE FROM SPANNEW WHERE ScripName = '" & sSym & "'")
@@ -96,7 +96,7 @@ Public Class CommodityRequestTests
     ''' The request of login CLIENT1 (a head-office login) for client sClient ("" every client): "P" a ClientPosnRequest,
     ''' "D" a ClientPositionDataRequest, "N" a stClientPosnRequestNew, "E" a stEVNOBEXDataRequest.
     ''' </summary>
-    Private Shared Function Request(ByVal sKind As String, ByVal sClient As String) As Byte()
+    Friend Shared Function Request(ByVal sKind As String, ByVal sClient As String) As Byte()
         If sKind = "N" Then
             Dim stNew As New stClientPosnRequestNew
             stNew.LoginID = "CLIENT1" : stNew.ClientCode = sClient : stNew.Segment = ""
