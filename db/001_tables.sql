@@ -17,11 +17,13 @@
 --   SPAN_RiskArray, SPAN_Spread (and *Temp)  risk arrays and spread rates of the SPAN files.
 --   ExposureMargin, ExposureMarginBSE, ExposureMarginNSECurr, ExposureMarginMCX, ExposureMarginNCDEX, ExposureMarginnew
 --                               exposure (ELM) and additional margin rates per scrip of each exchange.
+--   ScripNseBseMapping          the NSE symbol and BSE code of each ISIN.
 --   SPANExposureMgn*            margins per client and underlying of a segment code (xSPAN writes them after each import).
--- Dates: Expiry of Trades, ClientPositionDaily and the scrip masters, and RecordUpdatedOn, are D2N times (seconds from 1980-01-01, dbo.ntod gives the datetime);
--- TradeDate is the trade's day (time 00:00). Seg is an ExchSegment (0 NSE cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency,
--- 4 MCX, 5 MCX-SX currency, 6 NCDEX, 8 BSE F&O, 16 BSE currency, 17 NSE commodity, 18 BSE commodity, ...);
--- Exch/ExchType as in ScripMaster (N/B/M..., C cash, D derivatives, U currency, M commodity).
+-- Dates: Expiry of Trades, ClientPositionDaily and the scrip masters, and RecordUpdatedOn, are D2N times (seconds from
+-- 1980-01-01, dbo.ntod gives the datetime); TradeDate is the trade's day (time 00:00). Seg is an ExchSegment (0 NSE
+-- cash, 1 BSE cash, 2 NSE F&O, 3 NSE currency, 4 MCX, 5 MCX-SX currency, 6 NCDEX, 8 BSE F&O, 16 BSE currency, 17 NSE
+-- commodity, 18 BSE commodity, ...);
+-- Exch/ExchType as in ScripMaster (N/B/M..., C cash, D derivatives, U currency, M commodity, G NSE commodity, X NCDEX).
 
 IF OBJECT_ID('dbo.ServerUsers') IS NOT NULL DROP TABLE dbo.ServerUsers
 GO
@@ -77,12 +79,14 @@ GO
 -- imports: the core tables (see the list at the top).
 IF OBJECT_ID('dbo.CreateTables') IS NOT NULL DROP PROCEDURE dbo.CreateTables
 GO
--- This script's helper: creates afresh each table of the comma-separated @Names with the same columns, @Cols or, with
--- @ColCount, Col0..Col(@ColCount - 1) varchar(100) (the trade readers' DataTable columns, bulk copied by position).
+-- The schema scripts' helper: creates afresh each table of the comma-separated @Names with the same columns: @Cols,
+-- or Col0..Col(@ColCount - 1) varchar(100) (the trade readers' DataTable columns, bulk copied by position), or each
+-- name of the comma-separated @ColNames as a varchar(100) column (the scrip master readers' staging tables).
 CREATE PROCEDURE dbo.CreateTables
     @Names varchar(4000),
-    @Cols varchar(4000) = '',
-    @ColCount int = 0
+    @Cols varchar(8000) = '',
+    @ColCount int = 0,
+    @ColNames varchar(8000) = ''
 AS
 BEGIN
     DECLARE @i int, @n varchar(100), @sql varchar(8000)
@@ -92,6 +96,7 @@ BEGIN
         SET @Cols = @Cols + CASE WHEN @i > 0 THEN ', ' ELSE '' END + 'Col' + CAST(@i AS varchar(10)) + ' varchar(100) NULL'
         SET @i = @i + 1
     END
+    IF @ColNames <> '' SET @Cols = REPLACE(@ColNames, ',', ' varchar(100) NULL,') + ' varchar(100) NULL'
     SET @Names = @Names + ','
     WHILE CHARINDEX(',', @Names) > 0
     BEGIN
@@ -117,13 +122,32 @@ SET @Cols =
     'IgnoreFooter bit NOT NULL DEFAULT 0, Fields varchar(1000) NULL DEFAULT ''*'', DBName varchar(50) NULL DEFAULT '''''
 EXEC dbo.CreateTables 'FileImport, FileImportnew', @Cols
 GO
+-- The files of the import screens: the SPAN files of frmScripMastImport (group MASTERUPDATE, TableName the reader's
+-- type), and the configured uploads (frmFileImport, frmFileImport1, clsUploadData) with the table each loads.
+INSERT INTO dbo.FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, PreSP, Segment)
+VALUES ('MASTERUPDATE', 'SPANFO', '', 'SN', 'NSE F&O SPAN file', 0, '*.spn|*.zip', 1, '', 2),
+    ('MASTERUPDATE', 'SPANCU', '', 'SC', 'NSE currency SPAN file', 0, '*.spn|*.zip', 2, '', 3),
+    ('MASTERUPDATE', 'SPANMC', '', 'MC', 'MCX SPAN file', 0, '*.spn|*.zip', 3, '', 4),
+    ('MASTERUPDATE', 'SPANTX', '', 'TX', 'MCX-SX currency SPAN file', 0, '*.spn|*.zip', 4, '', 5),
+    ('MASTERUPDATE', 'SPANDX', '', 'NX', 'NCDEX SPAN file', 0, '*.spn|*.zip', 5, '', 6),
+    ('MASTERUPDATE', 'SPANBF', '', 'BF', 'BSE F&O SPAN file', 0, '*.spn|*.zip', 6, '', 8),
+    ('MASTERUPDATE', 'SPANBU', '', 'BU', 'BSE currency SPAN file', 0, '*.spn|*.zip', 7, '', 16),
+    ('MASTERUPDATE', 'SPANDG', '', 'DG', 'DGCX SPAN file', 0, '*.spn|*.zip', 8, '', 15),
+    ('MASTERUPDATE', 'SPANNM', '', 'NG', 'NSE commodity SPAN file', 0, '*.spn|*.zip', 9, '', 17),
+    ('MASTERUPDATE', 'SPANBM', '', 'BM', 'BSE commodity SPAN file', 0, '*.spn|*.zip', 10, '', 18),
+    ('ExpMgn', 'ExpMgn', '', 'EXPOSUREMARGIN', 'NSE F&O exposure margin', 1, '*.csv', 1, 'PROC_TRUNCATETEMPTABLE', 2),
+    ('CustMast', 'CustMast', '', 'CUSTOMERMASTERUPLOAD', 'Client master', 1, '*.csv', 1, 'PROC_TRUNCATETEMPTABLE', 0),
+    ('NSEBSEMapping', 'NSEBSEMapping', '', 'ScripNseBseMapping', 'NSE BSE scrip mapping', 1, '*.csv', 1, '', 0),
+    ('TradenseFNO', 'TradenseFNO', '', 'TradeNSEFNOUpload', 'NSE F&O trades', 0, '*.csv|*.txt', 1, '', 2)
+GO
 IF OBJECT_ID('dbo.Trades') IS NOT NULL DROP TABLE dbo.Trades
 GO
 -- Every trade of every segment, filled by the Proc_Trade*Upload procedures from the staging tables. BuySell 'B'/'S',
 -- Qty in units (lots x lot size where the file counts lots), Value = Qty x Rate. ScripCode is the exchange's code or token
 -- (ScripMaster.ScripCode as text) where the file or the scrip master gives one, else the symbol. Expiry is a D2N time
 -- (0 for cash), OptionType CE/PE/CA/PA ('' for futures and cash). TerminalID is the exchange user id, DealerID the
--- CTCL/dealer id, BranchID the client's branch (CUSTOMERMASTER) at upload. UploadType is the eUploadType of the file.
+-- CTCL/dealer id, BranchID the client's branch (CUSTOMERMASTER) at upload. UploadType is the eUploadType of the file;
+-- Exported 1 once the trade is in an exported trade file.
 CREATE TABLE dbo.Trades (
     TradeID int IDENTITY(1,1) PRIMARY KEY,
     Seg int NOT NULL, Exch varchar(2) NOT NULL, ExchType varchar(2) NOT NULL,
@@ -133,7 +157,7 @@ CREATE TABLE dbo.Trades (
     Expiry int NOT NULL DEFAULT 0, StrikePrice float NOT NULL DEFAULT 0, OptionType varchar(2) NOT NULL DEFAULT '',
     BuySell char(1) NOT NULL, Qty int NOT NULL, Rate float NOT NULL, Value float NOT NULL,
     TradeNo varchar(30) NULL, OrderNo varchar(30) NULL, TerminalID varchar(20) NULL, DealerID varchar(20) NULL,
-    UploadType int NULL, UploadedOn datetime NULL DEFAULT GETDATE()
+    UploadType int NULL, UploadedOn datetime NULL DEFAULT GETDATE(), Exported bit NOT NULL DEFAULT 0
 )
 GO
 IF OBJECT_ID('dbo.TradeNseFNOOrder') IS NOT NULL DROP TABLE dbo.TradeNseFNOOrder
@@ -237,9 +261,20 @@ CREATE TABLE dbo.SpanHolidayDate (
 GO
 IF OBJECT_ID('dbo.ExposureMargin') IS NOT NULL DROP TABLE dbo.ExposureMargin
 GO
--- NSE F&O exposure (ELM) and additional exposure margin per underlying, percent of the contract value (clsDAL getExpMgn).
+-- NSE F&O exposure (ELM) and additional exposure margin per underlying, percent of the contract value (clsDAL getExpMgn),
+-- as the exchange's ELM file gives them (configured upload EXPOSUREMARGIN, fields by position after a header line).
 CREATE TABLE dbo.ExposureMargin (
-    ScripName varchar(50) NOT NULL, ExposureMgn float NULL DEFAULT 0, AddExpMgn float NULL DEFAULT 0
+    SrNo varchar(10) NULL, ScripName varchar(50) NULL, InstType varchar(10) NULL, ExposureMgn float NULL DEFAULT 0,
+    AddExpMgn float NULL DEFAULT 0, TotalExpMgn float NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ScripNseBseMapping') IS NOT NULL DROP TABLE dbo.ScripNseBseMapping
+GO
+-- The NSE symbol and BSE code of each ISIN (configured upload NSEBSEMapping, Proc_UpdateISINMasterXML; Proc_MapNseBse); LDCode is the
+-- back office's scrip code (frmProcess), Active 'Y'/'N', AorZCat the BSE group.
+CREATE TABLE dbo.ScripNseBseMapping (
+    ISIN varchar(20) NULL, NSESymbol varchar(50) NULL, Series varchar(10) NULL, BSESymbol varchar(50) NULL,
+    ScripCode varchar(20) NULL, Active varchar(5) NULL, AorZCat varchar(5) NULL, LDCode varchar(20) NULL
 )
 GO
 -- BSE F&O (clsDAL getExpMgnBSE) and NSE currency (SpanFile.vb) exposure margin per underlying, percent.
@@ -471,4 +506,25 @@ CREATE TABLE dbo.MorningLiquidation (
     Payouts float NOT NULL DEFAULT 0,
     Shortfall float NOT NULL DEFAULT 0
 )
+GO
+-- dashboards/clients: the broker's base capital per segment, which no job writes (frmBaseCapitalUpdate shows it; the CEO
+-- dashboards read a segment's, mdlReq_DashBoardNew Send2Clients_BaseCapital); TD is the total.
+IF OBJECT_ID('dbo.BaseCapital') IS NOT NULL DROP TABLE dbo.BaseCapital
+GO
+CREATE TABLE dbo.BaseCapital (
+    Segment varchar(10) NOT NULL,
+    Exch varchar(20) NOT NULL,
+    BaseCapital money NULL,
+    EarlyPayIn money NULL,
+    AmountIn money NULL,
+    MarginBlocked money NULL
+)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('NC', 'NSE', 50000000, 0, 0, 0)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('BC', 'BSE', 20000000, 0, 0, 0)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('NF', 'NSE FO', 100000000, 0, 0, 0)
+GO
+INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('TD', 'ALL', 170000000, 0, 0, 0)
 GO

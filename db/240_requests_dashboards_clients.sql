@@ -3,7 +3,8 @@
 -- M2M, position in lots, client details and holdings, and the RM / sales MIS grids.
 -- They read the day's trades and positions through the views DashTrades and DashPosition below (over the imports'
 -- trade, BOD position, client master and scrip master tables), the client margins of SPANExposureMgn, the ledger
--- balances and holdings. Segment codes: NC NSE cash, BC BSE cash, NF NSE F&O, NCU NSE currency, MCX, NCDEX.
+-- balances and holdings. Segment codes: NC NSE cash, BC BSE cash, NF NSE F&O, BF BSE F&O, NCU NSE currency, MCXU MCX-SX
+-- currency, MCX, NCDEX, and S<n> for another ExchSegment n.
 -- A login sees the clients of its branch, a head-office login (LoginMaster.ISHO 1) or an empty login all of them.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
@@ -97,15 +98,37 @@ CREATE TABLE dbo.DashClientProfile (
 )
 GO
 
+IF OBJECT_ID('dbo.DashSegIn') IS NOT NULL DROP FUNCTION dbo.DashSegIn
+GO
+-- 1 when a row of segment @Segment (the codes above) falls in the segment a request names (@Code): the same code, a
+-- letter or name of it (N/NSE cash, B/BSE cash, F/FO F&O, U/CU currency, M/C/CF commodity), or no segment's code at all
+-- ('', TD, TN, OA and the like: every segment).
+CREATE FUNCTION dbo.DashSegIn (@Code varchar(10), @Segment varchar(10))
+RETURNS int
+AS
+BEGIN
+    SET @Code = UPPER(RTRIM(ISNULL(@Code, '')))
+    IF @Code = @Segment RETURN 1
+    IF @Code IN ('N', 'NSE') AND @Segment = 'NC' RETURN 1
+    IF @Code IN ('B', 'BSE') AND @Segment = 'BC' RETURN 1
+    IF @Code IN ('F', 'FO') AND @Segment = 'NF' RETURN 1
+    IF @Code IN ('U', 'CU') AND @Segment IN ('NCU', 'MCXU') RETURN 1
+    IF @Code IN ('M', 'C', 'CF') AND @Segment IN ('MCX', 'NCDEX') RETURN 1
+    IF @Code IN ('NC', 'BC', 'NF', 'BF', 'NCU', 'MCXU', 'MCX', 'NCDEX', 'N', 'NSE', 'B', 'BSE', 'F', 'FO', 'U', 'CU', 'M', 'C', 'CF') RETURN 0
+    RETURN 1
+END
+GO
 IF OBJECT_ID('dbo.DashClients') IS NOT NULL DROP VIEW dbo.DashClients
 GO
--- The clients (CUSTOMERMASTER) with their profile: the RM, dealer and MA each grid groups by, the category and flags.
+-- The clients (CUSTOMERMASTER) with their profile: the RM, dealer and MA each grid groups by, the category and flags,
+-- and their exposure and margin limits.
 CREATE VIEW dbo.DashClients AS
 SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.FamilyCode, '') AS FamilyCode,
        ISNULL(C.SubBrokerCode, '') AS SubBrokerCode, ISNULL(C.DealerCode, '') AS DealerID, ISNULL(P.Category, '') AS Category,
        CASE WHEN C.ProductCode = 2 THEN 'COMMODITY' ELSE 'EQUITY' END AS ProductName, ISNULL(P.DPId, '') AS DPId,
        ISNULL(P.POA, 'N') AS POA, ISNULL(P.LAS, 'N') AS LAS, ISNULL(C.PAN, '') AS PanNo, ISNULL(C.Email, '') AS EmailId,
-       ISNULL(C.Mobile, '') AS Mobile, ISNULL(P.RMCode, '') AS RMCode, ISNULL(P.MACode, '') AS MACode
+       ISNULL(C.Mobile, '') AS Mobile, ISNULL(P.RMCode, '') AS RMCode, ISNULL(P.MACode, '') AS MACode,
+       ISNULL(C.ExposureLimit, 0) AS ExposureLimit, ISNULL(C.MarginLimit, 0) AS MarginLimit
 FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.DashClientProfile P ON P.ClientCode = C.ClientCode
 GO
 IF OBJECT_ID('dbo.DashLoginClients') IS NOT NULL DROP VIEW dbo.DashLoginClients
@@ -120,7 +143,7 @@ GO
 -- for a trade on an account that is not a client of the master (the broker's own).
 CREATE VIEW dbo.DashTrades AS
 SELECT T.ClientCode, ISNULL(C.BranchID, ISNULL(T.BranchID, '')) AS BranchID,
-       CASE T.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), T.Seg) END AS Segment,
+       CASE T.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), T.Seg) END AS Segment,
        CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exch,
        T.ScripCode, ISNULL(T.Symbol, T.ScripCode) AS ScripName, ISNULL(T.Series, '') AS Series, T.Expiry, T.StrikePrice, T.OptionType,
        CASE WHEN T.BuySell = 'S' THEN 2 ELSE 1 END AS BuySell, T.Qty, T.Rate, T.Value AS TradeValue, ISNULL(T.TradeNo, '') AS TradeNo,
@@ -130,10 +153,11 @@ FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
 GO
 IF OBJECT_ID('dbo.DashPosnSum') IS NOT NULL DROP VIEW dbo.DashPosnSum
 GO
--- Each client's position per segment and scrip: the BOD position (ClientPositionDaily) and the day's buys and sells.
+-- Each client's position per segment and contract (scrip code, expiry, strike, option type): the BOD position
+-- (ClientPositionDaily) and the day's buys and sells.
 CREATE VIEW dbo.DashPosnSum AS
 SELECT ClientCode, Seg, MAX(Exch) AS Exch, MAX(ExchType) AS ExchType, ScripCode, MAX(Symbol) AS Symbol, MAX(Series) AS Series,
-       MAX(Expiry) AS Expiry, MAX(StrikePrice) AS StrikePrice, MAX(OptionType) AS OptionType, SUM(BODQty) AS BODQty,
+       Expiry, StrikePrice, OptionType, SUM(BODQty) AS BODQty,
        MAX(BODRate) AS BODRate, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue
 FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS ExchType, ScripCode, ISNULL(ScripCodeNse, SymbolSeries) AS Symbol,
              ISNULL(Series, '') AS Series, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
@@ -144,7 +168,7 @@ FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS 
              CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
              CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END
       FROM dbo.Trades) R
-GROUP BY ClientCode, Seg, ScripCode
+GROUP BY ClientCode, Seg, ScripCode, Expiry, StrikePrice, OptionType
 GO
 IF OBJECT_ID('dbo.DashPosition') IS NOT NULL DROP VIEW dbo.DashPosition
 GO
@@ -154,7 +178,7 @@ GO
 CREATE VIEW dbo.DashPosition AS
 SELECT P.*, P.SellValue - P.BuyValue + P.NetQty * P.LTP - P.BODQty * P.BODRate AS M2M
 FROM (SELECT S.ClientCode, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.Category, '') AS Category,
-             CASE S.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), S.Seg) END AS Segment,
+             CASE S.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), S.Seg) END AS Segment,
              S.ScripCode, S.Symbol AS ScripName, S.Series, S.Expiry, S.StrikePrice, S.OptionType AS CPType,
              ISNULL(NULLIF(M.MktLot, 0), 1) AS MktLot, S.BODQty, S.BODRate, S.BuyQty, S.BuyValue, S.SellQty, S.SellValue,
              S.BODQty + S.BuyQty - S.SellQty AS NetQty,
@@ -181,6 +205,12 @@ SELECT 'MCX', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) 
 UNION ALL
 SELECT 'NCDEX', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
        ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnNCDEX
+UNION ALL
+SELECT 'BF', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
+       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnBSE
+UNION ALL
+SELECT 'MCXU', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
+       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnMCXCurr
 GO
 IF OBJECT_ID('dbo.DashHolding') IS NOT NULL DROP VIEW dbo.DashHolding
 GO
@@ -267,7 +297,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 ScripName, SUM(TradeValue) AS TurnOver, COUNT(DISTINCT ClientCode) AS NoOfClients
-    FROM dbo.DashTrades WHERE RTRIM(@Seg) = 'TN' OR Segment = RTRIM(@Seg)
+    FROM dbo.DashTrades WHERE dbo.DashSegIn(@Seg, Segment) = 1
     GROUP BY ScripName ORDER BY SUM(TradeValue) DESC
 END
 GO
@@ -344,7 +374,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 ClientCode, SUM(M2M) AS M2M
-    FROM dbo.DashPosition WHERE @Segment = 'OA' OR Segment = @Segment
+    FROM dbo.DashPosition WHERE dbo.DashSegIn(@Segment, Segment) = 1
     GROUP BY ClientCode
     HAVING (@IsLoss = 0 AND SUM(M2M) > 0) OR (@IsLoss = 1 AND SUM(M2M) < 0)
     ORDER BY CASE WHEN @IsLoss = 1 THEN SUM(M2M) ELSE -SUM(M2M) END
@@ -363,7 +393,7 @@ BEGIN
     SELECT P.BranchID AS BranchId, ISNULL(B.BranchName, P.BranchID) AS BranchName, SUM(P.M2M) AS M2M,
            SUM(P.BuyValue + P.SellValue) AS TurnOver
     FROM dbo.DashPosition P LEFT JOIN dbo.BranchMaster B ON B.BranchID = P.BranchID
-    WHERE @Segment = 'OA' OR P.Segment = @Segment
+    WHERE dbo.DashSegIn(@Segment, P.Segment) = 1
     GROUP BY P.BranchID, B.BranchName
     ORDER BY CASE WHEN @IsLoss = 1 THEN SUM(P.M2M) ELSE -SUM(P.M2M) END
 END
@@ -379,18 +409,22 @@ BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 M.ClientCode AS Clientcode, SUM(M.SpanMgn + M.ExposureMgn) AS TotalMgn,
            ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.ClientCode = M.ClientCode), 0) AS M2M
-    FROM dbo.DashMargin M WHERE @Seg = '' OR @Seg = 'TD' OR M.Segment = @Seg
+    FROM dbo.DashMargin M WHERE dbo.DashSegIn(@Seg, M.Segment) = 1
     GROUP BY M.ClientCode ORDER BY SUM(M.SpanMgn + M.ExposureMgn) DESC
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_LongShortRatio') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_LongShortRatio
 GO
--- clsDashBoard.GetLongShortRatio: the share (%) of the open F&O lots that are long and short.
+-- clsDashBoard.GetLongShortRatio (mdlReq_DashBoard Send2Clients_LSRatio): the share (%) of the open F&O quantity that is
+-- long and short, and the clients' F&O M2M.
 CREATE PROCEDURE dbo.Proc_CDB_LongShortRatio
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_CDB_LongShortRatioNew @Segment = 'NF'
+    SELECT ISNULL(SUM(CASE WHEN NetQty > 0 THEN NetQty ELSE 0 END) * 100.0 / NULLIF(SUM(ABS(NetQty)), 0), 0) AS Long,
+           ISNULL(SUM(CASE WHEN NetQty < 0 THEN -NetQty ELSE 0 END) * 100.0 / NULLIF(SUM(ABS(NetQty)), 0), 0) AS Short,
+           ISNULL(SUM(M2M), 0) AS FNOM2M
+    FROM dbo.DashPosition WHERE Segment = 'NF'
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_LongShortRatioNew') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_LongShortRatioNew
@@ -406,7 +440,7 @@ BEGIN
     DECLARE @Short float
     SELECT @Long = ISNULL(SUM(CASE WHEN NetQty > 0 THEN NetQty ELSE 0 END), 0),
            @Short = ISNULL(SUM(CASE WHEN NetQty < 0 THEN -NetQty ELSE 0 END), 0)
-    FROM dbo.DashPosition WHERE @Segment = '' OR @Segment = 'TD' OR Segment = @Segment
+    FROM dbo.DashPosition WHERE dbo.DashSegIn(@Segment, Segment) = 1
     IF @Long + @Short = 0
         SELECT CAST(0 AS float) AS Long, CAST(0 AS float) AS Short
     ELSE
@@ -437,7 +471,7 @@ BEGIN
            ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS ExposureMgn,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = P.ClientCode), 0) AS Ledger
     FROM dbo.DashPosition P
-    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'NCU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
+    WHERE P.ClientCode = @ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1
       AND (@LoginID = '' OR P.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY P.Segment, P.ScripName
 END
@@ -456,7 +490,7 @@ BEGIN
            P.BODQty AS BOD, P.BODRate AS Rate, P.BuyQty, CASE WHEN P.BuyQty = 0 THEN 0 ELSE P.BuyValue / P.BuyQty END AS BuyAvgRate,
            P.SellQty, CASE WHEN P.SellQty = 0 THEN 0 ELSE P.SellValue / P.SellQty END AS SellAvgRate, P.LTP AS LastRate, P.Haircut
     FROM dbo.DashPosition P
-    WHERE P.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'NCU', 'MCX', 'NCDEX') OR P.Segment = @Segment)
+    WHERE P.ClientCode = @ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1
       AND (P.BuyQty <> 0 OR P.SellQty <> 0)
       AND (@LoginID = '' OR P.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY P.Segment, P.ScripName
@@ -584,7 +618,8 @@ IF OBJECT_ID('dbo.Proc_CDB_TotalTONew') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_
 GO
 -- clsDashBoard.GetDashBoardCEOLoadDataSegNew (Turnover) and GetDashBoardCEORefreshNew (REFRESH_CEO_BOARD): per segment
 -- the turnover, trades, trading clients, long and short share (%) of the open quantity, M2M in crores, pay-in (-) or
--- pay-out (+) in crores (sales less purchases) and the clients' share (%) of the trades (the rest being PRO).
+-- pay-out (+) in crores (sales less purchases), the clients' share (%) of the trades (the rest being PRO), and the
+-- turnover, M2M and pay-in/out in words (crores).
 CREATE PROCEDURE dbo.Proc_CDB_TotalTONew
 AS
 BEGIN
@@ -594,7 +629,10 @@ BEGIN
            ISNULL((SELECT SUM(CASE WHEN P.NetQty < 0 THEN -P.NetQty ELSE 0 END) * 100.0 / SUM(ABS(P.NetQty)) FROM dbo.DashPosition P WHERE P.Segment = T.Segment AND P.NetQty <> 0), 0) AS Short,
            ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.Segment = T.Segment), 0) / 10000000.0 AS M2MCrore,
            SUM(CASE WHEN T.BuySell = 2 THEN T.TradeValue ELSE -T.TradeValue END) / 10000000.0 AS PayInOut,
-           SUM(CASE WHEN T.ProCli = 'PRO' THEN 0 ELSE 1 END) * 100 / COUNT(*) AS Client
+           SUM(CASE WHEN T.ProCli = 'PRO' THEN 0 ELSE 1 END) * 100 / COUNT(*) AS Client,
+           CONVERT(varchar(30), ROUND(SUM(T.TradeValue) / 10000000.0, 2)) + ' Cr' AS TurnOverWords,
+           CONVERT(varchar(30), ROUND(ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.Segment = T.Segment), 0) / 10000000.0, 2)) + ' Cr' AS M2MWords,
+           CONVERT(varchar(30), ROUND(SUM(CASE WHEN T.BuySell = 2 THEN T.TradeValue ELSE -T.TradeValue END) / 10000000.0, 2)) + ' Cr' AS PayInOutWords
     FROM dbo.DashTrades T GROUP BY T.Segment ORDER BY T.Segment
 END
 GO
@@ -608,7 +646,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     CREATE TABLE #TO (Segment varchar(10), TurnOver float, TotalTrades int, ActiveClients int, Long float, Short float,
-        M2MCrore float, PayInOut float, Client int)
+        M2MCrore float, PayInOut float, Client int, TurnOverWords varchar(40), M2MWords varchar(40), PayInOutWords varchar(40))
     INSERT INTO #TO EXEC dbo.Proc_CDB_TotalTONew
     SELECT T.Segment, T.TurnOver, T.TotalTrades, T.ActiveClients AS TradedClients, (SELECT COUNT(*) FROM dbo.DashClients) AS ActiveClients,
            T.Long, T.Short, T.M2MCrore, T.PayInOut, T.Client,
@@ -629,11 +667,11 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Span float, @Exp float
     SELECT @Span = ISNULL(SUM(SpanMgn), 0), @Exp = ISNULL(SUM(ExposureMgn), 0)
-    FROM dbo.DashMargin WHERE RTRIM(@Segment) = 'TD' OR Segment = RTRIM(@Segment)
+    FROM dbo.DashMargin WHERE dbo.DashSegIn(@Segment, Segment) = 1
     SELECT @Span AS SpanMgn, @Exp AS ExposureMgn, ISNULL(SUM(InitSpanMgn), 0) AS initSpanMgn, ISNULL(SUM(InitExpMgn), 0) AS initExpMgn,
            CASE WHEN @Span + @Exp = 0 THEN 0 ELSE @Span * 100 / (@Span + @Exp) END AS BASEPERC,
            CONVERT(varchar(30), ROUND((@Span + @Exp) / 100000.0, 2)) + ' Lakhs' AS AmtInWords
-    FROM dbo.DashMargin WHERE RTRIM(@Segment) = 'TD' OR Segment = RTRIM(@Segment)
+    FROM dbo.DashMargin WHERE dbo.DashSegIn(@Segment, Segment) = 1
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_TopScripsNew') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_TopScripsNew
@@ -647,7 +685,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT TOP 10 ScripName, SUM(TradeValue) AS TurnOver, COUNT(DISTINCT ClientCode) AS NoOfClients,
            CONVERT(varchar(30), ROUND(SUM(TradeValue) / 100000.0, 2)) + ' Lakhs' AS AmtInWords
-    FROM dbo.DashTrades WHERE @Seg = '' OR @Seg = 'TN' OR Segment = @Seg
+    FROM dbo.DashTrades WHERE dbo.DashSegIn(@Seg, Segment) = 1
     GROUP BY ScripName ORDER BY SUM(TradeValue) DESC
 END
 GO
@@ -675,7 +713,7 @@ BEGIN
            ISNULL((SELECT SUM(M.SpanMgn + M.ExposureMgn) FROM dbo.DashMargin M WHERE M.ClientCode = P.ClientCode AND M.Segment = P.Segment), 0) AS ClientMgn,
            (SELECT SUM(ABS(Q.NetQty) * Q.LTP) FROM dbo.DashPosition Q WHERE Q.ClientCode = P.ClientCode AND Q.Segment = P.Segment) AS ClientValue
     INTO #Mgn
-    FROM dbo.DashPosition P WHERE P.NetQty <> 0 AND (@Seg = '' OR @Seg = 'TD' OR P.Segment = @Seg)
+    FROM dbo.DashPosition P WHERE P.NetQty <> 0 AND dbo.DashSegIn(@Seg, P.Segment) = 1
     SELECT TOP 10 ScripName, SUM(CASE WHEN ClientValue = 0 THEN 0 ELSE ClientMgn * OpenValue / ClientValue END) AS TotalMgn,
            COUNT(DISTINCT ClientCode) AS NoOfClients
     FROM #Mgn GROUP BY ScripName ORDER BY TotalMgn DESC
@@ -715,7 +753,7 @@ BEGIN
     SELECT TOP 10 M.ClientCode AS ScripName, SUM(M.SpanMgn + M.ExposureMgn) AS TotalMgn,
            ISNULL((SELECT SUM(P.M2M) FROM dbo.DashPosition P WHERE P.ClientCode = M.ClientCode), 0) AS M2M,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = M.ClientCode), 0) AS Ledger
-    FROM dbo.DashMargin M WHERE @Seg = '' OR @Seg = 'TD' OR M.Segment = @Seg
+    FROM dbo.DashMargin M WHERE dbo.DashSegIn(@Seg, M.Segment) = 1
     GROUP BY M.ClientCode ORDER BY SUM(M.SpanMgn + M.ExposureMgn) DESC
 END
 GO
@@ -754,7 +792,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT CASE WHEN @ByBranch = 1 THEN BranchID ELSE ClientCode END AS Code, SUM(M2M) AS M2M, SUM(BuyValue + SellValue) AS TurnOver
-    INTO #M2M FROM dbo.DashPosition WHERE @Segment = '' OR @Segment = 'OA' OR Segment = @Segment
+    INTO #M2M FROM dbo.DashPosition WHERE dbo.DashSegIn(@Segment, Segment) = 1
     GROUP BY CASE WHEN @ByBranch = 1 THEN BranchID ELSE ClientCode END
     SELECT TOP 10 ROW_NUMBER() OVER (ORDER BY M2M DESC) AS Rn, Code, M2M, TurnOver INTO #Pft FROM #M2M WHERE M2M > 0 ORDER BY M2M DESC
     SELECT TOP 10 ROW_NUMBER() OVER (ORDER BY M2M) AS Rn, Code, M2M, TurnOver INTO #Los FROM #M2M WHERE M2M < 0 ORDER BY M2M
@@ -779,7 +817,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT ISNULL(SUM(CASE WHEN ProCli = 'PRO' THEN TradeValue ELSE 0 END) * 100 / SUM(TradeValue), 0) AS PROP,
            ISNULL(SUM(CASE WHEN ProCli = 'PRO' THEN 0 ELSE TradeValue END) * 100 / SUM(TradeValue), 0) AS Client
-    FROM dbo.DashTrades WHERE @Segment = '' OR @Segment = 'TD' OR Segment = @Segment
+    FROM dbo.DashTrades WHERE dbo.DashSegIn(@Segment, Segment) = 1
 END
 GO
 IF OBJECT_ID('dbo.Proc_CSSRM_CurrencyTradesDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CSSRM_CurrencyTradesDetails
@@ -797,7 +835,7 @@ BEGIN
            T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.OrderNo, T.TradeTime AS Ordertime, T.TradeNo,
            T.TerminalID, T.Segment AS Exchange
     FROM dbo.DashTrades T
-    WHERE T.ClientCode = @ClientCode AND (@Segment NOT IN ('NC', 'BC', 'NF', 'NCU', 'MCX', 'NCDEX') OR T.Segment = @Segment)
+    WHERE T.ClientCode = @ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1
       AND (@LoginID = '' OR T.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     ORDER BY T.TradeTime, T.TradeNo
 END
@@ -1025,12 +1063,12 @@ BEGIN
     SELECT C.ClientCode, C.ClientName, C.BranchID,
            ISNULL((SELECT SUM(L.LedgerBal) FROM dbo.DashLedger L WHERE L.ClientCode = C.ClientCode), 0)
              + ISNULL((SELECT SUM(H.TotalQty * H.Rate) FROM dbo.DashHolding H WHERE H.ClientCode = C.ClientCode), 0) AS Aum,
-           ISNULL((SELECT SUM(T.TradeValue) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND (@Segment = '' OR T.Segment = @Segment)
+           ISNULL((SELECT SUM(T.TradeValue) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1
                    AND (@From = 0 OR T.TradeTime >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeTime <= dbo.ntod(@TO))), 0) AS TurnOver,
-           ISNULL((SELECT COUNT(*) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND (@Segment = '' OR T.Segment = @Segment)
+           ISNULL((SELECT COUNT(*) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, T.Segment) = 1
                    AND (@From = 0 OR T.TradeTime >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeTime <= dbo.ntod(@TO))), 0) AS Trades,
            ISNULL((SELECT SUM(CASE WHEN P.BuyValue < P.SellValue THEN P.BuyValue ELSE P.SellValue END) * 2 FROM dbo.DashPosition P
-                   WHERE P.ClientCode = C.ClientCode AND (@Segment = '' OR P.Segment = @Segment)), 0) AS IntradayTO
+                   WHERE P.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1), 0) AS IntradayTO
     INTO #Cl FROM dbo.DashClients C
     WHERE @Loginid = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid)
     SELECT @AllTO = SUM(TurnOver) FROM #Cl
@@ -1115,8 +1153,8 @@ BEGIN
     CREATE TABLE #MIS ([Group] varchar(15), ClientName varchar(100), TotalClients int, ClientsTraded int, AvgAum float, AvgRev float,
         AvgRevPerClient float, ActLevPer float, Level float, ClientTrades int, TurnOver float, IntradayTO float, DeliveryTO float)
     INSERT INTO #MIS EXEC dbo.Proc_DashMIS @Loginid, '', @From, @TO
-    SELECT SUM(TotalClients) AS TOTCLIENTS, SUM(TotalClients) AS TotalClients, SUM(DeliveryTO) AS Delivery, SUM(IntradayTO) AS Intraday,
-           SUM(DeliveryTO) AS DeliveryTO, SUM(IntradayTO) AS IntradayTO
+    SELECT ISNULL(SUM(TotalClients), 0) AS TOTCLIENTS, ISNULL(SUM(TotalClients), 0) AS TotalClients, ISNULL(SUM(DeliveryTO), 0) AS Delivery,
+           ISNULL(SUM(IntradayTO), 0) AS Intraday, ISNULL(SUM(DeliveryTO), 0) AS DeliveryTO, ISNULL(SUM(IntradayTO), 0) AS IntradayTO
     FROM #MIS
     DROP TABLE #MIS
 END
