@@ -1699,7 +1699,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
 GO
--- Currency summary per branch: clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9); @Filter 1 the branches with an open position.
+-- Currency summary per branch (@Filter is the grid's view): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = '',
@@ -1951,7 +1951,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbritageI
 GO
--- Commodity positions per dealer (@MyClients 1 the dealers with clients only): clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11).
+-- Commodity positions per dealer (every dealer whatever @MyClients): clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11).
 CREATE PROCEDURE dbo.Proc_CommArbritageI
     @Segment varchar(10) = '',
     @MyClients int = 0
@@ -2623,8 +2623,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GETFileImportRights') IS NOT NULL DROP PROCEDURE dbo.Proc_GETFileImportRights
 GO
--- The files of one group (@FileGroup) a server user may import (FileImport; any user of ServerUsers), of one segment
--- (@Segment an ExchSegment as text, '' all), in their order: frmFileImport PopulateGrid, PopulateGridNew.
+-- The files of one group (@FileGroup) a server user may import (FileImport; any user of ServerUsers), of the segments
+-- @Segment lists (ExchSegment numbers, '1,3'; '' or -1 all), in their order: frmFileImport PopulateGrid, PopulateGridNew.
 CREATE PROCEDURE dbo.Proc_GETFileImportRights
     @Loginid varchar(20) = '',
     @FileGroup varchar(50) = '',
@@ -2635,7 +2635,8 @@ BEGIN
     SELECT F.FileType, F.Extensions, F.FileName, F.TableName, F.Description, F.IgnoreFirstLine, F.Separator, F.Segment, F.PreSP, F.PostSP,
            F.IgnoreFooter, F.Fields, F.DBName
     FROM dbo.FileImport F
-    WHERE F.FileGroup = @FileGroup AND (ISNULL(@Segment, '') = '' OR CONVERT(varchar(10), F.Segment) = @Segment)
+    WHERE F.FileGroup = @FileGroup
+      AND (ISNULL(@Segment, '') IN ('', '-1') OR CHARINDEX(',' + CONVERT(varchar(10), F.Segment) + ',', ',' + @Segment + ',') > 0)
       AND EXISTS (SELECT 1 FROM dbo.ServerUsers U WHERE U.LoginID = @Loginid)
     ORDER BY F.sequence, F.FileType
 END

@@ -261,4 +261,29 @@ Public Class CommodityRequestTests
                                               ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double)
         AssertReply(Ask(MsgCd, sKind, sClient, RepCd), sText, dValue)
     End Sub
+
+    ''' <summary>
+    ''' File > Daily Import (MDIRiskPert mnuFile_DailyImport) opens frmFileImport on its group: the form lists the files of the
+    ''' group that Proc_GETFileImportRights returns for the server user, in their order.
+    ''' </summary>
+    <Fact>
+    Public Sub DailyImportForm_ListsTheFilesOfItsGroup()
+        Exec("DELETE FROM FileImport WHERE FileGroup = 'DailyImport'")
+        Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
+             "VALUES ('DailyImport', 'NCDEXTrades', 'ncdex.txt', 'TradesNCDEXUpload', 'NCDEX trades', 0, '*.txt', 2, 6)")
+        Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
+             "VALUES ('DailyImport', 'MCXTrades', 'mcx.txt', 'TradesMCXUpload', 'MCX trades', 0, '*.txt', 1, 4)")
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
+        ' The segments the installation allows, as the login reads them (frmServerLogin popGblVar).
+        xHawkEyeServer.mdlCommon.gblVar.Seg4Viewing = New xHawkEyeDataLayer.clsDAL(DatabaseTests.ConnStr()).getSegAllowed()
+        Using frm As New xHawkEyeServer.frmFileImport("DailyImport")
+            frm.Show()
+            Dim cfg As C1.Win.C1FlexGrid.C1FlexGrid = CType(frm.Controls.Find("cfgImport", True)(0), C1.Win.C1FlexGrid.C1FlexGrid)
+            Assert.True(ServerStartTests.WaitFor(Function() cfg.Rows.Count = 3))
+            Assert.Equal("MCXTrades", CStr(cfg(1, 1)))
+            Assert.Equal("NCDEXTrades", CStr(cfg(2, 1)))
+            Assert.Equal("*.txt", CStr(cfg(1, 3)))
+        End Using
+    End Sub
 End Class
