@@ -166,6 +166,7 @@ Public Class CommodityRequestTests
     <InlineData(MessageCodes.REQ_MCX_LATESTSPAN, "P", "", MessageCodes.MCXLatestSPAN657, "GOLD", 50000.0)>
     <InlineData(MessageCodes.REQ_NCDEX_CLIENTBO_ALLCLIENTS, "P", "", MessageCodes.NCDEX_ALL_POSN_BOD_RESPONSE, "GUARSEED", 860.0)>
     <InlineData(MessageCodes.REQ_NCDEX_SUMMARY, "P", "", MessageCodes.NCDEXSummary618, "CMX01", 435.0)>
+    <InlineData(MessageCodes.REQ_MCX_MARGIN_SHORTFALL, "D", "", MessageCodes._REC_GET_Client_MCX_NCDEX_CRBL_MARGIN_SHORTFALL, "CMX01", 350000.0)>
     <InlineData(MessageCodes.REQ_COMM_MARGIN_SHORTFALL, "P", "", MessageCodes.Req_MCX_NCDEX_MGN_SHORTFALL, "CMX01", 350000.0)>
     Public Sub MCXNCDEX_RequestAnswersFromTheRows(ByVal MsgCd As MessageCodes, ByVal sKind As String, ByVal sClient As String,
                                                   ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double)
