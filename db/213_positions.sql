@@ -8,7 +8,8 @@ IF OBJECT_ID('dbo.SegMatches') IS NOT NULL DROP FUNCTION dbo.SegMatches
 GO
 -- 1 when a row of exchange @Exch and type @ExchType (C cash, D derivatives, U currency, M MCX commodity, X NCDEX) belongs
 -- to the segment a request names: '' / ALL every segment, CF and EQ equity cash and F&O, C/CT/ST/NB cash of both
--- exchanges, N and B one exchange's cash, F/FQ F&O, CU currency, MCX and NCDEX commodities.
+-- exchanges, N and B one exchange's cash, F/FQ F&O, CU currency, MCX and NCDEX commodities (MCX-SX, Exch M with
+-- ExchType C or D, has its own procedures).
 CREATE FUNCTION dbo.SegMatches (@Segment varchar(10), @Exch varchar(2), @ExchType varchar(2))
 RETURNS int
 AS
@@ -17,21 +18,23 @@ BEGIN
     IF @Segment IN ('CF', 'EQ') AND @ExchType IN ('C', 'D') AND @Exch IN ('N', 'B') RETURN 1
     IF @Segment IN ('C', 'CT', 'ST', 'NB', 'CQ') AND @ExchType = 'C' AND @Exch IN ('N', 'B') RETURN 1
     IF @Segment = @Exch AND @ExchType = 'C' RETURN 1
-    IF @Segment IN ('F', 'FQ', 'FO') AND @ExchType = 'D' RETURN 1
+    IF @Segment IN ('F', 'FQ', 'FO') AND @ExchType = 'D' AND @Exch IN ('N', 'B') RETURN 1
     IF @Segment IN ('CU', 'U') AND @ExchType = 'U' AND @Exch IN ('N', 'B') RETURN 1
-    IF @Segment IN ('MCX', 'M') AND @Exch = 'M' RETURN 1
+    IF @Segment IN ('MCX', 'M') AND @Exch = 'M' AND @ExchType = 'M' RETURN 1
     IF @Segment IN ('NCDEX', 'X') AND @ExchType = 'X' RETURN 1
     RETURN 0
 END
 GO
 IF OBJECT_ID('dbo.vwPositionLegs') IS NOT NULL DROP VIEW dbo.vwPositionLegs
 GO
--- One row per client and contract: the BOD quantity and value carried in, and the day's bought and sold quantities and
--- values.
+-- One row per client and contract: the BOD quantity and value carried in, the day's bought and sold quantities and
+-- values, and the contract's last traded rate (its latest trade of the day, else the BOD rate).
 CREATE VIEW dbo.vwPositionLegs AS
 SELECT ClientCode, Exch, ExchType, ScripCode, MAX(Symbol) AS Symbol, MAX(Series) AS Series, Expiry, StrikePrice, OptionType,
        SUM(BOD) AS BOD, SUM(BODValue) AS BODValue, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue,
-       SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue, MAX(LastTradeRate) AS LastTradeRate
+       SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue,
+       ISNULL((SELECT TOP 1 T.Rate FROM dbo.Trades T WHERE T.Exch = L.Exch AND T.ExchType = L.ExchType AND T.ScripCode = L.ScripCode
+               AND T.Expiry = L.Expiry AND T.StrikePrice = L.StrikePrice AND T.OptionType = L.OptionType ORDER BY T.TradeID DESC), MAX(LastTradeRate)) AS LastTradeRate
 FROM (
     SELECT ClientCode, ISNULL(Exch, 'N') AS Exch, ISNULL(ExchType, 'C') AS ExchType, ScripCode, ISNULL(ScripCodeNse, ScripCode) AS Symbol,
            ISNULL(Series, '') AS Series, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
@@ -41,7 +44,7 @@ FROM (
     UNION ALL
     SELECT ClientCode, Exch, ExchType, ScripCode, Symbol, ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 0, 0,
            CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
-           CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, Rate
+           CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, 0
     FROM dbo.Trades
 ) L
 GROUP BY ClientCode, Exch, ExchType, ScripCode, Expiry, StrikePrice, OptionType
@@ -49,7 +52,7 @@ GO
 IF OBJECT_ID('dbo.vwClientPosition') IS NOT NULL DROP VIEW dbo.vwClientPosition
 GO
 -- The position of a client in a contract with its client's branch, family and group (CUSTOMERMASTER), the scrip's last
--- rate (scrip master, else the day's last trade or BOD rate) and lot, the net quantity and value and the MTM
+-- rate (scrip master, else the contract's last trade or BOD rate) and lot, the net quantity and value and the MTM
 -- (sold - bought - BOD value + net quantity at the last rate); Booked the profit of the day's quantity bought and sold
 -- back (the smaller of the two at the difference of the average rates).
 CREATE VIEW dbo.vwClientPosition AS
@@ -79,7 +82,7 @@ GO
 CREATE VIEW dbo.vwPositionRows AS
 SELECT P.ClientCode, P.ClientName, P.BranchID, P.BranchID AS BranchCode, P.Category, P.Series AS AZCat, P.FamilyCode, P.DealerCode,
        P.Exch, P.ExchType, CASE WHEN P.ExchType = 'X' THEN 'NCDEX' WHEN P.Exch = 'N' THEN 'NSE' WHEN P.Exch = 'B' THEN 'BSE'
-       WHEN P.Exch = 'M' THEN 'MCX' ELSE P.Exch END AS Exchange, P.ScripCode, P.Symbol AS ScripCodeNSE, P.Symbol, P.SymbolSeries,
+       WHEN P.Exch = 'M' AND P.ExchType IN ('C', 'D') THEN 'MCXSX' WHEN P.Exch = 'M' THEN 'MCX' ELSE P.Exch END AS Exchange, P.ScripCode, P.Symbol AS ScripCodeNSE, P.Symbol, P.SymbolSeries,
        P.Series, P.Expiry, P.StrikePrice, P.OptionType, P.OptionType AS Inst, P.BOD, P.Rate, P.BODValue, P.BuyQty, P.BuyAvgRate,
        P.BuyValue, P.SellQty, P.SellAvgRate, P.SellValue, P.DayNetQty, P.DayNetQty AS IntraDayQty, P.NetQty, P.LastRate, P.MktLot,
        P.NetValue, P.MTM, P.Booked, P.BuyValue + P.SellValue AS Turnover, ISNULL(M.SpanMgn, 0) AS SPANMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn
@@ -106,11 +109,19 @@ GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataMCXSX
 GO
 -- clsBusLogic.2 GetClientPositionMCXSXFNOData, clsBusLogic.30 getClientMCXSXFNOQTYPosition (mdlReq_MCXSX,
--- mdlReq_ClientPosition.3): as Proc_ClientPositionData, for the segment the request names.
+-- mdlReq_ClientPosition.3): as Proc_ClientPositionData, for MCX-SX (Exch M, ExchType C cash, D F&O): @Segment C cash,
+-- F/FQ F&O, CF and '' both.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataMCXSX
     @ClientCode varchar(20) = '', @IsBOD smallint = 1, @Segment varchar(10) = '', @LoginID varchar(20) = ''
 AS
-EXEC dbo.Proc_ClientPositionData @ClientCode, @IsBOD, @Segment, @LoginID
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwPositionRows
+    WHERE Exch = 'M' AND ((ExchType = 'C' AND @Segment IN ('', 'CF', 'C', 'CQ')) OR (ExchType = 'D' AND @Segment IN ('', 'CF', 'F', 'FQ')))
+      AND (@ClientCode = '' OR ClientCode = @ClientCode) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
+      AND ((@IsBOD = 1 AND (BOD <> 0 OR BuyQty <> 0 OR SellQty <> 0)) OR BuyQty <> 0 OR SellQty <> 0)
+    ORDER BY ClientCode, Symbol, Expiry, StrikePrice
+END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFNew') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFNew
 GO

@@ -196,7 +196,7 @@ IF OBJECT_ID('dbo.PROC_MTMSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MT
 GO
 -- clsBusLogic.44 GetMTMReportSummary (mdlReq_MarginData ProcessMTMReportSummary): per client of the login its ledger,
 -- holdings, the day's bought, sold and net values, booked (squared-off) and open MTM and how far the ledger and
--- collateral cover the net exposure; @filter a client code or ''.
+-- collateral cover the net exposure; @filter a client code, or '' / 0 for all.
 CREATE PROCEDURE dbo.PROC_MTMSummaryReport
     @LoginID varchar(20), @filter varchar(20) = ''
 AS
@@ -216,7 +216,7 @@ BEGIN
            ISNULL(MAX(L.LedgerBal), 0) + SUM(P.MTM) + ISNULL((SELECT SUM(H.TotalValueAHC) FROM dbo.vwHolding H WHERE H.ClientCode = P.ClientCode), 0) AS ActualCover,
            ISNULL((SELECT SUM(H.COLL * H.Rate) FROM dbo.vwHolding H WHERE H.ClientCode = P.ClientCode), 0) AS Collateral
     FROM dbo.vwPositionRows P LEFT JOIN dbo.LedgerBalance L ON L.ClientCode = P.ClientCode
-    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND (@filter = '' OR P.ClientCode = @filter)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND (@filter IN ('', '0') OR P.ClientCode = @filter)
     GROUP BY P.BranchID, P.ClientCode ORDER BY P.ClientCode
 END
 GO
@@ -434,18 +434,18 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeAllocation') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeAllocation
 GO
--- clsBusLogic.48 GetPledgeAllocation (mdlReq_MarginData ProcessPledgeAllocation): per client and scrip of the login the
--- collateral shares, the part found pledged and the rest, valued at the last rate.
+-- clsBusLogic.48 GetPledgeAllocation (mdlReq_MarginData ProcessPledgeAllocation): the debits of the login's clients that
+-- the server's pledge process covered from each pledge company (PledgeAllocation), with the client's ledger.
 CREATE PROCEDURE dbo.Proc_PledgeAllocation
     @LoginID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT H.ClientCode, H.Symbol AS ScripCodeNse, H.COLL AS CollQty, ISNULL(R.Qty, 0) AS PledgedQty, H.COLL - ISNULL(R.Qty, 0) AS UnPledgedQty,
-           H.Rate, ISNULL(R.Qty, 0) * H.Rate AS PledgedValue
-    FROM dbo.vwHolding H INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = H.ClientCode
-    LEFT JOIN dbo.ReconcileQty R ON R.ClientCode = H.ClientCode AND R.ScripName = H.Symbol
-    WHERE H.COLL <> 0 AND dbo.LoginSeesClient(@LoginID, C.BranchID) = 1
-    ORDER BY H.ClientCode, H.Symbol
+    SELECT A.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(A.CompanyName, '') AS CompanyName, A.Source, A.Amount,
+           ISNULL(L.LedgerBal, 0) AS LedgerBal, A.AllocatedOn
+    FROM dbo.PledgeAllocation A INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = A.ClientCode
+    LEFT JOIN dbo.LedgerBalance L ON L.ClientCode = A.ClientCode
+    WHERE dbo.LoginSeesClient(@LoginID, C.BranchID) = 1
+    ORDER BY A.ClientCode, A.CompanyName
 END
 GO
