@@ -142,14 +142,16 @@ GO
 -- The positions under every name the position replies read (ConvertDtSttoStruMCX, ...NCDEX, ...DGCX, the ACE/ICEX/SPOT
 -- and currency replies): average rates, net quantity, net value at the last rate (the SPAN file's close price, else the
 -- BOD rate, else the day's average), M2M = sells - buys - BOD value + net x last rate, booked P&L of the day's squared
--- quantity, and the SPAN and exposure margin of the net lots at the SPAN file's rates per lot.
+-- quantity, the SPAN and exposure margin of the net lots at the SPAN file's rates per lot, and the additional, special
+-- and tender margin of the net value at the contract's rates (the long or the short one by the side of the position).
 CREATE VIEW dbo.vwCommPosition AS
 SELECT P.*, P.NetQty * P.LastRate AS NetValue, P.NetQty * P.LastRate AS LiqValue,
        P.SellValue - P.BuyValue - P.BODValue + P.NetQty * P.LastRate AS M2M,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        ABS(P.NetQty) * P.SPANMgnPerLot / P.LotSize AS SPANMgn,
        ABS(P.NetQty) * P.ExpMgnPerLot / P.LotSize + ABS(P.NetQty) * P.LastRate * P.ExpRate / 100 AS ExposureMgn,
-       ABS(P.BOD) * P.SPANMgnPerLot / P.LotSize AS InitSPANMgn, ABS(P.BOD) * P.ExpMgnPerLot / P.LotSize + ABS(P.BOD) * P.Rate * P.ExpRate / 100 AS InitExpMgn,
+       ABS(P.NetQty) * P.LastRate * P.AddRate / 100 AS ADDMGN, ABS(P.NetQty) * P.LastRate * P.SpecialRate / 100 AS SpecialMGN,
+       ABS(P.NetQty) * P.LastRate * P.TenderRate / 100 AS TenderMGN, ABS(P.BOD) * P.SPANMgnPerLot / P.LotSize AS InitSPANMgn, ABS(P.BOD) * P.ExpMgnPerLot / P.LotSize + ABS(P.BOD) * P.Rate * P.ExpRate / 100 AS InitExpMgn,
        CASE WHEN P.OptionType = '' THEN 0 ELSE P.BuyValue END AS OptBuyPrem, CASE WHEN P.OptionType = '' THEN 0 ELSE P.SellValue END AS OptSellPrem,
        CASE WHEN P.OptionType = '' THEN 0 ELSE P.NetQty * P.LastRate END AS OptLiqValue
 FROM (SELECT S.Seg, S.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.BranchName, '') AS BranchName,
@@ -161,12 +163,16 @@ FROM (SELECT S.Seg, S.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL
              CASE WHEN S.BuyQty = 0 THEN 0 ELSE S.BuyValue / S.BuyQty END AS BuyAvgRate, CASE WHEN S.SellQty = 0 THEN 0 ELSE S.SellValue / S.SellQty END AS SellAvgRate,
              S.BOD + S.BuyQty - S.SellQty AS NetQty, S.TerminalID, S.DealerID, ISNULL(SP.LotSize, 1) AS LotSize, ISNULL(SP.LotSize, 1) AS MktLot,
              ISNULL(SP.SPANMgnPerLot, 0) AS SPANMgnPerLot, ISNULL(SP.ExpMgnPerLot, 0) AS ExpMgnPerLot, ISNULL(SP.ExpRate, 0) AS ExpRate,
+             ISNULL(CASE WHEN S.BOD + S.BuyQty - S.SellQty < 0 THEN SP.AddShort ELSE SP.AddLong END, 0) AS AddRate,
+             ISNULL(CASE WHEN S.BOD + S.BuyQty - S.SellQty < 0 THEN SP.SpecialShort ELSE SP.SpecialLong END, 0) AS SpecialRate, ISNULL(SP.TenderRate, 0) AS TenderRate,
              COALESCE(NULLIF(SP.ClosePrice, 0), CASE WHEN S.BOD = 0 THEN NULL ELSE S.BODValue / S.BOD END,
                       CASE WHEN S.BuyQty + S.SellQty = 0 THEN 0 ELSE (S.BuyValue + S.SellValue) / (S.BuyQty + S.SellQty) END) AS LastRate
       FROM dbo.vwCommPosnSum S
       LEFT JOIN dbo.vwCommClients C ON C.ClientCode = S.ClientCode
       LEFT JOIN (SELECT Seg, ScripName, MAX(LotSize) AS LotSize, MAX(ClosePrice) AS ClosePrice, MAX(SPANMgnPerLot) AS SPANMgnPerLot,
-                        MAX(ExpMgnPerLot) AS ExpMgnPerLot, MAX(ExpRate) AS ExpRate FROM dbo.vwCommSpan GROUP BY Seg, ScripName) SP ON SP.Seg = S.Seg AND SP.ScripName = S.Symbol) P
+                        MAX(ExpMgnPerLot) AS ExpMgnPerLot, MAX(ExpRate) AS ExpRate, MAX(AddLong) AS AddLong,
+                        MAX(AddShort) AS AddShort, MAX(SpecialLong) AS SpecialLong, MAX(SpecialShort) AS SpecialShort, MAX(TenderRate) AS TenderRate
+                 FROM dbo.vwCommSpan GROUP BY Seg, ScripName) SP ON SP.Seg = S.Seg AND SP.ScripName = S.Symbol) P
 GO
 IF OBJECT_ID('dbo.vwCommClientSumm') IS NOT NULL DROP VIEW dbo.vwCommClientSumm
 GO
@@ -178,6 +184,7 @@ SELECT P.Seg, P.ClientCode, MAX(P.ClientName) AS ClientName, MAX(P.BranchID) AS 
        SUM(P.SellQty) AS SellQty, SUM(P.BuyValue) AS BuyValue, SUM(P.SellValue) AS SellValue, SUM(P.BuyValue + P.SellValue) AS TotalTurnOver,
        ABS(SUM(P.BuyValue - P.SellValue)) AS NetTurnOver, SUM(P.M2M) AS M2M, SUM(P.Booked) AS Booked, SUM(P.SPANMgn) AS SPANMgn,
        SUM(P.ExposureMgn) AS ExposureMgn, SUM(P.SPANMgn + P.ExposureMgn) AS TotalMgn, SUM(P.NetValue) AS NetValue,
+       SUM(P.ADDMGN) AS ADDMGN, SUM(P.SpecialMGN) AS SpecialMGN, SUM(P.TenderMGN) AS TenderMGN,
        SUM(P.InitSPANMgn) AS InitSPANMgn, SUM(P.InitExpMgn) AS InitExpMgn, SUM(P.OptBuyPrem) AS OptBuyPrem, SUM(P.OptSellPrem) AS OptSellPrem,
        SUM(P.OptLiqValue) AS OptLiqValue, SUM(CASE WHEN P.OptionType = '' THEN 0 ELSE P.M2M END) AS OptMTM,
        SUM(CASE WHEN P.OptionType = '' THEN P.M2M ELSE 0 END) AS FutMTM,
@@ -239,7 +246,7 @@ BEGIN
            P.LastRate AS LTP, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
            CASE WHEN ISNUMERIC(P.ScripCode) = 1 THEN CONVERT(int, P.ScripCode) ELSE 0 END AS Token, P.ScripCode AS CommCode, P.ScripCode AS ScripCodeBSE, P.Category AS AZCat, P.BranchID AS BranchCode, P.Exchange AS Exch,
            P.FamilyCode AS Family, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator, 1 AS General_Numerator,
-           1 AS General_Denominator, '' AS PriceUnit, '' AS QuantityUnit, '' AS DelvUnit, 0 AS TenderMGN, 0 AS ADDMGN, 0 AS SpecialMGN,
+           1 AS General_Denominator, '' AS PriceUnit, '' AS QuantityUnit, '' AS DelvUnit,
            0 AS Shortage, 0 AS PrevMTM, 0 AS offlineorders
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
@@ -318,7 +325,8 @@ BEGIN
            MAX(S.FamilyCode) AS Family, MAX(S.Category) AS SubFamily, SUM(S.BOD) AS Bod, SUM(S.BuyQty) AS BuyQty, SUM(S.SellQty) AS SellQty,
            SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue, SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver,
            SUM(S.M2M) AS ProfitLoss, SUM(S.M2M) AS M2M, SUM(S.Booked) AS Booked, SUM(S.SPANMgn) AS SpanMgn, SUM(S.ExposureMgn) AS ExposureMgn,
-           SUM(S.TotalMgn) AS TotalMgn, SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd, SUM(S.LedBal + S.M2M) AS TDayBal,
+           SUM(S.TotalMgn) AS TotalMgn, SUM(S.ADDMGN) AS ADDMGN, SUM(S.SpecialMGN) AS SpecialMGN, SUM(S.TenderMGN) AS TenderMGN,
+           SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd, SUM(S.LedBal + S.M2M) AS TDayBal,
            SUM(S.LedBal + S.M2M - S.TotalMgn) AS NetLedBal,
            CASE WHEN SUM(S.LedBal + S.M2M) < SUM(S.TotalMgn) THEN SUM(S.TotalMgn) - SUM(S.LedBal + S.M2M) ELSE 0 END AS MgnShortfall
     INTO #S
@@ -327,7 +335,7 @@ BEGIN
     WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0
     GROUP BY S.ClientCode
     SELECT S.*, S.LedBal AS BOMCX, S.LedBal AS BONCDEX, S.LedBal AS BOMXU, S.LedBal AS BOACE, S.LedBal AS BOICEX, S.LedBal AS BOSPOT,
-           S.LedBal AS BOCurrency, S.LedBal AS NetLedger, S.TDayBal - S.TotalMgn AS BalanceMargin, 0 AS ADDMGN, 0 AS TenderMGN, 0 AS SpecialMGN,
+           S.LedBal AS BOCurrency, S.LedBal AS NetLedger, S.TDayBal - S.TotalMgn AS BalanceMargin,
            0 AS CollateralValue, 0 AS CollateralValueAHC, S.M2M AS M2MIntraday,
            CASE WHEN S.TDayBal <= 0 THEN 0 ELSE S.TotalMgn * 100 / S.TDayBal END AS RiskPerc, S.TDayBal - S.TotalMgn AS SafetyCover
     FROM #S S
@@ -462,8 +470,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.LastRate AS LTP, P.ExposureMgn AS ExpMgn,
-           P.SPANMgn + P.ExposureMgn AS TotalMgn, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator, 0 AS TenderMGN,
-           0 AS ADDMGN, 0 AS SpecialMGN
+           P.SPANMgn + P.ExposureMgn AS TotalMgn, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     WHERE P.Seg = 15 AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@Exch = '' OR P.ScripName = @Exch)
@@ -1045,7 +1052,8 @@ BEGIN
     SELECT S.ClientCode, MAX(S.ClientName) AS ClientName, MAX(S.BranchID) AS BranchID, MAX(S.BranchName) AS BranchName, MAX(S.FamilyCode) AS FamilyCode,
            MAX(S.Category) AS Category, MAX(S.DealerCode) AS DealerCode, SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue,
            SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver, SUM(S.M2M) AS M2M, SUM(S.Booked) AS Booked,
-           SUM(S.SPANMgn) AS SPANMgn, SUM(S.ExposureMgn) AS ExposureMgn, SUM(S.TotalMgn) AS TotalMgn, SUM(S.InitSPANMgn) AS InitSPANMgn,
+           SUM(S.SPANMgn) AS SPANMgn, SUM(S.ExposureMgn) AS ExposureMgn, SUM(S.TotalMgn) AS TotalMgn, SUM(S.ADDMGN) AS ADDMGN,
+           SUM(S.SpecialMGN) AS SpecialMGN, SUM(S.TenderMGN) AS TenderMGN, SUM(S.InitSPANMgn) AS InitSPANMgn,
            SUM(S.InitExpMgn) AS InitExpMgn, SUM(S.OptBuyPrem) AS OptBuyPrem, SUM(S.OptSellPrem) AS OptSellPrem, SUM(S.OptLiqValue) AS OptLiqValue,
            SUM(S.OptMTM) AS OptMTM, SUM(S.FutMTM) AS FutMTM, SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd,
            SUM(CASE WHEN S.Seg = 4 THEN S.M2M ELSE 0 END) AS MCXMTM, SUM(CASE WHEN S.Seg = 6 THEN S.M2M ELSE 0 END) AS NCDEXMTM,
@@ -1095,7 +1103,7 @@ BEGIN
            X.ChequeRecd AS ChequesRecd, X.ChequeRecd AS ChequeAmount, X.SPANMgn AS SPANRecd, X.M2M AS M2MIntraday,
            0 AS Collateral, 0 AS CollateralAHC, 0 AS CollAHC, 0 AS CollateralValue, 0 AS CollateralValueAHC, 0 AS COLLATERALMCX,
            0 AS COLLATERALNCDEX, 0 AS TOTALCOLLATERAL, 0 AS NSELStock, 0 AS UncLear, 0 AS Unclearchq, 0 AS UnclearCheques,
-           0 AS NetPending, 0 AS ADDMGN, 0 AS TenderMGN, 0 AS TendMgn, 0 AS SpecialMGN, 0 AS ELMMgn, 0 AS OptBrokerage, 0 AS Expense,
+           0 AS NetPending, X.TenderMGN AS TendMgn, X.ExposureMgn AS ELMMgn, 0 AS OptBrokerage, 0 AS Expense,
            0 AS CTTChrgs, 0 AS TransactionChrgs, CONVERT(bigint, DATEDIFF(second, '1980-01-01', GETDATE())) AS Datadt,
            CASE WHEN X.MgnShortfall > 0 THEN 'Margin Shortfall' WHEN X.M2M < 0 THEN 'M2M Loss' ELSE '' END AS Remarks
     FROM #X X
@@ -1229,7 +1237,7 @@ BEGIN
     SET NOCOUNT ON
     SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.ExposureMgn AS ExpMgn, P.Category AS clientcategory, P.Booked AS BookedM2M, P.NetQty AS AllowQty, P.BranchName AS BranchNm,
-           ISNULL(G.LedBal, 0) AS LedBal, 0 AS AddMgn, 0 AS SpecialMgn, 0 AS TendMgn, 0 AS GND, 0 AS PDE
+           ISNULL(G.LedBal, 0) AS LedBal, P.TenderMGN AS TendMgn, 0 AS GND, 0 AS PDE
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.vwCommLedger G ON G.ClientCode = P.ClientCode AND G.Exchange = P.Exchange
