@@ -37,6 +37,88 @@ CREATE TABLE dbo.RiskAlerts (
 )
 GO
 
+IF OBJECT_ID('dbo.MaalPhodoOrders') IS NOT NULL DROP TABLE dbo.MaalPhodoOrders
+GO
+-- The maal-phodo (sell-off of debit clients) work of each login: Stage 1 the clients whose ledger after M2M is in debit
+-- beyond the amount asked (DebitAmt), 2 their open positions to square off, 3 the orders that cover the debit.
+CREATE TABLE dbo.MaalPhodoOrders (
+    LoginID varchar(20) NOT NULL,
+    Stage int NOT NULL,
+    ClientCode varchar(20) NOT NULL,
+    Exch varchar(2) NULL,
+    ExchType varchar(2) NULL,
+    ScripCode varchar(20) NULL,
+    Symbol varchar(50) NULL,
+    Series varchar(10) NULL,
+    Expiry int NULL,
+    StrikePrice float NULL,
+    OptionType varchar(2) NULL,
+    BuySell char(1) NULL,
+    Qty int NULL,
+    Rate float NULL,
+    DebitAmt float NULL,
+    CreatedOn datetime NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.OfflineOrdersmcx') IS NOT NULL DROP TABLE dbo.OfflineOrdersmcx
+GO
+-- The offline (MCX) orders the client program's users enter for square-off (clsBusLogic.6 setOfflineOrdersmcx bulk
+-- copies them by name; proc_offlineorders moves the generated file's rows in from OfflineOrdersmcx1).
+CREATE TABLE dbo.OfflineOrdersmcx (
+    clientcode varchar(20) NULL, nsescripcode varchar(50) NULL, symbolseries varchar(60) NULL, bod int NULL, rate float NULL, buyqty int NULL,
+    buyavgrate float NULL, sellqty int NULL, netqty int NULL, sellavgrate float NULL, lastrate float NULL, enteredby varchar(20) NULL, enteredat datetime NULL
+)
+GO
+IF OBJECT_ID('dbo.OfflineOrdersmcx1') IS NOT NULL DROP TABLE dbo.OfflineOrdersmcx1
+GO
+-- The rows of one generated order file (clsBusLogic.6 setGenerateFile bulk copies them by position, its Select column
+-- removed), in OfflineOrdersmcx's columns.
+CREATE TABLE dbo.OfflineOrdersmcx1 (
+    clientcode varchar(20) NULL, nsescripcode varchar(50) NULL, symbolseries varchar(60) NULL, bod int NULL, rate float NULL, buyqty int NULL,
+    buyavgrate float NULL, sellqty int NULL, netqty int NULL, sellavgrate float NULL, lastrate float NULL, enteredby varchar(20) NULL, enteredat datetime NULL
+)
+GO
+IF OBJECT_ID('dbo.DTFileFormats') IS NOT NULL DROP TABLE dbo.DTFileFormats
+GO
+-- The files the client program's file generator writes (Proc_DTFileGen): the file name, whether it has a header line
+-- and its format (CSV or TXT), by serial number.
+CREATE TABLE dbo.DTFileFormats (
+    SrNo int NOT NULL PRIMARY KEY,
+    FileN varchar(100) NOT NULL,
+    IsHeader bit NOT NULL DEFAULT 1,
+    SaveFormat varchar(10) NOT NULL DEFAULT 'CSV'
+)
+GO
+INSERT INTO dbo.DTFileFormats (SrNo, FileN, IsHeader, SaveFormat) VALUES (1, 'BasketOrder', 1, 'CSV')
+GO
+INSERT INTO dbo.DTFileFormats (SrNo, FileN, IsHeader, SaveFormat) VALUES (2, 'NSECash', 0, 'TXT')
+GO
+IF OBJECT_ID('dbo.GUSessions') IS NOT NULL DROP TABLE dbo.GUSessions
+GO
+-- The status of each trade and RMS session of the GU link (Proc_amdGUTRades, Proc_amdGUTRMS): Kind T trades, R RMS;
+-- Flag the message code that set it.
+CREATE TABLE dbo.GUSessions (
+    SessionID varchar(50) NOT NULL,
+    Kind char(1) NOT NULL,
+    Flag int NOT NULL,
+    UpdatedOn datetime NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.ScripConcentration') IS NOT NULL DROP TABLE dbo.ScripConcentration
+GO
+-- The scrip concentration of each client (Proc_ProcessScripConcentration): a scrip's value at the last rate in the client's
+-- cash positions and its percent of all of them.
+CREATE TABLE dbo.ScripConcentration (
+    LoginID varchar(20) NOT NULL,
+    ClientCode varchar(20) NOT NULL,
+    ScripCode varchar(20) NULL,
+    Symbol varchar(50) NULL,
+    ScripValue float NULL,
+    TotalValue float NULL,
+    Perc float NULL,
+    ProcessedOn datetime NOT NULL
+)
+GO
 IF OBJECT_ID('dbo.fn_MainSeg') IS NOT NULL DROP FUNCTION dbo.fn_MainSeg
 GO
 -- 1 when a row of segment @Seg (ExchSegment), exchange @Exch and type @ExchType is of the segment a request names: ''
@@ -49,8 +131,8 @@ BEGIN
     IF @Segment = CONVERT(varchar(5), @Seg) OR UPPER(@Segment) = @Exch + '' + @ExchType RETURN 1
     IF UPPER(@Segment) IN ('CASH', 'CM', 'EQ') AND @ExchType = 'C' RETURN 1
     IF UPPER(@Segment) IN ('FO', 'FNO', 'F&O', 'DERIVATIVES') AND @ExchType = 'D' RETURN 1
-    IF UPPER(@Segment) IN ('CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
-    IF UPPER(@Segment) IN ('COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
+    IF UPPER(@Segment) IN ('CU', 'CURR', 'CURRENCY', 'CDS') AND @ExchType = 'U' RETURN 1
+    IF UPPER(@Segment) IN ('CO', 'COMM', 'COMMODITY') AND @ExchType IN ('M', 'X') RETURN 1
     IF UPPER(@Segment) IN ('NSECASH', 'N') AND @Seg = 0 RETURN 1
     IF UPPER(@Segment) IN ('BSECASH', 'B') AND @Seg = 1 RETURN 1
     IF UPPER(@Segment) = 'NB' AND @Seg IN (0, 1) RETURN 1
@@ -64,9 +146,15 @@ END
 GO
 IF OBJECT_ID('dbo.vwMainLoginClients') IS NOT NULL DROP VIEW dbo.vwMainLoginClients
 GO
--- The clients each login of the client program sees: all of them for a head-office login, else its branch's (LoginMaster).
+-- The clients each login of the client program sees (all of them for a head-office login, else its branch's; LoginMaster),
+-- the clients under each entity (branch, zone, head office) of the entity tree (EntityMaster Lineage), as requests name
+-- either, and every client for the server's own forms, which pass no login ('').
 CREATE VIEW dbo.vwMainLoginClients AS
 SELECT L.LoginID, C.ClientCode FROM dbo.LoginMaster L JOIN dbo.CUSTOMERMASTER C ON L.ISHO = 1 OR C.BranchID = L.BranchID OR C.BranchID = L.LoginID
+UNION
+SELECT E.EntityId, C.ClientCode FROM dbo.EntityMaster E JOIN dbo.EntityMaster B ON B.Lineage LIKE '%\' + E.EntityId + '\%' JOIN dbo.CUSTOMERMASTER C ON C.BranchID = B.EntityId
+UNION
+SELECT '', ClientCode FROM dbo.CUSTOMERMASTER
 GO
 IF OBJECT_ID('dbo.vwMainClients') IS NOT NULL DROP VIEW dbo.vwMainClients
 GO
@@ -86,7 +174,7 @@ GO
 CREATE VIEW dbo.vwMainTrades AS
 SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(T.BranchID, '') AS BranchID, ISNULL(T.ScripCode, '') AS ScripCode,
        ISNULL(T.Symbol, '') AS ScripCodeNse, ISNULL(T.Symbol, '') + '' + ISNULL(T.Series, '') AS SymbolSeries, ISNULL(T.Series, '') AS Series,
-       ISNULL(T.InstType, '') AS Inst, T.BuySell AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue,
+       ISNULL(T.InstType, '') AS Inst, T.BuySell AS Side, CASE T.BuySell WHEN 'B' THEN 1 ELSE 2 END AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue,
        ISNULL(T.OrderNo, '0') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, ISNULL(T.TradeNo, '0') AS TradeNo,
        ISNULL(T.TerminalID, '0') AS TerminalID, ISNULL(T.DealerID, '') AS DealerID, T.StrikePrice, T.OptionType, T.Expiry AS ExpiryN,
        CASE WHEN T.Expiry = 0 THEN '' ELSE CONVERT(varchar(20), dbo.ntod(T.Expiry), 120) END AS Expiry,
@@ -169,7 +257,7 @@ SELECT P.BranchID, P.BranchName, P.ClientCode, P.ClientName, P.Category, P.Famil
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdPL,
        P.M2M - CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS BkdM2M,
-       P.TerminalID, P.TerminalID AS DealerID, 'N' AS offlinestatus, CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END AS BSECode,
+       P.TerminalID, P.TerminalID AS DealerID, 0 AS offlinestatus, CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END AS BSECode,
        P.ScripCodeNSE AS NSECode, P.NetQty AS NetPosn, P.NetQty AS NetPosnQty, P.NetValue AS CashPosnAmt, P.ExposureMgn AS ExpMgn,
        CASE WHEN P.NetQty < 0 AND P.ExchType = 'C' THEN -P.NetQty ELSE 0 END AS AShort, P.ScripCodeNSE AS ScripName
 FROM dbo.vwMainPosition P
@@ -292,8 +380,70 @@ SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS R
        R.FNOMTM - R.OptMTM AS FutureMTM, R.OptMTM AS OptMTMonLtp, R.OptMTM + R.OptSellPrem - R.OptBuyPrem AS OptValuePlusPrem, R.OptSellPrem AS PremtoRecv,
        R.OptBuyPrem AS PremtoPay, R.InitSPANMgn AS PSpan, R.InitExpMgn AS PExposure, R.TotalInitMgn AS PTotalReq, R.SellAmt - R.BuyAmt AS DayNetvalue,
        R.CashValue AS NetValue, R.ExposureMgn AS Cashmargin, 0 AS Splmargin, R.CashM2M AS CashMTM, R.CashM2M AS HoldMTM, R.FNOTurnOver AS FOTurnOver, 0 AS Naked,
-       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc
+       CASE WHEN R.LedgerBal <= 0 THEN 0 ELSE R.CashValue * 100 / R.LedgerBal END AS CashPerc, R.UtilPerc AS Violperc, R.MarginPerc AS PER,
+       R.LedgerBal AS LedBalEquity, R.CommLedgerBal AS LedBalComTrade, R.LedgerBal + R.CommLedgerBal AS LedBalCombined, R.FNOMTM AS FNOPL,
+       R.CommM2M AS COMMPL, R.CURRMTM AS CurrPL, R.TotalMgn - R.CommMgn AS MarginFNO, R.CommMgn AS MarginCOMM, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealtimeLedBalEquity,
+       R.CommLedgerBal + R.CommM2M AS RealTimeLedComm, R.LedgerBal + R.CommLedgerBal + R.M2M AS RealTimeCombined, R.M2M AS TotalM2MExclLed,
+       R.TotalIncDecMgn AS MarginIncDec, R.CashValue AS CollatAHC, R.LedgerBal + R.CommLedgerBal + R.M2M - R.TotalMgn AS NetBal, R.BuyAmt - R.SellAmt AS NetBuy,
+       CASE WHEN R.TotalMgn = 0 THEN 100 ELSE (R.CashValue + R.LedgerBal) * 100 / R.TotalMgn END AS coverPerc
 FROM dbo.vwMainRiskReport R
+GO
+
+IF OBJECT_ID('dbo.vwMainScripDay') IS NOT NULL DROP VIEW dbo.vwMainScripDay
+GO
+-- Each cash scrip of the scrip master with its day from the trades: the first, highest, lowest and last trade price,
+-- trades, volume and value, and the change of the last rate (ScripMaster's) from the previous close.
+CREATE VIEW dbo.vwMainScripDay AS
+SELECT D.*, D.LastRate - D.PreviousClose AS Changed,
+       CASE WHEN D.PreviousClose = 0 THEN 0 ELSE (D.LastRate - D.PreviousClose) * 100 / D.PreviousClose END AS ChangePerc
+FROM (SELECT CONVERT(varchar(20), S.ScripCode) AS ScripCode, S.Exch, CASE S.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' ELSE S.Exch END AS Exchange,
+       ISNULL(S.Name, '') AS ScripName, ISNULL(S.Series, '') AS GroupSeries, COALESCE(NULLIF(S.LastRate, 0), (SELECT MAX(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)
+           AND T.TradeID = (SELECT MAX(L.TradeID) FROM dbo.Trades L WHERE L.Exch = S.Exch AND L.ExchType = S.ExchType AND L.ScripCode = CONVERT(varchar(20), S.ScripCode))),
+           S.PreviousClose, 0) AS LastRate, ISNULL(S.PreviousClose, 0) AS PreviousClose,
+       ISNULL(S.LowerCIR, 0) AS LowerCIR, ISNULL(S.UpperCIR, 0) AS UpperCIR,
+       ISNULL((SELECT MIN(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS Low,
+       ISNULL((SELECT MAX(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS High,
+       ISNULL((SELECT COUNT(*) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS Trades,
+       ISNULL((SELECT SUM(T.Qty) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS Volume,
+       ISNULL((SELECT SUM(T.Value) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)), 0) AS TradeValue,
+       ISNULL((SELECT MIN(T.Rate) FROM dbo.Trades T WHERE T.Exch = S.Exch AND T.ExchType = S.ExchType AND T.ScripCode = CONVERT(varchar(20), S.ScripCode)
+               AND T.TradeID = (SELECT MIN(F.TradeID) FROM dbo.Trades F WHERE F.Exch = S.Exch AND F.ExchType = S.ExchType AND F.ScripCode = CONVERT(varchar(20), S.ScripCode))), 0) AS OpenRate
+      FROM dbo.ScripMaster S WHERE S.ExchType = 'C') D
+GO
+
+IF OBJECT_ID('dbo.vwMainOptionPosn') IS NOT NULL DROP VIEW dbo.vwMainOptionPosn
+GO
+-- The option positions with the underlying's spot price (the NSE cash scrip of the same name: its last rate, else its
+-- previous close) and whether the option is in the money (ITM), out of it (OTM) or at it (ATM), and by how much (Diff).
+CREATE VIEW dbo.vwMainOptionPosn AS
+SELECT O.*, CASE WHEN O.SpotPrice = O.StrikePrice THEN 'ATM'
+                 WHEN (O.OptType IN ('CE', 'CA') AND O.SpotPrice > O.StrikePrice) OR (O.OptType IN ('PE', 'PA') AND O.SpotPrice < O.StrikePrice) THEN 'ITM'
+                 ELSE 'OTM' END AS OutOrIn, ABS(O.SpotPrice - O.StrikePrice) AS Diff
+FROM (SELECT R.*, ISNULL((SELECT MAX(COALESCE(NULLIF(M.LastRate, 0), M.PreviousClose)) FROM dbo.ScripMaster M
+                          WHERE M.Exch = 'N' AND M.ExchType = 'C' AND M.Name = R.ScripCodeNSE), 0) AS SpotPrice
+      FROM dbo.vwMainPosnReport R WHERE R.ExchType = 'D' AND R.OptType <> '') O
+GO
+
+IF OBJECT_ID('dbo.vwMainHoldingReport') IS NOT NULL DROP VIEW dbo.vwMainHoldingReport
+GO
+-- Each client's cash scrips as the holding reports (Welvinor BO, CO, holding, position conversion) read them: BOD
+-- holding, today's buys and sells, the quantity now, its value at the last rate before and after the haircut (the
+-- scrip's VaR rate), the client's ledger debit and the scrip's part of the client's stock.
+CREATE VIEW dbo.vwMainHoldingReport AS
+SELECT H.*, H.TotalQty * H.LTP AS GrossStockValue, H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS GrossStockValueAHC,
+       H.TotalQty * H.LTP AS GrossStockValueTR, H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS GrossStockValueAHCTR,
+       H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS VarNetColl, H.TotalQty * H.LTP * (100 - H.Haircut) / 100 AS VarELMNetColl,
+       CASE WHEN H.ClientStock = 0 THEN 0 ELSE H.TotalQty * H.LTP * 100 / H.ClientStock END AS ScriptConcentration,
+       CASE WHEN H.TotalQty * H.LTP = 0 THEN 0 ELSE H.LedgerDebit * 100 / (H.TotalQty * H.LTP) END AS LTV
+FROM (SELECT P.ClientCode, P.ClientName, P.Symbol AS ScripName, P.Symbol AS NSESymbol, P.ScripCode, P.Series, P.ScripCode AS xToken, P.Exchange,
+             P.BOD AS BODTotal, P.NetQty AS TotalQty, P.LastRate AS LTP, P.BuyQty AS TDayOpenBuy, P.SellQty AS TDaySell,
+             CASE WHEN P.NetQty > 0 THEN P.NetQty ELSE 0 END AS NetBuyPosition, CASE WHEN P.NetQty < 0 THEN -P.NetQty ELSE 0 END AS ShortSellQty,
+             ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) AS Haircut,
+             CASE WHEN C.LedgerBal < 0 THEN -C.LedgerBal ELSE 0 END AS LedgerDebit, 0 AS SebiMTFDebit, 0 AS RFLLoan, P.BranchID AS Branch,
+             C.SubBrokerCode AS Partner, P.BranchName AS Region, P.BranchID AS Zone, P.FamilyCode AS Family, C.DealerCode AS RMCode,
+             ISNULL((SELECT MAX(M.ISIN) FROM dbo.ScripMaster M WHERE M.Exch = P.Exch AND M.ExchType = 'C' AND CONVERT(varchar(20), M.ScripCode) = P.ScripCode), '') AS ISIN,
+             ISNULL((SELECT SUM(A.NetValue) FROM dbo.vwMainPosition A WHERE A.ClientCode = P.ClientCode AND A.ExchType = 'C' AND A.NetQty > 0), 0) AS ClientStock
+      FROM dbo.vwMainPosition P JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode WHERE P.ExchType = 'C') H
 GO
 
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
@@ -522,7 +672,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainTrades
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
-      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S') AND (@Type <> 'BD' OR TradeValue >= 50000000)
+      AND (@Type <> 'TB' OR Side = 'B') AND (@Type <> 'TN' OR Side = 'S') AND (@Type <> 'BD' OR TradeValue >= 50000000)
       AND (ISNULL(@scripname, '') = '' OR ScripCodeNse = @scripname) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
     ORDER BY Tradetime, TradeID
 END
@@ -599,7 +749,7 @@ BEGIN
     SELECT @PrevLedgerBal = LedgerBal FROM dbo.vwMainClients WHERE ClientCode = @ClientCode
     SELECT * FROM dbo.vwMainTrades
     WHERE ClientCode = @ClientCode AND (SymbolSeries = @SymbolSeries OR ScripCodeNse = @SymbolSeries)
-      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S')
+      AND (@Type <> 'TB' OR Side = 'B') AND (@Type <> 'TN' OR Side = 'S')
     ORDER BY Tradetime, TradeID
 END
 GO
@@ -619,7 +769,7 @@ BEGIN
     SELECT @PrevLedgerBal = LedgerBal FROM dbo.vwMainClients WHERE ClientCode = @ClientCode
     SELECT * FROM dbo.vwMainTrades
     WHERE ClientCode = @ClientCode AND (SymbolSeries = @SymbolSeries OR ScripCodeNse = @SymbolSeries)
-      AND (@Type <> 'TB' OR Buysell = 'B') AND (@Type <> 'TN' OR Buysell = 'S')
+      AND (@Type <> 'TB' OR Side = 'B') AND (@Type <> 'TN' OR Side = 'S')
       AND (@DataDt IS NULL OR DATEDIFF(day, TradeDate, @DataDt) = 0)
     ORDER BY Tradetime, TradeID
 END
@@ -628,19 +778,19 @@ GO
 -- ---------------------------------------------------------------- net margin, day-end margin and risk summaries
 IF OBJECT_ID('dbo.Proc_AllClients') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClients
 GO
--- clsBusLogic.5 GetAllBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginAllBrWiseRequest, code 206): the net margin of
--- every client login @USERCODE sees.
-CREATE PROCEDURE dbo.Proc_AllClients @USERCODE varchar(20)
+-- clsBusLogic.5 GetAllBranchNetMargin with no login (mdlReq_xHawkEye.5 ProcessNetMarginAllBrWiseRequest, code 206): the
+-- net margin of every client.
+CREATE PROCEDURE dbo.Proc_AllClients
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT * FROM dbo.vwMainMarginReport WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @USERCODE)
-    ORDER BY BranchID, ClientCode
+    SELECT * FROM dbo.vwMainMarginReport ORDER BY BranchID, ClientCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientsRM') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientsRM
 GO
--- clsBusLogic.5 GetAllBranchNetMargin for an RM login: the clients whose dealer (RM) is @USERCODE, else as Proc_AllClients.
+-- clsBusLogic.5 GetAllBranchNetMargin for login @USERCODE (code 206): the net margin of the clients it sees or whose
+-- dealer (RM) it is.
 CREATE PROCEDURE dbo.Proc_AllClientsRM @USERCODE varchar(20)
 AS
 BEGIN
@@ -653,13 +803,13 @@ GO
 IF OBJECT_ID('dbo.Proc_NetMarginTemp') IS NOT NULL DROP PROCEDURE dbo.Proc_NetMarginTemp
 GO
 -- clsBusLogic.5 GetBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginBrWiseRequest, code 204): the net margin of the
--- clients of branch @BrCode ('' every branch) that login @UserCode sees.
+-- clients under entity @BrCode (a branch; HO or '' every branch) that login @UserCode sees.
 CREATE PROCEDURE dbo.Proc_NetMarginTemp @BrCode varchar(20), @UserCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainMarginReport
-    WHERE (@BrCode = '' OR BranchID = @BrCode)
+    WHERE (@BrCode = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BrCode))
       AND (@UserCode = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @UserCode))
     ORDER BY ClientCode
 END
@@ -696,13 +846,13 @@ GO
 -- of every client login @Loginid sees.
 CREATE PROCEDURE dbo.Proc_DayEndReport @Loginid varchar(20)
 AS
-    EXEC dbo.Proc_AllClients @Loginid
+    EXEC dbo.Proc_AllClientsRM @Loginid
 GO
 
 -- ---------------------------------------------------------------- client and branch summaries, turnover
 IF OBJECT_ID('dbo.PROC_MainClientSummRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainClientSummRows
 GO
--- Each client's day in segment @Segment (dbo.fn_MainSeg) for the clients login @LoginID sees, of branch @BranchCode and
+-- Each client's day in segment @Segment (dbo.fn_MainSeg) for the clients login @LoginID sees, under entity @BranchCode (a branch; HO every branch) and
 -- under entity path @Lineage ('' all): buy and sell values, turnover and its share of all (PerCen), trades, BOD holding,
 -- P&L (M2M), margins, ledger, the cash squared off in the day (Intraday) and taken to delivery. @Level 1 sums them per branch.
 CREATE PROCEDURE dbo.PROC_MainClientSummRows
@@ -728,7 +878,7 @@ BEGIN
            SUM(CASE WHEN P.Seg <> 1 THEN 0 ELSE ABS(P.BuyQty - P.SellQty) * P.LastRate END) AS BSEDelivery
     INTO #Cl
     FROM dbo.vwMainClients C JOIN dbo.vwMainPosition P ON P.ClientCode = C.ClientCode LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
-    WHERE dbo.fn_MainSeg(@Segment, P.Seg, P.Exch, P.ExchType) = 1 AND (ISNULL(@BranchCode, '') = '' OR C.BranchID = @BranchCode)
+    WHERE dbo.fn_MainSeg(@Segment, P.Seg, P.Exch, P.ExchType) = 1 AND (ISNULL(@BranchCode, '') = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode))
       AND (ISNULL(@Lineage, '') = '' OR E.Lineage LIKE @Lineage + '%')
       AND C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
     GROUP BY C.BranchID, C.BranchName, C.ClientCode, C.ClientName, C.GroupCode, C.FamilyCode, C.DealerCode, C.LedgerBal
@@ -1026,7 +1176,8 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
-      AND (ISNULL(@BranchCode, '') = '' OR BranchID = @BranchCode) AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
+      AND (ISNULL(@BranchCode, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode))
+      AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode)
     ORDER BY BranchID, ClientCode
 END
 GO
@@ -1159,8 +1310,8 @@ CREATE PROCEDURE dbo.Proc_NseBseSummary @LoginID varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.*, ISNULL((SELECT SUM(T.TradeValue * CASE T.Buysell WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'B'), 0) AS BSESXDrCr,
-           ISNULL((SELECT SUM(T.TradeValue * CASE T.Buysell WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'N'), 0) AS NSESXDrCr,
+    SELECT R.*, ISNULL((SELECT SUM(T.TradeValue * CASE T.Side WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'B'), 0) AS BSESXDrCr,
+           ISNULL((SELECT SUM(T.TradeValue * CASE T.Side WHEN 'S' THEN 1 ELSE -1 END) FROM dbo.vwMainTrades T WHERE T.ClientCode = R.ClientCode AND T.Exch = 'N'), 0) AS NSESXDrCr,
            R.LedgerBal + R.SellAmt - R.BuyAmt AS FinalDrCr, R.MTMPerc AS M2MPerC
     FROM dbo.vwMainRiskReport R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (R.NoOfScrips > 0 OR R.LedgerBal <> 0)
@@ -1492,7 +1643,7 @@ GO
 -- clsBusLogic.12 GetXM2MReportData (mdlReq_xHawkEye.19 ProcessXM2MReportRequest, codes 207 and 725): each client's cash
 -- and F&O M2M, margins and cover, of client @ClientCode, branch @BranchID and family @Family ('' all); @Filter1 1 only
 -- the clients in loss.
-CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20), @Filter1 int
+CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20) = '', @Filter1 int = 0
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1506,14 +1657,15 @@ GO
 IF OBJECT_ID('dbo.PROC_GetControlStatementExchWise') IS NOT NULL DROP PROCEDURE dbo.PROC_GetControlStatementExchWise
 GO
 -- clsBusLogic.38 GetControlStatement (mdlReq_xHawkEye.35 ProcessControlStatement): each client's dues per exchange (its
--- ledger there), stock, margin and the final balance; @Exch names one exchange whose clients it lists ('' all).
+-- ledger there), stock, margin and the final balance; @Exch (Equity, Comm or an exchange) picks the clients with a
+-- ledger there ('' all).
 CREATE PROCEDURE dbo.PROC_GetControlStatementExchWise @LoginID varchar(20), @Exch varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
-      AND (ISNULL(@Exch, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Exchange = @Exch))
+      AND (ISNULL(@Exch, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.Ledger WHERE Exchange = @Exch OR Segment = CASE WHEN @Exch = 'Comm' THEN 'COMMODITY' ELSE UPPER(@Exch) END))
     ORDER BY ClientCode
 END
 GO
@@ -1879,6 +2031,1364 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwMainPosnReport
     WHERE Family = @Family AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, SymbolSeries
+END
+GO
+
+-- ---------------------------------------------------------------- market statistics from the scrip master and the trades
+IF OBJECT_ID('dbo.PROC_MarketGainersLosers') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketGainersLosers
+GO
+-- clsBusLogic.21 GetMarketGainersLosers (mdlReq_xHawkEye.23, MarketGainersLosers): the @NoOfRecords scrips of exchange
+-- @Exchange (NSE/BSE, '' both) and series @Series ('' all) that rose most since the previous close.
+CREATE PROCEDURE dbo.PROC_MarketGainersLosers @Exchange varchar(10), @Series varchar(10), @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) ScripCode, ScripName AS Company, GroupSeries AS Grp, LastRate AS LTP, Changed, ChangePerc AS ChangedPercent
+    FROM dbo.vwMainScripDay
+    WHERE (ISNULL(@Exchange, '') = '' OR Exchange = @Exchange OR Exch = @Exchange) AND (ISNULL(@Series, '') = '' OR GroupSeries = @Series) AND PreviousClose > 0
+    ORDER BY ChangePerc DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_StocksHighLow') IS NOT NULL DROP PROCEDURE dbo.PROC_StocksHighLow
+GO
+-- clsBusLogic.21 GetStocksHighLowData (mdlReq_xHawkEye.23, StockHighLow): the day's open, high, low, trades, volume and
+-- value (lakh) of the @NoOfRecords most traded scrips of @Exchange and series @GrpSeries.
+CREATE PROCEDURE dbo.PROC_StocksHighLow @Exchange varchar(10), @GrpSeries varchar(10), @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) ScripCode, ScripName, GroupSeries, LastRate, PreviousClose, OpenRate, LastRate AS CloseRate, High, Low, Trades, Volume,
+           TradeValue / 100000 AS ValueInLacs
+    FROM dbo.vwMainScripDay
+    WHERE (ISNULL(@Exchange, '') = '' OR Exchange = @Exchange OR Exch = @Exchange) AND (ISNULL(@GrpSeries, '') = '' OR GroupSeries = @GrpSeries) AND Trades > 0
+    ORDER BY TradeValue DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_StockTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_StockTrends
+GO
+-- clsBusLogic.21 GetStockTrendsData (mdlReq_xHawkEye.23, StockTrends): the @NoOfRecords scrips that rose (@Trends 1) or
+-- fell most since the previous close, with the day's high and low (the 52-week ones as far as the data reach).
+CREATE PROCEDURE dbo.PROC_StockTrends @Exchange varchar(10), @GrpSeries varchar(10), @Trends bigint, @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) ScripCode, ScripName, GroupSeries, LastRate, High AS High52Week, Low AS Low52Week, High, Low, ChangePerc
+    FROM dbo.vwMainScripDay
+    WHERE (ISNULL(@Exchange, '') = '' OR Exchange = @Exchange OR Exch = @Exchange) AND (ISNULL(@GrpSeries, '') = '' OR GroupSeries = @GrpSeries) AND PreviousClose > 0
+    ORDER BY CASE WHEN @Trends = 1 THEN -ChangePerc ELSE ChangePerc END
+END
+GO
+IF OBJECT_ID('dbo.PROC_UnusualVolumeStocks') IS NOT NULL DROP PROCEDURE dbo.PROC_UnusualVolumeStocks
+GO
+-- clsBusLogic.20 GetUnusualVolumeStocksData (mdlReq_xHawkEye.23, UnusualVolumeStocks): the scrips traded @Volume shares
+-- or more today, the @NoOfRecords largest; PrevVolume what the clients carried in (BOD), VolumePerc today's against it.
+CREATE PROCEDURE dbo.PROC_UnusualVolumeStocks @Exchange varchar(10), @GrpSeries varchar(10), @Volume bigint, @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) D.ScripCode, D.ScripName, D.GroupSeries, D.Volume, D.LastRate, D.PreviousClose, D.OpenRate, D.High, D.Low, D.ChangePerc,
+           ISNULL((SELECT SUM(ABS(B.NetQty)) FROM dbo.ClientPositionDaily B WHERE B.Exch = D.Exch AND B.ScripCode = D.ScripCode), 0) AS PrevVolume,
+           CASE WHEN ISNULL((SELECT SUM(ABS(B.NetQty)) FROM dbo.ClientPositionDaily B WHERE B.Exch = D.Exch AND B.ScripCode = D.ScripCode), 0) = 0 THEN 0
+                ELSE D.Volume * 100 / (SELECT SUM(ABS(B.NetQty)) FROM dbo.ClientPositionDaily B WHERE B.Exch = D.Exch AND B.ScripCode = D.ScripCode) END AS VolumePerc
+    FROM dbo.vwMainScripDay D
+    WHERE (ISNULL(@Exchange, '') = '' OR D.Exchange = @Exchange OR D.Exch = @Exchange) AND (ISNULL(@GrpSeries, '') = '' OR D.GroupSeries = @GrpSeries)
+      AND D.Volume >= @Volume AND D.Volume > 0
+    ORDER BY D.Volume DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_CircuitFilterSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CircuitFilterSummary
+GO
+-- clsBusLogic.21 GetCircuitFilterSummary (mdlReq_xHawkEye.23, CircuitFilterSummary): per series the scrips whose last
+-- rate stands at the upper or lower circuit of the scrip master.
+CREATE PROCEDURE dbo.PROC_CircuitFilterSummary
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT GroupSeries AS ScripGroup, SUM(CASE WHEN UpperCIR > 0 AND LastRate >= UpperCIR THEN 1 ELSE 0 END) AS UpperCircuit,
+           SUM(CASE WHEN LowerCIR > 0 AND LastRate > 0 AND LastRate <= LowerCIR THEN 1 ELSE 0 END) AS LowerCircuit,
+           SUM(CASE WHEN (UpperCIR > 0 AND LastRate >= UpperCIR) OR (LowerCIR > 0 AND LastRate > 0 AND LastRate <= LowerCIR) THEN 1 ELSE 0 END) AS Total
+    FROM dbo.vwMainScripDay GROUP BY GroupSeries ORDER BY GroupSeries
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketBulkDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketBulkDeals
+GO
+-- clsBusLogic.21 GetMarketBulkDeals (mdlReq_xHawkEye.25, MarketBulkDeals): a client's buys or sells in a scrip summed over
+-- the day when they reach one crore.
+CREATE PROCEDURE dbo.PROC_MarketBulkDeals
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(T.TradeDate) AS Date, MAX(T.Exchange) AS Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientCode,
+           MAX(T.ClientName) AS ClientName, T.Side AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
+           SUM(T.TradeValue) AS DealValue, 'Bulk' AS Remarks
+    FROM dbo.vwMainTrades T WHERE T.ExchType = 'C'
+    GROUP BY T.ClientCode, T.ScripCodeNse, T.Side HAVING SUM(T.TradeValue) >= 10000000
+    ORDER BY SUM(T.TradeValue) DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketBlockDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketBlockDeals
+GO
+-- clsBusLogic.21 GetMarketBlockDeals (mdlReq_xHawkEye.25, MarketBlockDeals): the single cash trades of five crore or more.
+CREATE PROCEDURE dbo.PROC_MarketBlockDeals
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.TradeDate AS Date, T.Exchange, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientName, T.Side AS BuySell,
+           T.TradeQty AS QuantityTraded, T.TrdPrice AS TradePrice
+    FROM dbo.vwMainTrades T WHERE T.ExchType = 'C' AND T.TradeValue >= 50000000 ORDER BY T.TradeValue DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_LiveMarketBulkDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarketBulkDeals
+GO
+-- clsBusLogic.21 GetLiveMarketBulkDeals (mdlReq_xHawkEye.25, LiveMarketBulkDeals): PROC_MarketBulkDeals of the clients login
+-- @LoginID sees, on BSE (@BSE 1) and NSE (@NSE 1); @Filter 1 the buys only, 2 the sells only.
+CREATE PROCEDURE dbo.PROC_LiveMarketBulkDeals @LoginID varchar(20), @BSE smallint, @NSE smallint, @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(T.TradeDate) AS Date, T.Exchange, MAX(T.ScripCode) AS ScripCode, T.ScripCodeNse AS Symbol, T.ScripCodeNse AS SecurityName, T.ClientCode,
+           MAX(T.ClientName) AS ClientName, T.Side AS BuySell, SUM(T.TradeQty) AS QuantityTraded, SUM(T.TradeValue) / SUM(T.TradeQty) AS TradePrice,
+           SUM(T.TradeValue) AS DealValue, 'Bulk' AS Remarks
+    FROM dbo.vwMainTrades T
+    WHERE T.ExchType = 'C' AND ((@BSE = 1 AND T.Exch = 'B') OR (@NSE = 1 AND T.Exch = 'N')) AND (@Filter <> 1 OR T.Side = 'B') AND (@Filter <> 2 OR T.Side = 'S')
+      AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.Exchange, T.ClientCode, T.ScripCodeNse, T.Side HAVING SUM(T.TradeValue) >= 10000000
+    ORDER BY SUM(T.TradeValue) DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_InvestorCategorywiseTurnover') IS NOT NULL DROP PROCEDURE dbo.PROC_InvestorCategorywiseTurnover
+GO
+-- clsBusLogic.21 GetInvestorCategorywiseTurnover (mdlReq_xHawkEye.25, InvestorCategorywiseTurnover): per day the buys and
+-- sells of the clients (codes of the client master) and the proprietary ones (any other code), and both.
+CREATE PROCEDURE dbo.PROC_InvestorCategorywiseTurnover
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.TradeDate, SUM(CASE WHEN C.ClientCode IS NOT NULL AND T.BuySell = 'B' THEN T.Value ELSE 0 END) AS ClientBuy,
+           SUM(CASE WHEN C.ClientCode IS NOT NULL AND T.BuySell = 'S' THEN T.Value ELSE 0 END) AS ClientSell,
+           SUM(CASE WHEN C.ClientCode IS NOT NULL THEN T.Value ELSE 0 END) AS ClientTotal,
+           SUM(CASE WHEN C.ClientCode IS NULL AND T.BuySell = 'B' THEN T.Value ELSE 0 END) AS ProprietaryBuy,
+           SUM(CASE WHEN C.ClientCode IS NULL AND T.BuySell = 'S' THEN T.Value ELSE 0 END) AS ProprietarySell,
+           SUM(CASE WHEN C.ClientCode IS NULL THEN T.Value ELSE 0 END) AS ProprietaryTotal,
+           SUM(CASE WHEN T.BuySell = 'B' THEN T.Value ELSE 0 END) AS TOTALBuy, SUM(CASE WHEN T.BuySell = 'S' THEN T.Value ELSE 0 END) AS TOTALSell,
+           SUM(T.Value) AS TOTALTotal
+    FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+    GROUP BY T.TradeDate ORDER BY T.TradeDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_TradingHighlights') IS NOT NULL DROP PROCEDURE dbo.PROC_TradingHighlights
+GO
+-- clsBusLogic.21 GetTradingHighlights (mdlReq_xHawkEye.25, TradingHighlights): per segment the scrips traded, the shares
+-- (crore) and the turnover (crore) and its part of the whole.
+CREATE PROCEDURE dbo.PROC_TradingHighlights
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Total float
+    SELECT @Total = SUM(Value) FROM dbo.Trades
+    SELECT Exch + '' + ExchType AS Details, COUNT(DISTINCT ScripCode) AS NoofScrips, SUM(Qty) / 10000000.0 AS TotalNoofSharesCrore,
+           SUM(Value) / 10000000.0 AS TotalTurnovercrore, CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(Value) * 100 / @Total END AS PercnofTotalTurnover
+    FROM dbo.Trades GROUP BY Exch, ExchType ORDER BY Exch, ExchType
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarketTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketTurnOver
+GO
+-- clsBusLogic.20 GetMarketTurnOverData (mdlReq_xHawkEye.22, MarketTurnOver): the derivative trades per instrument type:
+-- quantity (lakh), contracts, value (crore) and the put/call ratio of the option quantities.
+CREATE PROCEDURE dbo.PROC_MarketTurnOver @LoginId varchar(20), @Filter varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT InstType AS InstrumentName, SUM(Qty) / 100000.0 AS TradedQtyInLacs, COUNT(*) AS ContractTraded, SUM(Value) / 10000000.0 AS TradedvalueInCrs,
+           CASE WHEN SUM(CASE WHEN OptionType IN ('CE', 'CA') THEN Qty ELSE 0 END) = 0 THEN 0
+                ELSE SUM(CASE WHEN OptionType IN ('PE', 'PA') THEN Qty ELSE 0 END) * 1.0 / SUM(CASE WHEN OptionType IN ('CE', 'CA') THEN Qty ELSE 0 END) END AS PCRatio
+    FROM dbo.Trades WHERE ExchType = 'D' GROUP BY InstType ORDER BY InstType
+END
+GO
+IF OBJECT_ID('dbo.PROC_DerivativesTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativesTrends
+GO
+-- clsBusLogic.20 GetDerivativeTrendsData (mdlReq_xHawkEye.23, DerivativesTrends): the @NoOfRecords contracts of instrument
+-- @Instrument ('' all) and expiry @Expiry (D2N, 0 all) whose open interest (the clients' open quantity) grew most
+-- (@Trends 1) or shrank most since the start of the day (BOD), with the change of the price.
+CREATE PROCEDURE dbo.PROC_DerivativesTrends @Instrument varchar(20), @Expiry bigint, @Trends tinyint, @NoOfRecords int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TOP (@NoOfRecords) MAX(Inst) AS InstrumentName, Symbol AS ScripName, Symbol + '' + MAX(OptionType) AS Description, MAX(ExpiryDt) AS Expiry,
+           StrikePrice AS StrikeRate, OptionType AS OptType, MAX(LastRate) AS LastRate, SUM(ABS(BOD)) AS PreviousOI, SUM(ABS(NetQty)) AS CurrentOI,
+           SUM(BuyQty + SellQty) AS Volume, CASE WHEN MAX(Rate) = 0 THEN 0 ELSE (MAX(LastRate) - MAX(Rate)) * 100 / MAX(Rate) END AS ChangePerc,
+           CASE WHEN SUM(ABS(BOD)) = 0 THEN 100 ELSE (SUM(ABS(NetQty)) - SUM(ABS(BOD))) * 100.0 / SUM(ABS(BOD)) END AS ChangeOIPerc,
+           MAX(LastRate) AS UnderLyingvalue
+    FROM dbo.vwMainPosition
+    WHERE ExchType = 'D' AND (ISNULL(@Instrument, '') = '' OR Inst = @Instrument) AND (@Expiry = 0 OR Expiry = @Expiry)
+    GROUP BY Symbol, Expiry, StrikePrice, OptionType
+    ORDER BY CASE WHEN @Trends = 1 THEN -(SUM(ABS(NetQty)) - SUM(ABS(BOD))) ELSE SUM(ABS(NetQty)) - SUM(ABS(BOD)) END
+END
+GO
+IF OBJECT_ID('dbo.PROC_CustomerLastTrade') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerLastTrade
+GO
+-- clsBusLogic.6 getCustomerLastTrade (mdlReq_xHawkEye.44 ProcessCustomerLastTradeRequest, CustomerLastTrade): each client's
+-- last trade day per segment (NSE/BSE cash and F&O, MCX and NCDEX commodity, NSE and MCX currency), of symbol @ScripName
+-- ('' all).
+CREATE PROCEDURE dbo.PROC_CustomerLastTrade @LoginID varchar(20), @ScripName varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode AS Clientcode, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 0 THEN T.TradeDate END), 106), '') AS NCashDT, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 1 THEN T.TradeDate END), 106), '') AS BcashDT,
+           ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 2 THEN T.TradeDate END), 106), '') AS NFnoDt, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 8 THEN T.TradeDate END), 106), '') AS BFNODt,
+           ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 4 THEN T.TradeDate END), 106), '') AS MComDt, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 6 THEN T.TradeDate END), 106), '') AS NComDt,
+           ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 3 THEN T.TradeDate END), 106), '') AS NCurDt, ISNULL(CONVERT(varchar(11), MAX(CASE WHEN T.Seg = 5 THEN T.TradeDate END), 106), '') AS MCurDt
+    FROM dbo.Trades T
+    WHERE (ISNULL(@ScripName, '') = '' OR T.Symbol = @ScripName) AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.ClientCode ORDER BY T.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_AML_Trades') IS NOT NULL DROP PROCEDURE dbo.PROC_AML_Trades
+GO
+-- clsBusLogic.6 getCustomerLastTradeAnalysis (mdlReq_xHawkEye.44, CustomerLastTrade1): each client's last trade in segment
+-- @Segment and the days since; Color (ARGB) red past 180 days, yellow past 30, else green; @Filter > 0 only those idle that many
+-- days or more.
+CREATE PROCEDURE dbo.PROC_AML_Trades @LoginID varchar(20), @ClientCode varchar(20), @Filter int, @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode AS Clientcode, MAX(T.Exch + '' + T.ExchType) AS Segment, MAX(T.TradeDate) AS LastTrade,
+           DATEDIFF(day, MAX(T.TradeDate), GETDATE()) AS DaysSinceLastTrade,
+           CASE WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 180 THEN -65536 WHEN DATEDIFF(day, MAX(T.TradeDate), GETDATE()) > 30 THEN -256 ELSE -16744448 END AS Color
+    FROM dbo.Trades T
+    WHERE (ISNULL(@ClientCode, '') = '' OR T.ClientCode = @ClientCode) AND dbo.fn_MainSeg(@Segment, T.Seg, T.Exch, T.ExchType) = 1
+      AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.ClientCode HAVING DATEDIFF(day, MAX(T.TradeDate), GETDATE()) >= @Filter
+    ORDER BY T.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_MCXNSESummary') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXNSESummary
+GO
+-- clsBusLogic.21 GetNSEMCXSummaryDetails (mdlReq_xHawkEye.24 ProcessNSEMCXSummary): each client's NSE and MCX dues (its
+-- ledger there), collateral, margins, combined M2M, shortfall and the funds left.
+CREATE PROCEDURE dbo.PROC_MCXNSESummary @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT *, MCXDrCr AS MCXSXDrCr, NSEDrCr AS NSESXDrCr, MTMPerc AS M2MPerC FROM dbo.vwMainRiskReport2
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    ORDER BY BranchID, ClientCode
+END
+GO
+
+-- ---------------------------------------------------------------- maal phodo: the sell-off of debit clients
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientData') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientData
+GO
+-- clsBusLogic.11 GetMaalProc1Data (mdlReq_xHawkEye.16 ProcessMaalProc1Request, NewMaalPhodoProc1; frmWelvinorSettings
+-- Process 1): starts login @LoginID's sell-off anew with the clients whose ledger after M2M is in debit by more than @Amt.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientData @LoginID varchar(20), @Amt varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID
+    INSERT INTO dbo.MaalPhodoOrders (LoginID, Stage, ClientCode, DebitAmt, CreatedOn)
+    SELECT @LoginID, 1, ClientCode, -(LedgerBal + M2M), GETDATE() FROM dbo.vwMainClientSumm
+    WHERE LedgerBal + M2M < -CONVERT(float, ISNULL(NULLIF(@Amt, ''), '0')) AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    SELECT ClientCode, DebitAmt FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 1 ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodo_Process_T7') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodo_Process_T7
+GO
+-- clsBusLogic.11 GetMaalProc2Data (mdlReq_xHawkEye.16, NewMaalPhodoProc2; frmWelvinorSettings Process 2): the open
+-- positions of the clients of stage 1, each with the order that squares it off at the last rate.
+CREATE PROCEDURE dbo.Proc_MaalPhodo_Process_T7 @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage IN (2, 3)
+    INSERT INTO dbo.MaalPhodoOrders (LoginID, Stage, ClientCode, Exch, ExchType, ScripCode, Symbol, Series, Expiry, StrikePrice, OptionType, BuySell, Qty, Rate, DebitAmt, CreatedOn)
+    SELECT @LoginID, 2, P.ClientCode, P.Exch, P.ExchType, P.ScripCode, P.Symbol, P.Series, P.Expiry, P.StrikePrice, P.OptionType,
+           CASE WHEN P.NetQty > 0 THEN 'S' ELSE 'B' END, ABS(P.NetQty), P.LastRate, O.DebitAmt, GETDATE()
+    FROM dbo.vwMainPosition P JOIN dbo.MaalPhodoOrders O ON O.ClientCode = P.ClientCode AND O.LoginID = @LoginID AND O.Stage = 1
+    WHERE P.NetQty <> 0
+    SELECT ClientCode, Symbol, BuySell, Qty, Rate FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 2 ORDER BY ClientCode, Symbol
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoProcess3') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoProcess3
+GO
+-- clsBusLogic.12 GetMaalProc3Data (mdlReq_xHawkEye.16, NewMaalPhodoProc3; frmWelvinorSettings Process 3): of each stage 2
+-- position the quantity that covers the client's debit (plus @Amt) at the last rate, as the sell-off orders.
+CREATE PROCEDURE dbo.Proc_MaalPhodoProcess3 @LoginID varchar(20), @Amt varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 3
+    INSERT INTO dbo.MaalPhodoOrders (LoginID, Stage, ClientCode, Exch, ExchType, ScripCode, Symbol, Series, Expiry, StrikePrice, OptionType, BuySell, Qty, Rate, DebitAmt, CreatedOn)
+    SELECT LoginID, 3, ClientCode, Exch, ExchType, ScripCode, Symbol, Series, Expiry, StrikePrice, OptionType, BuySell,
+           CASE WHEN Rate <= 0 THEN Qty WHEN CEILING((DebitAmt + CONVERT(float, ISNULL(NULLIF(@Amt, ''), '0'))) / Rate) < Qty
+                THEN CEILING((DebitAmt + CONVERT(float, ISNULL(NULLIF(@Amt, ''), '0'))) / Rate) ELSE Qty END,
+           Rate, DebitAmt, GETDATE()
+    FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 2
+    SELECT ClientCode, Symbol, BuySell, Qty, Rate FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID AND Stage = 3 ORDER BY ClientCode, Symbol
+END
+GO
+IF OBJECT_ID('dbo.PROC_MainMaalRows') IS NOT NULL DROP PROCEDURE dbo.PROC_MainMaalRows
+GO
+-- The sell-off rows of login @LoginID ('' every login) at stage @Stage, of exchange @Exch and kind @ExchType ('' all) and
+-- client @ClientCode ('' all), with the order's value and the position's M2M at the last rate; @Reverse 1 turns each
+-- order round (the buy-back of a sell).
+CREATE PROCEDURE dbo.PROC_MainMaalRows @LoginID varchar(20), @Stage int, @Exch varchar(2), @ExchType varchar(2), @ClientCode varchar(20), @Reverse int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT O.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(O.Exch, '') AS Exch,
+           ISNULL(O.Exch, '') + '' + ISNULL(O.ExchType, '') AS Segment, ISNULL(O.ScripCode, '') AS ScripCode, ISNULL(O.Symbol, '') AS Symbol,
+           ISNULL(O.Series, '') AS Series, CASE WHEN ISNULL(O.Expiry, 0) = 0 THEN NULL ELSE dbo.ntod(O.Expiry) END AS Expiry, ISNULL(O.StrikePrice, 0) AS StrikePrice,
+           ISNULL(O.OptionType, '') AS OptionType, CASE WHEN @Reverse = 1 AND O.BuySell = 'S' THEN 'B' WHEN @Reverse = 1 THEN 'S' ELSE ISNULL(O.BuySell, '') END AS BuySell,
+           ISNULL(O.Qty, 0) AS Qty, ISNULL(O.Rate, 0) AS Rate, ISNULL(O.Qty, 0) * ISNULL(O.Rate, 0) AS Value, O.DebitAmt,
+           ISNULL((SELECT SUM(P.M2M) FROM dbo.vwMainPosition P WHERE P.ClientCode = O.ClientCode AND P.ScripCode = O.ScripCode AND P.Exch = O.Exch), 0) AS M2M
+    FROM dbo.MaalPhodoOrders O LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = O.ClientCode
+    WHERE (ISNULL(@LoginID, '') = '' OR O.LoginID = @LoginID) AND O.Stage = @Stage AND (@Exch = '' OR O.Exch = @Exch)
+      AND (@ExchType = '' OR O.ExchType = @ExchType) AND (ISNULL(@ClientCode, '') = '' OR O.ClientCode = @ClientCode)
+    ORDER BY O.ClientCode, O.Symbol
+END
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataDisplay') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataDisplay
+GO
+-- clsBusLogic.11 GetMaalDtFileData (mdlReq_xHawkEye.15 ProcessMaalDTRequest): the clients of stage 1 and their debit.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataDisplay @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 1, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataAnalysisVal') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal
+GO
+-- clsBusLogic.12 GetMaalValData, clsBusLogic.2 getMaalClientData (mdlReq_xHawkEye.16, NewMaalPhodoFile): a client's stage 2 positions.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal @LoginID varchar(20), @ClientCode varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', @ClientCode, 0
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataAnalysisVal1') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal1
+GO
+-- clsBusLogic.12 GetMaalVal1Data, clsBusLogic.2/.3 (mdlReq_xHawkEye.16, .17, NewMaalPhodoFile1): a client's stage 3 orders.
+CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal1 @LoginID varchar(20), @ClientCode varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', @ClientCode, 0
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoM2M
+GO
+-- clsBusLogic.11 GetMaalPhodoM2MData (mdlReq_xHawkEye.15, NewMaalPhodoM2M): the stage 3 orders of exchange @Filter with the M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoM2M @Filter varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows '', 3, @Filter, '', '', 0
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoM2M1') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoM2M1
+GO
+-- clsBusLogic.11 GetMaalPhodoM2M1Data (mdlReq_xHawkEye.15, NewMaalPhodoM2M1): every stage 2 position with its M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoM2M1
+AS
+    EXEC dbo.PROC_MainMaalRows '', 2, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MaalPhodo_Reverse') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodo_Reverse
+GO
+-- clsBusLogic.10 GetReverseData (mdlReq_xHawkEye.15, .16: NewMaalPhodoReverse, 1, 2): the stage 3 orders of exchange @Filter turned round.
+CREATE PROCEDURE dbo.Proc_MaalPhodo_Reverse @LoginID varchar(20), @Filter varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, @Filter, '', '', 1
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoCashM2M1') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoCashM2M1
+GO
+-- clsBusLogic.48 GetMaalPhodoCashM2M1Data (mdlReq_xHawkEye.47, MaalPhodoCashMTM1): the stage 2 cash positions with their M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoCashM2M1 @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.PROC_MaalPhodoCashM2M2') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoCashM2M2
+GO
+-- clsBusLogic.48 GetMaalPhodoCashM2M2Data (mdlReq_xHawkEye.47, MaalPhodoCashMTM2): the stage 3 cash orders with their M2M.
+CREATE PROCEDURE dbo.PROC_MaalPhodoCashM2M2 @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientI
+GO
+-- clsBusLogic.2 getMaalPhodoFileData (mdlReq_xHawkEye.16 ProcessMaalPhodoFile, MaalPhodoFile), table BasketOrder: every stage 3 order.
+CREATE PROCEDURE dbo.Proc_T7ClientI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientII') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientII
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table T7-ClientSelection: the clients of stage 1.
+CREATE PROCEDURE dbo.Proc_T7ClientII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 1, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientIII') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientIII
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table T7-ClientStock: the stage 2 positions.
+CREATE PROCEDURE dbo.Proc_T7ClientIII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientV') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientV
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table BSEFORMAT: the stage 3 BSE cash orders.
+CREATE PROCEDURE dbo.Proc_T7ClientV @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'B', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientVI') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientVI
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table NSECash: the stage 3 NSE cash orders.
+CREATE PROCEDURE dbo.Proc_T7ClientVI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientVII') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientVII
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table NFOtest: the stage 3 NSE F&O orders.
+CREATE PROCEDURE dbo.Proc_T7ClientVII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'D', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientI
+GO
+-- clsBusLogic.3 getDownldReverseFileData (mdlReq_xHawkEye.16 ProcessDownloadReverseFiles), table BSEFORMAT: the BSE cash orders turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'B', 'C', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientII') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientII
+GO
+-- clsBusLogic.3 getDownldReverseFileData, table NSECash: the NSE cash orders turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'C', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientIII') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientIII
+GO
+-- clsBusLogic.3 getDownldReverseFileData, table NFOtest: the NSE F&O orders turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientIII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'N', 'D', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_ReverseClientIV') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientIV
+GO
+-- clsBusLogic.3 getDownldReverseFileData, table BasketOrder: every order turned round.
+CREATE PROCEDURE dbo.Proc_ReverseClientIV @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', '', 1
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientI
+GO
+-- clsBusLogic.3 getDownldMTMFileData (mdlReq_xHawkEye.16 ProcessDownloadMTMFiles), table BSEFORMAT: the BSE cash square-off orders of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientI @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'B', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientII') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientII
+GO
+-- clsBusLogic.3 getDownldMTMFileData, table NSECash: the NSE cash square-off orders of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'N', 'C', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientIII') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientIII
+GO
+-- clsBusLogic.3 getDownldMTMFileData, table NFOtest: the NSE F&O square-off orders of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientIII @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'N', 'D', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_MTMClientIV') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientIV
+GO
+-- clsBusLogic.3 getDownldMTMFileData, table BasketOrder: every square-off order of stage 2.
+CREATE PROCEDURE dbo.Proc_MTMClientIV @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', '', 0
+GO
+IF OBJECT_ID('dbo.Proc_T7ClientIV') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientIV
+GO
+-- clsBusLogic.2 getMaalPhodoFileData, table T7-ClientSummary: per client of login @LoginID its debit, the value of its
+-- positions (stage 2) and of the orders that cover it (stage 3).
+CREATE PROCEDURE dbo.Proc_T7ClientIV @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, MAX(DebitAmt) AS DebitAmt, SUM(CASE WHEN Stage = 2 THEN Qty * Rate ELSE 0 END) AS PositionValue,
+           SUM(CASE WHEN Stage = 3 THEN Qty * Rate ELSE 0 END) AS OrderValue
+    FROM dbo.MaalPhodoOrders WHERE LoginID = @LoginID GROUP BY ClientCode ORDER BY ClientCode
+END
+GO
+
+-- ---------------------------------------------------------------- ageing, SMS and alerts
+IF OBJECT_ID('dbo.PROC_AgeingData') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingData
+GO
+-- clsBusLogic.37 GetAgeingReportData, frmAgeing SubmitRequest (mdlReq_xHawkEye.31 ProcessAgeingReport): the clients whose
+-- ledger is in debit (@BalanceType 0, the form's first choice), in credit (1) or either, by more than @BalanceRs, whose oldest open voucher is more
+-- than @BalanceInfo days old and who have not traded for @TradesInfo days; Datadt that voucher's day (D2N). @ClientType
+-- 1 only the clients with a position, 2 only those without; @ColData names no filter of its own here.
+CREATE PROCEDURE dbo.PROC_AgeingData @BalanceType int, @ClientType int, @BalanceInfo int, @TradesInfo int, @BalanceRs decimal(18, 2), @ColData varchar(500)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal AS LedBal,
+           DATEDIFF(second, '1980-01-01', (SELECT MIN(L.VoucherDate) FROM dbo.Ledger L WHERE L.ClientCode = S.ClientCode)) AS Datadt
+    FROM dbo.vwMainClientSumm S
+    WHERE (@BalanceType <> 0 OR S.LedgerBal < 0) AND (@BalanceType <> 1 OR S.LedgerBal > 0) AND ABS(S.LedgerBal) > @BalanceRs
+      AND ISNULL(DATEDIFF(day, (SELECT MIN(L.VoucherDate) FROM dbo.Ledger L WHERE L.ClientCode = S.ClientCode), GETDATE()), 0) >= @BalanceInfo
+      AND ISNULL(DATEDIFF(day, (SELECT MAX(T.TradeDate) FROM dbo.Trades T WHERE T.ClientCode = S.ClientCode), GETDATE()), 99999) >= @TradesInfo
+      AND (@ClientType <> 1 OR S.NoOfScrips > 0) AND (@ClientType <> 2 OR S.NoOfScrips = 0)
+    ORDER BY S.LedgerBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_NewAgeingReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NewAgeingReport
+GO
+-- clsBusLogic.11 GetAgeingData (mdlReq_xHawkEye.15 ProcessAgeingNewReportRequest, sent as a table): each client's ledger
+-- (segment @Segment: EQUITY, COMMODITY, '' both) by the age of its vouchers: up to 30 days, 31-60, 61-90 and older.
+CREATE PROCEDURE dbo.Proc_NewAgeingReport @LoginID varchar(20), @ClientCode varchar(20), @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT L.ClientCode, SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) AS LedgerBal,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) <= 30 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS Days0To30,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) BETWEEN 31 AND 60 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS Days31To60,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) BETWEEN 61 AND 90 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS Days61To90,
+           SUM(CASE WHEN DATEDIFF(day, L.VoucherDate, GETDATE()) > 90 THEN CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END ELSE 0 END) AS DaysAbove90
+    FROM dbo.Ledger L
+    WHERE (ISNULL(@ClientCode, '') = '' OR L.ClientCode = @ClientCode) AND (ISNULL(@Segment, '') = '' OR L.Segment = @Segment)
+      AND L.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY L.ClientCode ORDER BY L.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_AgeingLedgerWiseData') IS NOT NULL DROP PROCEDURE dbo.Proc_AgeingLedgerWiseData
+GO
+-- clsBusLogic.11 GetAgeingLedger, GetAgeingM2M (mdlReq_xHawkEye.15, AgeingNewReport): a client's vouchers with their age.
+CREATE PROCEDURE dbo.Proc_AgeingLedgerWiseData @LoginID varchar(20), @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT L.ClientCode, L.Exchange, L.Segment, L.VoucherDate, CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END AS Amount,
+           DATEDIFF(day, L.VoucherDate, GETDATE()) AS Days, L.Narration
+    FROM dbo.Ledger L
+    WHERE L.ClientCode = @ClientCode AND L.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY L.VoucherDate
+END
+GO
+IF OBJECT_ID('dbo.PROC_AgeingLowerGrid') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingLowerGrid
+GO
+-- clsBusLogic.11 GetAgeingTradesData (mdlReq_xHawkEye.15, AgeingNewReport1): a client's buys, sells and net per scrip and
+-- day, of scrip @ScripCode ('' all) and day @DataDt (yyyy-mm-dd, '' all).
+CREATE PROCEDURE dbo.PROC_AgeingLowerGrid @LoginID varchar(20), @ClientCode varchar(20), @ScripCode varchar(50), @DataDt varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.ClientCode, T.ScripCode, T.ScripCodeNse AS Name, CONVERT(varchar(10), T.TradeDate, 120) AS DataDt,
+           SUM(CASE WHEN T.Side = 'B' THEN T.TradeValue ELSE 0 END) AS Buy, SUM(CASE WHEN T.Side = 'S' THEN T.TradeValue ELSE 0 END) AS Sell,
+           SUM(CASE WHEN T.Side = 'S' THEN T.TradeValue ELSE -T.TradeValue END) AS Net, T.Segment
+    FROM dbo.vwMainTrades T
+    WHERE T.ClientCode = @ClientCode AND (ISNULL(@ScripCode, '') = '' OR T.ScripCode = @ScripCode OR T.ScripCodeNse = @ScripCode)
+      AND (ISNULL(@DataDt, '') = '' OR CONVERT(varchar(10), T.TradeDate, 120) = @DataDt)
+      AND T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.ClientCode, T.ScripCode, T.ScripCodeNse, CONVERT(varchar(10), T.TradeDate, 120), T.Segment
+    ORDER BY 4, 2
+END
+GO
+IF OBJECT_ID('dbo.Proc_ALLClientSMS') IS NOT NULL DROP PROCEDURE dbo.Proc_ALLClientSMS
+GO
+-- clsBusLogic.26 GetDayEndSMSSummaryData (mdlReq_xHawkEye.26, DayEndSMSSummary): the day-end SMS of each client that traded
+-- in segment @Segment: its mobile (ClientData) and its day's buys, sells, M2M and ledger (MsgData); @ClientType 1 only
+-- the clients with a mobile number.
+CREATE PROCEDURE dbo.Proc_ALLClientSMS @ClientType smallint, @Segment varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, ISNULL(C.Mobile, '') AS ClientData,
+           'Dear ' + S.ClientName + ', today Buy ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.BuyAmt)) + ' Sell ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.SellAmt))
+           + ' M2M ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.M2M)) + ' Ledger ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.LedgerBal)) AS MsgData
+    FROM dbo.vwMainClientSumm S JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.ClientCode
+    WHERE S.TurnOver > 0 AND (@ClientType <> 1 OR ISNULL(C.Mobile, '') <> '')
+      AND S.ClientCode IN (SELECT T.ClientCode FROM dbo.Trades T WHERE dbo.fn_MainSeg(@Segment, T.Seg, T.Exch, T.ExchType) = 1)
+    ORDER BY S.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_OpeningBellSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_OpeningBellSummary
+GO
+-- clsBusLogic.26 GetOpeningBalSummaryData (mdlReq_xHawkEye.26: OpeningBalSummary, OpeningBalSummaryNew): the opening bell
+-- message of each client with a ledger or a BOD position: its mobile (ClientData), ledger and BOD holding (MsgData).
+CREATE PROCEDURE dbo.Proc_OpeningBellSummary
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, ISNULL(C.Mobile, '') AS ClientData,
+           'Dear ' + S.ClientName + ', opening ledger ' + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.LedgerBal)) + ' holding '
+           + CONVERT(varchar(20), CONVERT(decimal(18, 2), S.Holding)) AS MsgData
+    FROM dbo.vwMainClientSumm S JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.ClientCode
+    WHERE S.LedgerBal <> 0 OR S.Holding <> 0
+    ORDER BY S.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_TickerSound') IS NOT NULL DROP PROCEDURE dbo.PROC_TickerSound
+GO
+-- clsBusLogic.6 getTickerSound (mdlReq_xHawkEye.43 ProcessTickersoundRequest, TickerSound): the alerts that sound (PROC_AmdAlerts).
+CREATE PROCEDURE dbo.PROC_TickerSound @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ISNULL(SoundText, Alert) AS Active, Alert, Seg FROM dbo.RiskAlerts WHERE Sound = 1 ORDER BY Srno
+END
+GO
+IF OBJECT_ID('dbo.Proc_DTFileGen') IS NOT NULL DROP PROCEDURE dbo.Proc_DTFileGen
+GO
+-- clsBusLogic.10 GetDtFileGenData (mdlReq_xHawkEye.11 ProcessDTFileGenRequest, DTFileGen): the file format of serial @SrNo
+-- ('' or 0 all).
+CREATE PROCEDURE dbo.Proc_DTFileGen @LoginID varchar(20), @SrNo varchar(10)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SrNo, FileN, IsHeader, SaveFormat FROM dbo.DTFileFormats WHERE ISNULL(@SrNo, '') IN ('', '0') OR CONVERT(varchar(10), SrNo) = @SrNo ORDER BY SrNo
+END
+GO
+
+-- ---------------------------------------------------------------- orders, trade approval, GU sessions
+IF OBJECT_ID('dbo.proc_offlineorders') IS NOT NULL DROP PROCEDURE dbo.proc_offlineorders
+GO
+-- clsBusLogic.6 setGenerateFile (mdlReq_xHawkEye.42 ProcessGenerateFileRequest, GenerateFile): moves the generated order
+-- file's rows (OfflineOrdersmcx1) into the offline orders.
+CREATE PROCEDURE dbo.proc_offlineorders
+AS
+BEGIN
+    SET NOCOUNT ON
+    INSERT INTO dbo.OfflineOrdersmcx (clientcode, nsescripcode, symbolseries, bod, rate, buyqty, buyavgrate, sellqty, netqty, sellavgrate, lastrate, enteredby, enteredat)
+    SELECT clientcode, nsescripcode, symbolseries, bod, rate, buyqty, buyavgrate, sellqty, netqty, sellavgrate, lastrate, enteredby, ISNULL(enteredat, GETDATE())
+    FROM dbo.OfflineOrdersmcx1
+    DELETE FROM dbo.OfflineOrdersmcx1
+END
+GO
+IF OBJECT_ID('dbo.proc_OfflineOrdersHO') IS NOT NULL DROP PROCEDURE dbo.proc_OfflineOrdersHO
+GO
+-- clsBusLogic.6 setOfflineOrdersHO (mdlReq_xHawkEye.42 ProcessOfflineOrdersHORequest): the offline orders entered today.
+CREATE PROCEDURE dbo.proc_OfflineOrdersHO
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.OfflineOrdersmcx WHERE DATEDIFF(day, enteredat, GETDATE()) = 0 ORDER BY enteredat
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetTradesApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTradesApproval
+GO
+-- clsBusLogic.45 GetTradesApproval (mdlReq_xHawkEye.45 ProcessTradesApproval): the trades no dealer has taken yet.
+CREATE PROCEDURE dbo.Proc_GetTradesApproval
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT TradeID AS SrNo, ClientCode, ClientName, Exchange, ScripCodeNse, Buysell, TradeQty, TrdPrice, TradeNo, Tradetime
+    FROM dbo.vwMainTrades WHERE DealerID = '' ORDER BY TradeID
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradesRejection') IS NOT NULL DROP PROCEDURE dbo.Proc_TradesRejection
+GO
+-- clsBusLogic.45 GetTradesRejection (mdlReq_xHawkEye.45 ProcessTradesRejection, TradeRejectGU): takes out trade @SrNo of
+-- client @ClientCode.
+CREATE PROCEDURE dbo.Proc_TradesRejection @SrNo int, @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.Trades WHERE TradeID = @SrNo AND ClientCode = @ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradeReconcile') IS NOT NULL DROP PROCEDURE dbo.Proc_TradeReconcile
+GO
+-- clsBusLogic.45 GetReconcileTrades (mdlReq_xHawkEye.45 ProcessTradeReconciliation): per segment and upload the trades,
+-- quantity and value; @Filter 1 the NSE F&O trades the exchange modified (TradeNseFNOOrder status 12) instead.
+CREATE PROCEDURE dbo.Proc_TradeReconcile @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @Filter = 1
+        SELECT * FROM dbo.TradeNseFNOOrder WHERE TradeStatus = 12
+    ELSE
+        SELECT Seg, Exch + '' + ExchType AS Segment, ISNULL(UploadType, 0) AS UploadType, COUNT(*) AS Trades, SUM(Qty) AS Qty, SUM(Value) AS Value
+        FROM dbo.Trades GROUP BY Seg, Exch, ExchType, UploadType ORDER BY Seg
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdGUTRades') IS NOT NULL DROP PROCEDURE dbo.Proc_amdGUTRades
+GO
+-- clsBusLogic.48 AMDGUTrades (mdlReq_xHawkEye.47 ProcessTradeGU_StatusUpdate): keeps the status (message code @Flag) of
+-- trade session @SessionID.
+CREATE PROCEDURE dbo.Proc_amdGUTRades @Flag int, @SessionID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'T'
+    INSERT INTO dbo.GUSessions (SessionID, Kind, Flag, UpdatedOn) VALUES (@SessionID, 'T', @Flag, GETDATE())
+    SELECT SessionID, Flag, UpdatedOn FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'T'
+END
+GO
+IF OBJECT_ID('dbo.Proc_amdGUTRMS') IS NOT NULL DROP PROCEDURE dbo.Proc_amdGUTRMS
+GO
+-- clsBusLogic.48 AMDGURMS (mdlReq_xHawkEye.47 ProcessRMSGU_StatusUpdate): keeps the status of RMS session @SessionID.
+CREATE PROCEDURE dbo.Proc_amdGUTRMS @Flag int, @SessionID varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'R'
+    INSERT INTO dbo.GUSessions (SessionID, Kind, Flag, UpdatedOn) VALUES (@SessionID, 'R', @Flag, GETDATE())
+    SELECT SessionID, Flag, UpdatedOn FROM dbo.GUSessions WHERE SessionID = @SessionID AND Kind = 'R'
+END
+GO
+IF OBJECT_ID('dbo.PROC_GETDATAFORACTIVECLIENTS') IS NOT NULL DROP PROCEDURE dbo.PROC_GETDATAFORACTIVECLIENTS
+GO
+-- clsBusLogic.6 getACTIVECLIENTSDATA (mdlReq_xHawkEye.42 activeclientstimer): the clients that traded today, with their
+-- trades, turnover and M2M.
+CREATE PROCEDURE dbo.PROC_GETDATAFORACTIVECLIENTS
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.ClientName, S.BranchID, (SELECT COUNT(*) FROM dbo.Trades T WHERE T.ClientCode = S.ClientCode) AS Trades, S.TurnOver, S.M2M
+    FROM dbo.vwMainClientSumm S WHERE S.TurnOver > 0 ORDER BY S.ClientCode
+END
+GO
+
+-- ---------------------------------------------------------------- positions: BOD tree, combined, options, limits, obligations
+IF OBJECT_ID('dbo.Proc_ClientPositionBODTree') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBODTree
+GO
+-- clsBusLogic.27 getCombinedClPosnBOD (mdlReq_xHawkEye.26 ProcessCombinedClPosnBODRequest): a client's positions in every segment.
+CREATE PROCEDURE dbo.Proc_ClientPositionBODTree @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainPosnReport WHERE ClientCode = @ClientCode ORDER BY Seg, SymbolSeries, Expiry
+END
+GO
+IF OBJECT_ID('dbo.Proc_CurrCombinedClPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrCombinedClPosition
+GO
+-- clsBusLogic.21 GetNSEBSESummaryDetailsResponse, GetNSEMCXSummaryDetailsResponse (mdlReq_xHawkEye.25: NSEBSESummaryDetails,
+-- NSEMCXSummaryDetails): a client's positions in every segment behind one row of the NSE/BSE and NSE/MCX summaries.
+CREATE PROCEDURE dbo.Proc_CurrCombinedClPosition @ClientCode varchar(20), @LoginID varchar(20)
+AS
+    EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, '', 1
+GO
+IF OBJECT_ID('dbo.proc_DGCXSUMMARYDETAILS') IS NOT NULL DROP PROCEDURE dbo.proc_DGCXSUMMARYDETAILS
+GO
+-- clsBusLogic.3 getDGCXDETAILS (mdlReq_xHawkEye.40 ProcessDGCXSummary, code 19233): each commodity client's (one client's
+-- when @ClientCode is given) buys, sells, BOD, P&L, turnover, ledger after the day and margins.
+CREATE PROCEDURE dbo.proc_DGCXSUMMARYDETAILS @ClientCode varchar(20), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT MAX(P.BranchID) AS BranchId, MAX(P.BranchName) AS BranchName, P.ClientCode, MAX(P.ClientName) AS ClientName, SUM(P.BuyValue) AS BuyValue,
+           SUM(P.SellValue) AS SellValue, SUM(P.BODValue) AS BONCDEX, SUM(P.M2M) AS ProfitLoss, SUM(P.SellValue - P.BuyValue) AS NetTurnOver,
+           SUM(P.BuyValue + P.SellValue) AS TotalTurnOver, MAX(C.CommLedgerBal) + SUM(P.SellValue - P.BuyValue) AS NetLedBal, SUM(P.SPANMgn) AS SpanMgn,
+           SUM(P.ExposureMgn) AS ExposureMgn, SUM(P.SPANMgn + P.ExposureMgn) AS TotalMgn, SUM(P.BuyQty) AS BuyQty, SUM(P.SellQty) AS SellQty, SUM(P.BOD) AS Bod
+    FROM dbo.vwMainPosition P JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode
+    WHERE P.ExchType IN ('M', 'X') AND (ISNULL(@ClientCode, '') = '' OR P.ClientCode = @ClientCode)
+      AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY P.ClientCode ORDER BY P.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_InTheMoneyOutTheMoney') IS NOT NULL DROP PROCEDURE dbo.Proc_InTheMoneyOutTheMoney
+GO
+-- clsBusLogic.28 getInMoneyOutMoneyIData (mdlReq_xHawkEye.28, code 535): the clients' option positions in the money
+-- (@Option 1), out of it (2) or both, within @TickValue of the spot price (0 any), of expiry @Expiry (D2N) when
+-- @ExpiryOption is 1.
+CREATE PROCEDURE dbo.Proc_InTheMoneyOutTheMoney @LoginID varchar(20), @TickValue int, @Option int, @ExpiryOption int, @Expiry int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT *, BuyAvgRate AS BuyPrice, SellAvgRate AS SellPrice, NetValue AS TotalValue FROM dbo.vwMainOptionPosn
+    WHERE (@Option <> 1 OR OutOrIn = 'ITM') AND (@Option <> 2 OR OutOrIn = 'OTM') AND (@TickValue <= 0 OR Diff <= @TickValue)
+      AND (@ExpiryOption <> 1 OR DATEDIFF(second, '1980-01-01', Expiry) = @Expiry)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, SymbolSeries, StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.PROC_OptionITMOTM') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionITMOTM
+GO
+-- clsBusLogic.28 getInMoneyOutMoneyDataII (mdlReq_xHawkEye.28, code 536): every open option position with its spot price,
+-- in or out of the money and by how much.
+CREATE PROCEDURE dbo.PROC_OptionITMOTM @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainOptionPosn
+    WHERE NetQty <> 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, SymbolSeries, StrikePrice
+END
+GO
+IF OBJECT_ID('dbo.Proc_MktWiseScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_MktWiseScripDetails
+GO
+-- clsBusLogic.5 MarketWide4Scrip (mdlReq_xHawkEye.4 ProcessMarketWidePosnLimit, MarketWidePosnLimit): the clients' open
+-- interest in each contract of symbol @SymbolSeries.
+CREATE PROCEDURE dbo.Proc_MktWiseScripDetails @SymbolSeries varchar(60)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SymbolSeries, SUM(ABS(NetQty)) AS OpenInterest FROM dbo.vwMainPosnReport
+    WHERE ExchType = 'D' AND (ScripCodeNSE = @SymbolSeries OR SymbolSeries = @SymbolSeries) GROUP BY SymbolSeries ORDER BY SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.PROC_MWPosnClientLimit') IS NOT NULL DROP PROCEDURE dbo.PROC_MWPosnClientLimit
+GO
+-- clsbusLogic.8 GetClientWisePosnLimitData (mdlReq_xHawkEye.8, mcReqPosnLimitClientWise_CombQty): each client's open
+-- quantity in an F&O underlying against its limit, 5% of every client's open quantity there; NPH the net position held.
+CREATE PROCEDURE dbo.PROC_MWPosnClientLimit @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.ClientCode AS TMCode, P.Symbol AS SymbolSeries,
+           (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.ExchType = 'D' AND A.Symbol = P.Symbol) * 0.05 AS LimitQty,
+           SUM(ABS(P.NetQty)) AS ActualQty,
+           SUM(ABS(P.NetQty)) * 100.0 / ((SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.ExchType = 'D' AND A.Symbol = P.Symbol) * 0.05) AS Percentage,
+           SUM(P.NetQty) AS NPH,
+           SUM(P.NetQty) * 100.0 / ((SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.ExchType = 'D' AND A.Symbol = P.Symbol) * 0.05) AS NPHPercent
+    FROM dbo.vwMainPosition P
+    WHERE P.ExchType = 'D' AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY P.ClientCode, P.Symbol HAVING SUM(ABS(P.NetQty)) > 0 ORDER BY 5 DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchObligationNew') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchObligationNew
+GO
+-- clsBusLogic.5 getBranchObligation (mdlReq_xHawkEye.5 ProcessBranchObligationRequest, code 209): per branch the day's cash
+-- buys and sells and the obligation (sells - buys) of the clients login @BranchCode sees.
+CREATE PROCEDURE dbo.PROC_BranchObligationNew @BranchCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT BranchID AS BranchId, MAX(BranchName) AS BranchName, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty,
+           SUM(SellValue) AS SellValue, SUM(SellValue - BuyValue) AS ObligationValue, SUM(SellValue - BuyValue) AS Released
+    FROM dbo.vwMainPosition
+    WHERE ExchType = 'C' AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @BranchCode)
+    GROUP BY BranchID ORDER BY BranchID
+END
+GO
+IF OBJECT_ID('dbo.Proc_ObligationBranch') IS NOT NULL DROP PROCEDURE dbo.Proc_ObligationBranch
+GO
+-- clsBusLogic.6 getBranchObligationUni (mdlReq_xHawkEye.5 ProcessObligationBranchRequest, code 208): per branch the cash
+-- obligation released (sells - buys) over every client.
+CREATE PROCEDURE dbo.Proc_ObligationBranch
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT BranchID AS BranchId, SUM(SellValue - BuyValue) AS Released FROM dbo.vwMainPosition WHERE ExchType = 'C' GROUP BY BranchID ORDER BY BranchID
+END
+GO
+IF OBJECT_ID('dbo.PROC_CompanyWisePosition') IS NOT NULL DROP PROCEDURE dbo.PROC_CompanyWisePosition
+GO
+-- clsBusLogic.38 GetCompanyWisePosition (mdlReq_xHawkEye.32, CompanyWisePosition): per scrip the clients' BOD quantity
+-- (Column3-5), their beneficiary holding (HoldingData BEN, Column6-8) and pool holding (DPF, Column9-11) with the last
+-- rate and value, and the totals (Column12-13).
+CREATE PROCEDURE dbo.PROC_CompanyWisePosition @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT X.Column1, X.Column2, X.Column3, X.Column4, X.Column3 * X.Column4 AS Column5, X.Column6, X.Column4 AS Column7, X.Column6 * X.Column4 AS Column8,
+           X.Column9, X.Column4 AS Column10, X.Column9 * X.Column4 AS Column11, X.Column3 + X.Column6 + X.Column9 AS Column12,
+           (X.Column3 + X.Column6 + X.Column9) * X.Column4 AS Column13
+    FROM (SELECT P.ScripCode AS Column1, MAX(P.ScripCodeNSE) AS Column2, SUM(P.BOD) AS Column3, MAX(P.LastRate) AS Column4,
+                 ISNULL((SELECT SUM(H.Qty) FROM dbo.HoldingData H WHERE H.ScripCode IN (P.ScripCode, MAX(P.ScripCodeNSE)) AND H.HoldingType = 'BEN'
+                         AND H.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)), 0) AS Column6,
+                 ISNULL((SELECT SUM(H.Qty) FROM dbo.HoldingData H WHERE H.ScripCode IN (P.ScripCode, MAX(P.ScripCodeNSE)) AND H.HoldingType = 'DPF'
+                         AND H.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)), 0) AS Column9
+          FROM dbo.vwMainPosnReport P
+          WHERE P.ExchType = 'C' AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+          GROUP BY P.ScripCode) X
+    ORDER BY X.Column2
+END
+GO
+IF OBJECT_ID('dbo.Proc_getproDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_getproDetails
+GO
+-- clsBusLogic.6 getScripProDetails (mdlReq_xHawkEye.42 ProcessScripProDetailsRequest, sent as a table): the proprietary
+-- trades (codes outside the client master) in symbol @Symbol ('' all); @Holding 1 the net per symbol instead.
+CREATE PROCEDURE dbo.Proc_getproDetails @LoginID varchar(20), @Holding int, @Symbol varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @Holding = 1
+        SELECT ScripCodeNse AS Symbol, SUM(CASE WHEN Side = 'B' THEN TradeQty ELSE -TradeQty END) AS NetQty,
+               SUM(CASE WHEN Side = 'S' THEN TradeValue ELSE -TradeValue END) AS NetValue
+        FROM dbo.vwMainTrades WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
+        GROUP BY ScripCodeNse ORDER BY ScripCodeNse
+    ELSE
+        SELECT ClientCode, Exchange, ScripCodeNse AS Symbol, Buysell, TradeQty, TrdPrice, TradeNo, Tradetime FROM dbo.vwMainTrades
+        WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
+        ORDER BY Tradetime
+END
+GO
+IF OBJECT_ID('dbo.Proc_GetTextBox') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTextBox
+GO
+-- clsBusLogic.50 GetPMLAReport (mdlReq_xHawkEye.44 ProcessPMLAReport, sent as a table): the clients' trades in scrip
+-- @Scripname of 10 lakh and more (PMLA reporting).
+CREATE PROCEDURE dbo.Proc_GetTextBox @Loginid varchar(20), @Scripname varchar(50)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, Exchange, ScripCodeNse AS Symbol, Buysell, TradeQty, TrdPrice, TradeValue, TradeNo, Tradetime FROM dbo.vwMainTrades
+    WHERE (ISNULL(@Scripname, '') = '' OR ScripCodeNse = @Scripname) AND TradeValue >= 1000000
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @Loginid)
+    ORDER BY TradeValue DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_AntimoneyLaundering') IS NOT NULL DROP PROCEDURE dbo.Proc_AntimoneyLaundering
+GO
+-- clsBusLogic.44 GetAntimoneyLaundering (mdlReq_xHawkEye.45, AntimoneyLaundering): per day and scrip the quantity the
+-- clients login @LoginID sees traded (Volume) against all trades' quantity (ExchQty) and its percent.
+CREATE PROCEDURE dbo.Proc_AntimoneyLaundering @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT T.TradeDate AS DataDt, T.ScripCode, (SELECT SUM(A.Qty) FROM dbo.Trades A WHERE A.ScripCode = T.ScripCode AND A.TradeDate = T.TradeDate) AS ExchQty,
+           SUM(T.Qty) AS Volume, SUM(T.Qty) * 100.0 / (SELECT SUM(A.Qty) FROM dbo.Trades A WHERE A.ScripCode = T.ScripCode AND A.TradeDate = T.TradeDate) AS Percentage
+    FROM dbo.Trades T WHERE T.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY T.TradeDate, T.ScripCode ORDER BY T.TradeDate, T.ScripCode
+END
+GO
+
+-- ---------------------------------------------------------------- margin calculator, VaR, margin difference, risk lists
+IF OBJECT_ID('dbo.PROC_MarginCalculatorExpiry') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginCalculatorExpiry
+GO
+-- clsBusLogic.15 GetMarginExpiry (mdlReq_xHawkEye.21 ProcessMarginExpiry, code 180): the expiries of the NSE F&O SPAN
+-- file (D2N), for the margin calculator's list.
+CREATE PROCEDURE dbo.PROC_MarginCalculatorExpiry
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT DISTINCT DATEDIFF(second, '1980-01-01', Expirydt) AS Expiry FROM dbo.SPAN WHERE ISNULL(Expirydt, '') <> '' ORDER BY 1
+END
+GO
+IF OBJECT_ID('dbo.PROC_MarginCalculatorScrip') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginCalculatorScrip
+GO
+-- clsBusLogic.15 GetMarginScrip (mdlReq_xHawkEye.21 ProcessMarginScrip, code 180): the contracts of the NSE F&O SPAN file
+-- with their lot size.
+CREATE PROCEDURE dbo.PROC_MarginCalculatorScrip
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ScripName, MAX(LotSize) AS LotSize FROM dbo.SPAN GROUP BY ScripName ORDER BY ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_VarMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_VarMargin
+GO
+-- clsBusLogic.6 getVarMargin (mdlReq_xHawkEye.41 ProcessVarMarginRequest, sent as a file): the VaR/exposure rate
+-- (percent) per scrip of segment @seg: 1 BSE (ExposureMarginBSE), 3 NSE currency, else NSE (ExposureMargin).
+CREATE PROCEDURE dbo.PROC_VarMargin @seg smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    IF @seg = 1
+        SELECT ScripName, ExposureMgn AS VarMargin FROM dbo.ExposureMarginBSE ORDER BY ScripName
+    ELSE IF @seg = 3
+        SELECT ScripName, ExposureMgn AS VarMargin FROM dbo.ExposureMarginNSECurr ORDER BY ScripName
+    ELSE
+        SELECT ScripName, ExposureMgn AS VarMargin, AddExpMgn FROM dbo.ExposureMargin ORDER BY ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_MarginDiffReport') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginDiffReport
+GO
+-- clsBusLogic.6 getMarginDifferenceReport (mdlReq_xHawkEye.41, margindifferencereport, sent as a table): each client's
+-- margins per segment now and at the start of the day and the difference.
+CREATE PROCEDURE dbo.Proc_MarginDiffReport
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Seg, SUM(ISNULL(initspanmgn, 0) + ISNULL(initexpmgn, 0)) AS InitMargin, SUM(SpanMgn + ExposureMgn) AS CurrMargin,
+           SUM(SpanMgn + ExposureMgn) - SUM(ISNULL(initspanmgn, 0) + ISNULL(initexpmgn, 0)) AS Difference
+    FROM dbo.vwMainClientMgn GROUP BY ClientCode, Seg ORDER BY ClientCode, Seg
+END
+GO
+IF OBJECT_ID('dbo.PROC_ClientWiseScripWiseVaRMgn') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseScripWiseVaRMgn
+GO
+-- clsBusLogic.38 GetClientWiseScripWiseVarMgn (mdlReq_xHawkEye.35, ClientWiseScripWiseVarMgn): the clients' cash positions
+-- in scrips whose VaR rate (ExposureMargin, percent) is @VarMgn or more, with the day's buys and sells.
+CREATE PROCEDURE dbo.PROC_ClientWiseScripWiseVaRMgn @LoginID varchar(20), @VarMgn int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.BranchID AS BranchCode, P.ClientCode, P.BranchID AS ZoneCode, C.ProductCode AS ClientType, P.ScripCode, P.Symbol, X.ExposureMgn AS VarPerc,
+           P.BuyValue, P.SellValue, P.BuyValue + P.SellValue AS TotValue
+    FROM dbo.vwMainPosition P JOIN dbo.ExposureMargin X ON X.ScripName = P.Symbol JOIN dbo.vwMainClients C ON C.ClientCode = P.ClientCode
+    WHERE P.ExchType = 'C' AND X.ExposureMgn >= @VarMgn AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY P.ClientCode, P.Symbol
+END
+GO
+IF OBJECT_ID('dbo.PROC_BranchWiseScripConcentrationReport') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseScripConcentrationReport
+GO
+-- clsBusLogic.38 GetBranchWiseScripConcentrationReport (mdlReq_xHawkEye.34): per branch and scrip the net buying on NSE
+-- and BSE of @BuyValue or more, in scrips whose VaR rate is @VarMgnVal percent or more when @VarMgn is 1.
+CREATE PROCEDURE dbo.PROC_BranchWiseScripConcentrationReport @LoginID varchar(20), @VarMgn int, @VarMgnVal int, @BuyValue int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT P.BranchID AS BranchCode, ISNULL(MAX(E.ParentId), '') AS ZoneCode, P.Symbol AS NSEScripCode, MAX(P.Series) AS Series,
+           MAX(CASE WHEN P.Exch = 'B' THEN P.ScripCode ELSE '' END) AS BSECode, MAX(P.AZCat) AS BSEGroup, SUM(P.BuyValue - P.SellValue) AS NetBuyingBSENSEAmt
+    FROM dbo.vwMainPosition P LEFT JOIN dbo.EntityMaster E ON E.EntityId = P.BranchID
+    WHERE P.ExchType = 'C' AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+      AND (@VarMgn <> 1 OR ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) >= @VarMgnVal)
+    GROUP BY P.BranchID, P.Symbol HAVING SUM(P.BuyValue - P.SellValue) >= @BuyValue ORDER BY 7 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_ProcessScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Proc_ProcessScripConcentration
+GO
+-- clsBusLogic.44 ProcessScripConcentrationReport (mdlReq_xHawkEye.34, ProcessScripConcentration): works out anew each
+-- client's scrip concentration (ScripConcentration) over the clients login @LoginID sees.
+CREATE PROCEDURE dbo.Proc_ProcessScripConcentration @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DELETE FROM dbo.ScripConcentration WHERE LoginID = @LoginID
+    INSERT INTO dbo.ScripConcentration (LoginID, ClientCode, ScripCode, Symbol, ScripValue, TotalValue, Perc, ProcessedOn)
+    SELECT @LoginID, P.ClientCode, P.ScripCode, P.Symbol, P.NetValue, T.Total, CASE WHEN T.Total = 0 THEN 0 ELSE P.NetValue * 100 / T.Total END, GETDATE()
+    FROM dbo.vwMainPosition P
+    JOIN (SELECT ClientCode, SUM(NetValue) AS Total FROM dbo.vwMainPosition WHERE ExchType = 'C' AND NetQty > 0 GROUP BY ClientCode) T ON T.ClientCode = P.ClientCode
+    WHERE P.ExchType = 'C' AND P.NetQty > 0 AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+END
+GO
+IF OBJECT_ID('dbo.Proc_VenScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Proc_VenScripConcentration
+GO
+-- clsBusLogic.44 getVenScripConc (mdlReq_xHawkEye.34 ProcessVenScripConcReport, sent as a table): the processed scrip
+-- concentrations of scrip @Scrip ('' all) worth @Amt or more and @percent percent or more of the client's stock.
+CREATE PROCEDURE dbo.Proc_VenScripConcentration @LoginID varchar(20), @Scrip varchar(50) = '', @Amt int, @percent int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ScripCode, Symbol, ScripValue, TotalValue, Perc, ProcessedOn FROM dbo.ScripConcentration
+    WHERE LoginID = @LoginID AND (ISNULL(@Scrip, '') = '' OR Symbol = @Scrip OR ScripCode = @Scrip) AND ScripValue >= @Amt AND Perc >= @percent
+    ORDER BY Perc DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_RiskManagement') IS NOT NULL DROP PROCEDURE dbo.Proc_RiskManagement
+GO
+-- clsBusLogic.11 GetRiskManagement (mdlReq_xHawkEye.13 ProcessRiskManagement, sent as a table): each client's funds,
+-- margins, M2M, shortfall and the part of its funds used.
+CREATE PROCEDURE dbo.Proc_RiskManagement @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, LedgerBal, CashValue AS Collateral, M2M, SPANMgn, ExposureMgn, TotalMgn, ShortFall, UtilPerc
+    FROM dbo.vwMainRiskReport
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
+    ORDER BY ShortFall DESC, ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_ApprovedScripList') IS NOT NULL DROP PROCEDURE dbo.Proc_ApprovedScripList
+GO
+-- clsBusLogic.11 GetRiskObserv1 (mdlReq_xHawkEye.12 ProcessRiskObserv1, RiskObserv1, sent as a table): the cash scrips
+-- allowed to trade, with their VaR rate and the clients' open value in them.
+CREATE PROCEDURE dbo.Proc_ApprovedScripList @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.Exch, S.ScripCode, S.Name, S.Series, ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = S.Name), 0) AS VarPerc,
+           ISNULL((SELECT SUM(P.NetValue) FROM dbo.vwMainPosition P WHERE P.Exch = S.Exch AND P.ExchType = 'C' AND P.ScripCode = CONVERT(varchar(20), S.ScripCode)
+                   AND P.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)), 0) AS ClientValue
+    FROM dbo.ScripMaster S WHERE S.ExchType = 'C' AND S.AllowedToTrade = 'Y' ORDER BY S.Exch, S.Name
+END
+GO
+IF OBJECT_ID('dbo.Proc_NBFCReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCReport
+GO
+-- clsBusLogic.45 GetNBFCReport (mdlReq_xHawkEye.46 ProcessNBFCReport, sent as a table): the clients in debit with the stock
+-- that funds it (NBFC), the debit's part of the stock; @Filter 1 only those whose debit passes half their stock.
+CREATE PROCEDURE dbo.Proc_NBFCReport @Filter smallint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, -LedgerBal AS Debit, CashValue AS StockValue,
+           CASE WHEN CashValue <= 0 THEN 100 ELSE -LedgerBal * 100 / CashValue END AS DebitPerc
+    FROM dbo.vwMainClientSumm
+    WHERE LedgerBal < 0 AND (@Filter <> 1 OR -LedgerBal * 2 > CashValue) ORDER BY LedgerBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_XtremOnline_MTF') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnline_MTF
+GO
+-- clsBusLogic.10 GetMTFLiveDtData (mdlReq_xHawkEye.11, MTFLiveReport, sent as a table): the clients whose cash buys are
+-- funded (margin trading): buys beyond their ledger, with the funded amount and their stock.
+CREATE PROCEDURE dbo.Proc_XtremOnline_MTF @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, LedgerBal, BuyAmt, SellAmt, BuyAmt - SellAmt - LedgerBal AS FundedAmt, CashValue AS StockValue, M2M
+    FROM dbo.vwMainClientSumm
+    WHERE BuyAmt - SellAmt > LedgerBal AND BuyAmt > 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY 7 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_XtremOnline_TWM') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnline_TWM
+GO
+-- clsBusLogic.10 GetTradingWithoutMoneyDtData (mdlReq_xHawkEye.11, TradingWithoutMoney, sent as a table): the clients that
+-- traded today with no credit in the ledger.
+CREATE PROCEDURE dbo.Proc_XtremOnline_TWM @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, LedgerBal, BuyAmt, SellAmt, TurnOver, TotalMgn, M2M FROM dbo.vwMainClientSumm
+    WHERE TurnOver > 0 AND LedgerBal <= 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY TurnOver DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_Xtrem_ONMI_23Leg') IS NOT NULL DROP PROCEDURE dbo.Proc_Xtrem_ONMI_23Leg
+GO
+-- clsBusLogic.10 GetTwoThreeLegDtData (mdlReq_xHawkEye.12, TwoThreeLeg, sent as a table): the clients holding two or
+-- more open F&O contracts of one underlying (spreads, two and three leg positions).
+CREATE PROCEDURE dbo.Proc_Xtrem_ONMI_23Leg @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Symbol, COUNT(*) AS Legs, SUM(NetQty) AS NetQty, SUM(SPANMgn) AS SPANMgn, SUM(M2M) AS M2M FROM dbo.vwMainPosition
+    WHERE ExchType = 'D' AND NetQty <> 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY ClientCode, Symbol HAVING COUNT(*) >= 2 ORDER BY ClientCode, Symbol
+END
+GO
+
+-- ---------------------------------------------------------------- holdings (Welvinor) and pledges
+IF OBJECT_ID('dbo.Proc_WelvinorHoldingReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorHoldingReport
+GO
+-- clsBusLogic.43 GetWelvinorHoldingReportData (mdlReq_xHawkEye.43, WelvinorHoldingReport): the clients' holdings now.
+CREATE PROCEDURE dbo.Proc_WelvinorHoldingReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE TotalQty > 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_WelvinorBOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorBOReport
+GO
+-- clsBusLogic.43 GetWelvinorBOReportData (mdlReq_xHawkEye.43, WelvinorBOReport): the holdings sold today (back office sells).
+CREATE PROCEDURE dbo.Proc_WelvinorBOReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE TDaySell > 0 AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_WelvinorCOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorCOReport
+GO
+-- clsBusLogic.43 GetWelvinorCOReportData (mdlReq_xHawkEye.43, WelvinorCOReport): the scrips bought today or sold short.
+CREATE PROCEDURE dbo.Proc_WelvinorCOReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE (TDayOpenBuy > 0 OR ShortSellQty > 0) AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.Proc_WelvinorPositionConversion') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorPositionConversion
+GO
+-- clsBusLogic.43 GetWelvinorPositionConversionreportData (mdlReq_xHawkEye.43, WelvinorPositionConversionReport): the
+-- day's buys to take to delivery (the quantity bought and not sold again).
+CREATE PROCEDURE dbo.Proc_WelvinorPositionConversion @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainHoldingReport
+    WHERE TDayOpenBuy > TDaySell AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) ORDER BY ClientCode, ScripName
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetPledgeHistData') IS NOT NULL DROP PROCEDURE dbo.PROC_GetPledgeHistData
+GO
+-- clsBusLogic.49 GetPledgeHistory (mdlReq_MCXNCDEX REQ_GET_PLEDGE_HISTORICAL_DATA, mdlReq_xHawkEye.48, sent as a file):
+-- the pledge allocations (PledgeAllocation) of day @Filter (yyyy-mm-dd, '' all) of the clients login @LoginID sees.
+CREATE PROCEDURE dbo.PROC_GetPledgeHistData @LoginID varchar(20), @Filter varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT A.ClientCode, ISNULL(C.ClientName, '') AS ClientName, A.CompanyName, A.Source, A.Amount, A.AllocatedOn
+    FROM dbo.PledgeAllocation A LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = A.ClientCode
+    WHERE (ISNULL(@Filter, '') = '' OR CONVERT(varchar(10), A.AllocatedOn, 120) = @Filter)
+      AND A.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY A.AllocatedOn, A.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetPledgeHistDates') IS NOT NULL DROP PROCEDURE dbo.PROC_GetPledgeHistDates
+GO
+-- clsBusLogic.49 GetPledgeHistDates (REQ_GET_PLEDGE_DETAILS_FOR_DATE, sent as a file): the days pledges were allocated on,
+-- with their number and amount.
+CREATE PROCEDURE dbo.PROC_GetPledgeHistDates @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT CONVERT(varchar(10), AllocatedOn, 120) AS PledgeDate, COUNT(*) AS Allocations, SUM(Amount) AS Amount FROM dbo.PledgeAllocation
+    WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY CONVERT(varchar(10), AllocatedOn, 120) ORDER BY 1 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_PledgeReportV') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportV
+GO
+-- clsBusLogic.10 GetPledgeVData, clsBusLogic.44 GetWelvinorAnalysisDetails (mdlReq_xHawkEye.12, .13: PledgeReportV,
+-- WelvinorAnalysisDetails, sent as tables): each client's pledged amount against its ledger debit and stock; @Filter 1
+-- only the clients whose debit passes the pledge.
+CREATE PROCEDURE dbo.Proc_PledgeReportV @LoginID varchar(20), @Filter int = 0
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal, S.CashValue AS StockValue,
+           ISNULL((SELECT SUM(A.Amount) FROM dbo.PledgeAllocation A WHERE A.ClientCode = S.ClientCode), 0) AS PledgeAmount
+    FROM dbo.vwMainClientSumm S
+    WHERE S.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+      AND (S.LedgerBal < 0 OR S.ClientCode IN (SELECT ClientCode FROM dbo.PledgeAllocation))
+      AND (@Filter <> 1 OR -S.LedgerBal > ISNULL((SELECT SUM(A.Amount) FROM dbo.PledgeAllocation A WHERE A.ClientCode = S.ClientCode), 0))
+    ORDER BY S.LedgerBal
+END
+GO
+IF OBJECT_ID('dbo.Proc_UnPledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgeReportI
+GO
+-- clsBusLogic.3 getUnPledgeReportI (mdlReq_xHawkEye.17, UnPledgeReportI, sent as a table): the clients whose pledge passes
+-- their ledger debit, the excess that can be released (at most @MaxAmt when above 0) and its percent of the pledge,
+-- @Perc percent or more; @Filter 1 only clients with no debit at all.
+CREATE PROCEDURE dbo.Proc_UnPledgeReportI @LoginID varchar(20), @MaxAmt int, @Perc int, @Filter int, @Filter1 int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT X.*, CASE WHEN @MaxAmt > 0 AND X.Excess > @MaxAmt THEN @MaxAmt ELSE X.Excess END AS Releasable,
+           CASE WHEN X.PledgeAmount = 0 THEN 0 ELSE X.Excess * 100 / X.PledgeAmount END AS ExcessPerc
+    FROM (SELECT S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal, SUM(A.Amount) AS PledgeAmount,
+                 SUM(A.Amount) - CASE WHEN S.LedgerBal < 0 THEN -S.LedgerBal ELSE 0 END AS Excess
+          FROM dbo.vwMainClientSumm S JOIN dbo.PledgeAllocation A ON A.ClientCode = S.ClientCode
+          WHERE S.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID) AND (@Filter <> 1 OR S.LedgerBal >= 0)
+          GROUP BY S.ClientCode, S.ClientName, S.BranchID, S.LedgerBal) X
+    WHERE X.Excess > 0 AND (X.PledgeAmount = 0 OR X.Excess * 100 / X.PledgeAmount >= @Perc)
+    ORDER BY X.Excess DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_UnPledgeReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgeReportIDetails
+GO
+-- clsBusLogic.3 getUnPledgeReportIDetails (mdlReq_xHawkEye.17, UnPledgeReportDetails, sent as a table): a client's pledge
+-- allocations; @Filter 1 only those of the pledge source (PLEDGE).
+CREATE PROCEDURE dbo.Proc_UnPledgeReportIDetails @ClientCode varchar(20), @Filter int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, CompanyName, Source, Amount, AllocatedOn FROM dbo.PledgeAllocation
+    WHERE ClientCode = @ClientCode AND (@Filter <> 1 OR Source = 'PLEDGE') ORDER BY AllocatedOn
+END
+GO
+
+-- ---------------------------------------------------------------- banned contracts, commodity dealers and limits
+IF OBJECT_ID('dbo.PROC_BanCommsummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BanCommsummary
+GO
+-- clsBusLogic.18 BanCommsummary (mdlReq_xHawkEye.39, BanCommSummary): the clients' positions in the symbols in ban
+-- (FOBanScrips) of segment @Segment (ExchSegment) with every client's open quantity there (ExchQty), the client's (OI) and
+-- its percent; @Holding 0 only the contracts traded today.
+CREATE PROCEDURE dbo.PROC_BanCommsummary @LoginID varchar(20), @Holding int, @Segment int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.ScripCode, R.ScripCodeNSE AS ScripCodeNse, R.SymbolSeries, R.Exch, R.BOD, R.BuyQty, R.BuyAvgRate AS BuyPrice, R.SellQty,
+           R.SellAvgRate AS Sellprice, R.NetQty, R.NetValue AS NetAmt, R.TerminalID,
+           (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.Symbol = R.ScripCodeNSE AND A.Seg = R.Seg) AS ExchQty, ABS(R.NetQty) AS OI,
+           ABS(R.NetQty) * 100.0 / (SELECT SUM(ABS(A.NetQty)) FROM dbo.vwMainPosition A WHERE A.Symbol = R.ScripCodeNSE AND A.Seg = R.Seg) AS Perc
+    FROM dbo.vwMainPosnReport R
+    WHERE R.Seg = @Segment AND R.ScripCodeNSE IN (SELECT Symbol FROM dbo.FOBanScrips) AND R.NetQty <> 0 AND (@Holding <> 0 OR R.BuyQty + R.SellQty > 0)
+      AND R.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY R.ScripCodeNSE, R.ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_BanCommTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_BanCommTrades
+GO
+-- clsBusLogic.34 GetBanCommTrades (mdlReq_xHawkEye.39 ProcessBanCommTrades): the day's trades of segment @Segment
+-- (ExchSegment) in the symbols in ban.
+CREATE PROCEDURE dbo.Proc_BanCommTrades @Segment int, @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT * FROM dbo.vwMainTrades
+    WHERE Seg = @Segment AND ScripCodeNse IN (SELECT Symbol FROM dbo.FOBanScrips)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY Tradetime, TradeID
+END
+GO
+IF OBJECT_ID('dbo.Proc_TradedBanComm') IS NOT NULL DROP PROCEDURE dbo.Proc_TradedBanComm
+GO
+-- clsBusLogic.24 GetTradedBanCommReport (mdlReq_xHawkEye.39, TradedBanComm): the contracts of segment @Segment in ban that
+-- the clients hold, or (@IsTraded 1) traded today.
+CREATE PROCEDURE dbo.Proc_TradedBanComm @LoginId varchar(20), @Segment int, @IsTraded int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT SymbolSeries AS Contract, ISNULL(CONVERT(varchar(11), Expiry, 106), '') AS Expiry, MAX(Exchange) AS Exchange
+    FROM dbo.vwMainPosnReport
+    WHERE Seg = @Segment AND ScripCodeNSE IN (SELECT Symbol FROM dbo.FOBanScrips)
+      AND ((@IsTraded = 1 AND BuyQty + SellQty > 0) OR (@IsTraded <> 1 AND NetQty <> 0))
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    GROUP BY SymbolSeries, Expiry ORDER BY SymbolSeries
+END
+GO
+IF OBJECT_ID('dbo.Proc_CDB_DealerData') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_DealerData
+GO
+-- clsBusLogic.41 DealerData (mdlRMDashBoardNew ProcessDealerData, GetDealerData): per dealer its brokerage target
+-- (DashTargets) and the brokerage of its clients' trades from day @From to @TO (D2N; 0 every day) at its brokerage rate,
+-- and the deviation from the target (a fraction).
+CREATE PROCEDURE dbo.Proc_CDB_DealerData @Loginid varchar(20), @UserRight varchar(20), @From bigint, @TO bigint
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT X.DealerName, X.TGTBROK, X.ACTBROK, CASE WHEN X.TGTBROK = 0 THEN 0 ELSE (X.ACTBROK - X.TGTBROK) / X.TGTBROK END AS BROKDEV
+    FROM (SELECT ISNULL(D.EntityName, D.EntityID) AS DealerName, D.TgtBrok AS TGTBROK,
+                 ISNULL((SELECT SUM(T.Value) FROM dbo.Trades T JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+                         WHERE (C.DealerCode = D.EntityID OR T.DealerID = D.EntityID)
+                           AND (@From = 0 OR T.TradeDate >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeDate <= dbo.ntod(@TO))), 0) * D.BrokPerc / 100 AS ACTBROK
+          FROM dbo.DashTargets D) X
+    ORDER BY X.DealerName
+END
+GO
+IF OBJECT_ID('dbo.Proc_DealerWiseCommReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseCommReport
+GO
+-- clsBusLogic.10 GetCommodityTurnOver (mdlReq_xHawkEye.12, CommodityTurnOver, sent as a table): the commodity turnover
+-- per dealer terminal and symbol (@ScripName, '' all) with its percent of the whole, @Percent percent or more.
+CREATE PROCEDURE dbo.Proc_DealerWiseCommReport @LoginID varchar(20), @Segment varchar(20), @Percent int, @Filter1 int, @ScripName varchar(50), @Filter int, @Series varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    DECLARE @Total float
+    SELECT @Total = SUM(TradeValue) FROM dbo.vwMainTrades WHERE ExchType IN ('M', 'X')
+    SELECT TerminalID AS DealerID, ScripCodeNse AS Symbol, COUNT(*) AS Trades, SUM(TradeQty) AS Qty, SUM(TradeValue) AS TurnOver,
+           CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(TradeValue) * 100 / @Total END AS Perc
+    FROM dbo.vwMainTrades
+    WHERE ExchType IN ('M', 'X') AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1 AND (ISNULL(@ScripName, '') = '' OR ScripCodeNse = @ScripName)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    GROUP BY TerminalID, ScripCodeNse
+    HAVING CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(TradeValue) * 100 / @Total END >= @Percent
+    ORDER BY 5 DESC
+END
+GO
+IF OBJECT_ID('dbo.Proc_CommodityMTFReport') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityMTFReport
+GO
+-- clsBusLogic.11 GetCommMTFData (mdlReq_xHawkEye.12 ProcessCommMTFReport, sent as a table): the commodity clients whose
+-- margin and M2M loss pass their commodity ledger, and the funding they need.
+CREATE PROCEDURE dbo.Proc_CommodityMTFReport @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, CommLedgerBal, CommMgn, CommM2M, CommMgn - CommM2M - CommLedgerBal AS FundingNeeded FROM dbo.vwMainClientSumm
+    WHERE CommMgn - CommM2M > CommLedgerBal AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+    ORDER BY 7 DESC
+END
+GO
+IF OBJECT_ID('dbo.PROC_Globe_CommodityCLReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityCLReport1
+GO
+-- clsBusLogic.46 GetCombinedClientLimit (mdlReq_MCXNCDEX REQ_TM_TO_CLIENTWISE, sent as a table): each commodity client's
+-- ledger, margin and M2M against its limits (CUSTOMERMASTER); @FilterType 1 only the clients over a limit.
+CREATE PROCEDURE dbo.PROC_Globe_CommodityCLReport1 @LoginId varchar(20), @FilterType int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, BranchID, CommLedgerBal, CommMgn, CommM2M, MarginLimit, ExposureLimit,
+           CommLedgerBal + MarginLimit + CommM2M - CommMgn AS AvailableLimit
+    FROM dbo.vwMainClientSumm
+    WHERE (CommMgn > 0 OR CommLedgerBal <> 0) AND (@FilterType <> 1 OR CommLedgerBal + MarginLimit + CommM2M - CommMgn < 0)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
+    ORDER BY ClientCode
+END
+GO
+IF OBJECT_ID('dbo.Proc_OpenInterestComm_CLIENT') IS NOT NULL DROP PROCEDURE dbo.Proc_OpenInterestComm_CLIENT
+GO
+-- clsBusLogic.45 GetCombinedClientOIV (mdlReq_MCXNCDEX REQ_COMBINED_PENDING_ORDER_CLIENT_LIMIT1each, sent as a table): the
+-- commodity open interest and its value of client @TMCode ('' every client) per contract.
+CREATE PROCEDURE dbo.Proc_OpenInterestComm_CLIENT @LoginId varchar(20), @TMCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Exchange, SymbolSeries, Expiry, ABS(NetQty) AS OI, ABS(NetValue) AS OIV, LastRate FROM dbo.vwMainPosnReport
+    WHERE ExchType IN ('M', 'X') AND NetQty <> 0 AND (ISNULL(@TMCode, '') = '' OR ClientCode = @TMCode)
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
     ORDER BY ClientCode, SymbolSeries
 END
 GO
