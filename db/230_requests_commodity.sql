@@ -8,15 +8,13 @@
 -- ISHO 1), else the clients of its branch. An empty client code asks for every client the login sees.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
-IF OBJECT_ID('dbo.CommBanScrips') IS NOT NULL DROP TABLE dbo.CommBanScrips
+IF OBJECT_ID('dbo.CommIlliquidScrips') IS NOT NULL DROP TABLE dbo.CommIlliquidScrips
 GO
--- Scrips of a segment in the exchange's ban period (MWPL above 95 %) and scrips flagged illiquid (Illiquid 'Y'); Segment as
--- the MCX-SX requests name it (FNO, CM).
-CREATE TABLE dbo.CommBanScrips (
+-- The scrips the exchange lists as illiquid, per segment as the MCX-SX requests name it (CM cash, FNO).
+CREATE TABLE dbo.CommIlliquidScrips (
     Segment varchar(10) NOT NULL,
     ScripCode varchar(20) NOT NULL,
-    ScripName varchar(50) NOT NULL,
-    Illiquid char(1) NOT NULL DEFAULT 'N'
+    ScripName varchar(50) NOT NULL
 )
 GO
 IF OBJECT_ID('dbo.CommPositionLimits') IS NOT NULL DROP TABLE dbo.CommPositionLimits
@@ -144,14 +142,16 @@ GO
 -- The positions under every name the position replies read (ConvertDtSttoStruMCX, ...NCDEX, ...DGCX, the ACE/ICEX/SPOT
 -- and currency replies): average rates, net quantity, net value at the last rate (the SPAN file's close price, else the
 -- BOD rate, else the day's average), M2M = sells - buys - BOD value + net x last rate, booked P&L of the day's squared
--- quantity, and the SPAN and exposure margin of the net lots at the SPAN file's rates per lot.
+-- quantity, the SPAN and exposure margin of the net lots at the SPAN file's rates per lot, and the additional, special
+-- and tender margin of the net value at the contract's rates (the long or the short one by the side of the position).
 CREATE VIEW dbo.vwCommPosition AS
 SELECT P.*, P.NetQty * P.LastRate AS NetValue, P.NetQty * P.LastRate AS LiqValue,
        P.SellValue - P.BuyValue - P.BODValue + P.NetQty * P.LastRate AS M2M,
        CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END * (P.SellAvgRate - P.BuyAvgRate) AS Booked,
        ABS(P.NetQty) * P.SPANMgnPerLot / P.LotSize AS SPANMgn,
        ABS(P.NetQty) * P.ExpMgnPerLot / P.LotSize + ABS(P.NetQty) * P.LastRate * P.ExpRate / 100 AS ExposureMgn,
-       ABS(P.BOD) * P.SPANMgnPerLot / P.LotSize AS InitSPANMgn, ABS(P.BOD) * P.ExpMgnPerLot / P.LotSize + ABS(P.BOD) * P.Rate * P.ExpRate / 100 AS InitExpMgn,
+       ABS(P.NetQty) * P.LastRate * P.AddRate / 100 AS ADDMGN, ABS(P.NetQty) * P.LastRate * P.SpecialRate / 100 AS SpecialMGN,
+       ABS(P.NetQty) * P.LastRate * P.TenderRate / 100 AS TenderMGN, ABS(P.BOD) * P.SPANMgnPerLot / P.LotSize AS InitSPANMgn, ABS(P.BOD) * P.ExpMgnPerLot / P.LotSize + ABS(P.BOD) * P.Rate * P.ExpRate / 100 AS InitExpMgn,
        CASE WHEN P.OptionType = '' THEN 0 ELSE P.BuyValue END AS OptBuyPrem, CASE WHEN P.OptionType = '' THEN 0 ELSE P.SellValue END AS OptSellPrem,
        CASE WHEN P.OptionType = '' THEN 0 ELSE P.NetQty * P.LastRate END AS OptLiqValue
 FROM (SELECT S.Seg, S.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.BranchName, '') AS BranchName,
@@ -163,12 +163,16 @@ FROM (SELECT S.Seg, S.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL
              CASE WHEN S.BuyQty = 0 THEN 0 ELSE S.BuyValue / S.BuyQty END AS BuyAvgRate, CASE WHEN S.SellQty = 0 THEN 0 ELSE S.SellValue / S.SellQty END AS SellAvgRate,
              S.BOD + S.BuyQty - S.SellQty AS NetQty, S.TerminalID, S.DealerID, ISNULL(SP.LotSize, 1) AS LotSize, ISNULL(SP.LotSize, 1) AS MktLot,
              ISNULL(SP.SPANMgnPerLot, 0) AS SPANMgnPerLot, ISNULL(SP.ExpMgnPerLot, 0) AS ExpMgnPerLot, ISNULL(SP.ExpRate, 0) AS ExpRate,
+             ISNULL(CASE WHEN S.BOD + S.BuyQty - S.SellQty < 0 THEN SP.AddShort ELSE SP.AddLong END, 0) AS AddRate,
+             ISNULL(CASE WHEN S.BOD + S.BuyQty - S.SellQty < 0 THEN SP.SpecialShort ELSE SP.SpecialLong END, 0) AS SpecialRate, ISNULL(SP.TenderRate, 0) AS TenderRate,
              COALESCE(NULLIF(SP.ClosePrice, 0), CASE WHEN S.BOD = 0 THEN NULL ELSE S.BODValue / S.BOD END,
                       CASE WHEN S.BuyQty + S.SellQty = 0 THEN 0 ELSE (S.BuyValue + S.SellValue) / (S.BuyQty + S.SellQty) END) AS LastRate
       FROM dbo.vwCommPosnSum S
       LEFT JOIN dbo.vwCommClients C ON C.ClientCode = S.ClientCode
       LEFT JOIN (SELECT Seg, ScripName, MAX(LotSize) AS LotSize, MAX(ClosePrice) AS ClosePrice, MAX(SPANMgnPerLot) AS SPANMgnPerLot,
-                        MAX(ExpMgnPerLot) AS ExpMgnPerLot, MAX(ExpRate) AS ExpRate FROM dbo.vwCommSpan GROUP BY Seg, ScripName) SP ON SP.Seg = S.Seg AND SP.ScripName = S.Symbol) P
+                        MAX(ExpMgnPerLot) AS ExpMgnPerLot, MAX(ExpRate) AS ExpRate, MAX(AddLong) AS AddLong,
+                        MAX(AddShort) AS AddShort, MAX(SpecialLong) AS SpecialLong, MAX(SpecialShort) AS SpecialShort, MAX(TenderRate) AS TenderRate
+                 FROM dbo.vwCommSpan GROUP BY Seg, ScripName) SP ON SP.Seg = S.Seg AND SP.ScripName = S.Symbol) P
 GO
 IF OBJECT_ID('dbo.vwCommClientSumm') IS NOT NULL DROP VIEW dbo.vwCommClientSumm
 GO
@@ -180,6 +184,7 @@ SELECT P.Seg, P.ClientCode, MAX(P.ClientName) AS ClientName, MAX(P.BranchID) AS 
        SUM(P.SellQty) AS SellQty, SUM(P.BuyValue) AS BuyValue, SUM(P.SellValue) AS SellValue, SUM(P.BuyValue + P.SellValue) AS TotalTurnOver,
        ABS(SUM(P.BuyValue - P.SellValue)) AS NetTurnOver, SUM(P.M2M) AS M2M, SUM(P.Booked) AS Booked, SUM(P.SPANMgn) AS SPANMgn,
        SUM(P.ExposureMgn) AS ExposureMgn, SUM(P.SPANMgn + P.ExposureMgn) AS TotalMgn, SUM(P.NetValue) AS NetValue,
+       SUM(P.ADDMGN) AS ADDMGN, SUM(P.SpecialMGN) AS SpecialMGN, SUM(P.TenderMGN) AS TenderMGN,
        SUM(P.InitSPANMgn) AS InitSPANMgn, SUM(P.InitExpMgn) AS InitExpMgn, SUM(P.OptBuyPrem) AS OptBuyPrem, SUM(P.OptSellPrem) AS OptSellPrem,
        SUM(P.OptLiqValue) AS OptLiqValue, SUM(CASE WHEN P.OptionType = '' THEN 0 ELSE P.M2M END) AS OptMTM,
        SUM(CASE WHEN P.OptionType = '' THEN P.M2M ELSE 0 END) AS FutMTM,
@@ -239,9 +244,9 @@ BEGIN
     SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.Booked AS BookedM2M, P.Booked AS BkdPL,
            P.LastRate AS LTP, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
-           P.ScripCode AS Token, P.ScripCode AS ScripCodeBSE, P.Category AS AZCat, P.BranchID AS BranchCode, P.Exchange AS Exch,
+           CASE WHEN ISNUMERIC(P.ScripCode) = 1 THEN CONVERT(int, P.ScripCode) ELSE 0 END AS Token, P.ScripCode AS CommCode, P.ScripCode AS ScripCodeBSE, P.Category AS AZCat, P.BranchID AS BranchCode, P.Exchange AS Exch,
            P.FamilyCode AS Family, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator, 1 AS General_Numerator,
-           1 AS General_Denominator, '' AS PriceUnit, '' AS QuantityUnit, '' AS DelvUnit, 0 AS TenderMGN, 0 AS ADDMGN, 0 AS SpecialMGN,
+           1 AS General_Denominator, '' AS PriceUnit, '' AS QuantityUnit, '' AS DelvUnit,
            0 AS Shortage, 0 AS PrevMTM, 0 AS offlineorders
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
@@ -272,8 +277,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommTerminal') IS NOT NULL DROP PROCEDURE dbo.Proc_CommTerminal
 GO
--- The day's trades of the segments @Segs per terminal (@TerminalID '') or, for one terminal, per client of it: clients,
--- branches, buy and sell values, turnover and the M2M of the trades at the SPAN file's close price.
+-- The day's trades of the segments @Segs per terminal (@TerminalID ''; the client columns blank) or, for one terminal, per
+-- client of it: clients, branches, buy and sell values, turnover and the M2M of the trades at the SPAN file's close price.
 CREATE PROCEDURE dbo.Proc_CommTerminal
     @Segs varchar(60),
     @TerminalID varchar(30) = '',
@@ -282,7 +287,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SET @Segs = dbo.fn_CommSegs(@Segs)
-    SELECT T.TerminalID, T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.Buysell, T.TradeValue,
+    SELECT T.TerminalID, T.ClientCode, T.ClientName, T.BranchID, T.BranchName, T.Exchange, T.Buysell, T.TradeValue,
            CASE WHEN T.Buysell = 1 THEN 1 ELSE -1 END * T.TradeQty * (ISNULL(S.ClosePrice, T.TrdPrice) - T.TrdPrice) AS M2M
     INTO #T
     FROM dbo.vwCommTrades T
@@ -291,12 +296,13 @@ BEGIN
     WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@TerminalID = '' OR CONVERT(varchar(30), T.TerminalID) = @TerminalID)
     IF @TerminalID = ''
-        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches,
+        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, '' AS ClientCode, '' AS ClientName, '' AS BranchCode, '' AS BranchName,
+               COUNT(DISTINCT ClientCode) AS NoOfClients, COUNT(DISTINCT BranchID) AS NoOfBranches,
                SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE 0 END) AS BuyValue, SUM(CASE WHEN Buysell = 2 THEN TradeValue ELSE 0 END) AS SellValue,
                SUM(TradeValue) AS TotalTurnOver, ABS(SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE -TradeValue END)) AS NetTurnOver, SUM(M2M) AS M2M
         FROM #T GROUP BY TerminalID ORDER BY TerminalID
     ELSE
-        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode,
+        SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode,
                MAX(BranchName) AS BranchName, 1 AS NoOfClients, 1 AS NoOfBranches,
                SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE 0 END) AS BuyValue, SUM(CASE WHEN Buysell = 2 THEN TradeValue ELSE 0 END) AS SellValue,
                SUM(TradeValue) AS TotalTurnOver, ABS(SUM(CASE WHEN Buysell = 1 THEN TradeValue ELSE -TradeValue END)) AS NetTurnOver, SUM(M2M) AS M2M
@@ -319,7 +325,8 @@ BEGIN
            MAX(S.FamilyCode) AS Family, MAX(S.Category) AS SubFamily, SUM(S.BOD) AS Bod, SUM(S.BuyQty) AS BuyQty, SUM(S.SellQty) AS SellQty,
            SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue, SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver,
            SUM(S.M2M) AS ProfitLoss, SUM(S.M2M) AS M2M, SUM(S.Booked) AS Booked, SUM(S.SPANMgn) AS SpanMgn, SUM(S.ExposureMgn) AS ExposureMgn,
-           SUM(S.TotalMgn) AS TotalMgn, SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd, SUM(S.LedBal + S.M2M) AS TDayBal,
+           SUM(S.TotalMgn) AS TotalMgn, SUM(S.ADDMGN) AS ADDMGN, SUM(S.SpecialMGN) AS SpecialMGN, SUM(S.TenderMGN) AS TenderMGN,
+           SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd, SUM(S.LedBal + S.M2M) AS TDayBal,
            SUM(S.LedBal + S.M2M - S.TotalMgn) AS NetLedBal,
            CASE WHEN SUM(S.LedBal + S.M2M) < SUM(S.TotalMgn) THEN SUM(S.TotalMgn) - SUM(S.LedBal + S.M2M) ELSE 0 END AS MgnShortfall
     INTO #S
@@ -328,7 +335,7 @@ BEGIN
     WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0
     GROUP BY S.ClientCode
     SELECT S.*, S.LedBal AS BOMCX, S.LedBal AS BONCDEX, S.LedBal AS BOMXU, S.LedBal AS BOACE, S.LedBal AS BOICEX, S.LedBal AS BOSPOT,
-           S.LedBal AS BOCurrency, S.LedBal AS NetLedger, S.TDayBal - S.TotalMgn AS BalanceMargin, 0 AS ADDMGN, 0 AS TenderMGN, 0 AS SpecialMGN,
+           S.LedBal AS BOCurrency, S.LedBal AS NetLedger, S.TDayBal - S.TotalMgn AS BalanceMargin,
            0 AS CollateralValue, 0 AS CollateralValueAHC, S.M2M AS M2MIntraday,
            CASE WHEN S.TDayBal <= 0 THEN 0 ELSE S.TotalMgn * 100 / S.TDayBal END AS RiskPerc, S.TDayBal - S.TotalMgn AS SafetyCover
     FROM #S S
@@ -463,8 +470,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.LastRate AS LTP, P.ExposureMgn AS ExpMgn,
-           P.SPANMgn + P.ExposureMgn AS TotalMgn, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator, 0 AS TenderMGN,
-           0 AS ADDMGN, 0 AS SpecialMGN
+           P.SPANMgn + P.ExposureMgn AS TotalMgn, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     WHERE P.Seg = 15 AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@Exch = '' OR P.ScripName = @Exch)
@@ -1046,7 +1052,8 @@ BEGIN
     SELECT S.ClientCode, MAX(S.ClientName) AS ClientName, MAX(S.BranchID) AS BranchID, MAX(S.BranchName) AS BranchName, MAX(S.FamilyCode) AS FamilyCode,
            MAX(S.Category) AS Category, MAX(S.DealerCode) AS DealerCode, SUM(S.BuyValue) AS BuyValue, SUM(S.SellValue) AS SellValue,
            SUM(S.TotalTurnOver) AS TotalTurnOver, SUM(S.NetTurnOver) AS NetTurnOver, SUM(S.M2M) AS M2M, SUM(S.Booked) AS Booked,
-           SUM(S.SPANMgn) AS SPANMgn, SUM(S.ExposureMgn) AS ExposureMgn, SUM(S.TotalMgn) AS TotalMgn, SUM(S.InitSPANMgn) AS InitSPANMgn,
+           SUM(S.SPANMgn) AS SPANMgn, SUM(S.ExposureMgn) AS ExposureMgn, SUM(S.TotalMgn) AS TotalMgn, SUM(S.ADDMGN) AS ADDMGN,
+           SUM(S.SpecialMGN) AS SpecialMGN, SUM(S.TenderMGN) AS TenderMGN, SUM(S.InitSPANMgn) AS InitSPANMgn,
            SUM(S.InitExpMgn) AS InitExpMgn, SUM(S.OptBuyPrem) AS OptBuyPrem, SUM(S.OptSellPrem) AS OptSellPrem, SUM(S.OptLiqValue) AS OptLiqValue,
            SUM(S.OptMTM) AS OptMTM, SUM(S.FutMTM) AS FutMTM, SUM(S.LedBal) AS LedBal, SUM(S.ChequeRecd) AS ChequeRecd,
            SUM(CASE WHEN S.Seg = 4 THEN S.M2M ELSE 0 END) AS MCXMTM, SUM(CASE WHEN S.Seg = 6 THEN S.M2M ELSE 0 END) AS NCDEXMTM,
@@ -1070,8 +1077,8 @@ BEGIN
     FROM #R R
     SELECT X.*, X.ClientCode AS CustCode, X.BranchID AS BranchCode, X.BranchID AS ZoneCode, X.FamilyCode AS Family, X.Category AS SubFamily,
            X.M2M AS ProfitLoss, X.M2M AS MTM, X.M2M AS TotalMTM, X.M2M AS TotalM2m, X.M2M AS CommodityMTM, X.M2M AS CurrencyMTM, X.M2M AS FNOMTM,
-           X.OptMTM AS OptM2M, X.OptMTM AS OptMTMAHC, X.OptMTM AS OptMTMBHC, X.Booked AS BKDPL, X.SPANMgn AS SpanMgn, X.SPANMgn AS TodaysSPANMgn,
-           X.SPANMgn AS SPANReq, X.SPANMgn AS TotalSpanMgn, X.SPANMgn AS TotalSPAN, X.SPANMgn AS SPANMGNMCX, X.ExposureMgn AS ExpMgn,
+           X.OptMTM AS OptM2M, X.OptMTM AS OptMTMAHC, X.OptMTM AS OptMTMBHC, X.Booked AS BKDPL, X.SPANMgn AS TodaysSPANMgn,
+           X.SPANMgn AS SPANReq, X.SPANMgn AS TotalSpanMgn, X.SPANMgn AS TotalSPAN, X.MCXSPANMgn AS SPANMGNMCX, X.ExposureMgn AS ExpMgn,
            X.ExposureMgn AS TodaysExpMgn, X.ExposureMgn AS ExposureReq, X.TotalMgn AS TodaysTotMgn, X.TotalMgn AS TotalMgnReq, X.TotalMgn AS TotalMargin,
            X.TotalMgn AS MgnBlocked, X.InitSPANMgn + X.InitExpMgn AS InitTotalMgn, X.SPANMgn - X.InitSPANMgn AS IncDecSPANMgn,
            X.ExposureMgn - X.InitExpMgn AS IncDecExpMargin, X.TotalMgn - X.InitTotMgn AS IncDecTotMargin, X.TotalMgn - X.InitTotMgn AS IncDecMgn,
@@ -1087,16 +1094,16 @@ BEGIN
            X.LedBal - X.SPANMgn AS LedgerWOSPNMGN, X.NetAvailable AS netAvlb, X.NetAvailable AS NetCoverAHC, X.NetAvailable AS NetCoverBHC,
            X.NetAvailable AS BalanceMargin, X.NetAvailable AS SafetyCover, X.NetAvailable AS NetLedBal, X.MgnShortfall AS SHORTAGE,
            X.MgnShortfall AS Shortfall, X.MgnShortfall AS ShortMargin, X.MgnShortfall AS SPANShortFall, X.MgnShortfall AS SHORTAGEEXCLUDINGCOLLATERAL,
-           X.MgnShortfall AS MgnShortFall, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossAHC, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossBHC,
-           X.MarginPerc AS MgnPerc, X.MarginPerc AS RiskPerc, X.MarginPerc AS CoverPerc, X.MarginPerc AS MarginPercWOPending, X.M2MPerc AS M2MPerC,
+           CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossAHC, CASE WHEN X.M2M < 0 THEN -X.M2M ELSE 0 END AS NetLossBHC,
+           X.MarginPerc AS MgnPerc, X.MarginPerc AS RiskPerc, X.MarginPerc AS CoverPerc, X.MarginPerc AS MarginPercWOPending,
            X.M2MPerc AS MTMPerc, X.M2MPerc AS PendingM2MPerc, CASE WHEN X.LedBal <= 0 THEN 0 ELSE X.NetAvailable * 100 / X.LedBal END AS AvailableBalPerc,
            CASE WHEN X.TotalMgn <= 0 THEN 0 ELSE X.LedBal / X.TotalMgn END AS ExpNoOfTimes, CASE WHEN X.TotalMgn <= 0 THEN 0 ELSE X.LedBal / X.TotalMgn END AS NoofTimes,
            X.LedBal - X.TotalMgn AS ExpAllowed, X.OptSellPrem - X.OptBuyPrem AS OptBSPrem, X.OptBuyPrem AS OptionBuyPremium,
            X.OptSellPrem AS OptionSellPremium, X.OptLiqValue AS OptLiqVal, X.OptLiqValue AS OptionLiqVal, X.ChequeRecd AS ChequeReceived,
            X.ChequeRecd AS ChequesRecd, X.ChequeRecd AS ChequeAmount, X.SPANMgn AS SPANRecd, X.M2M AS M2MIntraday,
            0 AS Collateral, 0 AS CollateralAHC, 0 AS CollAHC, 0 AS CollateralValue, 0 AS CollateralValueAHC, 0 AS COLLATERALMCX,
-           0 AS COLLATERALNCDEX, 0 AS TOTALCOLLATERAL, 0 AS NSELStock, 0 AS UncLear, 0 AS Unclearchq, 0 AS UnclearCheques, 0 AS UnClearChq,
-           0 AS NetPending, 0 AS ADDMGN, 0 AS TenderMGN, 0 AS TendMgn, 0 AS SpecialMGN, 0 AS ELMMgn, 0 AS OptBrokerage, 0 AS Expense,
+           0 AS COLLATERALNCDEX, 0 AS TOTALCOLLATERAL, 0 AS NSELStock, 0 AS UncLear, 0 AS Unclearchq, 0 AS UnclearCheques,
+           0 AS NetPending, X.TenderMGN AS TendMgn, X.ExposureMgn AS ELMMgn, 0 AS OptBrokerage, 0 AS Expense,
            0 AS CTTChrgs, 0 AS TransactionChrgs, CONVERT(bigint, DATEDIFF(second, '1980-01-01', GETDATE())) AS Datadt,
            CASE WHEN X.MgnShortfall > 0 THEN 'Margin Shortfall' WHEN X.M2M < 0 THEN 'M2M Loss' ELSE '' END AS Remarks
     FROM #X X
@@ -1209,7 +1216,7 @@ BEGIN
            MAX(BranchName) AS BranchName, MAX(BranchID) AS ZoneCode, MAX(CONVERT(varchar(30), TerminalID)) AS TMCode,
            MAX(CONVERT(varchar(30), TerminalID)) AS TMName, MAX(Exchange) AS Segment, COUNT(*) AS TotalTrades, SUM(TOver) AS TOver,
            SUM(TOver) AS TotalTurnOver, SUM(TOver) * 100 / @Total AS PerCen, COUNT(DISTINCT ClientCode) AS NoOfClients,
-           MAX(Tradetime) AS LastTradeTime
+           DATEDIFF(second, '1980-01-01', MAX(Tradetime)) AS LastTradeTime
     FROM #O
     GROUP BY GroupKey
     ORDER BY SUM(TOver) DESC
@@ -1230,7 +1237,7 @@ BEGIN
     SET NOCOUNT ON
     SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT P.*, P.ExposureMgn AS ExpMgn, P.Category AS clientcategory, P.Booked AS BookedM2M, P.NetQty AS AllowQty, P.BranchName AS BranchNm,
-           ISNULL(G.LedBal, 0) AS LedBal, 0 AS AddMgn, 0 AS SpecialMgn, 0 AS TendMgn, 0 AS GND, 0 AS PDE
+           ISNULL(G.LedBal, 0) AS LedBal, P.TenderMGN AS TendMgn, 0 AS GND, 0 AS PDE
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.vwCommLedger G ON G.ClientCode = P.ClientCode AND G.Exchange = P.Exchange
@@ -1277,7 +1284,7 @@ GO
 IF OBJECT_ID('dbo.Proc_CommMktPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CommMktPosition
 GO
 -- Our position in the market per underlying of the segments @Segs the login sees: bought, sold, our open quantity, its
--- share of the market's open interest (CommPositionLimits), exposure and M2M.
+-- share of the market's open interest (CommPositionLimits), exposure and M2M; Atchk 1 above the market-wide limit.
 CREATE PROCEDURE dbo.Proc_CommMktPosition
     @Segs varchar(60),
     @LoginID varchar(20) = ''
@@ -1289,7 +1296,7 @@ BEGIN
            SUM(P.BuyQty) AS Bought, SUM(P.SellQty) AS Sold, SUM(ABS(P.NetQty)) AS OurQty, SUM(P.BuyQty + P.SellQty) AS Gross,
            MAX(ISNULL(M.OpenInterest, 0)) AS ExchQty, CASE WHEN MAX(ISNULL(M.OpenInterest, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.OpenInterest) END AS PerCen,
            SUM(ABS(P.NetValue)) AS Exposure, SUM(P.M2M) AS M2MPl, SUM(P.Booked) AS Booked,
-           CASE WHEN MAX(ISNULL(M.MWPL, 0)) > 0 AND SUM(ABS(P.NetQty)) > MAX(M.MWPL) THEN 'Y' ELSE 'N' END AS Atchk
+           CASE WHEN MAX(ISNULL(M.MWPL, 0)) > 0 AND SUM(ABS(P.NetQty)) > MAX(M.MWPL) THEN 1 ELSE 0 END AS Atchk
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
@@ -1700,7 +1707,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
 GO
--- Currency summary per branch: clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9); @Filter 1 the branches with an open position.
+-- Currency summary per branch (@Filter is the grid's view): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = '',
@@ -1952,7 +1959,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbritageI
 GO
--- Commodity positions per dealer (@MyClients 1 the dealers with clients only): clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11).
+-- Commodity positions per dealer (every dealer whatever @MyClients): clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11).
 CREATE PROCEDURE dbo.Proc_CommArbritageI
     @Segment varchar(10) = '',
     @MyClients int = 0
@@ -2056,9 +2063,9 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
 GO
--- MCX-SX positions of the clients the login sees (@LoginID, or @USERCODE from the universal request): @Segment F cash,
--- FQ F&O; one client or ''; the universal request also names the underlying, option type, strike and expiry (D2N, 0 all);
--- @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.4 getAllClientPositionMCXSXCF,
+-- MCX-SX positions of the clients the login sees (@LoginID, or @USERCODE from the universal request; both blank every
+-- client): @Segment C cash, F F&O; one client or ''; the universal request also names the underlying, option type, strike
+-- and expiry (D2N, 0 all); @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.4 getAllClientPositionMCXSXCF,
 -- getAllClientPositionCFMCXSXUni (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
     @Segment varchar(10) = '',
@@ -2074,12 +2081,12 @@ AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Seg int
-    SET @Seg = CASE WHEN @Segment = 'FQ' THEN 14 ELSE 13 END
+    SET @Seg = CASE WHEN @Segment = 'C' THEN 13 ELSE 14 END
     IF @LoginID = '' SET @LoginID = @USERCODE
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = @Seg AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@ScripName = '' OR P.ScripName = @ScripName)
+    WHERE (@LoginID = '' OR EXISTS (SELECT 1 FROM dbo.LoginMaster L WHERE L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)))
+      AND P.Seg = @Seg AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@ScripName = '' OR P.ScripName = @ScripName)
       AND (@OptionType = '' OR P.OptionType = @OptionType) AND (@StrikePrice = 0 OR P.StrikePrice = @StrikePrice)
       AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry) AND (@IsBOD = 1 OR P.NetQty <> 0)
     ORDER BY P.ClientCode, P.ScripName
@@ -2250,26 +2257,25 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BanscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsMCXSX
 GO
--- MCX-SX F&O scrips in the ban period (CommBanScrips): @Segment All every one, Trd those the login's clients traded today.
--- clsBusLogic.18 GetBanScripsMCXSX (mdlReq_MCXSX).
+-- F&O scrips in the ban period (FOBanScrips): @Segment All every one, Trd those the login's clients traded today on
+-- MCX-SX F&O. clsBusLogic.18 GetBanScripsMCXSX (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_BanscripsMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT B.ScripCode, B.ScripName
-    FROM dbo.CommBanScrips B
-    WHERE B.Segment = 'FNO' AND B.Illiquid = 'N'
-      AND (@Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-                                        WHERE T.Seg = 14 AND T.ScripName = B.ScripName))
-    ORDER BY B.ScripName
+    SELECT B.Symbol AS ScripCode, B.Symbol AS ScripName
+    FROM dbo.FOBanScrips B
+    WHERE @Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
+                                       WHERE T.Seg = 14 AND T.ScripName = B.Symbol)
+    ORDER BY B.Symbol
 END
 GO
 IF OBJECT_ID('dbo.Proc_IlliquidscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_IlliquidscripsMCXSX
 GO
--- MCX-SX scrips flagged illiquid (CommBanScrips Illiquid Y) of the cash (@Segment TN) or F&O segment that the login's
--- clients hold or traded: clsBusLogic.18 GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
+-- MCX-SX scrips the exchange lists as illiquid (CommIlliquidScrips) of the cash (@Segment TN) or F&O segment that the
+-- login's clients hold or traded: clsBusLogic.18 GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
 CREATE PROCEDURE dbo.Proc_IlliquidscripsMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -2277,8 +2283,8 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT B.ScripCode, B.ScripName
-    FROM dbo.CommBanScrips B
-    WHERE B.Illiquid = 'Y' AND B.Segment = CASE WHEN @Segment IN ('TN', 'N', 'C', 'CM') THEN 'CM' ELSE 'FNO' END
+    FROM dbo.CommIlliquidScrips B
+    WHERE B.Segment = CASE WHEN @Segment IN ('TN', 'N', 'C', 'CM') THEN 'CM' ELSE 'FNO' END
       AND EXISTS (SELECT 1 FROM dbo.vwCommPosition P JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
                   WHERE P.Seg IN (13, 14) AND P.ScripName = B.ScripName)
     ORDER BY B.ScripName
@@ -2295,7 +2301,7 @@ BEGIN
     SELECT T.*
     FROM dbo.vwCommTrades T
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-    WHERE T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.CommBanScrips B WHERE B.Segment = 'FNO' AND B.Illiquid = 'N' AND B.ScripName = T.ScripName)
+    WHERE T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.FOBanScrips B WHERE B.Symbol = T.ScripName)
     ORDER BY T.Tradetime
 END
 GO
@@ -2314,7 +2320,7 @@ BEGIN
            CASE WHEN ISNULL(M.OpenInterest, 0) = 0 THEN 0 ELSE ABS(P.NetQty) * 100 / M.OpenInterest END AS Perc
     FROM dbo.vwCommPosition P
     JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    JOIN dbo.CommBanScrips B ON B.Segment = 'FNO' AND B.Illiquid = 'N' AND B.ScripName = P.ScripName
+    JOIN dbo.FOBanScrips B ON B.Symbol = P.ScripName
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
     WHERE P.Seg = 14 AND (@Holding <> 1 OR P.NetQty <> 0)
     ORDER BY P.ClientCode, P.ScripName
@@ -2625,8 +2631,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GETFileImportRights') IS NOT NULL DROP PROCEDURE dbo.Proc_GETFileImportRights
 GO
--- The files of one group (@FileGroup) a server user may import (FileImport; any user of ServerUsers), of one segment
--- (@Segment an ExchSegment as text, '' all), in their order: frmFileImport PopulateGrid, PopulateGridNew.
+-- The files of one group (@FileGroup) a server user may import (FileImport; any user of ServerUsers), of the segments
+-- @Segment lists (ExchSegment numbers, '1,3'; '' or -1 all), in their order: frmFileImport PopulateGrid, PopulateGridNew.
 CREATE PROCEDURE dbo.Proc_GETFileImportRights
     @Loginid varchar(20) = '',
     @FileGroup varchar(50) = '',
@@ -2637,7 +2643,8 @@ BEGIN
     SELECT F.FileType, F.Extensions, F.FileName, F.TableName, F.Description, F.IgnoreFirstLine, F.Separator, F.Segment, F.PreSP, F.PostSP,
            F.IgnoreFooter, F.Fields, F.DBName
     FROM dbo.FileImport F
-    WHERE F.FileGroup = @FileGroup AND (ISNULL(@Segment, '') = '' OR CONVERT(varchar(10), F.Segment) = @Segment)
+    WHERE F.FileGroup = @FileGroup
+      AND (ISNULL(@Segment, '') IN ('', '-1') OR CHARINDEX(',' + CONVERT(varchar(10), F.Segment) + ',', ',' + @Segment + ',') > 0)
       AND EXISTS (SELECT 1 FROM dbo.ServerUsers U WHERE U.LoginID = @Loginid)
     ORDER BY F.sequence, F.FileType
 END
