@@ -219,7 +219,8 @@ IF OBJECT_ID('dbo.vwMainPosition') IS NOT NULL DROP VIEW dbo.vwMainPosition
 GO
 -- The positions with the columns the position reports read: averages, net quantity and value at the last rate
 -- (ScripMaster's, else the BOD rate), M2M = sells - buys - BOD value + net x last rate, the client's SPAN and exposure
--- margin of the underlying (vwMainClientMgn) on derivative rows and the exposure (VaR) rate of ExposureMargin on cash rows.
+-- margin of the underlying (vwMainClientMgn) shared over its contracts by open quantity on derivative rows, and the
+-- exposure (VaR) rate of ExposureMargin on cash rows.
 CREATE VIEW dbo.vwMainPosition AS
 SELECT P.*, P.BOD + P.BuyQty - P.SellQty AS NetQty, P.BuyQty - P.SellQty AS DayNetQty,
        CASE WHEN P.BOD = 0 THEN 0 ELSE P.BODValue / P.BOD END AS Rate,
@@ -228,14 +229,18 @@ SELECT P.*, P.BOD + P.BuyQty - P.SellQty AS NetQty, P.BuyQty - P.SellQty AS DayN
        (P.BOD + P.BuyQty - P.SellQty) * P.LastRate AS NetValue,
        P.SellValue - P.BuyValue - P.BODValue + (P.BOD + P.BuyQty - P.SellQty) * P.LastRate AS M2M,
        P.SellValue - P.BuyValue + (P.BuyQty - P.SellQty) * P.LastRate AS DayM2M,
-       CASE WHEN P.ExchType = 'C' THEN 0 ELSE ISNULL((SELECT SUM(M.SpanMgn) FROM dbo.vwMainClientMgn M WHERE M.Seg = P.Seg AND M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS SPANMgn,
+       CASE WHEN P.ExchType = 'C' THEN 0 ELSE ISNULL((SELECT SUM(M.SpanMgn) FROM dbo.vwMainClientMgn M WHERE M.Seg = P.Seg AND M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0)
+            * CASE WHEN P.SymOpen = 0 THEN 1.0 / P.SymRows ELSE ABS(P.BOD + P.BuyQty - P.SellQty) * 1.0 / P.SymOpen END END AS SPANMgn,
        CASE WHEN P.ExchType = 'C' THEN ABS(P.BOD + P.BuyQty - P.SellQty) * P.LastRate * ISNULL((SELECT MAX(X.ExposureMgn) FROM dbo.ExposureMargin X WHERE X.ScripName = P.Symbol), 0) / 100
-            ELSE ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.vwMainClientMgn M WHERE M.Seg = P.Seg AND M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0) END AS ExposureMgn
+            ELSE ISNULL((SELECT SUM(M.ExposureMgn) FROM dbo.vwMainClientMgn M WHERE M.Seg = P.Seg AND M.ClientCode = P.ClientCode AND M.ScripName = P.Symbol), 0)
+            * CASE WHEN P.SymOpen = 0 THEN 1.0 / P.SymRows ELSE ABS(P.BOD + P.BuyQty - P.SellQty) * 1.0 / P.SymOpen END END AS ExposureMgn
 FROM (SELECT S.*, C.ClientName, C.BranchID, C.BranchName, C.GroupCode AS Category, C.FamilyCode,
              CASE S.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE S.Exch END AS Exchange,
              S.Symbol AS ScripCodeNSE, S.Symbol + '' + S.Series AS SymbolSeries,
              CASE WHEN S.Expiry = 0 THEN NULL ELSE dbo.ntod(S.Expiry) END AS ExpiryDt,
              ISNULL(M.MktLot, 1) AS MktLot, ISNULL(D.GrpName, '') AS AZCat,
+             (SELECT SUM(ABS(X.BOD + X.BuyQty - X.SellQty)) FROM dbo.vwMainPosnSum X WHERE X.ClientCode = S.ClientCode AND X.Seg = S.Seg AND X.Symbol = S.Symbol) AS SymOpen,
+             (SELECT COUNT(*) FROM dbo.vwMainPosnSum X WHERE X.ClientCode = S.ClientCode AND X.Seg = S.Seg AND X.Symbol = S.Symbol) AS SymRows,
              COALESCE(NULLIF(M.LastRate, 0), NULLIF(M.PreviousClose, 0), CASE WHEN S.BOD = 0 THEN NULL ELSE S.BODValue / S.BOD END,
                       CASE WHEN S.BuyQty + S.SellQty = 0 THEN 0 ELSE (S.BuyValue + S.SellValue) / (S.BuyQty + S.SellQty) END) AS LastRate
       FROM dbo.vwMainPosnSum S
