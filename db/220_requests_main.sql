@@ -279,6 +279,7 @@ SELECT C.ClientCode, C.ClientName, C.BranchID, C.BranchName, C.GroupCode, C.Fami
        C.LedgerBal, C.CommLedgerBal, C.ExposureLimit, C.MarginLimit,
        ISNULL(SUM(P.BuyValue), 0) AS BuyAmt, ISNULL(SUM(P.SellValue), 0) AS SellAmt, ISNULL(SUM(P.BuyValue + P.SellValue), 0) AS TurnOver,
        ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.BuyValue + P.SellValue ELSE 0 END), 0) AS CashTurnOver,
+       ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.BuyValue ELSE 0 END), 0) AS CashBuyAmt, ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.SellValue ELSE 0 END), 0) AS CashSellAmt,
        ISNULL(SUM(CASE WHEN P.ExchType = 'D' THEN P.BuyValue + P.SellValue ELSE 0 END), 0) AS FNOTurnOver,
        ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.BODValue ELSE 0 END), 0) AS Holding,
        ISNULL(SUM(CASE WHEN P.ExchType = 'C' THEN P.NetValue ELSE 0 END), 0) AS CashValue,
@@ -359,7 +360,7 @@ GO
 -- latest remark (ClientRemarks), the cover as a part of the margins (percent; Cover a fraction).
 CREATE VIEW dbo.vwMainRiskReport2 AS
 SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS Region, 0 AS ChequeRecd, 0 AS ChequeRec,
-       R.CashTurnOver AS CashBuyValue, R.SellAmt AS CashSellValue, R.TotalMgn AS FNOMargin, R.M2M AS TotalM2M, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedBal,
+       R.CashBuyAmt AS CashBuyValue, R.CashSellAmt AS CashSellValue, R.TotalMgn AS FNOMargin, R.M2M AS TotalM2M, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedBal,
        R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedgerBal, R.LedgerBal + R.SellAmt - R.BuyAmt AS RealTimeLedgerBalance,
        CASE WHEN R.TotalMgn = 0 THEN 1 ELSE (R.CashValue + R.LedgerBal) / R.TotalMgn END AS Cover, R.CashValue AS RealTimeTotalStock, R.ExposureMgn AS ExpMgn, R.OptMTM AS OptLiqValue, R.OptMTM AS OptM2M,
        R.Holding AS HoldingValue, R.Holding AS HoldValue, R.CashM2M AS CMMTM, R.CashM2M AS CMBPL, R.FNOMTM - R.OptMTM AS FUTMTM,
@@ -1612,7 +1613,7 @@ CREATE PROCEDURE dbo.Proc_TerminalWiseSummary @TerminalID varchar(20), @BranchCo
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT MAX(ScripCode) AS ScripCode, ScripCodeNSE, SymbolSeries, MAX(Series) AS Series, Expiry, StrikePrice, SUM(BOD) AS BOD, MAX(Rate) AS Rate,
+    SELECT MAX(ScripCode) AS ScripCode, ScripCodeNSE, SymbolSeries, MAX(Series) AS Series, COALESCE(Expiry, dbo.ntod(0)) AS Expiry, StrikePrice, SUM(BOD) AS BOD, MAX(Rate) AS Rate,
            SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue, SUM(NetQty) AS NetQty,
            MAX(LastRate) AS LastRate, SUM(LiqValue) AS LiqValue, SUM(SPANMgn) AS SPANMgn, SUM(ExposureMgn) AS ExpMgn
     FROM dbo.vwMainPosnReport
@@ -1654,7 +1655,10 @@ CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode var
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT * FROM dbo.vwMainRiskReport2
+    SELECT BranchID, Family, ClientCode, ClientName, LedBal, ChequeRecd, CashBuyValue, CashSellValue, CashM2M, ShortSell, FNOMargin, SPANMgn, ExpMgn,
+           FNOM2M, TotalM2M, OptBuySellPrem, OptLiqValue, OptM2M, RealTimeLedBal, Collateral, LiquidateValue, Cover, ACat, ACatAHC, ZCat,
+           HoldingValue, RealTimeTotalStock
+    FROM dbo.vwMainRiskReport2
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @sLoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
       AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode) AND (ISNULL(@BranchID, '') = '' OR BranchID = @BranchID)
       AND (ISNULL(@Family, '') = '' OR FamilyCode = @Family) AND (@Filter1 <> 1 OR M2M < 0)
