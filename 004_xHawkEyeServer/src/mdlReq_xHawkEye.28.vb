@@ -111,7 +111,7 @@ Partial Module mdlReq_xHawkEye
     End Sub
 
     ''' <summary>
-    ''' Sends the first in-the-money/out-of-the-money view in packets of 200 rows. Pktcount counts
+    ''' Sends the first in-the-money/out-of-the-money view in packets of the reply's 50 rows. Pktcount counts
     ''' down so that it shows how many packets are still to follow.
     ''' </summary>
     Public Sub ProcessIntheMoneyOuttheMoneyIDataRequest(ByVal Bytes2Process() As Byte, ByVal SocketID As Int32, ByVal Msgcd As MessageCodes)
@@ -129,10 +129,10 @@ Partial Module mdlReq_xHawkEye
                 Dim StIneIData2Send As New stIntheMoneyOuttheMoneyResponse
                 ' The packet count is rounded up, e.g. 450 rows give 3 packets carrying Pktcount
                 ' 2, 1 and 0.
-                Count = Math.Ceiling(dt.Rows.Count / 200)
-                ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(199)
+                Count = Math.Ceiling(dt.Rows.Count / stIntheMoneyOuttheMoneyResponse.cNoOfRecs)
+                ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(stIntheMoneyOuttheMoneyResponse.cNoOfRecs - 1)
                 For index As Integer = 0 To dt.Rows.Count - 1
-                    PktRem = index Mod 200
+                    PktRem = index Mod stIntheMoneyOuttheMoneyResponse.cNoOfRecs
                     With StIneIData2Send.stIntheMoneyOuttheMoneyDt(PktRem)
                         .BranchCode = CStr(dt.Rows(index)("BranchID"))
                         .ClientCode = CStr(dt.Rows(index)("ClientCode"))
@@ -155,14 +155,14 @@ Partial Module mdlReq_xHawkEye
                         If dt.Rows(index).Table.Columns.IndexOf("OI") <> -1 Then .OI = CType(dt.Rows(index)("OI"), Long)
                         If dt.Rows(index).Table.Columns.IndexOf("Chng") <> -1 Then .ChgPerc = CType(dt.Rows(index)("Chng"), Double)
                     End With
-                    If (index + 1) Mod 200 = 0 Then
+                    If (index + 1) Mod stIntheMoneyOuttheMoneyResponse.cNoOfRecs = 0 Then
                         If index <> dt.Rows.Count - 1 Then
                             ' The decrement comes before the send, so the first packet already
                             ' carries the number of packets still to come.
                             Count = Count - 1
                             StIneIData2Send.Pktcount = Count
                             SendData2Clients(StIneIData2Send, MessageCodes.MSG_CODE_INMONEY_DATA_I, SocketID)
-                            ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(199)
+                            ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(stIntheMoneyOuttheMoneyResponse.cNoOfRecs - 1)
                         End If
                     End If
                 Next
@@ -197,10 +197,10 @@ Partial Module mdlReq_xHawkEye
             If ReturnData2Request.bStatus = True Then
                 Dim dt As DataTable = CType(ReturnData2Request.oRetObject, DataTable)
                 Dim StIneIData2Send As New stIntheMoneyOuttheMoneyResponse
-                Count = Math.Ceiling(dt.Rows.Count / 200)
-                ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(199)
+                Count = Math.Ceiling(dt.Rows.Count / stIntheMoneyOuttheMoneyResponse.cNoOfRecs)
+                ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(stIntheMoneyOuttheMoneyResponse.cNoOfRecs - 1)
                 For index As Integer = 0 To dt.Rows.Count - 1
-                    PktRem = index Mod 200
+                    PktRem = index Mod stIntheMoneyOuttheMoneyResponse.cNoOfRecs
                     With StIneIData2Send.stIntheMoneyOuttheMoneyDt(PktRem)
                         .BranchCode = CStr(dt.Rows(index)("BranchID"))
                         .ClientName = CStr(dt.Rows(index)("ClientName"))
@@ -214,12 +214,12 @@ Partial Module mdlReq_xHawkEye
                         If dt.Rows(index).Table.Columns.IndexOf("OI") <> -1 Then .OI = CType(dt.Rows(index)("OI"), Long)
                         If dt.Rows(index).Table.Columns.IndexOf("Chng") <> -1 Then .ChgPerc = CType(dt.Rows(index)("Chng"), Double)
                     End With
-                    If (index + 1) Mod 200 = 0 Then
+                    If (index + 1) Mod stIntheMoneyOuttheMoneyResponse.cNoOfRecs = 0 Then
                         If index <> dt.Rows.Count - 1 Then
                             Count = Count - 1
                             StIneIData2Send.Pktcount = Count
                             SendData2Clients(StIneIData2Send, MessageCodes.MSG_CODE_INMONEY_DATA_II, SocketID)
-                            ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(199)
+                            ReDim StIneIData2Send.stIntheMoneyOuttheMoneyDt(stIntheMoneyOuttheMoneyResponse.cNoOfRecs - 1)
                         End If
                     End If
                 Next
