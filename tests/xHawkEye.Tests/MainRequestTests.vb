@@ -18,7 +18,7 @@ Public Class MainRequestTests
 
     ''' <summary>
     ''' Client MR01 (branch BR01) holds 10 TCS from yesterday (BOD at 3500), buys 100 RELIANCE at 2400 and sells 40 at 2460
-    ''' on NSE cash, and has 50000 credit in the ledger; client MR02 holds 100 TCS (BOD at 3500) and owes 400000. No job of the server writes trades or the ledger from a socket
+    ''' on NSE cash, buys 250 RELIANCE 2400 calls at 80, and has 50000 credit in the ledger; client MR02 holds 100 TCS (BOD at 3500) and owes 400000. No job of the server writes trades or the ledger from a socket
     ''' request, so the rows go in as the imports leave them.
     ''' </summary>
     Private Shared Sub AddRows()
@@ -34,6 +34,7 @@ Public Class MainRequestTests
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR01', 'BR01', '2885', 'RELIANCE', 'EQ', 'B', 100, 2400, 240000, '9001', '8001', '333')",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR01', 'BR01', '2885', 'RELIANCE', 'EQ', 'S', 40, 2460, 98400, '9002', '8002', '333')",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR01', 'NSE', 'EQUITY', 50000, 'C')",
+                "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, InstType, Expiry, StrikePrice, OptionType, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (2, 'N', 'D', GETDATE(), GETDATE(), 'MR01', 'BR01', '41001', 'RELIANCE', '', 'OPTSTK', 1482451200, 2400, 'CE', 'B', 250, 80, 20000, '9003', '8003', '444')",
                 "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MR02'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MR02'", "DELETE FROM Ledger WHERE ClientCode = 'MR02'",
                 "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('MR02', 'Debit Client', 'BR01', 'G1', 'F2', 'D1')",
                 "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MR02', 0, 'N', 'C', '11536', 'TCS', 'TCSEQ', 'EQ', 100, 100, 3500, 350000)",
@@ -83,7 +84,7 @@ Public Class MainRequestTests
         Assert.Equal(3500.0F, stTcs.Rate)
     End Sub
     ''' <summary>
-    ''' The client-data menu's trade requests (mdlReq_ClientData): the client's buys (TB), sells (TN) or all its trades (TD),
+    ''' The client-data menu's trade requests (mdlReq_ClientData): the client's cash buys (TB), sells (TN) or all its trades (TD),
     ''' each answered with its own reply code, for the branch the request names (HO: every branch).
     ''' </summary>
     <Theory>
@@ -96,7 +97,7 @@ Public Class MainRequestTests
         stReq.BrCode = "HO"
         stReq.UsrType = ""
         Dim stRes As TradePositionRes = CType(Ask(MsgCd, stReq, ReplyCd, GetType(TradePositionRes)), TradePositionRes)
-        Dim aTrades() As TradePosition = stRes.TradePos.Where(Function(x) x.ScripCodeNse = "RELIANCE").ToArray
+        Dim aTrades() As TradePosition = stRes.TradePos.Where(Function(x) x.ScripCodeNse = "RELIANCE" AndAlso x.Series = "EQ").ToArray
         Assert.Equal(iTrades, aTrades.Length)
         Assert.Equal(iFirstSide, CInt(aTrades(0).Buysell))
         Assert.Equal(lFirstQty, CLng(aTrades(0).TradedQty))
@@ -131,7 +132,7 @@ Public Class MainRequestTests
         Assert.Equal(CLng((50000 + 5430 + 202.5 - 60 * 2450.5 * 0.2) * 100), stRow.NetMargin)
     End Sub
     ''' <summary>
-    ''' The trade menu's trade boards (mdlReq_TradeData) of one scrip: the buys (TB) and the sells (TN) of the clients the
+    ''' The trade menu's trade boards (mdlReq_TradeData) of one scrip: the cash buys (TB) and sells (TN) of the clients the
     ''' login sees, each on its own reply code, the side as the wire's number (1 buy, 2 sell).
     ''' </summary>
     <Theory>
@@ -142,7 +143,7 @@ Public Class MainRequestTests
         stReq.LoginID = "CLIENT1"
         stReq.ScripName = "RELIANCE"
         Dim stRes As TradePositionRes = CType(Ask(MsgCd, stReq, ReplyCd, GetType(TradePositionRes)), TradePositionRes)
-        Dim stTrade As TradePosition = stRes.TradePos.Single(Function(x) x.ClientCode = cClient)
+        Dim stTrade As TradePosition = stRes.TradePos.Single(Function(x) x.ClientCode = cClient AndAlso x.Series = "EQ")
         Assert.Equal(iSide, CInt(stTrade.Buysell))
         Assert.Equal(lQty, CLng(stTrade.TradedQty))
     End Sub
@@ -163,6 +164,23 @@ Public Class MainRequestTests
         Dim stRel As stClientPosnData = stRes.stClientPosnRespData.First(Function(x) x.NSEScripCode = "RELIANCE")
         Assert.Equal(100L, CLng(stRel.BuyQty))
         Assert.Equal(40L, CLng(stRel.SellQty))
+    End Sub
+
+    ''' <summary>
+    ''' The margin menu's in/out-of-the-money views (mdlReq_MarginData 535 and 536): the client's RELIANCE 2400 call is in the
+    ''' money against the cash scrip's 2450.5, by 50.5; both answer in the 50 rows their reply holds.
+    ''' </summary>
+    <Theory>
+    <InlineData(535, MessageCodes.MSG_CODE_INMONEY_DATA_I)>
+    <InlineData(536, MessageCodes.MSG_CODE_INMONEY_DATA_II)>
+    Public Sub InTheMoneyRequest_ComparesTheStrikeWithTheSpot(ByVal iMsgCd As Integer, ByVal ReplyCd As MessageCodes)
+        Dim stReq As New ClientPosnRequest
+        stReq.LoginID = "CLIENT1"
+        stReq.DataWithZero = 1
+        Dim stRes As stIntheMoneyOuttheMoneyResponse = CType(Ask(CType(iMsgCd, MessageCodes), stReq, ReplyCd, GetType(stIntheMoneyOuttheMoneyResponse)), stIntheMoneyOuttheMoneyResponse)
+        Dim stCall As stIntheMoneyOuttheMoneyData = stRes.stIntheMoneyOuttheMoneyDt.First(Function(x) x.ClientCode = cClient)
+        Assert.Equal(2450.5F, stCall.SpotPrice)
+        If iMsgCd = 535 Then Assert.Equal(250L, stCall.BuyQty) Else Assert.Equal("ITM", stCall.OutOrIn)
     End Sub
 
     ''' <summary>
