@@ -39,6 +39,9 @@ Public Class ServerRequestTests
                     xHawkEyeServer.mdlCommon.ReleaseNewVersion(False)
                 End Using
                 File.Delete(sCfg)
+                ' The console is not shown here: its log box is written from the UI thread only, which in these tests
+                ' waits on the socket, so the requests' log lines go to the server's log file alone.
+                xHawkEyeServer.mdlCommon.g_oFrmServer = Nothing
                 m_iPort = iPort
             End If
             Return m_iPort
