@@ -528,3 +528,22 @@ INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, M
 GO
 INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('TD', 'ALL', 170000000, 0, 0, 0)
 GO
+-- shared views: what several families read alike, written once (each family's view selects from it).
+IF OBJECT_ID('dbo.PositionLegs') IS NOT NULL DROP VIEW dbo.PositionLegs
+GO
+-- The legs of every client's position per contract, one row per BOD position (ClientPositionDaily, Intraday 0: its
+-- quantity, rate and value) and per trade (Trades, Intraday 1: the quantity and value bought or sold); the position
+-- views (vwPositionLegs, vwMainPosnSum, vwCommPosnSum, DashPosnSum, ClientNetPosition) sum them by their own keys.
+CREATE VIEW dbo.PositionLegs AS
+SELECT ClientCode, Seg, ISNULL(Exch, 'N') AS Exch, ISNULL(ExchType, 'C') AS ExchType, ISNULL(ScripCode, '') AS ScripCode,
+       COALESCE(ScripCodeNse, SymbolSeries, ScripCode, '') AS Symbol, ISNULL(Series, '') AS Series, '' AS Inst, ISNULL(Expiry, 0) AS Expiry,
+       ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, ISNULL(NetQty, 0) AS BOD, ISNULL(Rate, 0) AS BODRate,
+       ISNULL(NetQty, 0) * ISNULL(Rate, 0) AS BODValue, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty, 0 AS SellValue, '' AS TerminalID,
+       '' AS DealerID, 0 AS Intraday, TradeDate
+FROM dbo.ClientPositionDaily
+UNION ALL
+SELECT ClientCode, Seg, Exch, ExchType, ISNULL(ScripCode, ''), COALESCE(Symbol, ScripCode, ''), ISNULL(Series, ''), ISNULL(InstType, ''), Expiry,
+       StrikePrice, OptionType, 0, 0, 0, CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
+       CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, ISNULL(TerminalID, ''), ISNULL(DealerID, ''), 1, TradeDate
+FROM dbo.Trades
+GO

@@ -34,19 +34,8 @@ SELECT ClientCode, Exch, ExchType, ScripCode, MAX(Symbol) AS Symbol, MAX(Series)
        SUM(BOD) AS BOD, SUM(BODValue) AS BODValue, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue,
        SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue,
        ISNULL((SELECT TOP 1 T.Rate FROM dbo.Trades T WHERE T.Exch = L.Exch AND T.ExchType = L.ExchType AND T.ScripCode = L.ScripCode
-               AND T.Expiry = L.Expiry AND T.StrikePrice = L.StrikePrice AND T.OptionType = L.OptionType ORDER BY T.TradeID DESC), MAX(LastTradeRate)) AS LastTradeRate
-FROM (
-    SELECT ClientCode, ISNULL(Exch, 'N') AS Exch, ISNULL(ExchType, 'C') AS ExchType, ScripCode, ISNULL(ScripCodeNse, ScripCode) AS Symbol,
-           ISNULL(Series, '') AS Series, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
-           ISNULL(NetQty, 0) AS BOD, ISNULL(NetQty, 0) * ISNULL(Rate, 0) AS BODValue, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty,
-           0 AS SellValue, ISNULL(Rate, 0) AS LastTradeRate
-    FROM dbo.ClientPositionDaily
-    UNION ALL
-    SELECT ClientCode, Exch, ExchType, ScripCode, Symbol, ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 0, 0,
-           CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
-           CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, 0
-    FROM dbo.Trades
-) L
+               AND T.Expiry = L.Expiry AND T.StrikePrice = L.StrikePrice AND T.OptionType = L.OptionType ORDER BY T.TradeID DESC), MAX(BODRate)) AS LastTradeRate
+FROM dbo.PositionLegs L
 GROUP BY ClientCode, Exch, ExchType, ScripCode, Expiry, StrikePrice, OptionType
 GO
 IF OBJECT_ID('dbo.vwClientPosition') IS NOT NULL DROP VIEW dbo.vwClientPosition

@@ -193,16 +193,7 @@ CREATE VIEW dbo.vwMainPosnSum AS
 SELECT P.ClientCode, P.Seg, P.Exch, P.ExchType, P.ScripCode, MAX(P.Symbol) AS Symbol, MAX(P.Series) AS Series, MAX(P.Inst) AS Inst,
        P.Expiry, P.StrikePrice, P.OptionType, SUM(P.BOD) AS BOD, SUM(P.BODValue) AS BODValue, SUM(P.BuyQty) AS BuyQty,
        SUM(P.BuyValue) AS BuyValue, SUM(P.SellQty) AS SellQty, SUM(P.SellValue) AS SellValue, MAX(P.TerminalID) AS TerminalID
-FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS ExchType, ISNULL(ScripCode, '') AS ScripCode,
-             ISNULL(ScripCodeNse, '') AS Symbol, ISNULL(Series, '') AS Series, '' AS Inst, ISNULL(Expiry, 0) AS Expiry,
-             ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, ISNULL(NetQty, 0) AS BOD,
-             ISNULL(NetQty, 0) * ISNULL(Rate, 0) AS BODValue, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty, 0 AS SellValue, '' AS TerminalID
-      FROM dbo.ClientPositionDaily
-      UNION ALL
-      SELECT ClientCode, Seg, Exch, ExchType, ISNULL(ScripCode, ''), ISNULL(Symbol, ''), ISNULL(Series, ''), ISNULL(InstType, ''), Expiry,
-             StrikePrice, OptionType, 0, 0, CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
-             CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, ISNULL(TerminalID, '')
-      FROM dbo.Trades) P
+FROM dbo.PositionLegs P
 GROUP BY P.ClientCode, P.Seg, P.Exch, P.ExchType, P.ScripCode, P.Expiry, P.StrikePrice, P.OptionType
 GO
 IF OBJECT_ID('dbo.vwMainClientMgn') IS NOT NULL DROP VIEW dbo.vwMainClientMgn

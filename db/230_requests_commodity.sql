@@ -126,15 +126,7 @@ CREATE VIEW dbo.vwCommPosnSum AS
 SELECT P.Seg, P.ClientCode, P.ScripCode, MAX(P.Symbol) AS Symbol, MAX(P.Series) AS Series, P.Expiry, P.StrikePrice, P.OptionType,
        SUM(P.BOD) AS BOD, SUM(P.BODValue) AS BODValue, SUM(P.BuyQty) AS BuyQty, SUM(P.BuyValue) AS BuyValue, SUM(P.SellQty) AS SellQty,
        SUM(P.SellValue) AS SellValue, MAX(P.TerminalID) AS TerminalID, MAX(P.DealerID) AS DealerID
-FROM (SELECT Seg, ClientCode, ISNULL(ScripCode, '') AS ScripCode, ISNULL(ScripCodeNse, '') AS Symbol, ISNULL(Series, '') AS Series,
-             ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, ISNULL(NetQty, 0) AS BOD,
-             ISNULL(NetQty, 0) * ISNULL(Rate, 0) AS BODValue, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty, 0 AS SellValue, '' AS TerminalID, '' AS DealerID
-      FROM dbo.ClientPositionDaily
-      UNION ALL
-      SELECT Seg, ClientCode, ISNULL(ScripCode, ''), ISNULL(Symbol, ''), ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 0, 0,
-             CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
-             CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, ISNULL(TerminalID, ''), ISNULL(DealerID, '')
-      FROM dbo.Trades) P
+FROM dbo.PositionLegs P
 GROUP BY P.Seg, P.ClientCode, P.ScripCode, P.Expiry, P.StrikePrice, P.OptionType
 GO
 IF OBJECT_ID('dbo.vwCommPosition') IS NOT NULL DROP VIEW dbo.vwCommPosition

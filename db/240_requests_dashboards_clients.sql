@@ -157,17 +157,9 @@ GO
 -- (ClientPositionDaily) and the day's buys and sells.
 CREATE VIEW dbo.DashPosnSum AS
 SELECT ClientCode, Seg, MAX(Exch) AS Exch, MAX(ExchType) AS ExchType, ScripCode, MAX(Symbol) AS Symbol, MAX(Series) AS Series,
-       Expiry, StrikePrice, OptionType, SUM(BODQty) AS BODQty,
+       Expiry, StrikePrice, OptionType, SUM(BOD) AS BODQty,
        MAX(BODRate) AS BODRate, SUM(BuyQty) AS BuyQty, SUM(BuyValue) AS BuyValue, SUM(SellQty) AS SellQty, SUM(SellValue) AS SellValue
-FROM (SELECT ClientCode, Seg, ISNULL(Exch, '') AS Exch, ISNULL(ExchType, '') AS ExchType, ScripCode, ISNULL(ScripCodeNse, SymbolSeries) AS Symbol,
-             ISNULL(Series, '') AS Series, ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType,
-             ISNULL(NetQty, 0) AS BODQty, ISNULL(Rate, 0) AS BODRate, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty, 0 AS SellValue
-      FROM dbo.ClientPositionDaily
-      UNION ALL
-      SELECT ClientCode, Seg, Exch, ExchType, ScripCode, ISNULL(Symbol, ScripCode), ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 0, 0,
-             CASE WHEN BuySell = 'B' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'B' THEN Value ELSE 0 END,
-             CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END
-      FROM dbo.Trades) R
+FROM dbo.PositionLegs
 GROUP BY ClientCode, Seg, ScripCode, Expiry, StrikePrice, OptionType
 GO
 IF OBJECT_ID('dbo.DashPosition') IS NOT NULL DROP VIEW dbo.DashPosition

@@ -1368,17 +1368,12 @@ GO
 -- valued at cost (Value) and at the scrip master's last rate (MktValue), with its lot.
 CREATE VIEW dbo.ClientNetPosition AS
 SELECT T.ClientCode, T.Exch, T.ExchType, T.ScripCode, MAX(T.Symbol) AS Symbol, T.Series, T.Expiry, T.StrikePrice, T.OptionType,
-    SUM(T.Intraday * T.NetQty) AS DayQty, SUM(T.Intraday * T.Value) AS DayValue, SUM(T.NetQty) AS NetQty, SUM(T.Value) AS Value, MAX(ISNULL(M.LastRate, 0)) AS LastRate,
-    SUM(T.NetQty) * MAX(ISNULL(M.LastRate, 0)) AS MktValue, MAX(ISNULL(M.MktLot, 1)) AS MktLot
-FROM (SELECT ClientCode, Exch, ExchType, ScripCode, ISNULL(ScripCodeNse, SymbolSeries) AS Symbol, ISNULL(Series, '') AS Series,
-          ISNULL(Expiry, 0) AS Expiry, ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, 0 AS Intraday,
-          NetQty, NetQty * Rate AS Value
-      FROM dbo.ClientPositionDaily
-      UNION ALL
-      SELECT ClientCode, Exch, ExchType, ScripCode, Symbol, ISNULL(Series, ''), Expiry, StrikePrice, OptionType, 1,
-          CASE WHEN BuySell = 'B' THEN Qty ELSE -Qty END, CASE WHEN BuySell = 'B' THEN Value ELSE -Value END
-      FROM dbo.Trades WHERE DATEDIFF(day, TradeDate, GETDATE()) = 0) T
+    SUM(T.BuyQty - T.SellQty) AS DayQty, SUM(T.BuyValue - T.SellValue) AS DayValue, SUM(T.BOD + T.BuyQty - T.SellQty) AS NetQty,
+    SUM(T.BODValue + T.BuyValue - T.SellValue) AS Value, MAX(ISNULL(M.LastRate, 0)) AS LastRate,
+    SUM(T.BOD + T.BuyQty - T.SellQty) * MAX(ISNULL(M.LastRate, 0)) AS MktValue, MAX(ISNULL(M.MktLot, 1)) AS MktLot
+FROM dbo.PositionLegs T
 LEFT JOIN dbo.ScripMaster M ON M.Exch = T.Exch AND M.ExchType = T.ExchType AND CONVERT(varchar(20), M.ScripCode) = T.ScripCode
+WHERE T.Intraday = 0 OR DATEDIFF(day, T.TradeDate, GETDATE()) = 0
 GROUP BY T.ClientCode, T.Exch, T.ExchType, T.ScripCode, T.Series, T.Expiry, T.StrikePrice, T.OptionType
 GO
 IF OBJECT_ID('dbo.ClientNetMargin') IS NOT NULL DROP VIEW dbo.ClientNetMargin
