@@ -8,13 +8,14 @@
 IF OBJECT_ID('dbo.LoginSeesClient') IS NOT NULL DROP FUNCTION dbo.LoginSeesClient
 GO
 -- 1 when a login sees the clients of a branch: '' (the server's head-office call) and a head-office login see all, any
--- other login the clients of its own branch.
+-- other login its own branch and the branches of the clients it sees (db/100 LoginClients).
 CREATE FUNCTION dbo.LoginSeesClient (@LoginID varchar(20), @BranchID varchar(20))
 RETURNS int
 AS
 BEGIN
     IF @LoginID = '' RETURN 1
     IF EXISTS (SELECT 1 FROM dbo.LoginMaster WHERE LoginID = @LoginID AND (ISHO = 1 OR BranchID = @BranchID)) RETURN 1
+    IF EXISTS (SELECT 1 FROM dbo.LoginClients L JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = L.ClientCode WHERE L.LoginID = @LoginID AND C.BranchID = @BranchID) RETURN 1
     RETURN 0
 END
 GO

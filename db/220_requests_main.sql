@@ -148,15 +148,9 @@ END
 GO
 IF OBJECT_ID('dbo.vwMainLoginClients') IS NOT NULL DROP VIEW dbo.vwMainLoginClients
 GO
--- The clients each login of the client program sees (all of them for a head-office login, else its branch's; LoginMaster),
--- the clients under each entity (branch, zone, head office) of the entity tree (EntityMaster Lineage), as requests name
--- either, and every client for the server's own forms, which pass no login ('').
+-- The clients each login sees (db/100 LoginClients).
 CREATE VIEW dbo.vwMainLoginClients AS
-SELECT L.LoginID, C.ClientCode FROM dbo.LoginMaster L JOIN dbo.CUSTOMERMASTER C ON L.ISHO = 1 OR C.BranchID = L.BranchID OR C.BranchID = L.LoginID
-UNION
-SELECT E.EntityId, C.ClientCode FROM dbo.EntityMaster E JOIN dbo.EntityMaster B ON B.Lineage LIKE '%\' + E.EntityId + '\%' JOIN dbo.CUSTOMERMASTER C ON C.BranchID = B.EntityId
-UNION
-SELECT '', ClientCode FROM dbo.CUSTOMERMASTER
+SELECT LoginID, ClientCode FROM dbo.LoginClients
 GO
 IF OBJECT_ID('dbo.vwMainClients') IS NOT NULL DROP VIEW dbo.vwMainClients
 GO

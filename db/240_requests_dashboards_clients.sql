@@ -133,9 +133,9 @@ FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.DashClientProfile P ON P.ClientCode = C.
 GO
 IF OBJECT_ID('dbo.DashLoginClients') IS NOT NULL DROP VIEW dbo.DashLoginClients
 GO
--- The clients each client-program login sees: all for a head-office login, else those of its branch.
+-- The clients each client-program login sees (db/100 LoginClients).
 CREATE VIEW dbo.DashLoginClients AS
-SELECT L.LoginID, C.ClientCode FROM dbo.LoginMaster L JOIN dbo.CUSTOMERMASTER C ON L.ISHO = 1 OR L.BranchID = C.BranchID
+SELECT LoginID, ClientCode FROM dbo.LoginClients
 GO
 IF OBJECT_ID('dbo.DashTrades') IS NOT NULL DROP VIEW dbo.DashTrades
 GO
