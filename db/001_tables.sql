@@ -547,3 +547,13 @@ SELECT ClientCode, Seg, Exch, ExchType, ISNULL(ScripCode, ''), COALESCE(Symbol, 
        CASE WHEN BuySell = 'S' THEN Qty ELSE 0 END, CASE WHEN BuySell = 'S' THEN Value ELSE 0 END, ISNULL(TerminalID, ''), ISNULL(DealerID, ''), 1, TradeDate
 FROM dbo.Trades
 GO
+IF OBJECT_ID('dbo.ClientLedger') IS NOT NULL DROP VIEW dbo.ClientLedger
+GO
+-- Each client's ledger balance (Ledger, credit positive) per segment (EQUITY, COMMODITY) and exchange of the vouchers,
+-- and the credits of the day (TodayCredit: cheques received); DashLedger, vwCommLedger and the client views sum it.
+CREATE VIEW dbo.ClientLedger AS
+SELECT ClientCode, Segment, UPPER(ISNULL(Exchange, '')) AS Exchange, SUM(CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END) AS LedBal,
+       SUM(CASE WHEN DrCr = 'C' AND DATEDIFF(day, VoucherDate, GETDATE()) = 0 THEN Amount ELSE 0 END) AS TodayCredit
+FROM dbo.Ledger
+GROUP BY ClientCode, Segment, UPPER(ISNULL(Exchange, ''))
+GO

@@ -160,8 +160,8 @@ SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, 
        ISNULL(C.GroupCode, '') AS GroupCode, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(C.DealerCode, '') AS DealerCode,
        ISNULL(C.SubBrokerCode, '') AS SubBrokerCode, ISNULL(C.ProductCode, 1) AS ProductCode, ISNULL(C.ExposureLimit, 0) AS ExposureLimit,
        ISNULL(C.MarginLimit, 0) AS MarginLimit,
-       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'), 0) AS LedgerBal,
-       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'COMMODITY'), 0) AS CommLedgerBal
+       ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'), 0) AS LedgerBal,
+       ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'COMMODITY'), 0) AS CommLedgerBal
 FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
 GO
 IF OBJECT_ID('dbo.vwMainTrades') IS NOT NULL DROP VIEW dbo.vwMainTrades
@@ -355,10 +355,10 @@ SELECT R.*, R.FamilyCode AS Family, R.FamilyCode AS SubFamily, R.BranchName AS R
        R.LedgerBal + R.CashValue + R.M2M AS SafetyCover, R.MTMPerc AS RiskPerc, R.ExposureMgn AS BuyCMVar, 0 AS SellCMVar, R.SPANMgn AS FNOSpnMgn,
        R.ExposureMgn AS FNOExpMgn, CASE WHEN R.SPANMgn = 0 THEN 0 ELSE (R.LedgerBal + R.CashValue) * 100 / R.SPANMgn END AS FNOSpnCoverPerc,
        R.OptBuyPrem - R.OptSellPrem AS OptPrem, R.OptMTM AS OptValue, R.TotalIncDecMgn AS IncDec, R.CashValue AS BenStocks,
-       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'BSE'), 0) AS BSEDrCr,
-       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'NSE'), 0) AS NSEDrCr,
-       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'MCX'), 0) AS MCXDrCr,
-       ISNULL((SELECT SUM(CASE WHEN L.DrCr = 'C' THEN L.Amount ELSE -L.Amount END) FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'NCDEX'), 0) AS NCDXDrCr,
+       ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'BSE'), 0) AS BSEDrCr,
+       ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'NSE'), 0) AS NSEDrCr,
+       ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'MCX'), 0) AS MCXDrCr,
+       ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = R.ClientCode AND L.Exchange = 'NCDEX'), 0) AS NCDXDrCr,
        0 AS NSECDrCr, 0 AS NSEFDrCr, 0 AS DGCXDrCr, 0 AS MarginAc, 0 AS OthersDrCr, R.LedgerBal + R.CommLedgerBal AS OverallDrCr, R.CashValue AS Collaterals,
        0 AS PoaStocks, R.TotalMgn AS SpanReq, R.LedgerBal + R.CommLedgerBal - R.TotalMgn AS FinalDrCr, R.CashValue AS StockVal1AHC, R.CashValue AS StockVal2AHC,
        CASE WHEN R.LedgerBal < 0 THEN -R.LedgerBal ELSE 0 END AS BalanceDebit, R.TotalMgn AS ExposureVal, R.CashValue + R.LedgerBal AS CoverValBHC,

@@ -97,12 +97,9 @@ FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchI
 GO
 IF OBJECT_ID('dbo.vwCommLedger') IS NOT NULL DROP VIEW dbo.vwCommLedger
 GO
--- Each client's ledger balance per exchange (credit positive) and its cheques of the day (VoucherDate today, credit).
+-- Each client's ledger balance per exchange (credit positive) and its cheques of the day (db/001 ClientLedger).
 CREATE VIEW dbo.vwCommLedger AS
-SELECT ClientCode, UPPER(ISNULL(Exchange, '')) AS Exchange, SUM(CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END) AS LedBal,
-       SUM(CASE WHEN DrCr = 'C' AND CONVERT(varchar(10), VoucherDate, 112) = CONVERT(varchar(10), GETDATE(), 112) THEN Amount ELSE 0 END) AS ChequeRecd
-FROM dbo.Ledger
-GROUP BY ClientCode, UPPER(ISNULL(Exchange, ''))
+SELECT ClientCode, Exchange, SUM(LedBal) AS LedBal, SUM(TodayCredit) AS ChequeRecd FROM dbo.ClientLedger GROUP BY ClientCode, Exchange
 GO
 IF OBJECT_ID('dbo.vwCommTrades') IS NOT NULL DROP VIEW dbo.vwCommTrades
 GO

@@ -225,9 +225,9 @@ GROUP BY H.ClientCode, C.BranchID, H.ScripCode
 GO
 IF OBJECT_ID('dbo.DashLedger') IS NOT NULL DROP VIEW dbo.DashLedger
 GO
--- Each client's ledger balance (credit positive) per segment (EQUITY, COMMODITY) from the back-office Ledger.
+-- Each client's ledger balance (credit positive) per segment (EQUITY, COMMODITY) (db/001 ClientLedger).
 CREATE VIEW dbo.DashLedger AS
-SELECT ClientCode, Segment, SUM(CASE WHEN DrCr = 'C' THEN Amount ELSE -Amount END) AS LedgerBal FROM dbo.Ledger GROUP BY ClientCode, Segment
+SELECT ClientCode, Segment, SUM(LedBal) AS LedgerBal FROM dbo.ClientLedger GROUP BY ClientCode, Segment
 GO
 
 -- ===== CEO dashboard (mdlReq_DashBoard: msgReqDashBCEO; clsDashBoard.GetDashBoardCEOLoadDataSeg/Scrip/Client) =====
