@@ -557,3 +557,14 @@ SELECT ClientCode, Segment, UPPER(ISNULL(Exchange, '')) AS Exchange, SUM(CASE WH
 FROM dbo.Ledger
 GROUP BY ClientCode, Segment, UPPER(ISNULL(Exchange, ''))
 GO
+IF OBJECT_ID('dbo.ClientList') IS NOT NULL DROP VIEW dbo.ClientList
+GO
+-- The client master (CUSTOMERMASTER) with blanks for what it lacks and its branch's name (EntityMaster); vwMainClients,
+-- vwCommClients and DashClients select from it.
+CREATE VIEW dbo.ClientList AS
+SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(E.EntityName, ISNULL(C.BranchID, '')) AS BranchName,
+       ISNULL(C.GroupCode, '') AS GroupCode, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(C.DealerCode, '') AS DealerCode,
+       ISNULL(C.SubBrokerCode, '') AS SubBrokerCode, ISNULL(C.ProductCode, 1) AS ProductCode, ISNULL(C.ExposureLimit, 0) AS ExposureLimit,
+       ISNULL(C.MarginLimit, 0) AS MarginLimit, ISNULL(C.PAN, '') AS PAN, ISNULL(C.Email, '') AS Email, ISNULL(C.Mobile, '') AS Mobile
+FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
+GO

@@ -154,15 +154,13 @@ SELECT LoginID, ClientCode FROM dbo.LoginClients
 GO
 IF OBJECT_ID('dbo.vwMainClients') IS NOT NULL DROP VIEW dbo.vwMainClients
 GO
--- The client master with its branch's name (EntityMaster) and its ledger balance (credit positive) per segment.
+-- The client master with its branch's name (db/001 ClientList) and its ledger balance (credit positive) per segment.
 CREATE VIEW dbo.vwMainClients AS
-SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(E.EntityName, ISNULL(C.BranchID, '')) AS BranchName,
-       ISNULL(C.GroupCode, '') AS GroupCode, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(C.DealerCode, '') AS DealerCode,
-       ISNULL(C.SubBrokerCode, '') AS SubBrokerCode, ISNULL(C.ProductCode, 1) AS ProductCode, ISNULL(C.ExposureLimit, 0) AS ExposureLimit,
-       ISNULL(C.MarginLimit, 0) AS MarginLimit,
+SELECT C.ClientCode, C.ClientName, C.BranchID, C.BranchName, C.GroupCode, C.FamilyCode, C.DealerCode, C.SubBrokerCode, C.ProductCode,
+       C.ExposureLimit, C.MarginLimit,
        ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'EQUITY'), 0) AS LedgerBal,
        ISNULL((SELECT SUM(L.LedBal) FROM dbo.ClientLedger L WHERE L.ClientCode = C.ClientCode AND L.Segment = 'COMMODITY'), 0) AS CommLedgerBal
-FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
+FROM dbo.ClientList C
 GO
 IF OBJECT_ID('dbo.vwMainTrades') IS NOT NULL DROP VIEW dbo.vwMainTrades
 GO

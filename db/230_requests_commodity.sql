@@ -87,13 +87,10 @@ LEFT JOIN dbo.vwCommRates R ON R.Seg = S.Seg AND R.ScripName = S.ScripName
 GO
 IF OBJECT_ID('dbo.vwCommClients') IS NOT NULL DROP VIEW dbo.vwCommClients
 GO
--- The client master with its branch's name (EntityMaster) and its commodity ledger balance per exchange (Ledger, credit
--- positive; Exchange MCX, NCDEX, ... and CURRENCY rows of the currency segments).
+-- The client master with its branch's name (db/001 ClientList), its group as Category.
 CREATE VIEW dbo.vwCommClients AS
-SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(E.EntityName, ISNULL(C.BranchID, '')) AS BranchName,
-       ISNULL(C.GroupCode, '') AS Category, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(C.SubBrokerCode, '') AS SubBrokerCode,
-       ISNULL(C.DealerCode, '') AS DealerCode, ISNULL(C.MarginLimit, 0) AS MarginLimit, ISNULL(C.ExposureLimit, 0) AS ExposureLimit
-FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
+SELECT ClientCode, ClientName, BranchID, BranchName, GroupCode AS Category, FamilyCode, SubBrokerCode, DealerCode, MarginLimit, ExposureLimit
+FROM dbo.ClientList
 GO
 IF OBJECT_ID('dbo.vwCommLedger') IS NOT NULL DROP VIEW dbo.vwCommLedger
 GO

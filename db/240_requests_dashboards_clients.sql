@@ -120,16 +120,14 @@ END
 GO
 IF OBJECT_ID('dbo.DashClients') IS NOT NULL DROP VIEW dbo.DashClients
 GO
--- The clients (CUSTOMERMASTER) with their profile: the RM, dealer and MA each grid groups by, the category and flags,
+-- The clients (db/001 ClientList) with their profile: the RM, dealer and MA each grid groups by, the category and flags,
 -- and their exposure and margin limits.
 CREATE VIEW dbo.DashClients AS
-SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.FamilyCode, '') AS FamilyCode,
-       ISNULL(C.SubBrokerCode, '') AS SubBrokerCode, ISNULL(C.DealerCode, '') AS DealerID, ISNULL(P.Category, '') AS Category,
+SELECT C.ClientCode, C.ClientName, C.BranchID, C.FamilyCode, C.SubBrokerCode, C.DealerCode AS DealerID, ISNULL(P.Category, '') AS Category,
        CASE WHEN C.ProductCode = 2 THEN 'COMMODITY' ELSE 'EQUITY' END AS ProductName, ISNULL(P.DPId, '') AS DPId,
-       ISNULL(P.POA, 'N') AS POA, ISNULL(P.LAS, 'N') AS LAS, ISNULL(C.PAN, '') AS PanNo, ISNULL(C.Email, '') AS EmailId,
-       ISNULL(C.Mobile, '') AS Mobile, ISNULL(P.RMCode, '') AS RMCode, ISNULL(P.MACode, '') AS MACode,
-       ISNULL(C.ExposureLimit, 0) AS ExposureLimit, ISNULL(C.MarginLimit, 0) AS MarginLimit
-FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.DashClientProfile P ON P.ClientCode = C.ClientCode
+       ISNULL(P.POA, 'N') AS POA, ISNULL(P.LAS, 'N') AS LAS, C.PAN AS PanNo, C.Email AS EmailId, C.Mobile, ISNULL(P.RMCode, '') AS RMCode,
+       ISNULL(P.MACode, '') AS MACode, C.ExposureLimit, C.MarginLimit
+FROM dbo.ClientList C LEFT JOIN dbo.DashClientProfile P ON P.ClientCode = C.ClientCode
 GO
 IF OBJECT_ID('dbo.DashLoginClients') IS NOT NULL DROP VIEW dbo.DashLoginClients
 GO
