@@ -568,3 +568,15 @@ SELECT C.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, 
        ISNULL(C.MarginLimit, 0) AS MarginLimit, ISNULL(C.PAN, '') AS PAN, ISNULL(C.Email, '') AS Email, ISNULL(C.Mobile, '') AS Mobile
 FROM dbo.CUSTOMERMASTER C LEFT JOIN dbo.EntityMaster E ON E.EntityId = C.BranchID
 GO
+IF OBJECT_ID('dbo.ClientMargins') IS NOT NULL DROP VIEW dbo.ClientMargins
+GO
+-- The margins xSPAN keeps per client and underlying (SPANExposureMgn*) of each segment, with the segment (ExchSegment: 2
+-- NSE F&O, 3 NSE currency (Rest), 4 MCX, 6 NCDEX, 8 BSE F&O, 5 MCX currency); vwMainClientMgn and DashMargin read it.
+CREATE VIEW dbo.ClientMargins AS
+SELECT 2 AS Seg, M.* FROM dbo.SPANExposureMgn M
+UNION ALL SELECT 3, R.* FROM dbo.SPANExposureMgnRest R
+UNION ALL SELECT 4, X.* FROM dbo.SPANExposureMgnMCX X
+UNION ALL SELECT 6, N.* FROM dbo.SPANExposureMgnNCDEX N
+UNION ALL SELECT 8, B.* FROM dbo.SPANExposureMgnBSE B
+UNION ALL SELECT 5, C.* FROM dbo.SPANExposureMgnMCXCurr C
+GO

@@ -190,13 +190,9 @@ GROUP BY P.ClientCode, P.Seg, P.Exch, P.ExchType, P.ScripCode, P.Expiry, P.Strik
 GO
 IF OBJECT_ID('dbo.vwMainClientMgn') IS NOT NULL DROP VIEW dbo.vwMainClientMgn
 GO
--- The margins xSPAN keeps per client and underlying for each segment (SPANExposureMgn*), with the segment (ExchSegment).
+-- The margins xSPAN keeps per client and underlying for each segment, with the segment (db/001 ClientMargins).
 CREATE VIEW dbo.vwMainClientMgn AS
-SELECT 2 AS Seg, M.* FROM dbo.SPANExposureMgn M
-UNION ALL SELECT 8, B.* FROM dbo.SPANExposureMgnBSE B
-UNION ALL SELECT 4, X.* FROM dbo.SPANExposureMgnMCX X
-UNION ALL SELECT 5, C.* FROM dbo.SPANExposureMgnMCXCurr C
-UNION ALL SELECT 6, N.* FROM dbo.SPANExposureMgnNCDEX N
+SELECT * FROM dbo.ClientMargins
 GO
 IF OBJECT_ID('dbo.vwMainPosition') IS NOT NULL DROP VIEW dbo.vwMainPosition
 GO

@@ -181,26 +181,13 @@ FROM (SELECT S.ClientCode, ISNULL(C.BranchID, '') AS BranchID, ISNULL(C.Category
 GO
 IF OBJECT_ID('dbo.DashMargin') IS NOT NULL DROP VIEW dbo.DashMargin
 GO
--- The clients' margins of each segment (the SPANExposureMgn* tables xSPAN writes), per client and underlying.
+-- The clients' margins of each segment (db/001 ClientMargins), per client and underlying, under the dashboards' segment codes.
 CREATE VIEW dbo.DashMargin AS
-SELECT 'NF' AS Segment, ClientCode, ScripName, ISNULL(SpanMgn, 0) AS SpanMgn, ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0) AS ExposureMgn,
-       ISNULL(initspanmgn, 0) AS InitSpanMgn, ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0) AS InitExpMgn, ISNULL(TendMgn, 0) AS TendMgn,
-       ISNULL(AddMgn, 0) AS AddMgn, ISNULL(SpecialMgn, 0) AS SpecialMgn FROM dbo.SPANExposureMgn
-UNION ALL
-SELECT 'NCU', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
-       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnRest
-UNION ALL
-SELECT 'MCX', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
-       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnMCX
-UNION ALL
-SELECT 'NCDEX', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
-       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnNCDEX
-UNION ALL
-SELECT 'BF', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
-       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnBSE
-UNION ALL
-SELECT 'MCXU', ClientCode, ScripName, ISNULL(SpanMgn, 0), ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0), ISNULL(initspanmgn, 0),
-       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0), ISNULL(TendMgn, 0), ISNULL(AddMgn, 0), ISNULL(SpecialMgn, 0) FROM dbo.SPANExposureMgnMCXCurr
+SELECT CASE Seg WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' ELSE 'BF' END AS Segment, ClientCode, ScripName,
+       ISNULL(SpanMgn, 0) AS SpanMgn, ISNULL(ExposureMgn, 0) + ISNULL(AddExpMgn, 0) AS ExposureMgn, ISNULL(initspanmgn, 0) AS InitSpanMgn,
+       ISNULL(initexpmgn, 0) + ISNULL(initAddexpmgn, 0) AS InitExpMgn, ISNULL(TendMgn, 0) AS TendMgn, ISNULL(AddMgn, 0) AS AddMgn,
+       ISNULL(SpecialMgn, 0) AS SpecialMgn
+FROM dbo.ClientMargins
 GO
 IF OBJECT_ID('dbo.DashHolding') IS NOT NULL DROP VIEW dbo.DashHolding
 GO
