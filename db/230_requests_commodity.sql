@@ -4,8 +4,8 @@
 -- (Trades, ClientPositionDaily, CUSTOMERMASTER, SPAN*, ExposureMargin*), the ledger and the entity tree.
 -- Segments are ExchSegment numbers (Trades.Seg): 3 NSE currency, 4 MCX, 5 MCX currency (MXU, MCX-SX currency), 6 NCDEX,
 -- 7 ICEX, 9 ACE, 10 NSEL spot, 11 NCME (NCMB), 12 UCX, 13 MCX-SX cash, 14 MCX-SX F&O, 15 DGCX, 16 BSE currency,
--- 17 NSE commodity, 18 BSE commodity, 20 IPSTA. A login sees every client when it is a head-office login (LoginMaster
--- ISHO 1), else the clients of its branch. An empty client code asks for every client the login sees.
+-- 17 NSE commodity, 18 BSE commodity, 20 IPSTA. A login sees the branches dbo.LoginSeesClient (db/212) lets it
+-- see ('' and a head-office login all of them). An empty client code asks for every client the login sees.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
 IF OBJECT_ID('dbo.CommIlliquidScrips') IS NOT NULL DROP TABLE dbo.CommIlliquidScrips
@@ -235,8 +235,7 @@ BEGIN
            1 AS General_Denominator, '' AS PriceUnit, '' AS QuantityUnit, '' AS DelvUnit,
            0 AS Shortage, 0 AS PrevMTM, 0 AS offlineorders
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@ClientCode = '' OR (@By = 'C' AND P.ClientCode = @ClientCode) OR (@By = 'F' AND P.FamilyCode = @ClientCode)
            OR (@By = 'B' AND (P.BranchID = @ClientCode OR P.ClientCode = @ClientCode)) OR (@By = 'D' AND P.DealerCode = @ClientCode))
     ORDER BY P.ClientCode, P.ScripName, P.Expiry
@@ -256,8 +255,7 @@ BEGIN
     SET @Segs = dbo.fn_CommSegs(@Segs)
     SELECT T.*
     FROM dbo.vwCommTrades T
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ClientCode = '' OR T.ClientCode = @ClientCode)
+    WHERE dbo.LoginSeesClient(@LoginID, T.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ClientCode = '' OR T.ClientCode = @ClientCode)
     ORDER BY T.Tradetime, T.TradeID
 END
 GO
@@ -277,9 +275,8 @@ BEGIN
            CASE WHEN T.Buysell = 1 THEN 1 ELSE -1 END * T.TradeQty * (ISNULL(S.ClosePrice, T.TrdPrice) - T.TrdPrice) AS M2M
     INTO #T
     FROM dbo.vwCommTrades T
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
     LEFT JOIN (SELECT Seg, ScripName, MAX(NULLIF(ClosePrice, 0)) AS ClosePrice FROM dbo.vwCommSpan GROUP BY Seg, ScripName) S ON S.Seg = T.Seg AND S.ScripName = T.ScripName
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, T.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@TerminalID = '' OR CONVERT(varchar(30), T.TerminalID) = @TerminalID)
     IF @TerminalID = ''
         SELECT CONVERT(varchar(30), TerminalID) AS TerminalId, MAX(Exchange) AS Type, '' AS ClientCode, '' AS ClientName, '' AS BranchCode, '' AS BranchName,
@@ -317,8 +314,7 @@ BEGIN
            CASE WHEN SUM(S.LedBal + S.M2M) < SUM(S.TotalMgn) THEN SUM(S.TotalMgn) - SUM(S.LedBal + S.M2M) ELSE 0 END AS MgnShortfall
     INTO #S
     FROM dbo.vwCommClientSumm S
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, S.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0
     GROUP BY S.ClientCode
     SELECT S.*, S.LedBal AS BOMCX, S.LedBal AS BONCDEX, S.LedBal AS BOMXU, S.LedBal AS BOACE, S.LedBal AS BOICEX, S.LedBal AS BOSPOT,
            S.LedBal AS BOCurrency, S.LedBal AS NetLedger, S.TDayBal - S.TotalMgn AS BalanceMargin,
@@ -458,8 +454,7 @@ BEGIN
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.LastRate AS LTP, P.ExposureMgn AS ExpMgn,
            P.SPANMgn + P.ExposureMgn AS TotalMgn, 1 AS Multiplier, 1 AS Price_Numerator, 1 AS Price_Denominator
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = 15 AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@Exch = '' OR P.ScripName = @Exch)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg = 15 AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@Exch = '' OR P.ScripName = @Exch)
     ORDER BY CASE WHEN @GroupBy = 1 THEN P.ScripName ELSE P.ClientCode END, P.ClientCode, P.ScripName
 END
 GO
@@ -1051,8 +1046,7 @@ BEGIN
            SUM(CASE WHEN S.Seg = 9 THEN S.LedBal ELSE 0 END) AS ACEDrCr
     INTO #R
     FROM dbo.vwCommClientSumm S
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ClientCode = '' OR S.ClientCode = @ClientCode)
+    WHERE dbo.LoginSeesClient(@LoginID, S.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ClientCode = '' OR S.ClientCode = @ClientCode)
     GROUP BY S.ClientCode
     SELECT R.*, R.LedBal + R.M2M AS TDayBal, R.LedBal + R.M2M - R.TotalMgn AS NetAvailable,
            CASE WHEN R.LedBal + R.M2M < R.TotalMgn THEN R.TotalMgn - R.LedBal - R.M2M ELSE 0 END AS MgnShortfall,
@@ -1119,8 +1113,7 @@ BEGIN
            SUM(P.BuyValue + P.SellValue) AS TotalTurnOver, SUM(P.BuyValue - P.SellValue) AS NetTurnOver,
            SUM(CASE WHEN P.BuyQty < P.SellQty THEN P.BuyQty ELSE P.SellQty END) AS IntraDayQty, COUNT(*) AS NoOfClients
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ScripName = '' OR P.ScripName = @ScripName OR P.ScripCode = @ScripName)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ScripName = '' OR P.ScripName = @ScripName OR P.ScripCode = @ScripName)
     GROUP BY P.Seg, P.ScripCode, P.Expiry, P.StrikePrice
     ORDER BY MAX(P.ScripName), P.Expiry
 END
@@ -1141,8 +1134,7 @@ BEGIN
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Booked AS BkdM2M, P.ExposureMgn AS ExpMgn, P.SPANMgn + P.ExposureMgn AS TotalMgn,
            P.BranchID AS BranchCode, P.Category AS AZCat
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@ScripName = '' OR P.ScripName = @ScripName OR P.SymbolSeries = @ScripName OR P.ScripCode = @ScripName)
       AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
     ORDER BY P.ClientCode, P.Expiry
@@ -1164,8 +1156,7 @@ BEGIN
            S.BuyValue, S.SellValue, S.TotalTurnOver, S.M2M, S.SPANMgn, S.ExposureMgn, S.TotalMgn, S.LedBal, S.NetValue
     INTO #B
     FROM dbo.vwCommClientSumm S
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0 AND (@BranchCode = '' OR S.BranchID = @BranchCode)
+    WHERE dbo.LoginSeesClient(@LoginID, S.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), S.Seg) + ',', ',' + @Segs + ',') > 0 AND (@BranchCode = '' OR S.BranchID = @BranchCode)
     SELECT MAX(BranchID) AS BranchId, MAX(BranchName) AS BranchName, CASE WHEN @BranchCode = '' THEN '' ELSE MAX(ClientCode) END AS ClientCode,
            CASE WHEN @BranchCode = '' THEN '' ELSE MAX(ClientName) END AS ClientName, COUNT(DISTINCT ClientCode) AS NoOfClients,
            SUM(BuyValue) AS BuyValue, SUM(BuyValue) AS BuyAmt, SUM(SellValue) AS SellValue, SUM(SellValue) AS SellAmt,
@@ -1194,8 +1185,7 @@ BEGIN
            CASE WHEN @StrikePriceOpt = 1 AND T.OptionType <> '' THEN (T.TrdPrice + T.StrikePrice) * T.TradeQty ELSE T.TradeValue END AS TOver
     INTO #O
     FROM dbo.vwCommTrades T
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, T.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
     DECLARE @Total float
     SELECT @Total = SUM(TOver) FROM #O
     SELECT GroupKey, MAX(ClientCode) AS ClientCode, MAX(ClientName) AS ClientName, MAX(BranchID) AS BranchCode, MAX(BranchID) AS BranchID,
@@ -1225,9 +1215,8 @@ BEGIN
     SELECT P.*, P.ExposureMgn AS ExpMgn, P.Category AS clientcategory, P.Booked AS BookedM2M, P.NetQty AS AllowQty, P.BranchName AS BranchNm,
            ISNULL(G.LedBal, 0) AS LedBal, P.TenderMGN AS TendMgn, 0 AS GND, 0 AS PDE
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.vwCommLedger G ON G.ClientCode = P.ClientCode AND G.Exchange = P.Exchange
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
       AND (@ScripName = '' OR P.ScripName = @ScripName) AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
       AND (@LongShort = 0 OR (@LongShort = 1 AND P.NetQty < 0) OR (@LongShort = 2 AND P.NetQty > 0))
     ORDER BY P.ClientCode, P.ScripName
@@ -1252,9 +1241,8 @@ BEGIN
            MAX(ISNULL(M.OIAllowed, 0)) AS OIAllowed, MAX(ISNULL(M.OpenInterest, 0)) AS OpenInterest
     INTO #M
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
     GROUP BY CASE WHEN @ByClient = 1 THEN P.ClientCode ELSE '' END, P.Seg, P.ScripName, P.Expiry
     SELECT M.*, M.NetQty AS NetPosnQty, M.LongQty AS LongOI, M.ShortQty AS ShortOI,
            CASE WHEN M.QtyAllowed = 0 THEN 0 ELSE M.LongQty * 100 / M.QtyAllowed END AS LongQtyPerC,
@@ -1284,9 +1272,8 @@ BEGIN
            SUM(ABS(P.NetValue)) AS Exposure, SUM(P.M2M) AS M2MPl, SUM(P.Booked) AS Booked,
            CASE WHEN MAX(ISNULL(M.MWPL, 0)) > 0 AND SUM(ABS(P.NetQty)) > MAX(M.MWPL) THEN 1 ELSE 0 END AS Atchk
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
     GROUP BY P.Seg, P.ScripName
     ORDER BY P.ScripName
 END
@@ -1336,10 +1323,9 @@ BEGIN
            T.ScripCode AS ScripID, T.SymbolSeries, T.Series, T.Buysell, T.TradeQty, T.TrdPrice, T.OrderNo, T.Ordertime AS OrderTime, T.TradeNo,
            T.TerminalID, T.DealerID
     FROM dbo.vwCommTrades T
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
     LEFT JOIN dbo.TradeNseFNOOrder O ON O.TradeNo = T.TradeNo AND O.TradeStatus = '12'
     LEFT JOIN dbo.vwCommClients OC ON OC.ClientCode = O.OrgClCd
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, T.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), T.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@Filter <> 1 OR NOT EXISTS (SELECT 1 FROM dbo.CUSTOMERMASTER C WHERE C.ClientCode = T.ClientCode))
     ORDER BY T.Tradetime
 END
@@ -2071,7 +2057,7 @@ BEGIN
     IF @LoginID = '' SET @LoginID = @USERCODE
     SELECT P.*, P.BuyAvgRate AS BuyPrice, P.SellAvgRate AS SellPrice, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
     FROM dbo.vwCommPosition P
-    WHERE (@LoginID = '' OR EXISTS (SELECT 1 FROM dbo.LoginMaster L WHERE L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)))
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1
       AND P.Seg = @Seg AND (@ClientCode = '' OR P.ClientCode = @ClientCode) AND (@ScripName = '' OR P.ScripName = @ScripName)
       AND (@OptionType = '' OR P.OptionType = @OptionType) AND (@StrikePrice = 0 OR P.StrikePrice = @StrikePrice)
       AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry) AND (@IsBOD = 1 OR P.NetQty <> 0)
@@ -2153,8 +2139,7 @@ BEGIN
     SET @Segs = CASE WHEN @Segment = 'F' THEN '2,8,14' ELSE '0,1,13' END
     SELECT P.*, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
       AND (P.ScripName = @SymbolSeries OR P.SymbolSeries = @SymbolSeries OR P.ScripCode = @SymbolSeries)
       AND (LTRIM(RTRIM(ISNULL(@OptType, ''))) = '' OR P.OptionType = LTRIM(RTRIM(@OptType)))
     ORDER BY P.ClientCode
@@ -2176,8 +2161,7 @@ BEGIN
     SET @Segs = dbo.fn_CommSegs(@Segment)
     SELECT P.*, P.Category AS AZCat, P.BranchID AS BranchCode, 0 AS Haircut
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
       AND (P.ScripName = @SymbolSeries OR P.SymbolSeries = @SymbolSeries OR P.ScripCode = @SymbolSeries)
       AND (LTRIM(RTRIM(ISNULL(@Series, ''))) = '' OR P.Series = LTRIM(RTRIM(@Series)))
     ORDER BY P.ClientCode
@@ -2214,8 +2198,7 @@ BEGIN
     SELECT P.ScripName, P.ClientCode, SUM(P.SPANMgn) AS SPANMgn, SUM(P.ExposureMgn) AS ExposureMgn
     INTO #C
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @sLoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = 14
+    WHERE dbo.LoginSeesClient(@sLoginID, P.BranchID) = 1 AND P.Seg = 14
     GROUP BY P.ScripName, P.ClientCode
     SELECT ScripName, SUM(SPANMgn) AS SPANMgn, MAX(SPANMgn) AS SPANHigh, MIN(SPANMgn) AS SPANLow, SUM(ExposureMgn) AS ExposureMgn,
            MAX(ExposureMgn) AS ExposureHigh, MIN(ExposureMgn) AS ExposureLow
@@ -2235,8 +2218,7 @@ BEGIN
     SELECT P.ClientCode, SUM(P.SPANMgn) AS SPANMgn, MAX(P.SPANMgn) AS SPANHigh, MIN(P.SPANMgn) AS SPANLow, SUM(P.ExposureMgn) AS ExposureMgn,
            MAX(P.ExposureMgn) AS ExposureHigh, MIN(P.ExposureMgn) AS ExposureLow
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = 14 AND P.ScripName = @sScripName
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg = 14 AND P.ScripName = @sScripName
     GROUP BY P.ClientCode
     ORDER BY P.ClientCode
 END
@@ -2253,8 +2235,8 @@ BEGIN
     SET NOCOUNT ON
     SELECT B.Symbol AS ScripCode, B.Symbol AS ScripName
     FROM dbo.FOBanScrips B
-    WHERE @Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-                                       WHERE T.Seg = 14 AND T.ScripName = B.Symbol)
+    WHERE @Segment <> 'Trd' OR EXISTS (SELECT 1 FROM dbo.vwCommTrades T
+                                       WHERE dbo.LoginSeesClient(@LoginID, T.BranchID) = 1 AND T.Seg = 14 AND T.ScripName = B.Symbol)
     ORDER BY B.Symbol
 END
 GO
@@ -2271,8 +2253,8 @@ BEGIN
     SELECT B.ScripCode, B.ScripName
     FROM dbo.CommIlliquidScrips B
     WHERE B.Segment = CASE WHEN @Segment IN ('TN', 'N', 'C', 'CM') THEN 'CM' ELSE 'FNO' END
-      AND EXISTS (SELECT 1 FROM dbo.vwCommPosition P JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-                  WHERE P.Seg IN (13, 14) AND P.ScripName = B.ScripName)
+      AND EXISTS (SELECT 1 FROM dbo.vwCommPosition P
+                  WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg IN (13, 14) AND P.ScripName = B.ScripName)
     ORDER BY B.ScripName
 END
 GO
@@ -2286,8 +2268,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT T.*
     FROM dbo.vwCommTrades T
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = T.BranchID)
-    WHERE T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.FOBanScrips B WHERE B.Symbol = T.ScripName)
+    WHERE dbo.LoginSeesClient(@LoginID, T.BranchID) = 1 AND T.Seg = 14 AND EXISTS (SELECT 1 FROM dbo.FOBanScrips B WHERE B.Symbol = T.ScripName)
     ORDER BY T.Tradetime
 END
 GO
@@ -2305,10 +2286,9 @@ BEGIN
            P.BuyAvgRate AS BuyPrice, P.SellQty, P.SellAvgRate AS Sellprice, P.NetQty, P.SellValue - P.BuyValue AS NetAmt, ISNULL(M.OpenInterest, 0) AS ExchQty,
            CASE WHEN ISNULL(M.OpenInterest, 0) = 0 THEN 0 ELSE ABS(P.NetQty) * 100 / M.OpenInterest END AS Perc
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     JOIN dbo.FOBanScrips B ON B.Symbol = P.ScripName
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
-    WHERE P.Seg = 14 AND (@Holding <> 1 OR P.NetQty <> 0)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg = 14 AND (@Holding <> 1 OR P.NetQty <> 0)
     ORDER BY P.ClientCode, P.ScripName
 END
 GO
@@ -2339,8 +2319,7 @@ BEGIN
            SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty < 0 THEN -P.NetValue ELSE 0 END) AS ShortPutAmt,
            SUM(P.NetQty) AS Net, SUM(P.NetValue) AS NetAmt
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @BranchCode AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+    WHERE dbo.LoginSeesClient(@BranchCode, P.BranchID) = 1 AND P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
       AND (@ContractType = '' OR (@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))
     GROUP BY P.ClientCode
     ORDER BY P.ClientCode
@@ -2367,8 +2346,7 @@ BEGIN
            SUM(CASE WHEN P.OptionType LIKE 'P%' AND P.NetQty < 0 THEN -P.NetQty ELSE 0 END) AS ShortPut,
            SUM(P.NetQty) AS Net
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
-    WHERE P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
       AND (@ContractType = '' OR (@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))
     GROUP BY P.ScripName
     ORDER BY P.ScripName
@@ -2386,9 +2364,8 @@ BEGIN
     SELECT P.ScripName AS Symbol, SUM(ABS(P.NetQty)) AS TradeQty, SUM(ABS(P.NetValue)) AS TradeValue, MAX(ISNULL(M.OpenInterest, 0)) AS MWQty,
            MAX(ISNULL(M.MWPL, 0)) AS MWPL, CASE WHEN MAX(ISNULL(M.MWPL, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.MWPL) END AS MWPLPerC
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
-    WHERE P.Seg IN (3, 5, 16) AND P.NetQty <> 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg IN (3, 5, 16) AND P.NetQty <> 0
     GROUP BY P.ScripName
     ORDER BY P.ScripName
 END
@@ -2405,9 +2382,8 @@ BEGIN
     SELECT P.ClientCode, P.ScripName AS Symbol, SUM(ABS(P.NetQty)) AS TradeQty, SUM(ABS(P.NetValue)) AS TradeValue, MAX(ISNULL(M.OpenInterest, 0)) AS MWQty,
            MAX(ISNULL(M.MWPL, 0)) AS MWPL, CASE WHEN MAX(ISNULL(M.MWPL, 0)) = 0 THEN 0 ELSE SUM(ABS(P.NetQty)) * 100 / MAX(M.MWPL) END AS MWPLPerC
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN dbo.CommPositionLimits M ON M.Seg = P.Seg AND M.ScripName = P.ScripName
-    WHERE P.Seg IN (3, 5, 16) AND P.NetQty <> 0
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg IN (3, 5, 16) AND P.NetQty <> 0
     GROUP BY P.ClientCode, P.ScripName
     ORDER BY P.ClientCode, P.ScripName
 END
@@ -2473,9 +2449,8 @@ BEGIN
            ABS(ISNULL(U.ClosePrice, 0) - P.StrikePrice) / CASE WHEN @TickValue > 0 THEN @TickValue ELSE 1 END AS Ticks
     INTO #I
     FROM dbo.vwCommPosition P
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = P.BranchID)
     LEFT JOIN (SELECT Seg, ScripName, MAX(ClosePrice) AS ClosePrice FROM dbo.vwCommSpan GROUP BY Seg, ScripName) U ON U.Seg = P.Seg AND U.ScripName = P.ScripName
-    WHERE P.Seg IN (4, 6, 12, 15) AND P.OptionType <> '' AND P.NetQty <> 0 AND (ISNULL(@Exchange, '') = '' OR P.Exchange = @Exchange)
+    WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg IN (4, 6, 12, 15) AND P.OptionType <> '' AND P.NetQty <> 0 AND (ISNULL(@Exchange, '') = '' OR P.Exchange = @Exchange)
       AND (@ExpiryOption <> 1 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
     SELECT * FROM #I WHERE @Option = 0 OR (@Option = 1 AND Moneyness = 'ITM') OR (@Option = 2 AND Moneyness = 'OTM') ORDER BY ClientCode, ScripName
 END
@@ -2513,9 +2488,8 @@ BEGIN
            SUM(CASE WHEN S.Seg = 2 THEN S.OptMTM ELSE 0 END) AS OptMTMFNO, SUM(CASE WHEN S.Seg = 3 THEN S.OptMTM ELSE 0 END) AS OptMTMCurr,
            SUM(S.ChequeRecd) AS ChequeReceived
     FROM dbo.vwCommClientSumm S
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = S.BranchID)
     LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = S.ClientCode
-    WHERE @ClientCode = '' OR S.ClientCode = @ClientCode
+    WHERE dbo.LoginSeesClient(@LoginID, S.BranchID) = 1 AND (@ClientCode = '' OR S.ClientCode = @ClientCode)
     GROUP BY S.ClientCode
     ORDER BY S.ClientCode
 END
@@ -2539,8 +2513,7 @@ BEGIN
            G.Segment AS LedgerNo, ISNULL(G.Narration, '') AS Remarks, '' AS Filler1, '' AS Filler2
     FROM dbo.Ledger G
     JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = G.ClientCode
-    JOIN dbo.LoginMaster L ON L.LoginID = @LoginID AND (L.ISHO = 1 OR L.BranchID = C.BranchID)
-    WHERE G.ClientCode = @ClientCode AND (@Segment = '' OR G.Segment = @Segment) AND (ISNULL(@Exchange, '') = '' OR G.Exchange = @Exchange)
+    WHERE dbo.LoginSeesClient(@LoginID, C.BranchID) = 1 AND G.ClientCode = @ClientCode AND (@Segment = '' OR G.Segment = @Segment) AND (ISNULL(@Exchange, '') = '' OR G.Exchange = @Exchange)
     ORDER BY G.VoucherDate
 END
 GO
