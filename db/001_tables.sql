@@ -580,3 +580,17 @@ UNION ALL SELECT 6, N.* FROM dbo.SPANExposureMgnNCDEX N
 UNION ALL SELECT 8, B.* FROM dbo.SPANExposureMgnBSE B
 UNION ALL SELECT 5, C.* FROM dbo.SPANExposureMgnMCXCurr C
 GO
+IF OBJECT_ID('dbo.TradeList') IS NOT NULL DROP VIEW dbo.TradeList
+GO
+-- Every trade (Trades) with its client (ClientList; MasterCode NULL for an account the master lacks, the broker's own):
+-- the symbol (else the scrip code) as ScripCodeNse, Side B/S and Buysell 1 buy / 2 sell, the trade's time (else its day)
+-- as Tradetime, the branch of the trade (TradeBranch) and of its client (ClientBranch). vwMainTrades, vwCommTrades,
+-- DashTrades and vwTradeRows name its columns as their replies read them.
+CREATE VIEW dbo.TradeList AS
+SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, T.BranchID AS TradeBranch, C.BranchID AS ClientBranch, ISNULL(T.ScripCode, '') AS ScripCode,
+       COALESCE(T.Symbol, T.ScripCode, '') AS ScripCodeNse, ISNULL(T.Series, '') AS Series, ISNULL(T.InstType, '') AS Inst, T.BuySell AS Side,
+       CASE WHEN T.BuySell = 'B' THEN 1 ELSE 2 END AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue, T.OrderNo, T.TradeNo,
+       T.TerminalID, ISNULL(T.DealerID, '') AS DealerID, T.Expiry, T.StrikePrice, T.OptionType, ISNULL(T.TradeTime, T.TradeDate) AS Tradetime,
+       T.TradeDate, C.ClientCode AS MasterCode, C.ClientName, C.BranchName, C.FamilyCode, C.PAN, C.SubBrokerCode
+FROM dbo.Trades T LEFT JOIN dbo.ClientList C ON C.ClientCode = T.ClientCode
+GO

@@ -17,17 +17,15 @@ CREATE TABLE dbo.MarketWidePosnLimit (
 GO
 IF OBJECT_ID('dbo.vwTradeRows') IS NOT NULL DROP VIEW dbo.vwTradeRows
 GO
--- The day's trades under the column names the trade replies read (mdlReq_CSS ProcessClientTradesReq and its kin):
+-- The day's trades (db/001 TradeList) under the column names the trade replies read (mdlReq_CSS ProcessClientTradesReq and its kin):
 -- Buysell 1 buy, 2 sell; order, trade and terminal numbers as numbers (0 where the file gave none).
 CREATE VIEW dbo.vwTradeRows AS
-SELECT ISNULL(T.BranchID, ISNULL(C.BranchID, '')) AS BranchId, T.ClientCode, T.Exch, T.ExchType, T.ScripCode,
-       ISNULL(T.Symbol, '') AS ScripCodeNse, RTRIM(ISNULL(T.Symbol, '') + ' ' + ISNULL(T.Series, '') + ' ' + T.OptionType) AS SymbolSeries,
-       ISNULL(T.Series, '') AS Series, T.BuySell AS BS, CASE WHEN T.BuySell = 'B' THEN 1 ELSE 2 END AS Buysell, T.Qty AS TradeQty,
-       T.Rate AS TrdPrice, T.Value, CASE WHEN ISNUMERIC(T.OrderNo) = 1 THEN T.OrderNo ELSE '0' END AS OrderNo,
-       ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, CASE WHEN ISNUMERIC(T.TradeNo) = 1 THEN T.TradeNo ELSE '0' END AS TradeNo,
-       CASE WHEN ISNUMERIC(T.TerminalID) = 1 THEN T.TerminalID ELSE '0' END AS TerminalID,
-       ISNULL(C.PAN, '') AS PAN, ISNULL(C.SubBrokerCode, '') AS TMCode
-FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+SELECT ISNULL(TradeBranch, ISNULL(ClientBranch, '')) AS BranchId, ClientCode, Exch, ExchType, ScripCode, ScripCodeNse,
+       RTRIM(ScripCodeNse + ' ' + Series + ' ' + OptionType) AS SymbolSeries, Series, Side AS BS, Buysell, TradeQty, TrdPrice, TradeValue AS Value,
+       CASE WHEN ISNUMERIC(OrderNo) = 1 THEN OrderNo ELSE '0' END AS OrderNo, Tradetime AS Ordertime,
+       CASE WHEN ISNUMERIC(TradeNo) = 1 THEN TradeNo ELSE '0' END AS TradeNo, CASE WHEN ISNUMERIC(TerminalID) = 1 THEN TerminalID ELSE '0' END AS TerminalID,
+       ISNULL(PAN, '') AS PAN, ISNULL(SubBrokerCode, '') AS TMCode
+FROM dbo.TradeList
 GO
 
 IF OBJECT_ID('dbo.PROC_TurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TurnOver

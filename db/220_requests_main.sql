@@ -164,19 +164,16 @@ FROM dbo.ClientList C
 GO
 IF OBJECT_ID('dbo.vwMainTrades') IS NOT NULL DROP VIEW dbo.vwMainTrades
 GO
--- Every trade with the names the trade reports read: Expiry as text ('' for cash), the NSE symbol as ScripCodeNse.
+-- Every trade (db/001 TradeList) with the names the trade reports read: Expiry as text ('' for cash), the NSE symbol as ScripCodeNse.
 CREATE VIEW dbo.vwMainTrades AS
-SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(T.BranchID, '') AS BranchID, ISNULL(T.ScripCode, '') AS ScripCode,
-       ISNULL(T.Symbol, '') AS ScripCodeNse, ISNULL(T.Symbol, '') + '' + ISNULL(T.Series, '') AS SymbolSeries, ISNULL(T.Series, '') AS Series,
-       ISNULL(T.InstType, '') AS Inst, T.BuySell AS Side, CASE T.BuySell WHEN 'B' THEN 1 ELSE 2 END AS Buysell, T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue,
-       ISNULL(T.OrderNo, '0') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS Ordertime, ISNULL(T.TradeNo, '0') AS TradeNo,
-       ISNULL(T.TerminalID, '0') AS TerminalID, ISNULL(T.DealerID, '') AS DealerID, T.StrikePrice, T.OptionType, T.Expiry AS ExpiryN,
-       CASE WHEN T.Expiry = 0 THEN '' ELSE CONVERT(varchar(20), dbo.ntod(T.Expiry), 120) END AS Expiry,
-       ISNULL(T.TradeTime, T.TradeDate) AS Tradetime, T.TradeDate,
-       CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exchange,
-       T.Exch + '' + T.ExchType AS Segment, ISNULL(T.TradeTime, T.TradeDate) AS TradedTime, ISNULL(C.ClientName, '') AS ClientName,
-       ISNULL(C.BranchName, '') AS BranchName, ISNULL(C.BranchID, '') AS Branch, ISNULL(C.FamilyCode, '') AS FamilyCode
-FROM dbo.Trades T LEFT JOIN dbo.vwMainClients C ON C.ClientCode = T.ClientCode
+SELECT TradeID, Seg, Exch, ExchType, ClientCode, ISNULL(TradeBranch, '') AS BranchID, ScripCode, ScripCodeNse, ScripCodeNse + '' + Series AS SymbolSeries,
+       Series, Inst, Side, Buysell, TradeQty, TrdPrice, TradeValue, ISNULL(OrderNo, '0') AS OrderNo, Tradetime AS Ordertime, ISNULL(TradeNo, '0') AS TradeNo,
+       ISNULL(TerminalID, '0') AS TerminalID, DealerID, StrikePrice, OptionType, Expiry AS ExpiryN,
+       CASE WHEN Expiry = 0 THEN '' ELSE CONVERT(varchar(20), dbo.ntod(Expiry), 120) END AS Expiry, Tradetime, TradeDate,
+       CASE Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE Exch END AS Exchange, Exch + '' + ExchType AS Segment,
+       Tradetime AS TradedTime, ISNULL(ClientName, '') AS ClientName, ISNULL(BranchName, '') AS BranchName, ISNULL(ClientBranch, '') AS Branch,
+       ISNULL(FamilyCode, '') AS FamilyCode
+FROM dbo.TradeList
 GO
 IF OBJECT_ID('dbo.vwMainPosnSum') IS NOT NULL DROP VIEW dbo.vwMainPosnSum
 GO

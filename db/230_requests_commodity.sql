@@ -100,18 +100,16 @@ SELECT ClientCode, Exchange, SUM(LedBal) AS LedBal, SUM(TodayCredit) AS ChequeRe
 GO
 IF OBJECT_ID('dbo.vwCommTrades') IS NOT NULL DROP VIEW dbo.vwCommTrades
 GO
--- The trades (Trades) under the names the trade replies read: Buysell 1 buy / 2 sell, the price as TrdPrice, the times as
+-- The trades (db/001 TradeList) under the names the trade replies read: Buysell 1 buy / 2 sell, the price as TrdPrice, the times as
 -- dates (Expiry 1980-01-01 for a contract without one), the terminal as a number.
 CREATE VIEW dbo.vwCommTrades AS
-SELECT T.TradeID, T.Seg, T.Exch, T.ExchType, T.ClientCode, ISNULL(C.ClientName, '') AS ClientName, ISNULL(C.BranchID, ISNULL(T.BranchID, '')) AS BranchID,
-       ISNULL(C.BranchName, ISNULL(T.BranchID, '')) AS BranchName, ISNULL(C.FamilyCode, '') AS FamilyCode, ISNULL(T.ScripCode, '') AS ScripCode,
-       ISNULL(T.Symbol, '') AS ScripCodeNse, ISNULL(T.Symbol, '') AS ScripName, ISNULL(T.Symbol, '') + ' ' + ISNULL(T.Series, '') AS SymbolSeries,
-       ISNULL(T.Series, '') AS Series, ISNULL(T.InstType, '') AS Inst, CASE WHEN T.BuySell = 'B' THEN 1 ELSE 2 END AS Buysell,
-       T.Qty AS TradeQty, T.Rate AS TrdPrice, T.Value AS TradeValue, ISNULL(T.OrderNo, '0') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS Ordertime,
-       ISNULL(T.TradeTime, T.TradeDate) AS Tradetime, ISNULL(T.TradeTime, T.TradeDate) AS TradedTime, ISNULL(T.TradeNo, '0') AS TradeNo,
-       CASE WHEN ISNUMERIC(T.TerminalID) = 1 THEN CONVERT(bigint, T.TerminalID) ELSE 0 END AS TerminalID, ISNULL(T.DealerID, '') AS DealerID,
-       dbo.ntod(T.Expiry) AS Expiry, T.StrikePrice, T.OptionType, T.TradeDate, dbo.fn_CommExchange(T.Seg) AS Exchange
-FROM dbo.Trades T LEFT JOIN dbo.vwCommClients C ON C.ClientCode = T.ClientCode
+SELECT TradeID, Seg, Exch, ExchType, ClientCode, ISNULL(ClientName, '') AS ClientName, ISNULL(ClientBranch, ISNULL(TradeBranch, '')) AS BranchID,
+       ISNULL(BranchName, ISNULL(TradeBranch, '')) AS BranchName, ISNULL(FamilyCode, '') AS FamilyCode, ScripCode, ScripCodeNse, ScripCodeNse AS ScripName,
+       ScripCodeNse + ' ' + Series AS SymbolSeries, Series, Inst, Buysell, TradeQty, TrdPrice, TradeValue, ISNULL(OrderNo, '0') AS OrderNo,
+       Tradetime AS Ordertime, Tradetime, Tradetime AS TradedTime, ISNULL(TradeNo, '0') AS TradeNo,
+       CASE WHEN ISNUMERIC(TerminalID) = 1 THEN CONVERT(bigint, TerminalID) ELSE 0 END AS TerminalID, DealerID,
+       dbo.ntod(Expiry) AS Expiry, StrikePrice, OptionType, TradeDate, dbo.fn_CommExchange(Seg) AS Exchange
+FROM dbo.TradeList
 GO
 IF OBJECT_ID('dbo.vwCommPosnSum') IS NOT NULL DROP VIEW dbo.vwCommPosnSum
 GO

@@ -137,17 +137,15 @@ SELECT LoginID, ClientCode FROM dbo.LoginClients
 GO
 IF OBJECT_ID('dbo.DashTrades') IS NOT NULL DROP VIEW dbo.DashTrades
 GO
--- The trades (Trades) with the dashboards' segment code, BuySell 1 buy / 2 sell, the client's branch, and ProCli PRO
+-- The trades (db/001 TradeList) with the dashboards' segment code, BuySell 1 buy / 2 sell, the client's branch, and ProCli PRO
 -- for a trade on an account that is not a client of the master (the broker's own).
 CREATE VIEW dbo.DashTrades AS
-SELECT T.ClientCode, ISNULL(C.BranchID, ISNULL(T.BranchID, '')) AS BranchID,
-       CASE T.Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), T.Seg) END AS Segment,
-       CASE T.Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE T.Exch END AS Exch,
-       T.ScripCode, ISNULL(T.Symbol, T.ScripCode) AS ScripName, ISNULL(T.Series, '') AS Series, T.Expiry, T.StrikePrice, T.OptionType,
-       CASE WHEN T.BuySell = 'S' THEN 2 ELSE 1 END AS BuySell, T.Qty, T.Rate, T.Value AS TradeValue, ISNULL(T.TradeNo, '') AS TradeNo,
-       ISNULL(T.OrderNo, '') AS OrderNo, ISNULL(T.TradeTime, T.TradeDate) AS TradeTime, ISNULL(T.TerminalID, '') AS TerminalID,
-       ISNULL(T.DealerID, '') AS DealerID, CASE WHEN C.ClientCode IS NULL THEN 'PRO' ELSE 'CLI' END AS ProCli
-FROM dbo.Trades T LEFT JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
+SELECT ClientCode, ISNULL(ClientBranch, ISNULL(TradeBranch, '')) AS BranchID,
+       CASE Seg WHEN 0 THEN 'NC' WHEN 1 THEN 'BC' WHEN 2 THEN 'NF' WHEN 3 THEN 'NCU' WHEN 4 THEN 'MCX' WHEN 5 THEN 'MCXU' WHEN 6 THEN 'NCDEX' WHEN 8 THEN 'BF' ELSE 'S' + CONVERT(varchar(5), Seg) END AS Segment,
+       CASE Exch WHEN 'N' THEN 'NSE' WHEN 'B' THEN 'BSE' WHEN 'M' THEN 'MCX' ELSE Exch END AS Exch, ScripCode, ScripCodeNse AS ScripName, Series, Expiry,
+       StrikePrice, OptionType, Buysell AS BuySell, TradeQty AS Qty, TrdPrice AS Rate, TradeValue, ISNULL(TradeNo, '') AS TradeNo, ISNULL(OrderNo, '') AS OrderNo,
+       Tradetime AS TradeTime, ISNULL(TerminalID, '') AS TerminalID, DealerID, CASE WHEN MasterCode IS NULL THEN 'PRO' ELSE 'CLI' END AS ProCli
+FROM dbo.TradeList
 GO
 IF OBJECT_ID('dbo.DashPosnSum') IS NOT NULL DROP VIEW dbo.DashPosnSum
 GO
