@@ -4,7 +4,7 @@
 
 IF OBJECT_ID('dbo.ScripMaster') IS NOT NULL DROP TABLE dbo.ScripMaster
 GO
--- One row per scrip of a segment (Exch N/B/M/..., ExchType C/D/U/...). Expiry and RecordUpdatedOn count seconds from
+-- One row per scrip of a segment (Exch N/B/M/..., ExchType C/D/U/...). Expiry, RecordUpdatedOn and LastTradeTime count seconds from
 -- 1980-01-01 (dbo.ntod, ClassLibrary D2N). AllowedInMaster 'Y' lists the scrip to the clients.
 CREATE TABLE dbo.ScripMaster (
     Exch varchar(2) NOT NULL,
@@ -27,6 +27,7 @@ CREATE TABLE dbo.ScripMaster (
     UpperCIR float NULL,
     BrokerCirFilt varchar(50) NULL,
     TradeForTrade varchar(1) NULL,
+    LastTradeTime int NULL DEFAULT 0,
     PRIMARY KEY (Exch, ExchType, ScripCode)
 )
 GO

@@ -49,57 +49,66 @@ GO
 
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalc') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalc
 GO
--- clsBusLogic.15 GetActualMarginCalc (mdlReq_MarginData ProcessActualMarginCalc(New)): the client's NSE F&O margins per
--- underlying with the underlying's last rate.
+-- clsBusLogic.15 GetActualMarginCalc (mdlReq_MarginData ProcessActualMarginCalc(New)), xSPAN mdlSPAN GetPositions (SN):
+-- the open NSE F&O positions of a client ('' every client) as the what-if rows, expiry yyyyMM as ProcessActualMarginCalc writes it.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalc
     @ClientCode varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT M.ClientCode, M.ScripName, ISNULL(M.SpanMgn, 0) AS SpanMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn, ISNULL(M.AddExpMgn, 0) AS AddExpMgn,
-           ISNULL((SELECT MAX(S.LastRate) FROM dbo.ScripMaster S WHERE S.Name = M.ScripName AND S.Exch = 'N'), 0) AS LastRate
-    FROM dbo.SPANExposureMgn M WITH (NOLOCK) WHERE M.ClientCode = @ClientCode ORDER BY M.ScripName
+    SELECT ClientCode, Symbol AS Contract, Symbol AS Contract1, OptionType AS opttype, LEFT(CONVERT(varchar(8), dbo.ntod(Expiry), 112), 6) AS expiry,
+           StrikePrice AS strikeprice, NetQty AS qty, LastRate
+    FROM dbo.vwClientPosition WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'D' AND NetQty <> 0
+    ORDER BY ClientCode, Symbol
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcMCXComm') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcMCXComm
 GO
--- clsbuslogic.16 GetMarginCalcMCXComm (mdlReq_MarginData ProcessMarginCalcCommNew): the client's MCX margins per commodity.
+-- clsbuslogic.16 GetMarginCalcMCXComm (mdlReq_MarginData ProcessMarginCalcCommNew), xSPAN GetPositions (MC): the open MCX
+-- commodity positions with the scrip's underlying (ScripMasterMCX), expiry yyyyMMdd.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalcMCXComm
     @ClientCode varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT M.ClientCode, M.ScripName, ISNULL(M.SpanMgn, 0) AS SpanMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn, ISNULL(M.AddMgn, 0) AS AddMgn,
-           ISNULL(M.SpecialMgn, 0) AS SpecialMgn, ISNULL(M.TendMgn, 0) AS TendMgn,
-           ISNULL((SELECT MAX(S.LastRate) FROM dbo.ScripMasterMCX S WHERE S.Name = M.ScripName), 0) AS LastRate
-    FROM dbo.SPANExposureMgnMCX M WITH (NOLOCK) WHERE M.ClientCode = @ClientCode ORDER BY M.ScripName
+    SELECT P.ClientCode, P.Symbol AS Contract, P.Symbol AS Contract1, P.OptionType AS opttype, CONVERT(varchar(8), dbo.ntod(P.Expiry), 112) AS expiry,
+           P.StrikePrice AS strikeprice, P.NetQty AS qty, P.LastRate, ISNULL(M.Underlying, '') AS Underlying
+    FROM dbo.vwClientPosition P
+    LEFT JOIN dbo.ScripMasterMCX M ON M.Exch = P.Exch AND M.ExchType = P.ExchType AND CAST(M.ScripCode AS varchar(20)) = P.ScripCode
+    WHERE (@ClientCode = '' OR P.ClientCode = @ClientCode) AND P.Exch = 'M' AND P.ExchType = 'M' AND P.NetQty <> 0
+    ORDER BY P.ClientCode, P.Symbol
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNCDEXComm') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNCDEXComm
 GO
--- clsbuslogic.16 GetMarginCalcNCDEXComm (mdlReq_MarginData ProcessMarginCalcNCDEXCommNew): the client's NCDEX margins.
+-- clsbuslogic.16 GetMarginCalcNCDEXComm (mdlReq_MarginData ProcessMarginCalcNCDEXCommNew), xSPAN GetPositions (NX): the
+-- open NCDEX positions with the underlying and last rate of ScripMasterNCDEX (else the last trade's), expiry yyyyMMdd.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNCDEXComm
     @ClientCode varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT M.ClientCode, M.ScripName, ISNULL(M.SpanMgn, 0) AS SpanMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn,
-           ISNULL((SELECT MAX(S.LastRate) FROM dbo.ScripMasterNCDEX S WHERE S.Name = M.ScripName), 0) AS LastRate
-    FROM dbo.SPANExposureMgnNCDEX M WITH (NOLOCK) WHERE M.ClientCode = @ClientCode ORDER BY M.ScripName
+    SELECT P.ClientCode, P.Symbol AS Contract, P.Symbol AS Contract1, P.OptionType AS opttype, CONVERT(varchar(8), dbo.ntod(P.Expiry), 112) AS expiry,
+           P.StrikePrice AS strikeprice, P.NetQty AS qty, ISNULL(NULLIF(N.LastRate, 0), P.LastRate) AS LastRate, ISNULL(N.Underlying, '') AS Underlying
+    FROM dbo.vwClientPosition P
+    LEFT JOIN dbo.ScripMasterNCDEX N ON N.Exch = P.Exch AND N.ExchType = P.ExchType AND CAST(N.ScripCode AS varchar(20)) = P.ScripCode
+    WHERE (@ClientCode = '' OR P.ClientCode = @ClientCode) AND P.ExchType = 'X' AND P.NetQty <> 0
+    ORDER BY P.ClientCode, P.Symbol
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNSECurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
 GO
--- clsbuslogic.16 GetMarginCalcNSECurr (mdlReq_MarginData ProcessMarginCalcNSECurrNew, ...MCXCurrNew): the client's
--- currency margins per underlying (SPANExposureMgnRest, the margins of the segments other than equity and commodity).
+-- clsbuslogic.16 GetMarginCalcNSECurr (mdlReq_MarginData ProcessMarginCalcNSECurrNew, ...MCXCurrNew), xSPAN GetPositions
+-- (SC): the open NSE currency positions, expiry yyyyMMdd.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
     @ClientCode varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT M.ClientCode, M.ScripName, ISNULL(M.SpanMgn, 0) AS SpanMgn, ISNULL(M.ExposureMgn, 0) AS ExposureMgn,
-           ISNULL((SELECT MAX(S.LastRate) FROM dbo.ScripMaster S WHERE S.Name = M.ScripName AND S.ExchType = 'U'), 0) AS LastRate
-    FROM dbo.SPANExposureMgnRest M WITH (NOLOCK) WHERE M.ClientCode = @ClientCode ORDER BY M.ScripName
+    SELECT ClientCode, Symbol AS Contract, Symbol AS Contract1, OptionType AS opttype, CONVERT(varchar(8), dbo.ntod(Expiry), 112) AS expiry,
+           StrikePrice AS strikeprice, NetQty AS qty, LastRate
+    FROM dbo.vwClientPosition WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'U' AND NetQty <> 0
+    ORDER BY ClientCode, Symbol
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetLastRate') IS NOT NULL DROP PROCEDURE dbo.PROC_GetLastRate
