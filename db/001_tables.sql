@@ -532,11 +532,12 @@ GO
 IF OBJECT_ID('dbo.PositionLegs') IS NOT NULL DROP VIEW dbo.PositionLegs
 GO
 -- The legs of every client's position per contract, one row per BOD position (ClientPositionDaily, Intraday 0: its
--- quantity, rate and value) and per trade (Trades, Intraday 1: the quantity and value bought or sold); the position
--- views (vwPositionLegs, vwMainPosnSum, vwCommPosnSum, DashPosnSum, ClientNetPosition) sum them by their own keys.
+-- quantity, rate and value) and per trade (Trades, Intraday 1: the quantity and value bought or sold), Symbol the NSE
+-- symbol (else the scrip code); the position views (vwPositionLegs, vwMainPosnSum, vwCommPosnSum, DashPosnSum,
+-- ClientNetPosition) sum them by their own keys.
 CREATE VIEW dbo.PositionLegs AS
 SELECT ClientCode, Seg, ISNULL(Exch, 'N') AS Exch, ISNULL(ExchType, 'C') AS ExchType, ISNULL(ScripCode, '') AS ScripCode,
-       COALESCE(ScripCodeNse, SymbolSeries, ScripCode, '') AS Symbol, ISNULL(Series, '') AS Series, '' AS Inst, ISNULL(Expiry, 0) AS Expiry,
+       COALESCE(ScripCodeNse, ScripCode, '') AS Symbol, ISNULL(Series, '') AS Series, '' AS Inst, ISNULL(Expiry, 0) AS Expiry,
        ISNULL(StrikePrice, 0) AS StrikePrice, ISNULL(OptionType, '') AS OptionType, ISNULL(NetQty, 0) AS BOD, ISNULL(Rate, 0) AS BODRate,
        ISNULL(NetQty, 0) * ISNULL(Rate, 0) AS BODValue, 0 AS BuyQty, 0 AS BuyValue, 0 AS SellQty, 0 AS SellValue, '' AS TerminalID,
        '' AS DealerID, 0 AS Intraday, TradeDate
