@@ -8,7 +8,7 @@ dotnet build xHawkEye.sln -c Debug -nologo -v q || exit 1
 # The runner is copied beside the tests, so Application.StartupPath (logs, settings, downloads) is this checkout's own.
 TESTBIN=tests/xHawkEye.Tests/bin/Debug
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.* "$TESTBIN/" || exit 1
-mkdir -p TestResults
+mkdir -p TestResults && rm -f TestResults/results.xml
 # SQL Server stand-in (stubs/SqlServer, db/*.sql) on port 14330 for the database tests; stopped when this script ends.
 dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q || exit 1
 if ! (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; then dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --db db > TestResults/sqlserver.log 2>&1 & SQLSERVER_PID=$!; trap 'kill $SQLSERVER_PID 2>/dev/null' EXIT; fi
