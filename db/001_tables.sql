@@ -528,6 +528,44 @@ INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, M
 GO
 INSERT INTO dbo.BaseCapital (Segment, Exch, BaseCapital, EarlyPayIn, AmountIn, MarginBlocked) VALUES ('TD', 'ALL', 170000000, 0, 0, 0)
 GO
+-- The back office's holding and cheque files (the processes' imports write them) and the zones' remarks on clients,
+-- which the processes, the reports, the main requests and the dashboards read.
+IF OBJECT_ID('dbo.HoldingData') IS NOT NULL DROP TABLE dbo.HoldingData
+GO
+-- The depository holding file: ScripCode is the back-office scrip code (BSE code or NSE symbol), HoldingType BEN
+-- (beneficiary) or DPF (pool/margin), UploadedOn the time of the upload.
+CREATE TABLE dbo.HoldingData (
+    ClientCode varchar(20) NOT NULL,
+    ScripCode varchar(20) NOT NULL,
+    ISIN varchar(20) NULL,
+    Qty int NOT NULL,
+    HoldingType varchar(5) NOT NULL DEFAULT 'BEN',
+    UploadedOn datetime NOT NULL DEFAULT GETDATE()
+)
+GO
+IF OBJECT_ID('dbo.ChequeUpload') IS NOT NULL DROP TABLE dbo.ChequeUpload
+GO
+-- The cheque file of the day (Daily Import): PROC_ChequeUpload credits each unposted cheque to the ledger.
+CREATE TABLE dbo.ChequeUpload (
+    ClientCode varchar(20) NOT NULL,
+    ChequeNo varchar(20) NULL,
+    Amount float NOT NULL,
+    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
+    Posted bit NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.ZoneRemarks') IS NOT NULL DROP TABLE dbo.ZoneRemarks
+GO
+-- Remarks of a zone on a client's amount (mdlReq_MoreReports ProcessZoneRemarks); Amount in rupees.
+CREATE TABLE dbo.ZoneRemarks (
+    ClientCode varchar(20) NOT NULL,
+    Amount money NULL,
+    Remarks varchar(500) NULL,
+    LoginID varchar(20) NULL,
+    BranchID varchar(15) NULL,
+    EntryTime datetime NULL
+)
+GO
 -- shared views: what several families read alike, written once (each family's view selects from it).
 IF OBJECT_ID('dbo.PositionLegs') IS NOT NULL DROP VIEW dbo.PositionLegs
 GO

@@ -62,18 +62,6 @@ CREATE TABLE dbo.AlertSettings (
     Email int NOT NULL DEFAULT 0
 )
 GO
-IF OBJECT_ID('dbo.ZoneRemarks') IS NOT NULL DROP TABLE dbo.ZoneRemarks
-GO
--- Remarks of a zone on a client's amount (mdlReq_MoreReports ProcessZoneRemarks); Amount in rupees.
-CREATE TABLE dbo.ZoneRemarks (
-    ClientCode varchar(20) NOT NULL,
-    Amount money NULL,
-    Remarks varchar(500) NULL,
-    LoginID varchar(20) NULL,
-    BranchID varchar(15) NULL,
-    EntryTime datetime NULL
-)
-GO
 
 IF OBJECT_ID('dbo.PROC_GetUserDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_GetUserDetails
 GO

@@ -344,19 +344,6 @@ CREATE TABLE dbo.CommodityZeroLedBal (
     Exch varchar(10) NULL
 )
 GO
-IF OBJECT_ID('dbo.HoldingData') IS NOT NULL DROP TABLE dbo.HoldingData
-GO
--- The depository holding file: ScripCode is the back-office scrip code (BSE code or NSE symbol), HoldingType BEN
--- (beneficiary) or DPF (pool/margin), UploadedOn the time of the upload.
-CREATE TABLE dbo.HoldingData (
-    ClientCode varchar(20) NOT NULL,
-    ScripCode varchar(20) NOT NULL,
-    ISIN varchar(20) NULL,
-    Qty int NOT NULL,
-    HoldingType varchar(5) NOT NULL DEFAULT 'BEN',
-    UploadedOn datetime NOT NULL DEFAULT GETDATE()
-)
-GO
 IF OBJECT_ID('dbo.Stock') IS NOT NULL DROP TABLE dbo.Stock
 GO
 -- Each client's stock per scrip (frmProcess's file SQL: CCode, SCode, Ben, DPF, DPF1): Ben beneficiary quantity, DPF the
@@ -377,17 +364,6 @@ CREATE TABLE dbo.ScripNseBseMappingBak (
     ScripCode varchar(20) NULL,
     NSESymbol varchar(50) NULL,
     ISIN varchar(20) NULL
-)
-GO
-IF OBJECT_ID('dbo.ChequeUpload') IS NOT NULL DROP TABLE dbo.ChequeUpload
-GO
--- The cheque file of the day (Daily Import): PROC_ChequeUpload credits each unposted cheque to the ledger.
-CREATE TABLE dbo.ChequeUpload (
-    ClientCode varchar(20) NOT NULL,
-    ChequeNo varchar(20) NULL,
-    Amount float NOT NULL,
-    Segment varchar(10) NOT NULL DEFAULT 'EQUITY',
-    Posted bit NOT NULL DEFAULT 0
 )
 GO
 IF OBJECT_ID('dbo.PledgeAllocation') IS NOT NULL DROP TABLE dbo.PledgeAllocation
