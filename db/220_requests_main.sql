@@ -480,7 +480,8 @@ GO
 IF OBJECT_ID('dbo.PROC_AmdAlerts') IS NOT NULL DROP PROCEDURE dbo.PROC_AmdAlerts
 GO
 -- clsBusLogic.46 amdAlerts (mdlReq_xHawkEye.46 ProcessAmdAlerts): @amdflag 1 adds, 2 modifies, 3 deletes an alert and
--- answers a Msg; any other flag (10 IPO, 11 Levis) lists the alerts of segment @Seg.
+-- answers a Msg; any other flag (10 IPO, 11 Levis) lists the alerts of segment @Seg (Msg the alert's text, which the
+-- handler shows for the flags it sends no table for).
 CREATE PROCEDURE dbo.PROC_AmdAlerts
     @Srno int, @Alert varchar(100), @Type varchar(100), @BasePerc varchar(20), @IncPerc varchar(20), @EmailPerc varchar(20),
     @TickerText varchar(500), @PopupText varchar(500), @SoundText varchar(500), @EmailFile varchar(500),
@@ -509,7 +510,7 @@ BEGIN
         SELECT 'Alert Deleted' AS Msg
         RETURN
     END
-    SELECT Srno, Alert, Type, BasePerc, IncPerc, EmailPerc, TickerText, PopupText, SoundText, EmailFile, Ticker, Popup, Sound, Email, Seg
+    SELECT Srno, Alert, Type, BasePerc, IncPerc, EmailPerc, TickerText, PopupText, SoundText, EmailFile, Ticker, Popup, Sound, Email, Seg, Alert AS Msg
     FROM dbo.RiskAlerts WITH (NOLOCK) WHERE Seg = @Seg ORDER BY Srno
 END
 GO
