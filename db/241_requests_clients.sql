@@ -132,7 +132,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS MgnShortfall, R.MarginPerc AS MgnPerc,
            R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -157,7 +157,7 @@ BEGIN
            R.OptSellPrem - R.OptBuyPrem AS BSOptPrem, R.OptionValue AS OptValLTP, R.OptM2M, R.HoldAHC AS CollAHCExch,
            R.HoldValue AS CollGrossVal, R.ChequeRecd AS UnclearedCheques
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
 END
@@ -286,7 +286,7 @@ BEGIN
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercOnM2M,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPercFNOMargin
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -312,7 +312,7 @@ BEGIN
            CAST(0 AS float) AS CombNOofTime, CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS CombAlert,
            R.LedgerBal AS NBFCLedger, R.HoldValue AS NBFCValue, R.HoldAHC AS NBFCAfterAHC, R.DPAHC, R.BenAHC
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -330,7 +330,7 @@ BEGIN
            R.CashBuyValue - R.CashBuyA AS TodayNonApprovedBuy, R.CashSellA AS TodayApprovedSell,
            R.CashSellValue - R.CashSellA AS TodayNonApprovedsell
     FROM dbo.DashClientRisk R
-    WHERE (@Loginid = '' OR R.BranchID = @Loginid OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid)
     ORDER BY R.ClientCode
 END
 GO
@@ -360,7 +360,7 @@ BEGIN
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS TotPayinout,
            R.DPValue AS DPHolding, R.CashSellValue - R.CashBuyValue AS Adjst
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -397,7 +397,7 @@ BEGIN
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS AgriMgn,
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS NonAgriMgn, R.MarginPerc AS TotMgnPerc, R.Category
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
     ORDER BY R.ClientCode
 END
@@ -530,7 +530,7 @@ BEGIN
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS TotFinLedBal, R.CollValue AS TotalColl
     FROM dbo.DashClientRisk R
     WHERE (@TRDTODAY <> 1 OR R.TurnOver > 0)
-      AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -554,7 +554,7 @@ BEGIN
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CoverPerC,
            R.ChequeRecd
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
       AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
@@ -583,7 +583,7 @@ BEGIN
            R.FamilyCode AS GroupID, GETDATE() AS VDate, R.NetFund AS ExcessBalance,
            CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -624,7 +624,7 @@ BEGIN
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS Comminitialmrg,
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommtotalCurrmrg, R.OptionValue AS Commoptionliqvalue
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
       AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
       AND (@TradeToday <> 1 OR R.TurnOver > 0)
@@ -650,7 +650,7 @@ BEGIN
            R.MCXM2M + R.NCDEXM2M AS TillEOD, CAST(0 AS float) AS TotSession, CAST(0 AS float) AS Upto9PM,
            R.OptM2M AS OptMTM
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -672,7 +672,7 @@ BEGIN
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
            R.OptionValue AS OptLiquidateVal, CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag, R.OptM2M
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -737,7 +737,7 @@ BEGIN
            R.M2MPerc AS FNOM2MPerc, R.OptM2M AS OptProfitLoss, R.CashBuyValue AS BODOptBuyVal,
            R.CashSellValue AS BODOptSellVal
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -767,7 +767,7 @@ BEGIN
            R.CashBuyValue AS BuyAmt, R.CashSellValue AS SellAmt, R.ShortSell, R.ZCat, R.HoldAHC AS TotalStockAHC,
            CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE R.HoldValue * 100 / -R.LedgerBal END AS PercentStockAHC
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -796,7 +796,7 @@ BEGIN
            R.CashSellValue - R.CashBuyValue AS NetCashPosn, R.TotalMgn - R.InitTotalMgn AS IncDecMargin,
            CAST(0 AS float) AS NBFC
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -820,7 +820,7 @@ BEGIN
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS CurrentTHVPerc,
            R.TotalMgn - R.InitTotalMgn AS IncDecMargin
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -923,7 +923,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FinalCollReq
     FROM dbo.DashClientRisk R
     WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
-      AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -945,7 +945,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS FinalCollReq
     FROM dbo.DashClientRisk R
     WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
-      AND (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+      AND R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -963,7 +963,7 @@ BEGIN
            R.CashSellValue - R.CashBuyValue + R.TotalM2M - (R.TotalMgn - R.InitTotalMgn) AS NetObligation,
            R.ChequeRecd AS FundBlockReceipt, CAST(0 AS float) AS BOMPush, CAST(0 AS float) AS BOMPull
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -993,7 +993,7 @@ BEGIN
            CAST(0 AS float) AS AddlNum1, CAST(0 AS float) AS AddlNum2, CAST(0 AS float) AS Addlnum3,
            R.FamilyCode AS AddlChar1, R.FamilyCode AS AddlChar2, R.FamilyCode AS AddlChar3
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -1101,7 +1101,7 @@ BEGIN
            CAST(0 AS float) AS PrevICEXMgn, CAST(0 AS float) AS CurrICEXMgn, R.MCXM2M + R.NCDEXM2M AS CombCommodityM2M,
            R.LedgerBal AS TotalDeposite, R.TotalMgn, R.CashSellValue - R.CashBuyValue AS TotalBuySell, R.TotalM2M
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1182,7 +1182,7 @@ BEGIN
            R.HoldValue AS BHCMargin, R.MarginPerc AS AHCMarginPerc,
            CASE WHEN R.LedgerBal + R.ChequeRecd + R.HoldValue <= 0 THEN 0 ELSE R.TotalMgn * 100 / (R.LedgerBal + R.ChequeRecd + R.HoldValue) END AS BHCMarginPerc
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1211,7 +1211,7 @@ BEGIN
            R.CashSellValue - R.CashBuyValue AS UnsettledBills, CAST(0 AS float) AS SEBIMTFMargins,
            CAST(0 AS float) AS SEBIMTFCashColateral
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1228,7 +1228,7 @@ BEGIN
            R.CollValue AS CashCollateral, R.MarginPerc, R.TotalM2M AS TotalMTM, R.LedgerBal AS LedBal,
            R.M2MPerc AS MTMPerc, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS AlertLevel
     FROM dbo.DashClientRisk R
-    WHERE (@Loginid = '' OR R.BranchID = @Loginid OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid)
     ORDER BY R.ClientCode
 END
 GO
@@ -1249,7 +1249,7 @@ BEGIN
            R.MCXSpan + R.MCXExp + R.NCDEXSpan + R.NCDEXExp AS CommodityMgn, R.MCXM2M + R.NCDEXM2M AS CommodityM2M,
            R.CurrSpan + R.CurrExp AS CurrencyMgn, R.CurrM2M AS CurrencyM2M
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1282,7 +1282,7 @@ BEGIN
            R.LedAgeDays AS Ageing, R.FamilyCode, R.HoldAHC AS RealTmTotStkAHCLKP, R.HoldAHC AS MutualFundValAHC,
            R.HoldValue AS MutualFundValBHC, R.FNOSpan AS SPANMgn, R.FNOExp AS EXPMgn
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
     ORDER BY R.ClientCode
 END
@@ -1308,7 +1308,7 @@ BEGIN
            R.CurrM2M AS CurrencyMTM, R.OptSellPrem - R.OptBuyPrem AS NetPremium, R.PoolValue AS EPIStock,
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks, R.OptionValue AS OPTLIQUIDVALUE
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1342,7 +1342,7 @@ BEGIN
            R.NetFund AS NetMarginAvail, R.FNOSpan AS SPANMgn,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS TotalShortMgn
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
       AND (@ShowAll = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
@@ -1364,7 +1364,7 @@ BEGIN
            R.CashSellValue - R.CashBuyValue AS NetDelv, R.OptSellPrem - R.OptBuyPrem AS OPTBSPrem,
            R.BODOptionValue AS OPTBODVal, R.ChequeRecd AS FundRecd
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
     ORDER BY R.ClientCode
 END
@@ -1385,7 +1385,7 @@ BEGIN
            R.LedgerBal + R.ChequeRecd + R.CashSellValue - R.CashBuyValue AS WithPendingCheque,
            CAST(0 AS float) AS Penaltyamt
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1409,7 +1409,7 @@ BEGIN
            R.OptSellPrem - R.OptBuyPrem AS CurrNetPrem, R.OptionValue AS CurrOptVal,
            R.CurrSpan + R.CurrExp AS CurrTotMgn, R.TotalM2M AS TotMTM, R.TotalMgn - R.InitTotalMgn AS IncDecMgn
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
     ORDER BY R.ClientCode
 END
 GO
@@ -1479,7 +1479,7 @@ BEGIN
            R.HoldAHC AS ApprovedNetHoldingValue,
            CASE WHEN R.TotalMgn + R.ShortSell <= 0 THEN 0 ELSE (R.LedgerBal + R.ChequeRecd + R.HoldAHC) * 100 / (R.TotalMgn + R.ShortSell) END AS RiskCoverPerOnApprovedStock
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1503,7 +1503,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ZoneRemarks, R.ChequeRecd AS RemarksAmt,
            R.CurrSpan + R.CurrExp AS SpanExpCurr
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1530,7 +1530,7 @@ BEGIN
            R.FNOSpan AS SMgn, R.MCXM2M + R.NCDEXM2M AS CMTM, R.FutM2M AS FMTM,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ExcessMgnUtilised, R.FamilyCode
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
     ORDER BY R.ClientCode
 END
@@ -1560,7 +1560,7 @@ BEGIN
            CAST(0 AS float) AS DiffPrevCurrDayCoverBHC,
            CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 90 THEN -R.LedgerBal ELSE 0 END AS DebitAboveT90
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
     ORDER BY R.ClientCode
 END
@@ -1599,7 +1599,7 @@ BEGIN
            R.M2MPerc, R.MCXSpan + R.MCXExp AS SREMCXMgn, R.NCDEXSpan + R.NCDEXExp AS SRENCDEXMgn,
            CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS SecuredUnSecured
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1617,7 +1617,7 @@ BEGIN
            R.FNONetValue AS BullBearV, R.FNONetValue AS BullBearVal,
            CASE WHEN R.FNOExposure = 0 THEN 0 ELSE R.NetFund * 100 / R.FNOExposure END AS StressPt, R.FNOSpan AS SpanMgn
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
@@ -1637,7 +1637,7 @@ BEGIN
            R.CurrTO AS CurrVol, R.TurnOver AS TotVol, R.BranchName AS ZoneCode, R.BranchID AS BranchCode, R.ClientName,
            R.Category AS ClientType, R.CashM2M AS CashBkdPL, R.FNOM2M AS FNOBkdPL, R.CurrM2M AS CURRBkdPL
     FROM dbo.DashClientRisk R
-    WHERE (@LoginId = '' OR R.BranchID = @LoginId OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
       AND (@Show <> 1 OR R.TurnOver > 0)
     ORDER BY R.ClientCode
 END
@@ -1658,7 +1658,7 @@ BEGIN
            R.FNOExp AS CurrExpMgn, R.FNOSpan AS CurrSpanMgn, R.NetFund AS MgnAvailable,
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ShortFall, CAST(0 AS float) AS PenaltyAmt
     FROM dbo.DashClientRisk R
-    WHERE (@LoginID = '' OR R.BranchID = @LoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
+    WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
     ORDER BY R.ClientCode
 END
 GO
