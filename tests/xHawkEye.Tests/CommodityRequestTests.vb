@@ -21,20 +21,16 @@ Public Class CommodityRequestTests
     Private Shared ReadOnly m_aSymbols As String(,) = {{"3", "USDINR"}, {"5", "EURINR"}, {"6", "GUARSEED"}, {"7", "DIAMOND"},
         {"9", "COTTON"}, {"10", "NSELGOLD"}, {"12", "CRUDEUCX"}, {"14", "SXFUT"}, {"15", "DGGOLD"}, {"16", "GBPINR"}, {"20", "IPOIL"}}
 
-    Private Shared Sub Exec(ByVal sSql As String)
-        Assert.True(New clsADO().ExecuteNonQuery(sSql, DatabaseTests.ConnStr()), sSql)
-    End Sub
-
     Friend Shared Sub Seed()
         SyncLock m_oLock
             If m_bSeeded Then Return
             Dim sConn As String = DatabaseTests.ConnStr()
-            Exec("DELETE FROM Trades WHERE ClientCode = 'CMX01'")
-            Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CMX01'")
-            Exec("DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CMX01'")
-            Exec("DELETE FROM Ledger WHERE ClientCode = 'CMX01'")
-            Exec("INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('CMX01', 'Commodity One', 'BR01', 'A', 'FMX1', 'DLR1')")
-            Exec("INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CMX01', 'MCX', 'COMMODITY', GETDATE(), 200000, 'C')")
+            DatabaseTests.Exec("DELETE FROM Trades WHERE ClientCode = 'CMX01'")
+            DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CMX01'")
+            DatabaseTests.Exec("DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CMX01'")
+            DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'CMX01'")
+            DatabaseTests.Exec("INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('CMX01', 'Commodity One', 'BR01', 'A', 'FMX1', 'DLR1')")
+            DatabaseTests.Exec("INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CMX01', 'MCX', 'COMMODITY', GETDATE(), 200000, 'C')")
             ' The MCX trade file: 37 comma separated fields, the scrip in field 4, the client in 19, the time in 24.
             Dim iExpiry As Integer = CInt((New Date(2027, 2, 5) - #1/1/1980#).TotalSeconds)
             Dim sTime As String = Format(Now, "dd MMM yyyy")
@@ -56,28 +52,28 @@ Public Class CommodityRequestTests
                 xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning = bAutoSpan
                 File.Delete(sFile)
             End Try
-            Exec("INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, Expiry, NetQty, Rate) " &
+            DatabaseTests.Exec("INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, Expiry, NetQty, Rate) " &
                  "VALUES ('CMX01', 4, 'M', 'M', 'GOLD', 'GOLD', '', " & iExpiry & ", 10, 59000)")
-            Exec("DELETE FROM SPANMCX WHERE ScripName = 'GOLD'")
-            Exec("INSERT INTO SPANMCX (ScripName, LotSize, ClosePrice, SPANMgnPerLot, ExpMgnPerLot, Expirydt) VALUES ('GOLD', 10, 61000, 50000, 0, '20270205')")
-            Exec("DELETE FROM UploadFileName WHERE FName = 'cmx_span.xml'")
+            DatabaseTests.Exec("DELETE FROM SPANMCX WHERE ScripName = 'GOLD'")
+            DatabaseTests.Exec("INSERT INTO SPANMCX (ScripName, LotSize, ClosePrice, SPANMgnPerLot, ExpMgnPerLot, Expirydt) VALUES ('GOLD', 10, 61000, 50000, 0, '20270205')")
+            DatabaseTests.Exec("DELETE FROM UploadFileName WHERE FName = 'cmx_span.xml'")
             For Each sType As String In {"SPANMCX", "SPANNCDEX", "SPANICEX", "SPANACE", "SPANSPOT", "SPANNSECurr", "SPANBSECurr"}
-                Exec("INSERT INTO UploadFileName (FType, FName, DataDt) VALUES ('" & sType & "', 'cmx_span.xml', GETDATE())")
+                DatabaseTests.Exec("INSERT INTO UploadFileName (FType, FName, DataDt) VALUES ('" & sType & "', 'cmx_span.xml', GETDATE())")
             Next
-            Exec("DELETE FROM ExposureMarginMCX WHERE ScripName = 'GOLD'")
-            Exec("INSERT INTO ExposureMarginMCX (ScripName, ExposureMgn) VALUES ('GOLD', 1)")
+            DatabaseTests.Exec("DELETE FROM ExposureMarginMCX WHERE ScripName = 'GOLD'")
+            DatabaseTests.Exec("INSERT INTO ExposureMarginMCX (ScripName, ExposureMgn) VALUES ('GOLD', 1)")
             For i As Integer = 0 To m_aSymbols.GetLength(0) - 1
                 Dim sSeg As String = m_aSymbols(i, 0)
                 Dim sSym As String = m_aSymbols(i, 1)
                 For Each sSide As String In {"B,100,50,8001", "S,40,55,8002"}
                     Dim a() As String = sSide.Split(","c)
-                    Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, Expiry, " &
+                    DatabaseTests.Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, Expiry, " &
                          "BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) VALUES (" & sSeg & ", 'M', 'M', GETDATE(), GETDATE(), 'CMX01', 'BR01', '" &
                          (1000 + CInt(sSeg)) & "', '" & sSym & "', 'FUT', " & iExpiry & ", '" & a(0) & "', " & a(1) & ", " & a(2) & ", " & CInt(a(1)) * CInt(a(2)) & ", '" &
                          a(3) & sSeg & "', '" & a(3) & "', '201')")
                 Next
-                Exec("DELETE FROM SPANNEW WHERE ScripName = '" & sSym & "'")
-                Exec("INSERT INTO SPANNEW (ScripName, LotSize, ClosePrice, SPANMgnPerLot, ExpMgnPerLot, Expirydt, Seg) VALUES ('" & sSym & "', 1, 61, 7.25, 0, '20270205', " & sSeg & ")")
+                DatabaseTests.Exec("DELETE FROM SPANNEW WHERE ScripName = '" & sSym & "'")
+                DatabaseTests.Exec("INSERT INTO SPANNEW (ScripName, LotSize, ClosePrice, SPANMgnPerLot, ExpMgnPerLot, Expirydt, Seg) VALUES ('" & sSym & "', 1, 61, 7.25, 0, '20270205', " & sSeg & ")")
             Next
             m_bSeeded = True
         End SyncLock
@@ -269,10 +265,10 @@ Public Class CommodityRequestTests
     ''' </summary>
     <Fact>
     Public Sub DailyImportForm_ListsTheFilesOfItsGroup()
-        Exec("DELETE FROM FileImport WHERE FileGroup = 'DailyImport'")
-        Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
+        DatabaseTests.Exec("DELETE FROM FileImport WHERE FileGroup = 'DailyImport'")
+        DatabaseTests.Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
              "VALUES ('DailyImport', 'NCDEXTrades', 'ncdex.txt', 'TradesNCDEXUpload', 'NCDEX trades', 0, '*.txt', 2, 6)")
-        Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
+        DatabaseTests.Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
              "VALUES ('DailyImport', 'MCXTrades', 'mcx.txt', 'TradesMCXUpload', 'MCX trades', 0, '*.txt', 1, 4)")
         xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
         xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"

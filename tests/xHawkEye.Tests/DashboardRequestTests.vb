@@ -19,10 +19,8 @@ Public Class DashboardRequestTests
 
     Private Shared Sub Seed()
         If m_bSeeded Then Return
-        Dim oADO As New clsADO
-        Dim sConn As String = DatabaseTests.ConnStr()
         Dim iExpiry As Integer = CInt((New Date(Today.Year, Today.Month, 25).AddMonths(1) - #1/1/1980#).TotalSeconds)
-        For Each sSql As String In {
+        DatabaseTests.Exec(
             "DELETE FROM Trades", "DELETE FROM ClientPositionDaily", "DELETE FROM Ledger",
             "DELETE FROM HoldingData", "DELETE FROM ChequeUpload", "DELETE FROM CUSTOMERMASTER WHERE ClientCode IN ('DSH01', 'DSH02')",
             "DELETE FROM LoginMaster WHERE LoginID = 'DASHRM'", "DELETE FROM DashClientProfile WHERE ClientCode = 'DSH01'",
@@ -34,21 +32,17 @@ Public Class DashboardRequestTests
             "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH01', 'NSE', 'EQUITY', GETDATE(), 400000, 'C')",
             "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH02', 'NSE', 'EQUITY', DATEADD(day, -40, GETDATE()), 25000, 'D')",
             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('DSH01', 'RELIANCE', 50, 'BEN')",
-            "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('DSH02', '777', 15000)"}
-            Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
-        Next
+            "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('DSH02', '777', 15000)")
         ' The day's trades come in through the trade import (clsReadTrdFile): NSE cash, then NSE F&O (NIFTY future).
         ImportTrades(0, {"1,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,1,10,2400,1,DSH01,P1,,,,{T},{T},11,0,{T},D01",
                          "2,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,2,10,2500,1,DSH01,P1,,,,{T},{T},12,0,{T},D01"})
         ImportTrades(1, {"3,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,1,100,20100,1,DSH01,P1,OPEN,UNCOVER,{T},{T},13,0,{T},D01",
                          "4,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,2,50,20000,1,DSH02,P1,OPEN,UNCOVER,{T},{T},14,0,{T},D01"})
         ' The clients' margins as xSPAN leaves them (the F&O import clears those of the clients it read).
-        Assert.True(oADO.ExecuteNonQuery("DELETE FROM SPANExposureMgn", sConn))
-        For Each sSql As String In {
+        DatabaseTests.Exec("DELETE FROM SPANExposureMgn")
+        DatabaseTests.Exec(
             "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH01', 'NIFTY', 150000, 30000, 100000, 20000)",
-            "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH02', 'NIFTY', 50000, 10000, 0, 0)"}
-            Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
-        Next
+            "INSERT INTO SPANExposureMgn (ClientCode, ScripName, SpanMgn, ExposureMgn, initspanmgn, initexpmgn) VALUES ('DSH02', 'NIFTY', 50000, 10000, 0, 0)")
         m_bSeeded = True
     End Sub
 

@@ -16,6 +16,14 @@ Public Class DatabaseTests
         Return New clsConnStr().GetConnectionString(Path.Combine(sDir, "db", "xHawkEye.udl"))
     End Function
 
+    ''' <summary>Runs each statement against the stand-in; one that fails fails the test and names itself.</summary>
+    Friend Shared Sub Exec(ByVal ParamArray aSql() As String)
+        Dim oADO As New clsADO
+        For Each sSql As String In aSql
+            Assert.True(oADO.ExecuteNonQuery(sSql, ConnStr()), sSql)
+        Next
+    End Sub
+
     <Fact>
     Public Sub BulkCopyRowsReadBackByGetDataTable()
         Dim oADO As New clsADO

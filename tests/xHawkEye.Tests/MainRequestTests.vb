@@ -24,8 +24,6 @@ Public Class MainRequestTests
     Private Shared Sub AddRows()
         SyncLock m_oLock
             If m_bRows Then Return
-            Dim oADO As New clsADO
-            Dim sConn As String = DatabaseTests.ConnStr()
             Dim aSql() As String = {
                 "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MR01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MR01'",
                 "DELETE FROM Trades WHERE ClientCode = 'MR01'", "DELETE FROM Ledger WHERE ClientCode = 'MR01'",
@@ -40,9 +38,7 @@ Public Class MainRequestTests
                 "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MR02', 0, 'N', 'C', '11536', 'TCS', 'TCSEQ', 'EQ', 100, 100, 3500, 350000)",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR02', 'NSE', 'EQUITY', 400000, 'D')",
                 "DELETE FROM ExposureMargin WHERE ScripName = 'RELIANCE'", "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('RELIANCE', 20)"}
-            For Each sSql As String In aSql
-                Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
-            Next
+            DatabaseTests.Exec(aSql)
             m_bRows = True
         End SyncLock
     End Sub

@@ -16,14 +16,11 @@ Public Class MarginCalcTests
     <Fact>
     Public Sub WhatIfMargin_PricesTheStoredPositionWithTheRequestedOne()
         Dim iExpiry As Long = ClassLibrary.mdlCommon.D2N(New Date(2024, 12, 26))
-        Dim oADO As New ClassLibrary.clsADO
-        For Each sSql As String In {"DELETE FROM ClientPositionDaily WHERE ClientCode = 'MGNCL1'", "DELETE FROM Trades WHERE ClientCode = 'MGNCL1'",
-                                    "DELETE FROM ScripMaster WHERE ScripCode = 99021",
-                                    "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, LastRate, AllowedInMaster) VALUES ('N', 'D', 99021, 'MGNIDX', 25, " & iExpiry & ", 1000, 'Y')",
-                                    "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Expiry, NetQty, Rate) VALUES ('MGNCL1', 2, 'N', 'D', '99021', 'MGNIDX', " & iExpiry & ", 40, 990)",
-                                    "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, Expiry, BuySell, Qty, Rate, Value) VALUES (2, 'N', 'D', GETDATE(), 'MGNCL1', '99021', 'MGNIDX', " & iExpiry & ", 'B', 10, 995, 9950)"}
-            Assert.True(oADO.ExecuteNonQuery(sSql, DatabaseTests.ConnStr()), sSql)
-        Next
+        DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'MGNCL1'", "DELETE FROM Trades WHERE ClientCode = 'MGNCL1'",
+                           "DELETE FROM ScripMaster WHERE ScripCode = 99021",
+                           "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, LastRate, AllowedInMaster) VALUES ('N', 'D', 99021, 'MGNIDX', 25, " & iExpiry & ", 1000, 'Y')",
+                           "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Expiry, NetQty, Rate) VALUES ('MGNCL1', 2, 'N', 'D', '99021', 'MGNIDX', " & iExpiry & ", 40, 990)",
+                           "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, Expiry, BuySell, Qty, Rate, Value) VALUES (2, 'N', 'D', GETDATE(), 'MGNCL1', '99021', 'MGNIDX', " & iExpiry & ", 'B', 10, 995, 9950)")
         Dim stRAD As New xSPAN.mdlCommon.RAD
         stRAD.RA = New Single() {100, -100, 200, -200, 300, -300, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0}
         stRAD.Delta = 1

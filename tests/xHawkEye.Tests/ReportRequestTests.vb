@@ -18,9 +18,7 @@ Public Class ReportRequestTests
     Private Shared Sub Seed()
         SyncLock m_oLock
             If m_bSeeded Then Return
-            Dim oADO As New ClassLibrary.clsADO
-            Dim sConn As String = DatabaseTests.ConnStr()
-            For Each sSql As String In New String() {
+            DatabaseTests.Exec(
                 "DELETE FROM Trades WHERE ClientCode = 'CLRPT1'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT1'",
                 "DELETE FROM Ledger WHERE ClientCode = 'CLRPT1'", "DELETE FROM MarketWidePosnLimit WHERE Symbol = 'RPTSCRIP'",
                 "DELETE FROM ZoneId WHERE LoginID = 'CLIENT1'", "DELETE FROM ZoneRmrk WHERE Remarks = 'FUNDS AWAITED'",
@@ -40,9 +38,7 @@ Public Class ReportRequestTests
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NSE', 'EQUITY', GETDATE(), 1500, 'C')",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NFO', 'EQUITY', GETDATE(), 1000, 'C')",
                 "INSERT INTO MarketWidePosnLimit (Symbol, MWPL, LimitQty, FOLimitQty) VALUES ('RPTSCRIP', 1000, 44, 500)",
-                "INSERT INTO ZoneId (LoginID) VALUES ('CLIENT1')", "INSERT INTO ZoneRmrk (Remarks) VALUES ('FUNDS AWAITED')"}
-                Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
-            Next
+                "INSERT INTO ZoneId (LoginID) VALUES ('CLIENT1')", "INSERT INTO ZoneRmrk (Remarks) VALUES ('FUNDS AWAITED')")
             Using oClient As TcpClient = ServerRequestTests.Connect()
                 Dim ns As NetworkStream = oClient.GetStream
                 Dim stClient As New ClientMasterRequest

@@ -26,13 +26,6 @@ Public Class ServerMenuTests
         Return New ClassLibrary.clsADO
     End Function
 
-    Private Shared Sub Exec(ByVal ParamArray aSQL() As String)
-        Dim oADO As ClassLibrary.clsADO = Db()
-        For Each sSQL As String In aSQL
-            Assert.True(oADO.ExecuteNonQuery(sSQL, DatabaseTests.ConnStr()), sSQL)
-        Next
-    End Sub
-
     Private Shared Function Scalar(ByVal sSQL As String) As Object
         Return Db().ExecuteScalarQuery(sSQL, DatabaseTests.ConnStr())
     End Function
@@ -80,7 +73,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub UtilRequests_AnswerFromTheRowsTheySaveAndRead()
-        Exec("DELETE FROM FundUtilization WHERE ClientCode = 'UT01'", "DELETE FROM ClientStock WHERE ClientCode = 'UT01'",
+        DatabaseTests.Exec("DELETE FROM FundUtilization WHERE ClientCode = 'UT01'", "DELETE FROM ClientStock WHERE ClientCode = 'UT01'",
              "DELETE FROM TickData WHERE ScripCode = 9901",
              "INSERT INTO TickData (ScripCode, TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low) VALUES (9901, GETDATE(), 101.5, 10, 36000, 20, 101, 102, 100)",
              "INSERT INTO TickData (ScripCode, TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low) VALUES (9901, GETDATE(), 100.25, 10, 35000, 10, 100.25, 100.25, 100.25)")
@@ -116,7 +109,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub MorningProcess_CarriesTheBODAndYesterdaysTradesForward()
-        Exec("DELETE FROM Log_StoredProcedure WHERE Proc_Name = 'Proc_MorningProcess'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MP01'",
+        DatabaseTests.Exec("DELETE FROM Log_StoredProcedure WHERE Proc_Name = 'Proc_MorningProcess'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MP01'",
              "DELETE FROM Trades WHERE ClientCode = 'MP01'",
              "INSERT INTO ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES (DATEADD(day, -1, GETDATE()), 'MP01', 'TN', 0, 'N', 'C', '2885', 'RELIANCE', 'RELIANCE', 'EQ', 10, 10, 2400, 24000)",
              "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', DATEADD(day, -1, GETDATE()), 'MP01', '2885', 'RELIANCE', 'EQ', 'B', 10, 2600, 26000, 0)")
@@ -136,7 +129,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub ReloadTradesAndDayReset_EmptyTheirSegmentOnly()
-        Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'RT01'", "DELETE FROM Trades WHERE ClientCode = 'RT01'",
+        DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'RT01'", "DELETE FROM Trades WHERE ClientCode = 'RT01'",
              "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (0, 'N', 'C', GETDATE(), 'RT01', '2885', 'RELIANCE', 'B', 1, 2500, 2500, 0)",
              "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType) VALUES (2, 'N', 'D', GETDATE(), 'RT01', '40001', 'NIFTY', 'B', 25, 100, 2500, 1)",
              "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, NetQty, Rate, Value) VALUES ('RT01', 'TN', 0, 'N', 'C', '2885', 5, 2500, 12500)",
@@ -162,7 +155,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub CorporateActionSplit_AdjustsTheUnderlyingsBODPositions()
-        Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CA01'", "DELETE FROM CorporateAction WHERE Underlying = 'CATEST'",
+        DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CA01'", "DELETE FROM CorporateAction WHERE Underlying = 'CATEST'",
              "DELETE FROM ScripMaster WHERE ScripCode = 49901",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType) VALUES ('N', 'D', 49901, 'CATEST', 50, 0, '')",
              "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, BuyQty, NetQty, Rate, Value) VALUES ('CA01', 'TD', 2, 'N', 'D', '49901', 'CATEST', 50, 50, 300, 15000)")
@@ -189,7 +182,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub DayEndProcess_ComputesTheMorningLiquidationFromLedgerStockAndMargin()
-        Exec("DELETE FROM Ledger WHERE ClientCode = 'DE01'", "DELETE FROM HoldingData WHERE ClientCode = 'DE01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'DE01'",
+        DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'DE01'", "DELETE FROM HoldingData WHERE ClientCode = 'DE01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'DE01'",
              "DELETE FROM ScripMaster WHERE ScripCode = 49902", "DELETE FROM ScripNseBseMapping WHERE LDCode = '59902'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'DE01'",
              "DELETE FROM SPAN WHERE ScripName = 'DETEST26DECFUT'", "DELETE FROM ExposureMargin WHERE ScripName = 'DETEST'",
              "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('DE01', 'Day End', 1, 'E', 'Y')",
@@ -219,7 +212,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub PledgeProcess_CoversTheDebitWithTheStocksValue()
-        Exec("DELETE FROM Ledger WHERE ClientCode = 'PL01'", "DELETE FROM HoldingData WHERE ClientCode = 'PL01'", "DELETE FROM XtremLog WHERE LogName = 'PledgeProcess'",
+        DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'PL01'", "DELETE FROM HoldingData WHERE ClientCode = 'PL01'", "DELETE FROM XtremLog WHERE LogName = 'PledgeProcess'",
              "DELETE FROM ScripMaster WHERE ScripCode = 49904", "DELETE FROM ScripNseBseMapping WHERE LDCode = '59904'",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49904, 'PLTEST', 'EQ', 1, 100)",
              "INSERT INTO ScripNseBseMapping (LDCode, ScripCode, NSESymbol) VALUES ('59904', '59904', 'PLTEST')",
@@ -242,7 +235,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub MaalPhodo_ShowsTheNetMarginAndThePositionsToSquareOff()
-        Exec("DELETE FROM DERLedBal WHERE ClientCode = 'MF01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MF01'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MF01'",
+        DatabaseTests.Exec("DELETE FROM DERLedBal WHERE ClientCode = 'MF01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MF01'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MF01'",
              "DELETE FROM ScripMaster WHERE ScripCode = 49905",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49905, 'MFTEST', 'EQ', 1, 120)",
              "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('MF01', 'Maal Phodo', 1, 'E', 'Y')",
@@ -270,7 +263,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub MenuProcesses_TurnTheUploadedRowsIntoStockLedgerAndMapping()
-        Exec("DELETE FROM HoldingData WHERE ClientCode = 'HI01'", "DELETE FROM ChequeUpload WHERE ClientCode = 'CQ01'", "DELETE FROM Ledger WHERE ClientCode IN ('CQ01', 'MD01', 'ZB01')",
+        DatabaseTests.Exec("DELETE FROM HoldingData WHERE ClientCode = 'HI01'", "DELETE FROM ChequeUpload WHERE ClientCode = 'CQ01'", "DELETE FROM Ledger WHERE ClientCode IN ('CQ01', 'MD01', 'ZB01')",
              "DELETE FROM ScripMaster WHERE ScripCode IN (49906, 49907, 59907)", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MD01'",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('N', 'C', 49907, 'NBTEST', 'EQ', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('B', 'C', 59907, 'NBTEST', 'A', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
@@ -287,7 +280,7 @@ Public Class ServerMenuTests
             AddHandler tmrAnswer.Tick, AddressOf AnswerYes
             tmrAnswer.Start()
             For Each oCase In aCases
-                Exec(oCase.Rows)
+                DatabaseTests.Exec(oCase.Rows)
                 ServerStartTests.MenuItem(oCase.Menu).PerformClick()
                 Assert.Equal(oCase.Expected, Convert.ToString(Scalar(oCase.Check)))
             Next
@@ -304,7 +297,7 @@ Public Class ServerMenuTests
         Dim sCfg As String = Path.GetTempFileName
         Dim sBackup As String = Path.Combine(Path.GetTempPath, "xHawkEyeBackup")
         File.Copy(ServerStartTests.ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
-        Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
+        DatabaseTests.Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot) VALUES ('N', 'C', 49908, 'SYTEST', 'EQ', 1)")
         xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
         xHawkEyeServer.mdlCommon.g_oNotifierTest = New xHawkEyeServer.clsxNotifier
@@ -388,7 +381,7 @@ Public Class ServerMenuTests
         ' program runs.
         File.Delete("CorporateActions.csv")
         Directory.CreateDirectory(sDir)
-        Exec("DELETE FROM CorporateAction WHERE Underlying = 'EXTEST'", "DELETE FROM SMSLog", "DELETE FROM Trades WHERE ClientCode = 'SM01'",
+        DatabaseTests.Exec("DELETE FROM CorporateAction WHERE Underlying = 'EXTEST'", "DELETE FROM SMSLog", "DELETE FROM Trades WHERE ClientCode = 'SM01'",
              "DELETE FROM CUSTOMERMASTER WHERE ClientCode IN ('SM01', 'GF01')", "DELETE FROM DERLedBal WHERE ClientCode = 'GF01'", "DELETE FROM ScripMaster WHERE ScripCode = 49909",
              "INSERT INTO CorporateAction (Underlying, Segment, Exch, RatioFrom, RatioTo, CrpActValue, Datadate, Effdate, Factor) VALUES ('EXTEST', 'EQ', 'All', 1, 1, 'Bonus', 0, 0, 2)",
              "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, Mobile, BusinessType, Active) VALUES ('SM01', 'Sms Client', '9800000001', 'E', 'Y')",
@@ -448,7 +441,7 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub Alert_SendsTheAlertsRaisedToday()
-        Exec("DELETE FROM AlertMessages WHERE AlertHeader = 'Menu test'",
+        DatabaseTests.Exec("DELETE FROM AlertMessages WHERE AlertHeader = 'Menu test'",
              "INSERT INTO AlertMessages (AlertHeader, Code, AlertTime) VALUES ('Menu test', 'CL99 over limit', DATEDIFF(second, '1980-01-01', GETDATE()))")
         Dim oAlert As New xHawkEyeServer.clsxAlert With {.SettgName = "Risk alerts"}
         Dim sMsg As String = oAlert.GetndSendData()
@@ -461,20 +454,20 @@ Public Class ServerMenuTests
     ''' </summary>
     <Fact>
     Public Sub FNOSettlementRate_SetsThePreviousCloseOfTheContract()
-        Exec("DELETE FROM ScripMaster WHERE ScripCode = 49910",
+        DatabaseTests.Exec("DELETE FROM ScripMaster WHERE ScripCode = 49910",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, Expiry, CPType) VALUES ('N', 'D', 49910, 'STTEST', 50, DATEDIFF(second, '1980-01-01', '2026-12-31'), '')")
         Directory.CreateDirectory(Path.Combine(Application.StartupPath, "Downloads"))
         NeedMdi()
         Using oHttp As New LocalHttpServer
             oHttp.Files("/FOSett_prce.csv") = Text.Encoding.ASCII.GetBytes("DATE,INSTRUMENT,UNDERLYING,EXPIRY DATE,MTM SETTLEMENT PRICE" & vbCrLf & "14-Dec-2026,FUTSTK,STTEST,31-Dec-2026,123.45" & vbCrLf)
-            Exec("UPDATE SettlementFileSetting SET webadd = '" & oHttp.BaseUrl & "FOSett_prce.csv'")
+            DatabaseTests.Exec("UPDATE SettlementFileSetting SET webadd = '" & oHttp.BaseUrl & "FOSett_prce.csv'")
             Try
                 Using frm As New xHawkEyeServer.frmFNOSettlementRate
                     ClickIn(frm, "btnReload")
                     Assert.True(ServerStartTests.WaitFor(Function() Convert.ToDouble(Scalar("SELECT PreviousClose FROM ScripMaster WHERE ScripCode = 49910")) = 123.45))
                 End Using
             Finally
-                Exec("UPDATE SettlementFileSetting SET webadd = 'http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv'")
+                DatabaseTests.Exec("UPDATE SettlementFileSetting SET webadd = 'http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv'")
             End Try
         End Using
     End Sub
@@ -489,7 +482,7 @@ Public Class ServerMenuTests
         Directory.CreateDirectory(sDir)
         Dim sFile As String = sDir & "\holding.csv"
         File.WriteAllText(sFile, "ClientCode,ScripCode,ISIN,Qty,HoldingType" & vbCrLf & "BD01,59911,INBDTEST0001,12,DPF" & vbCrLf)
-        Exec("DELETE FROM HoldingData WHERE ClientCode = 'BD01'", "UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'HoldingData'")
+        DatabaseTests.Exec("DELETE FROM HoldingData WHERE ClientCode = 'BD01'", "UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'HoldingData'")
         NeedMdi()
         Using frm As New xHawkEyeServer.frmBODProcess
             ClickIn(frm, "btnHoldingDataImport")
@@ -507,7 +500,7 @@ Public Class ServerMenuTests
         Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeMCX")
         If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
         Directory.CreateDirectory(sDir)
-        Exec("DELETE FROM Trades WHERE Exch = 'M'",
+        DatabaseTests.Exec("DELETE FROM Trades WHERE Exch = 'M'",
              "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'B', 1, 70000, 70000, 3, 'MXT1')")
         NeedMdi()
         ServerStartTests.MenuItem("mnuFileEXport_McxTrade").PerformClick()
@@ -518,7 +511,7 @@ Public Class ServerMenuTests
             tp.GetMethod("UpdateXtbTag", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {New xHawkEyeServer.clsUploadData})
             tp.GetField("objUploadData", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(frm, Ctl(Of Control)(frm, "xtbFileName").Tag)
             ClickIn(frm, "btnImport")
-            Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'S', 1, 70100, 70100, 3, 'MXT2')")
+            DatabaseTests.Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, ClientCode, ScripCode, Symbol, BuySell, Qty, Rate, Value, UploadType, TradeNo) VALUES (5, 'M', 'M', GETDATE(), 'MX01', '1', 'GOLD', 'S', 1, 70100, 70100, 3, 'MXT2')")
             ClickIn(frm, "btnImport")
         End Using
         Dim sText As String = File.ReadAllText(Path.Combine(sDir, "MCXTrades.csv"))

@@ -184,14 +184,10 @@ Public Class ServerRequestTests
     ''' </summary>
     <Fact>
     Public Sub TradeBookRequest_AnswersTheNetQuantityOfTheTrades()
-        Dim oADO As New ClassLibrary.clsADO
-        Dim sConn As String = DatabaseTests.ConnStr()
-        For Each sSql As String In {"DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'TB01'", "DELETE FROM Trades WHERE ClientCode = 'TB01'",
-                                    "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('TB01', 'Trade Book Client', 'BR01')",
-                                    "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'TB01', 'BR01', '1594', 'INFY', 'EQ', 'B', 30, 1500, 45000)",
-                                    "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'TB01', 'BR01', '1594', 'INFY', 'EQ', 'S', 10, 1510, 15100)"}
-            Assert.True(oADO.ExecuteNonQuery(sSql, sConn), sSql)
-        Next
+        DatabaseTests.Exec("DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'TB01'", "DELETE FROM Trades WHERE ClientCode = 'TB01'",
+                           "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('TB01', 'Trade Book Client', 'BR01')",
+                           "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'TB01', 'BR01', '1594', 'INFY', 'EQ', 'B', 30, 1500, 45000)",
+                           "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'TB01', 'BR01', '1594', 'INFY', 'EQ', 'S', 10, 1510, 15100)")
         Using oClient As TcpClient = Connect()
             Dim ns As NetworkStream = oClient.GetStream
             Assert.True(Login(ns, "CLIENT@123").Success)
