@@ -495,7 +495,8 @@ CREATE TABLE dbo.FOBanScrips (
 )
 GO
 -- procs (menus, processes, settings, reports): the morning liquidation of the day end process (250 Proc_DER_MorningLiquidation
--- writes it, the limit requests update Payouts): each client's ledger, stock value, margin, payouts and shortfall.
+-- writes it, the limit requests update Payouts, DP extra charges and the commodity ledger, db/260): each client's ledger,
+-- stock value, margin, payouts, shortfall, DP extra charges and commodity ledger balance.
 IF OBJECT_ID('dbo.MorningLiquidation') IS NOT NULL DROP TABLE dbo.MorningLiquidation
 GO
 CREATE TABLE dbo.MorningLiquidation (
@@ -504,7 +505,25 @@ CREATE TABLE dbo.MorningLiquidation (
     HoldingValue float NOT NULL DEFAULT 0,
     Margin float NOT NULL DEFAULT 0,
     Payouts float NOT NULL DEFAULT 0,
-    Shortfall float NOT NULL DEFAULT 0
+    Shortfall float NOT NULL DEFAULT 0,
+    DPExtraCharges float NOT NULL DEFAULT 0,
+    ComdtyLEDBal float NOT NULL DEFAULT 0
+)
+GO
+-- limits (db/260): the clients' bank accounts of the client bank import (frmCustBankImport bulk-loads these columns by
+-- position; DateAdded a D2N time), which Proc_GetCustomerBanks lists for a limit or payout request.
+IF OBJECT_ID('dbo.Customer_BankMaster') IS NOT NULL DROP TABLE dbo.Customer_BankMaster
+GO
+CREATE TABLE dbo.Customer_BankMaster (
+    Segment varchar(10) NULL,
+    ClientCode varchar(20) NOT NULL,
+    AccNo varchar(30) NULL,
+    BankAccountType varchar(20) NULL,
+    [Bank Name] varchar(50) NULL,
+    BrCode varchar(20) NULL,
+    BankCode varchar(20) NULL,
+    Active varchar(5) NULL,
+    DateAdded bigint NULL
 )
 GO
 -- dashboards/clients: the broker's base capital per segment, which no job writes (frmBaseCapitalUpdate shows it; the CEO

@@ -647,7 +647,7 @@ Public Class clsUser
             Dim sQry As String
             For i = 0 To stLimitApproval.LimitApprovalArray.GetUpperBound(0)
                 If stLimitApproval.LimitApprovalArray(i).ReqID <> 0 Then
-                    sQry = "UPDATE LimitRequest SET Status=@p0,ApprovedBy=@p1,Remark=@p2,HORemark=@p3 WHERE ReqId=@p4"
+                    sQry = "UPDATE LimitRequest SET Approved=@p0,ApprovedBy=@p1,Remark=@p2,HORemark=@p3 WHERE ReqId=@p4"
                     iResult = RunSql(sQry, stLimitApproval.LimitApprovalArray(i).StatusID.Trim, stLimitApproval.ApprovedBy.Trim, stLimitApproval.LimitApprovalArray(i).Reason.Trim, stLimitApproval.LimitApprovalArray(i).HORemark.Trim, stLimitApproval.LimitApprovalArray(i).ReqID)
 
                 End If
@@ -720,7 +720,7 @@ Public Class clsUser
             Dim oADO As New clsADO
             Dim dtCheques As New DataTable
             Dim sQry As String
-            sQry = "SELECT * FROM LimitRequest WITH(NOLOCK) INNER JOIN ChequeImageDetails WITH(NOLOCK) ON LimitRequest.ReqId=ChequeImageDetails.ReqId  WHERE LimitRequest.CustomerId IN (SELECT EntityId FROM EntityMaster WHERE Lineage Like '%\' + (SELECT Distinct(EntityId) FROM EntityMaster WHERE BackOfficeLogin='%\' + @p0 + '\%' OR EntityId=@p0) + '\%') AND LimitRequest.Status='In Process'"
+            sQry = "SELECT * FROM LimitRequest WITH(NOLOCK) INNER JOIN ChequeImageDetails WITH(NOLOCK) ON LimitRequest.ReqId=ChequeImageDetails.ReqId  WHERE LimitRequest.CustomerId IN (SELECT EntityId FROM EntityMaster WHERE Lineage Like '%\' + (SELECT Distinct(EntityId) FROM EntityMaster WHERE BackOfficeLogin='%\' + @p0 + '\%' OR EntityId=@p0) + '\%') AND LimitRequest.ReqId IN (SELECT ReqId FROM LimitRequestList WHERE Status=1)"
             dtCheques = QuerySql(sQry, stGetCheques.LoginID.Trim)
             If Not IsNothing(dtCheques) And dtCheques.Rows.Count > 0 Then
                 GetCheques4Update.bStatus = True
