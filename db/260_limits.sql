@@ -75,7 +75,7 @@ CREATE TABLE dbo.LimitStatusMaster (
 )
 GO
 INSERT INTO dbo.LimitStatusMaster (StatusCode, StatusDesc) VALUES (1, 'IN PROCESS')
-INSERT INTO dbo.LimitStatusMaster (StatusCode, StatusDesc) VALUES (2, 'BM APPROVED')
+INSERT INTO dbo.LimitStatusMaster (StatusCode, StatusDesc) VALUES (2, 'APPROVED')
 INSERT INTO dbo.LimitStatusMaster (StatusCode, StatusDesc) VALUES (5, 'RMS APPROVED')
 INSERT INTO dbo.LimitStatusMaster (StatusCode, StatusDesc) VALUES (6, 'RMS REJECTED')
 INSERT INTO dbo.LimitStatusMaster (StatusCode, StatusDesc) VALUES (7, 'UPDATED')
@@ -267,8 +267,9 @@ END
 GO
 IF OBJECT_ID('dbo.LimitRequestList') IS NOT NULL DROP VIEW dbo.LimitRequestList
 GO
--- Each limit request with its payment, its first (asked) amount, its latest step (the highest status of its newest
--- transactions) and that step's description: the rows the limit searches and lists below return.
+-- Each limit request with its payment, its latest step (the highest status of its newest transactions; the accounts'
+-- verification, 17, which LimitUpdateAcc writes beside their update in the same second, only where it stands alone) and
+-- that step's description, and the branch's and RMS's approved amounts: the rows the limit searches and lists return.
 CREATE VIEW dbo.LimitRequestList AS
 SELECT LR.ReqId, LR.Segment, LR.ProductType, LR.BranchId, LR.CustomerId, LR.ClientName, LR.ReqDateTime, LR.RequestedBy,
        LP.PaymentMode, LP.Comp_Bank_Name, LP.Comp_Bank_AcNo, LP.Client_Bank_Name, LP.ClientBankAccNo, LP.MicrNo, LP.ChqRefNo,
@@ -278,7 +279,7 @@ SELECT LR.ReqId, LR.Segment, LR.ProductType, LR.BranchId, LR.CustomerId, LR.Clie
        (SELECT ISNULL(SUM(A.Amt), 0) FROM dbo.LimitRequestTransaction A WHERE A.ReqId = LR.ReqId AND A.Status = 5) AS RMSAPP
 FROM dbo.LimitRequest LR
 JOIN dbo.LimitRequestPaymentDetails LP ON LP.ReqId = LR.ReqId
-JOIN (SELECT T.ReqId, MAX(T.Status) AS Status FROM dbo.LimitRequestTransaction T
+JOIN (SELECT T.ReqId, ISNULL(MAX(NULLIF(T.Status, 17)), 17) AS Status FROM dbo.LimitRequestTransaction T
       WHERE T.UpdatedOn = (SELECT MAX(I.UpdatedOn) FROM dbo.LimitRequestTransaction I WHERE I.ReqId = T.ReqId)
       GROUP BY T.ReqId) S ON S.ReqId = LR.ReqId
 JOIN dbo.LimitStatusMaster LSM ON LSM.StatusCode = S.Status

@@ -63,7 +63,7 @@ Public Class LimitTests
         Assert.Contains("you have already approved Rs. 40000", oOver.Msg)
 
         Dim stSearch As New Lmt.SearchLimitRequest
-        stSearch.LoginID = "CLIENT1" : stSearch.BranchID = "@" : stSearch.CustId = "LMTCL1" : stSearch.Status = "BM APPROVED"
+        stSearch.LoginID = "CLIENT1" : stSearch.BranchID = "@" : stSearch.CustId = "LMTCL1" : stSearch.Status = "APPROVED"
         stSearch.ProdType = "" : stSearch.PayMode = "@" : stSearch.ChqRefNo = "" : stSearch.Segment = "" : stSearch.BankName = "@"
         oRes = oBL.FetchLimitRequest(stSearch)
         Assert.True(oRes.bStatus, oRes.Msg)
