@@ -196,13 +196,16 @@ GO
 -- BOD positions carried forward, one row per client and scrip (the morning position file; columns in its order). Type is
 -- the back office's segment code (A/B NSE/BSE cash, TN/TB, F NSE F&O, TD, ...); ScripCode the BSE code or token,
 -- ScripCodeNse the NSE symbol, SymbolSeries symbol and series (cash) or the F&O contract name. NetQty = BuyQty - SellQty,
--- Rate the carried price, Value NetQty x Rate. Seg/Exch/ExchType as in Trades; Expiry a D2N time.
+-- Rate the carried price, Value NetQty x Rate. Seg/Exch/ExchType as in Trades; Expiry a D2N time. The trade columns (the
+-- client's BranchId, BuySell B/S, TradeQty, TrdPrice, OrderNo, OrderTime, TradeNo) describe the carried trade where known.
 CREATE TABLE dbo.ClientPositionDaily (
     TradeDate datetime NULL, ClientCode varchar(20) NOT NULL, Type varchar(4) NULL, Seg int NOT NULL DEFAULT 0,
     Exch varchar(2) NULL, ExchType varchar(2) NULL, ScripCode varchar(20) NULL, ScripCodeNse varchar(50) NULL,
     SymbolSeries varchar(60) NULL, Series varchar(10) NULL, Expiry int NULL DEFAULT 0, StrikePrice float NULL DEFAULT 0,
     OptionType varchar(2) NULL DEFAULT '', BuyQty int NULL DEFAULT 0, SellQty int NULL DEFAULT 0, NetQty int NULL DEFAULT 0,
-    Rate float NULL DEFAULT 0, Value float NULL DEFAULT 0
+    Rate float NULL DEFAULT 0, Value float NULL DEFAULT 0,
+    BranchId varchar(20) NULL, BuySell char(1) NULL, TradeQty int NULL DEFAULT 0, TrdPrice float NULL DEFAULT 0, OrderNo varchar(30) NULL,
+    OrderTime datetime NULL, TradeNo varchar(30) NULL
 )
 GO
 IF OBJECT_ID('dbo.ScripMasterNCDEX') IS NOT NULL DROP TABLE dbo.ScripMasterNCDEX

@@ -58,7 +58,8 @@ CREATE TABLE dbo.Util_CircularTransaction (
     CUDetails varchar(4000) NULL,
     ReqBy varchar(20) NULL,
     ReqOn bigint NULL,
-    UpldFileName varchar(300) NULL
+    UpldFileName varchar(300) NULL,
+    UpdatedOn bigint NULL
 )
 GO
 IF OBJECT_ID('dbo.Util_ReasonMaster') IS NOT NULL DROP TABLE dbo.Util_ReasonMaster
@@ -212,8 +213,8 @@ CREATE PROCEDURE dbo.Proc_Util_SaveCirUpload
 AS
 BEGIN
     SET NOCOUNT ON
-    INSERT INTO dbo.Util_CircularTransaction (CUId, CUTitle, CUDetails, ReqBy, ReqOn, UpldFileName)
-    VALUES (@CUId, @CUTitle, @CUDetails, @ReqBy, DATEDIFF(second, '1980-01-01', GETDATE()), @FileName)
+    INSERT INTO dbo.Util_CircularTransaction (CUId, CUTitle, CUDetails, ReqBy, ReqOn, UpldFileName, UpdatedOn)
+    VALUES (@CUId, @CUTitle, @CUDetails, @ReqBy, DATEDIFF(second, '1980-01-01', GETDATE()), @FileName, DATEDIFF(second, '1980-01-01', GETDATE()))
     SELECT SCOPE_IDENTITY() AS CUSrNo
 END
 GO
@@ -317,4 +318,26 @@ BEGIN
     DELETE FROM dbo.Util_ChqImg WHERE iPSrno = @ReqId
     INSERT INTO dbo.Util_ChqImg (iPSrno, ImgData) VALUES (@ReqId, @Image)
 END
+GO
+
+-- ===== The statuses and required fields of the utility screens (clsBusLogic.32 Util_GetStatus, GetFields) =====
+IF OBJECT_ID('dbo.Util_StatusMaster') IS NOT NULL DROP TABLE dbo.Util_StatusMaster
+GO
+-- The StatusId of every *Transaction table above: its name (Status) and, for the vouchers, its description (StatusDesc).
+CREATE TABLE dbo.Util_StatusMaster (
+    StatusId int NOT NULL PRIMARY KEY,
+    Status varchar(50) NOT NULL,
+    StatusDesc varchar(100) NULL
+)
+GO
+INSERT INTO dbo.Util_StatusMaster (StatusId, Status, StatusDesc) VALUES (0, 'Pending', 'Pending'), (1, 'Accepted', 'Accepted'), (2, 'Rejected', 'Rejected')
+GO
+IF OBJECT_ID('dbo.Util_ReqFields') IS NOT NULL DROP TABLE dbo.Util_ReqFields
+GO
+-- The fields of the utility forms (FieldId, the client's numbering) and whether each must be filled (IsReq 1);
+-- set by the broker (Util_GetReqdFields sends them).
+CREATE TABLE dbo.Util_ReqFields (
+    FieldId int NOT NULL PRIMARY KEY,
+    IsReq bit NOT NULL DEFAULT 0
+)
 GO

@@ -458,3 +458,48 @@ BEGIN
     ORDER BY A.ClientCode, A.CompanyName
 END
 GO
+
+-- ===== The margin history and the MTM F&O summary (clsBusLogic.14, .15, .31) =====
+IF OBJECT_ID('dbo.SpanExposureMgnHistory') IS NOT NULL DROP TABLE dbo.SpanExposureMgnHistory
+GO
+-- Each client's highest SPAN and exposure margin per underlying and day (clsBusLogic.15 GetClMgnHistoryDetails,
+-- MgnHistoryDetails, sums them per day).
+CREATE TABLE dbo.SpanExposureMgnHistory (
+    ClientCode varchar(20) NOT NULL,
+    ScripName varchar(50) NULL,
+    SPANHigh float NOT NULL DEFAULT 0,
+    ExposureHigh float NOT NULL DEFAULT 0,
+    DataDt datetime NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.Margin') IS NOT NULL DROP TABLE dbo.Margin
+GO
+-- The day-end margin of each client (the text of clsBusLogic.31 GetDEMReport joins it to the client master).
+CREATE TABLE dbo.Margin (
+    ClientCode varchar(20) NOT NULL,
+    SpanMargin float NULL DEFAULT 0,
+    ExposureMargin float NULL DEFAULT 0,
+    Margin float NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.Proc_MTMFNOSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMFNOSummary
+GO
+-- clsBusLogic.14 GetMTMFNOSummary (mdlReq_MarginData ProcessMTMFNOSUMMARY, MTMFNOSUMMARY 684): per client of the login its
+-- F&O M2M and premiums against its ledger, the margin at the start of the day (BOD) and now (CURRENT), the SPAN margin
+-- that ledger and M2M leave uncovered (SpanSf) and the whole margin that ledger, M2M and collateral leave uncovered.
+CREATE PROCEDURE dbo.Proc_MTMFNOSummary
+    @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, ClientName, ClientCode AS CustCode, LedBalFNO, InitSPANMgn, InitExpMgn, FNOM2M AS FNOMTM, OptBuyPrem, OptSellPrem,
+           OptMTM, SPANMgn, ExposureMgn, InitSPANMgn + InitExpMgn AS BOD, SPANMgn + ExposureMgn AS [CURRENT],
+           CASE WHEN LedBalFNO + FNOM2M + OptMTM < SPANMgn THEN SPANMgn - LedBalFNO - FNOM2M - OptMTM ELSE 0 END AS SpanSf,
+           CASE WHEN LedBalFNO + FNOM2M + OptMTM + CollateralAHC < SPANMgn + ExposureMgn
+                THEN SPANMgn + ExposureMgn - LedBalFNO - FNOM2M - OptMTM - CollateralAHC ELSE 0 END AS OverAllShortFall,
+           Collateral, OptPosn AS OptLiqValue, CollateralAHC
+    FROM dbo.vwClientFNO
+    WHERE dbo.LoginSeesClient(@LoginID, BranchID) = 1
+    ORDER BY ClientCode
+END
+GO

@@ -453,3 +453,24 @@ BEGIN
     GROUP BY D.BranchID, D.ClientCode ORDER BY D.ClientCode
 END
 GO
+
+-- ===== The first-trade and trade-difference tables (clsBusLogic.17 GetFirstTradeData, .18 GetTradesDifference) =====
+IF OBJECT_ID('dbo.FirstTrade') IS NOT NULL DROP TABLE dbo.FirstTrade
+GO
+-- Each client's first trade of a day (ReqFirstTradeDetails): Exchange NSE/BSE/..., DataDt the trade's time.
+CREATE TABLE dbo.FirstTrade (
+    ClientCode varchar(20) NOT NULL, ScripCodeNse varchar(50) NULL, Series varchar(10) NULL, TradeQty int NOT NULL DEFAULT 0,
+    Exchange varchar(10) NULL, DataDt datetime NOT NULL, TradeNo bigint NOT NULL DEFAULT 0, OrderNo bigint NOT NULL DEFAULT 0,
+    TerminalID bigint NOT NULL DEFAULT 0
+)
+GO
+IF OBJECT_ID('dbo.TradeDiff') IS NOT NULL DROP TABLE dbo.TradeDiff
+GO
+-- Trades whose price differs from the market's last rate (Trades_Difference_Report): the NSE trade file's fields
+-- (BuySell 1 buy, 2 sell; UserID the terminal) with the last rate beside the trade price.
+CREATE TABLE dbo.TradeDiff (
+    BranchCode varchar(20) NULL, TradersAccNo varchar(20) NOT NULL, ScripID varchar(50) NULL, Series varchar(10) NULL,
+    BuySell smallint NOT NULL, TradeQty int NOT NULL, TrdPrice float NOT NULL, LastRate float NOT NULL DEFAULT 0,
+    TradeNo bigint NOT NULL DEFAULT 0, OrderNo bigint NOT NULL DEFAULT 0, OrderTime datetime NOT NULL, UserID bigint NOT NULL DEFAULT 0
+)
+GO

@@ -719,3 +719,28 @@ BEGIN
     ORDER BY H.ClientCode
 END
 GO
+
+-- ===== The cash details of report 4 and the bhav/holding files' list (clsBusLogic.42, .33) =====
+IF OBJECT_ID('dbo.PROC_sp4details2') IS NOT NULL DROP PROCEDURE dbo.PROC_sp4details2
+GO
+-- clsBusLogic.42 Getsp4Details2 (mdlReq_MoreReports.13 Processreport4Details2, ReqHighDeliviriesDet2): a client's cash
+-- positions (proc_sp4Details1 gives its F&O ones): BOD, the day's buys and sells, the last rate and the net value.
+CREATE PROCEDURE dbo.PROC_sp4details2
+    @ClientCode varchar(20), @LoginID varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, SymbolSeries, BOD, Rate, BuyQty, SellQty, SellValue, LastRate, NetValue, SPANMgn, ExposureMgn FROM dbo.vwPositionRows
+    WHERE ClientCode = @ClientCode AND ExchType = 'C' AND dbo.LoginSeesClient(@LoginID, BranchID) = 1 ORDER BY Exch, Symbol
+END
+GO
+IF OBJECT_ID('dbo.Holding') IS NOT NULL DROP TABLE dbo.Holding
+GO
+-- The day's files to upload (clsBusLogic.33 GetLastRateStatus reads the BSE and NSE bhav copies, GetDataForUpload the
+-- others): Status 1 once uploaded.
+CREATE TABLE dbo.Holding (
+    TableName varchar(50) NOT NULL,
+    FileName varchar(300) NULL,
+    Status int NOT NULL DEFAULT 0
+)
+GO

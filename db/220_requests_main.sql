@@ -3380,3 +3380,128 @@ BEGIN
     ORDER BY ClientCode, SymbolSeries
 END
 GO
+
+-- ===== The lists and tables of the main reports' own SQL text (clsBusLogic.10, .11, .12, .33, .43, .44, clsBusLogic.vb) =====
+IF OBJECT_ID('dbo.ClientDisplayData') IS NOT NULL DROP TABLE dbo.ClientDisplayData
+GO
+-- The display reports the client offers (clsBusLogic.12 GetDtDispReportData, DTDisplay, lists the active ones) and the
+-- procedure each runs with @LoginID (clsBusLogic.10 GetDtReportData, DTReport1/DTReport2, SrNo sent as BranchCode).
+-- Set by the broker; no job writes it.
+CREATE TABLE dbo.ClientDisplayData (
+    SrNo int NOT NULL PRIMARY KEY,
+    DisplayName varchar(100) NOT NULL,
+    DisplayTital varchar(100) NULL,
+    ProcName varchar(100) NOT NULL,
+    ISACTIVE int NOT NULL DEFAULT 1
+)
+GO
+INSERT INTO dbo.ClientDisplayData (SrNo, DisplayName, DisplayTital, ProcName, ISACTIVE) VALUES (1, 'Clients'' turnover against ledger and holdings', 'Turnover against funds', 'Proc_dspPMLA', 1)
+GO
+IF OBJECT_ID('dbo.PMLAReportSetting') IS NOT NULL DROP TABLE dbo.PMLAReportSetting
+GO
+-- The PMLA reports the client offers (clsBusLogic.12 GetPMLAData, PMLAData, lists the active ones; the code's SQL reads
+-- Report-Param, the report's number less its count of parameters); ProcName the display procedure the chosen report runs
+-- (clsBusLogic.49 GetPMLA). Set by the broker; no job writes it.
+CREATE TABLE dbo.PMLAReportSetting (
+    SrNo int NOT NULL PRIMARY KEY,
+    DisplayName varchar(100) NOT NULL,
+    DisplayTitle varchar(100) NULL,
+    ProcName varchar(100) NOT NULL,
+    Report int NOT NULL DEFAULT 0,
+    Param int NOT NULL DEFAULT 0,
+    ISACTIVE int NOT NULL DEFAULT 1
+)
+GO
+INSERT INTO dbo.PMLAReportSetting (SrNo, DisplayName, DisplayTitle, ProcName, Report, Param, ISACTIVE) VALUES (1, 'Clients'' turnover against ledger and holdings', 'Turnover against funds', 'Proc_dspPMLA', 1, 0, 1)
+GO
+IF OBJECT_ID('dbo.DispHeader') IS NOT NULL DROP TABLE dbo.DispHeader
+GO
+-- The column headers of the risk management report (clsBusLogic.11 GetRiskHeaders, RiskHeaders), in the order of
+-- Proc_RiskManagement's columns.
+CREATE TABLE dbo.DispHeader (
+    SrNo int NOT NULL PRIMARY KEY,
+    DispName varchar(50) NOT NULL
+)
+GO
+INSERT INTO dbo.DispHeader (SrNo, DispName) VALUES (1, 'Client Code'), (2, 'Client Name'), (3, 'Branch'), (4, 'Ledger Balance'), (5, 'Collateral'),
+    (6, 'M2M'), (7, 'SPAN Margin'), (8, 'Exposure Margin'), (9, 'Total Margin'), (10, 'Shortfall'), (11, 'Utilised %')
+GO
+IF OBJECT_ID('dbo.segmentmaster') IS NOT NULL DROP TABLE dbo.segmentmaster
+GO
+-- The segments of the analysis report (clsBusLogic.44 GetWelvinorAnalysis, WelvinorAnalysis): code and name.
+CREATE TABLE dbo.segmentmaster (
+    Segment varchar(10) NOT NULL PRIMARY KEY,
+    SegmentName varchar(50) NOT NULL
+)
+GO
+INSERT INTO dbo.segmentmaster (Segment, SegmentName) VALUES ('NC', 'NSE Cash'), ('BC', 'BSE Cash'), ('NF', 'NSE F&O'), ('BF', 'BSE F&O'),
+    ('NX', 'NSE Currency'), ('MX', 'MCX'), ('DX', 'NCDEX')
+GO
+IF OBJECT_ID('dbo.CustomerTrade') IS NOT NULL DROP TABLE dbo.CustomerTrade
+GO
+-- The idle periods (days) the customer last-trade analysis offers as its filter (clsBusLogic.43 GetCustomerTrade,
+-- CustomerTrade; PROC_AML_Trades @Filter, which colours 30 and 180 days).
+CREATE TABLE dbo.CustomerTrade (
+    SrNo int NOT NULL,
+    Parameter varchar(50) NOT NULL
+)
+GO
+INSERT INTO dbo.CustomerTrade (SrNo, Parameter) VALUES (1, '0'), (2, '30'), (3, '180')
+GO
+IF OBJECT_ID('dbo.GlobalValue') IS NOT NULL DROP TABLE dbo.GlobalValue
+GO
+-- Named values the client asks for (clsBusLogic.43 GetParamRequest, ParamRequest): Tag and its value.
+CREATE TABLE dbo.GlobalValue (
+    Tag varchar(50) NOT NULL PRIMARY KEY,
+    Param varchar(200) NULL
+)
+GO
+IF OBJECT_ID('dbo.MCXEXPIRY') IS NOT NULL DROP VIEW dbo.MCXEXPIRY
+GO
+-- The expiries (D2N) of the MCX and NCDEX contracts (clsBusLogic.11 GetMCXExpiry / GetNCDEXExpiry, CommExpiry).
+CREATE VIEW dbo.MCXEXPIRY AS SELECT DISTINCT Expiry AS NREXPIRY FROM dbo.ScripMasterMCX WHERE Expiry > 0
+GO
+IF OBJECT_ID('dbo.NCDEXEXPIRY') IS NOT NULL DROP VIEW dbo.NCDEXEXPIRY
+GO
+CREATE VIEW dbo.NCDEXEXPIRY AS SELECT DISTINCT Expiry AS NREXPIRY FROM dbo.ScripMasterNCDEX WHERE Expiry > 0
+GO
+IF OBJECT_ID('dbo.NEATMaster') IS NOT NULL DROP TABLE dbo.NEATMaster
+GO
+-- The broker's NEAT user ids per segment (clsBusLogic.33 GetUserId, CTCLUserIDLogin).
+CREATE TABLE dbo.NEATMaster (
+    UserId varchar(10) NOT NULL,
+    Segment varchar(10) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.CTCL') IS NOT NULL DROP TABLE dbo.CTCL
+GO
+-- CTCL terminal activations (clsBusLogic.33: GetCTCLActivationData saves one, GetData2Display and GetDisplayData read them,
+-- UpdateClient sets status 1). Dates are D2N numbers; RefresherCourse 1/0.
+CREATE TABLE dbo.CTCL (
+    CTCLData varchar(50) NULL, MarketSegment varchar(10) NULL, NEATUserID varchar(10) NULL, CTCLTerminalId varchar(15) NOT NULL,
+    LoginIdOfCTCL varchar(20) NULL, PurposeOfID varchar(20) NULL, DateOFActivation bigint NULL, StatusOfOffice varchar(20) NULL,
+    Address1 varchar(50) NULL, Address2 varchar(50) NULL, Address3 varchar(50) NULL, City varchar(30) NULL, PinCode int NULL,
+    State varchar(30) NULL, PhoneNo varchar(15) NULL, ModeOFConnectivity varchar(20) NULL, NBTest varchar(10) NULL,
+    RegistrationNo varchar(20) NULL, RefresherCourse int NULL, LetterRefernceNo varchar(20) NULL, PersonName varchar(50) NULL,
+    FathersName varchar(50) NULL, DOBOfApprovedPerson bigint NULL, ValidityofTest bigint NULL, MapInNo varchar(20) NULL,
+    PanNo varchar(10) NULL, RelationshipWithMember varchar(20) NULL, SubBrokerRegNo varchar(20) NULL, SubBrokerName varchar(50) NULL,
+    status char(1) NOT NULL DEFAULT '0'
+)
+GO
+IF OBJECT_ID('dbo.WHATSNEW') IS NOT NULL DROP TABLE dbo.WHATSNEW
+GO
+-- The releases of each product (clsBusLogic GetWhtsNew sends the features of the last one of the client's product).
+CREATE TABLE dbo.WHATSNEW (
+    SrNo int NOT NULL PRIMARY KEY,
+    ProductName varchar(50) NOT NULL
+)
+GO
+IF OBJECT_ID('dbo.WhatsNewFeatures') IS NOT NULL DROP TABLE dbo.WhatsNewFeatures
+GO
+CREATE TABLE dbo.WhatsNewFeatures (
+    SrNo int NOT NULL,
+    Feature varchar(50) NULL,
+    Title varchar(100) NULL,
+    Description varchar(500) NULL
+)
+GO

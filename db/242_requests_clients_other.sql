@@ -954,3 +954,12 @@ BEGIN
     ORDER BY H.ClientCode, H.ScripName
 END
 GO
+
+IF OBJECT_ID('dbo.dorlalixdualreportclients') IS NOT NULL DROP TABLE dbo.dorlalixdualreportclients
+GO
+-- The clients the Dorlalix dual report follows (clsBusLogic.43 ResetDB empties it).
+CREATE TABLE dbo.dorlalixdualreportclients (
+    ClientCode varchar(20) NOT NULL,
+    LoginID varchar(20) NULL
+)
+GO

@@ -877,12 +877,13 @@ BEGIN
     DELETE FROM dbo.ClientPositionDaily
     WHERE (@Commodity = 1 AND (Exch = 'M' OR ExchType = 'X')) OR (@Commodity = 0 AND NOT (Exch = 'M' OR ExchType = 'X'))
     INSERT INTO dbo.ClientPositionDaily (TradeDate, ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series,
-        Expiry, StrikePrice, OptionType, BuyQty, SellQty, NetQty, Rate, Value)
+        Expiry, StrikePrice, OptionType, BuyQty, SellQty, NetQty, Rate, Value, BranchId, BuySell, TradeQty, TrdPrice)
     SELECT @Today, ClientCode, ISNULL(Type, CASE WHEN ExchType = 'C' AND Exch = 'N' THEN 'TN' WHEN ExchType = 'C' AND Exch = 'B' THEN 'TB'
             WHEN ExchType = 'D' THEN 'TD' ELSE ExchType END),
         Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, Expiry, StrikePrice, OptionType, BuyQty, SellQty,
-        BuyQty - SellQty, Value / (BuyQty - SellQty), Value
-    FROM #Posn WHERE BuyQty <> SellQty AND (Expiry = 0 OR dbo.ntod(Expiry) >= @Today)
+        BuyQty - SellQty, Value / (BuyQty - SellQty), Value, (SELECT C.BranchID FROM dbo.CUSTOMERMASTER C WHERE C.ClientCode = P.ClientCode),
+        CASE WHEN BuyQty > SellQty THEN 'B' ELSE 'S' END, ABS(BuyQty - SellQty), Value / (BuyQty - SellQty)
+    FROM #Posn P WHERE BuyQty <> SellQty AND (Expiry = 0 OR dbo.ntod(Expiry) >= @Today)
     DELETE FROM dbo.Trades WHERE TradeDate < @Today
         AND ((@Commodity = 1 AND (Exch = 'M' OR ExchType = 'X')) OR (@Commodity = 0 AND NOT (Exch = 'M' OR ExchType = 'X')))
     DROP TABLE #Posn

@@ -158,6 +158,7 @@ Partial Public Class Engine
                         If u = "DBO" Then k += 2 : Continue While
                         If k + 2 < t.Count AndAlso t(k + 2).IsP(".") Then k += 3 : Continue While
                         If k + 3 < t.Count AndAlso t(k + 2).Up = "DBO" AndAlso t(k + 3).IsP(".") Then k += 4 : Continue While
+                        If k + 3 < t.Count AndAlso t(k + 2).Up = "SYS" AndAlso t(k + 3).IsP(".") Then k += 2 : Continue While ' db.sys.X -> sys.X
                         If (u = "SYS" OrElse u = "INFORMATION_SCHEMA") AndAlso k + 2 < t.Count Then
                             Emit(u.ToLowerInvariant() & "_" & t(k + 2).Text.ToLowerInvariant())
                             k += 3 : Continue While

@@ -38,7 +38,19 @@ Public Class ReportRequestTests
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NSE', 'EQUITY', GETDATE(), 1500, 'C')",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CLRPT1', 'NFO', 'EQUITY', GETDATE(), 1000, 'C')",
                 "INSERT INTO MarketWidePosnLimit (Symbol, MWPL, LimitQty, FOLimitQty) VALUES ('RPTSCRIP', 1000, 44, 500)",
-                "INSERT INTO ZoneId (LoginID) VALUES ('CLIENT1')", "INSERT INTO ZoneRmrk (Remarks) VALUES ('FUNDS AWAITED')")
+                "INSERT INTO ZoneId (LoginID) VALUES ('CLIENT1')", "INSERT INTO ZoneRmrk (Remarks) VALUES ('FUNDS AWAITED')",
+                "DELETE FROM SpanExposureMgnHistory WHERE ClientCode = 'CLRPT1'", "DELETE FROM FirstTrade WHERE ClientCode = 'CLRPT1'", "DELETE FROM TradeDiff WHERE TradersAccNo = 'CLRPT1'",
+                "DELETE FROM GlobalValue WHERE Tag = 'RPTTAG'", "DELETE FROM CustomerTrade WHERE SrNo = 9", "DELETE FROM NEATMaster WHERE UserId = 'NEATRPT'", "DELETE FROM CTCL WHERE CTCLTerminalId = 'TRPT01'",
+                "DELETE FROM Util_CircularTransaction WHERE ReqBy = 'BRRPT'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT9'",
+                "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, BuySell, TradeQty, TrdPrice) VALUES ('CLRPT9', 'TB', 1, 'B', 'C', '9901', 'B', 3, 50)", "DELETE FROM Util_ReqFields WHERE FieldId = 9901",
+                "IF OBJECT_ID('dbo.LedgerBalances151226') IS NOT NULL DROP TABLE dbo.LedgerBalances151226", "CREATE TABLE dbo.LedgerBalances151226 (ClientCode varchar(20) NULL)",
+                "INSERT INTO SpanExposureMgnHistory (ClientCode, ScripName, SPANHigh, ExposureHigh, DataDt) VALUES ('CLRPT1', 'RPTSCRIP', 600, 200, '2026-12-01')",
+                "INSERT INTO SpanExposureMgnHistory (ClientCode, ScripName, SPANHigh, ExposureHigh, DataDt) VALUES ('CLRPT1', 'RPTOTHER', 400, 100, '2026-12-01')",
+                "INSERT INTO FirstTrade (ClientCode, ScripCodeNse, Series, TradeQty, Exchange, DataDt, TradeNo, OrderNo, TerminalID) VALUES ('CLRPT1', 'RPTSCRIP', 'EQ', 10, 'NSE', GETDATE(), 101, 5001, 1001)",
+                "INSERT INTO TradeDiff (BranchCode, TradersAccNo, ScripID, Series, BuySell, TradeQty, TrdPrice, LastRate, TradeNo, OrderNo, OrderTime, UserID) VALUES ('BRRPT', 'CLRPT1', 'RPTSCRIP', 'EQ', 1, 10, 100, 110, 101, 5001, GETDATE(), 1001)",
+                "INSERT INTO GlobalValue (Tag, Param) VALUES ('RPTTAG', 'RPTVALUE')", "INSERT INTO CustomerTrade (SrNo, Parameter) VALUES (9, '45')",
+                "INSERT INTO NEATMaster (UserId, Segment) VALUES ('NEATRPT', 'NSE')", "INSERT INTO Util_ReqFields (FieldId, IsReq) VALUES (9901, 1)",
+                "INSERT INTO Util_CircularTransaction (CUId, CUTitle, CUDetails, ReqBy, ReqOn, UpdatedOn) VALUES (1, 'RPT CIRCULAR', 'Margins', 'BRRPT', 1, 1)")
             Using oClient As TcpClient = ServerRequestTests.Connect()
                 Dim ns As NetworkStream = oClient.GetStream
                 Dim stClient As New ClientMasterRequest
@@ -53,6 +65,7 @@ Public Class ReportRequestTests
                 Dim stVchr As New VoucherUtility
                 stVchr.VoucherNo = "BRRPT/1" : stVchr.Branch = "BRRPT" : stVchr.Amount = 750 : stVchr.Enteredby = "CLIENT1"
                 Request(ns, MessageCodes.utility_savevoucher, stVchr, MessageCodes.Error_Msg)
+                Request(ns, MessageCodes.GetCTCLRequest, CtclRequest(), MessageCodes.MsgCtclSaveRes)
             End Using
             m_bSeeded = True
         End SyncLock
@@ -77,9 +90,13 @@ Public Class ReportRequestTests
             If stHdr.MsgCd <> CUShort(ReplyCd) Then Continue Do
             If Not bCompressed Then Return aPayLoad
             Dim dt As DataTable = Nothing
-            If ReplyCd = MessageCodes.MENU_DYNAMICREPORTS Then
+            If ReplyCd = MessageCodes.MENU_DYNAMICREPORTS OrElse ReplyCd = MessageCodes.g_k_DT_Report Then
                 Dim oRecv As New ClassLibrary.clsSendRecvDT
-                oRecv.Add(CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ByteDatanew)), ByteDatanew).oByteData)
+                If ReplyCd = MessageCodes.g_k_DT_Report Then
+                    oRecv.Add(CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ClassLibrary.mdlCommon.ByteData)), ClassLibrary.mdlCommon.ByteData))
+                Else
+                    oRecv.Add(CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ByteDatanew)), ByteDatanew).oByteData)
+                End If
                 dt = oRecv.GetDT(True)
             Else
                 Dim stFile As ClientServer.mdlCustom.FileData = CType(ClientServer.mdlCommon.Bytes2Struct(aPayLoad, GetType(ClientServer.mdlCustom.FileData)), ClientServer.mdlCustom.FileData)
@@ -113,6 +130,18 @@ Public Class ReportRequestTests
         stReq.LoginID = sLoginID : stReq.Segment = sSegment : stReq.ClientCode = sClient : stReq.Series = "" : stReq.DealerID = ""
         stReq.MktIncDec = "" : stReq.BranchCode = "" : stReq.Lineage = "" : stReq.ScripName = "" : stReq.Exch = ""
         Return stReq
+    End Function
+
+    ''' <summary>Terminal TRPT01's CTCL activation as the client program fills it (every text field set).</summary>
+    Private Shared Function CtclRequest() As xHawkEyeStructures.clsCTCLStructures.stCtclRequest
+        Dim oData As Object = New xHawkEyeStructures.clsCTCLStructures.stDisplayData
+        For Each oProp In oData.GetType.GetProperties
+            oProp.SetValue(oData, "X")
+        Next
+        Dim stData = CType(oData, xHawkEyeStructures.clsCTCLStructures.stDisplayData)
+        stData.MarketSegment = "NSE" : stData.NeatUserID = "NEATRPT" : stData.TerminalID = "TRPT01" : stData.PersonName = "RPT PERSON"
+        stData.PhoneNo = "9800022222" : stData.Pincode = 400001 : stData.RefresherCourse = 1 : stData.DateOfActivation = 1450000000
+        Return New xHawkEyeStructures.clsCTCLStructures.stCtclRequest With {.CtclReqData = stData}
     End Function
 
     ''' <summary>mdlRequestProcessing: what a login brings (user details, menu rights, mail account, client and ledger lists) and the session requests.</summary>
@@ -184,6 +213,8 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.SAVE_JVENTRY, MessageCodes.RET_PENDINGJVS, "CLRPT1", 300)>
     <InlineData(MessageCodes.SAVE_JOURNALENTRY, MessageCodes.RET_PENDINGJOURNALS, "CLRPT2", 300)>
     <InlineData(MessageCodes.Utility_CMSReq, MessageCodes.RET_CMSPAYREQ, "", 30000)>
+    <InlineData(MessageCodes.Util_GetSearchData, MessageCodes.Ret_UTIL_SEARCHCIR, "RPT CIRCULAR", 0)>
+    <InlineData(MessageCodes.Util_GetReqdFields, MessageCodes.Ret_UTIL_GETREQDFIELDS, "", 9901)>
     Public Sub Utilities_SavedEntriesAreListed(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
         Dim oReq As Object
         Select Case MsgCd
@@ -198,6 +229,10 @@ Public Class ReportRequestTests
             Case MessageCodes.Utility_CMSReq
                 Dim stReq As New PaymentUtility
                 stReq.PUAmount = 30000 : stReq.BranchId = "BRRPT" : stReq.ReqBy = "BRRPT"
+                oReq = stReq
+            Case MessageCodes.Util_GetSearchData, MessageCodes.Util_GetReqdFields
+                Dim stReq As New ReportReq
+                stReq.iReportType = eUtilReportType.rptCir : stReq.LoginId = "BRRPT"
                 oReq = stReq
             Case Else
                 Dim stReq As New VoucherUtility
@@ -215,6 +250,7 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.mcReqTurnOverData_FNO, CType(222, MessageCodes), "RPTSCRIP", 44000)>
     <InlineData(MessageCodes.mcReqTurnOverData_Cash_Contract, CType(220, MessageCodes), "RPTSCRIP", 144000)>
     <InlineData(MessageCodes.mcReqTotalTOData, CType(218, MessageCodes), "NSE Cash", 0)>
+    <InlineData(MessageCodes.TotalTurnover, MessageCodes.TotalTurnover, "BSE CASH", 0)>
     <InlineData(MessageCodes.mcReqPosnLimitMarketWide_CombQty, CType(265, MessageCodes), "RPTSCRIP", 500)>
     <InlineData(MessageCodes.mcReqPosnLimitTradingMember_CombQty, CType(269, MessageCodes), "RPTSCRIP", 2500)>
     <InlineData(MessageCodes.mcReqTradeWTPANNo, CType(256, MessageCodes), "CLRPT1", 11000)>
@@ -267,7 +303,58 @@ Public Class ReportRequestTests
     <InlineData(CType(190, MessageCodes), CType(190, MessageCodes), "CLRPT1", 1050000)>
     <InlineData(CType(19283, MessageCodes), CType(19283, MessageCodes), "CLRPT1", 250000)>
     <InlineData(MessageCodes.MSG_CODE_EQRMS_REQ, MessageCodes.MSG_CODE_EQRMS_REQ, "CLRPT1", 100000)>
+    <InlineData(MessageCodes.MgnHistoryDetails, MessageCodes.MgnHistoryDetails, "CLRPT1", 100000)>
+    <InlineData(MessageCodes.MTMFNOSUMMARY, MessageCodes.MTMFNOSUMMARY, "CLRPT1", 1200000)>
+    <InlineData(MessageCodes.ReqFirstTradeDetails, MessageCodes.EMSG_FIRST_TRADE, "CLRPT1", 5001)>
+    <InlineData(MessageCodes.Trades_Difference_Report, MessageCodes.MT_TRADEDIFFERENCWISE_POSITION, "CLRPT1", 11000)>
+    <InlineData(MessageCodes.ReqHighDeliviriesDet2, MessageCodes.CF_SP4, "RPTSCRIP", 4400000)>
     Public Sub MoreAndMarginReports_ComputedFromTheRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
-        AssertReply(MsgCd, If(CInt(MsgCd) = 190, CObj(New TradesRequest), PosnRequest("CLIENT1")), ReplyCd, sText, dNumber)
+        Dim oReq As Object = PosnRequest("CLIENT1")
+        Select Case MsgCd
+            Case CType(190, MessageCodes) : oReq = New TradesRequest
+            Case MessageCodes.MgnHistoryDetails : oReq = New TradesRequest With {.ClientCode = "CLRPT1"}
+            Case MessageCodes.MTMFNOSUMMARY : oReq = New ClientReq With {.Loginid = "CLIENT1"}
+            Case MessageCodes.ReqHighDeliviriesDet2
+                Dim stReq As New ClientPositionDataRequest
+                stReq.LoginID = "CLIENT1" : stReq.ClientCode = "CLRPT1" : stReq.Segment = "CF" : stReq.Filter = "" : stReq.IsBod = 0
+                oReq = stReq
+        End Select
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber)
+    End Sub
+
+    ''' <summary>
+    ''' mdlReq_xHawkEye's lists and display reports (the broker's lists, the display procedure of row 1 run for the login, the
+    ''' ledger balance tables of the log database) and mdlReq_CTCL's terminals (TRPT01 saved by Seed, NEAT id NEATRPT).
+    ''' </summary>
+    <Theory>
+    <InlineData(MessageCodes.DTDisplay, MessageCodes.g_k_DT_DispReport, "Turnover against funds", 0, True)>
+    <InlineData(MessageCodes.DTReport1, MessageCodes.g_k_DT_Report, "Report Client", 0, True)>
+    <InlineData(MessageCodes.DTReport2, MessageCodes.g_k_DT_Report, "Report Client", 0, True)>
+    <InlineData(MessageCodes.PMLAData, MessageCodes.g_k_PMLA_Report, "Turnover against funds", 0, True)>
+    <InlineData(MessageCodes.RiskHeaders, MessageCodes.RiskHeadersResponse, "Shortfall", 0, False)>
+    <InlineData(MessageCodes.WelvinorAnalysis, MessageCodes._ID_CLI_GET_WELVINORANALYSISItem, "NSE F&O", 0, True)>
+    <InlineData(MessageCodes.ParamRequest, MessageCodes._ParmiterRequestResponse, "RPTTAG|RPTVALUE", 0, True)>
+    <InlineData(MessageCodes.LedgerBalDate, MessageCodes._ledgerBaldateCrypts, "1|151226", 0, True)>
+    <InlineData(MessageCodes.CustomerTrade, MessageCodes.GETCUSTOMERTRADEDATARESPONSE, "45|9", 0, True)>
+    <InlineData(MessageCodes.CTCLUserIDLogin, MessageCodes.MsgCtclUserIdDisplayRes, "NEATRPT", 0, False)>
+    <InlineData(MessageCodes.CTCLTerminalLogIn, MessageCodes.MsgCTCLTerminalIdDisplayRes, "RPT PERSON", 400001, False)>
+    <InlineData(MessageCodes.GetCTCLRequest, MessageCodes.MsgCtclSaveRes, "", 0, False)>
+    <InlineData(MessageCodes.GetCTCLData, MessageCodes.MsgCtclDataDisplayRes, "TRPT01", 1450000000, False)>
+    Public Sub ListsAndCTCL_AnswerFromTheirRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, ByVal bCompressed As Boolean)
+        Dim oReq As Object = PosnRequest("CLIENT1")
+        Select Case MsgCd
+            Case MessageCodes.DTReport1, MessageCodes.DTReport2
+                Dim stReq As ClientPosnRequest = PosnRequest("CLIENT1")
+                stReq.BranchCode = "1"
+                oReq = stReq
+            Case MessageCodes.CTCLUserIDLogin : oReq = New Byte(3) {}
+            Case MessageCodes.CTCLTerminalLogIn : oReq = New xHawkEyeStructures.clsCTCLStructures.stDisplayCTCLReq With {.TerminalID = "TRPT01"}
+            Case MessageCodes.GetCTCLRequest : oReq = CtclRequest()
+            Case MessageCodes.GetCTCLData
+                Dim stReq As New xHawkEyeStructures.clsCTCLStructures.stDisplayRqData
+                stReq.MarketSegment = "'NSE'" : stReq.NBTest = "" : stReq.PurposeOfId = ""
+                oReq = New xHawkEyeStructures.clsCTCLStructures.stDisplayRequest With {.DisplayRqData = stReq}
+        End Select
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber, bCompressed)
     End Sub
 End Class
