@@ -3399,9 +3399,9 @@ INSERT INTO dbo.ClientDisplayData (SrNo, DisplayName, DisplayTital, ProcName, IS
 GO
 IF OBJECT_ID('dbo.PMLAReportSetting') IS NOT NULL DROP TABLE dbo.PMLAReportSetting
 GO
--- The PMLA reports the client offers (clsBusLogic.12 GetPMLAData, PMLAData, lists the active ones; the code's SQL reads
--- Report-Param, the report's number less its count of parameters); ProcName the display procedure the chosen report runs
--- (clsBusLogic.49 GetPMLA). Set by the broker; no job writes it.
+-- The PMLA reports the client offers (clsBusLogic.12 GetPMLAData, PMLAData, lists the active ones; Report and Param are
+-- numbers, as the code's SQL text selects Report-Param); ProcName the display procedure the chosen report runs (clsBusLogic.49
+-- GetPMLA). Set by the broker; no job writes it.
 CREATE TABLE dbo.PMLAReportSetting (
     SrNo int NOT NULL PRIMARY KEY,
     DisplayName varchar(100) NOT NULL,

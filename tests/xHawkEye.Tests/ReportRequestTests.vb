@@ -6,9 +6,10 @@ Imports xHawkEyeStructures.clsUtilityStructures
 ''' <summary>
 ''' The report, position, master and utility requests of the client program over a real socket (ServerRequestTests'
 ''' client), one table of message codes per request family. The rows they answer from go in once: a client through the
-''' client master request, e-mail settings and a voucher through their save requests, and the day's trades, BOD position,
-''' scrip rates, holding, margins, ledger vouchers, limits, exchange figures, ban and zone lists (written by the imports, the
-''' SPAN calculation and the server's forms) through clsADO.
+''' client master request, e-mail settings, a voucher and a CTCL terminal through their save requests, and the day's trades,
+''' BOD position, scrip rates, holding, margins and their history, ledger vouchers, limits, exchange figures, first trades,
+''' trade differences, ban, zone and the broker's own lists (written by the imports, the SPAN calculation, the back office
+''' and the server's forms) through clsADO.
 ''' Each case finds in its reply the text and the number the procedures computed from those rows.
 ''' </summary>
 Public Class ReportRequestTests
@@ -42,6 +43,7 @@ Public Class ReportRequestTests
                 "DELETE FROM SpanExposureMgnHistory WHERE ClientCode = 'CLRPT1'", "DELETE FROM FirstTrade WHERE ClientCode = 'CLRPT1'", "DELETE FROM TradeDiff WHERE TradersAccNo = 'CLRPT1'",
                 "DELETE FROM GlobalValue WHERE Tag = 'RPTTAG'", "DELETE FROM CustomerTrade WHERE SrNo = 9", "DELETE FROM NEATMaster WHERE UserId = 'NEATRPT'", "DELETE FROM CTCL WHERE CTCLTerminalId = 'TRPT01'",
                 "DELETE FROM Util_CircularTransaction WHERE ReqBy = 'BRRPT'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT9'",
+                "DELETE FROM ScripMasterMCX WHERE ScripCode = 99021", "INSERT INTO ScripMasterMCX (Exch, ExchType, ScripCode, Name, MktLot, Expiry) VALUES ('M', 'M', 99021, 'RPTGOLD', 1, 1482000000)",
                 "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, BuySell, TradeQty, TrdPrice) VALUES ('CLRPT9', 'TB', 1, 'B', 'C', '9901', 'B', 3, 50)", "DELETE FROM Util_ReqFields WHERE FieldId = 9901",
                 "IF OBJECT_ID('dbo.LedgerBalances151226') IS NOT NULL DROP TABLE dbo.LedgerBalances151226", "CREATE TABLE dbo.LedgerBalances151226 (ClientCode varchar(20) NULL)",
                 "INSERT INTO SpanExposureMgnHistory (ClientCode, ScripName, SPANHigh, ExposureHigh, DataDt) VALUES ('CLRPT1', 'RPTSCRIP', 600, 200, '2026-12-01')",
@@ -207,7 +209,10 @@ Public Class ReportRequestTests
         AssertReply(MsgCd, oReq, ReplyCd, sText, 0, ReplyCd = MessageCodes.eClientMasterReq OrElse ReplyCd = MessageCodes.eExchangeMasterReq)
     End Sub
 
-    ''' <summary>mdlReq_Utilities: a saved entry shows in the pending list the save answers with; the voucher number counts on.</summary>
+    ''' <summary>
+    ''' mdlReq_Utilities: a saved entry shows in the pending list the save answers with; the voucher number counts on; the
+    ''' branch's circular is found by the search, and field 9901 is listed as required.
+    ''' </summary>
     <Theory>
     <InlineData(MessageCodes.utility_getNewVoucherNo, MessageCodes.RET_NEXTVCHRNO, "BRRPT/2", 0)>
     <InlineData(MessageCodes.SAVE_JVENTRY, MessageCodes.RET_PENDINGJVS, "CLRPT1", 300)>
@@ -244,7 +249,7 @@ Public Class ReportRequestTests
 
     ''' <summary>
     ''' mdlReq_xHawkEyeServer and mdlReq_TradeData: turnover, limits and trading-member reports over the day's trades
-    ''' (bought 10 at 100, sold 4 at 110) and the BOD position of 5.
+    ''' (bought 10 at 100, sold 4 at 110) and the BOD position of 5; mdlReq_xHawkEye's total turnover of the carried trades.
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.mcReqTurnOverData_FNO, CType(222, MessageCodes), "RPTSCRIP", 44000)>
@@ -294,7 +299,9 @@ Public Class ReportRequestTests
     ''' <summary>
     ''' mdlReq_MoreReports, mdlReq_MarginData and mdlReq_mYReports: long futures per scrip, the stake in the exchange's
     ''' 440 traded (11, 2.5% sent as 250), the ban scrips traded, the F&amp;O M2M summary (50 futures at 210), the MTM summary's ledger
-    ''' and the equity RMS report's buying (both sent times 100).
+    ''' and the equity RMS report's buying (both sent times 100); the margin history's SPAN of one day (600 + 400), the MTM F&amp;O
+    ''' summary's current margin (9000 + 3000), the first trade's order, the differing trade's last rate (110) and the cash
+    ''' details' sale (440, sent times 10000).
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.ReqScripwise_Futures_Option_Posns, MessageCodes.ReqScripwise_Futures_Option_Posns_Res, "RPTSCRIP", 50)>
@@ -324,7 +331,8 @@ Public Class ReportRequestTests
 
     ''' <summary>
     ''' mdlReq_xHawkEye's lists and display reports (the broker's lists, the display procedure of row 1 run for the login, the
-    ''' ledger balance tables of the log database) and mdlReq_CTCL's terminals (TRPT01 saved by Seed, NEAT id NEATRPT).
+    ''' ledger balance tables of the log database, the MCX contracts' expiries) and mdlReq_CTCL's terminals (TRPT01 saved by
+    ''' Seed, NEAT id NEATRPT).
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.DTDisplay, MessageCodes.g_k_DT_DispReport, "Turnover against funds", 0, True)>
@@ -336,6 +344,7 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.ParamRequest, MessageCodes._ParmiterRequestResponse, "RPTTAG|RPTVALUE", 0, True)>
     <InlineData(MessageCodes.LedgerBalDate, MessageCodes._ledgerBaldateCrypts, "1|151226", 0, True)>
     <InlineData(MessageCodes.CustomerTrade, MessageCodes.GETCUSTOMERTRADEDATARESPONSE, "45|9", 0, True)>
+    <InlineData(MessageCodes.CommExpiry, MessageCodes.CommExpiryResponse, "17-Dec-2026|1", 0, True)>
     <InlineData(MessageCodes.CTCLUserIDLogin, MessageCodes.MsgCtclUserIdDisplayRes, "NEATRPT", 0, False)>
     <InlineData(MessageCodes.CTCLTerminalLogIn, MessageCodes.MsgCTCLTerminalIdDisplayRes, "RPT PERSON", 400001, False)>
     <InlineData(MessageCodes.GetCTCLRequest, MessageCodes.MsgCtclSaveRes, "", 0, False)>
@@ -347,6 +356,8 @@ Public Class ReportRequestTests
                 Dim stReq As ClientPosnRequest = PosnRequest("CLIENT1")
                 stReq.BranchCode = "1"
                 oReq = stReq
+            Case MessageCodes.CommExpiry
+                oReq = PosnRequest("CLIENT1", "MCX")
             Case MessageCodes.CTCLUserIDLogin : oReq = New Byte(3) {}
             Case MessageCodes.CTCLTerminalLogIn : oReq = New xHawkEyeStructures.clsCTCLStructures.stDisplayCTCLReq With {.TerminalID = "TRPT01"}
             Case MessageCodes.GetCTCLRequest : oReq = CtclRequest()
