@@ -172,13 +172,14 @@ GO
 IF OBJECT_ID('dbo.CUSTOMERMASTER') IS NOT NULL DROP TABLE dbo.CUSTOMERMASTER
 GO
 -- The client master: branch, group, family, sub-broker and dealer the client belongs to, ProductCode (2 = commodity in
--- frmProcess), BusinessType ('E' equity), the limits (exposure and margin allowed) and Active 'Y'/'N'.
+-- frmProcess), BusinessType ('E' equity), the limits (exposure and margin allowed), Active 'Y'/'N', and the client's marketing
+-- associate (MACode, MAName) and relationship manager (RMCode, RMName) that the day-end margin text of clsBusLogic.31 names.
 CREATE TABLE dbo.CUSTOMERMASTER (
     ClientCode varchar(20) NOT NULL PRIMARY KEY, ClientName varchar(100) NULL, BranchID varchar(20) NULL,
     GroupCode varchar(20) NULL, FamilyCode varchar(20) NULL, SubBrokerCode varchar(20) NULL, DealerCode varchar(20) NULL,
     ProductCode int NULL DEFAULT 1, BusinessType char(1) NULL DEFAULT 'E', ExposureLimit float NULL DEFAULT 0,
     MarginLimit float NULL DEFAULT 0, Active char(1) NULL DEFAULT 'Y', Mobile varchar(20) NULL, Email varchar(100) NULL,
-    PAN varchar(20) NULL
+    PAN varchar(20) NULL, MACode varchar(20) NULL, MAName varchar(100) NULL, RMCode varchar(20) NULL, RMName varchar(100) NULL
 )
 GO
 IF OBJECT_ID('dbo.CUSTOMERMASTERUPLOAD') IS NOT NULL DROP TABLE dbo.CUSTOMERMASTERUPLOAD

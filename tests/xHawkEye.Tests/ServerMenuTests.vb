@@ -105,7 +105,8 @@ Public Class ServerMenuTests
     End Sub
     ''' <summary>
     ''' File > Morning Process: yesterday's BOD position and yesterday's trade of a client become today's BOD position (the
-    ''' quantities add up, the rate is the value over the quantity), the old trade goes and the run is logged as done.
+    ''' quantities add up, the rate is the value over the quantity, the total turnover report's trade columns carry them), the old
+    ''' trade goes and the run is logged as done.
     ''' </summary>
     <Fact>
     Public Sub MorningProcess_CarriesTheBODAndYesterdaysTradesForward()
@@ -120,6 +121,7 @@ Public Class ServerMenuTests
         End Using
         Assert.Equal(20, CInt(Scalar("SELECT NetQty FROM ClientPositionDaily WHERE ClientCode = 'MP01'")))
         Assert.Equal(2500.0, CDbl(Scalar("SELECT Rate FROM ClientPositionDaily WHERE ClientCode = 'MP01'")))
+        Assert.Equal(50000.0, CDbl(Scalar("SELECT TrdPrice * TradeQty FROM ClientPositionDaily WHERE ClientCode = 'MP01' AND BuySell = 'B'")))
         Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM Trades WHERE ClientCode = 'MP01'")))
     End Sub
 
