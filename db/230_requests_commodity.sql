@@ -215,13 +215,14 @@ IF OBJECT_ID('dbo.Proc_CommPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CommPo
 GO
 -- The position rows of the segments @Segs ('4' or '4,6') the login sees, under every name the position replies read;
 -- @ClientCode '' for every client, else a client code (@By 'C'), a family code ('F'), a branch or client code ('B') or a
--- dealer code ('D').
+-- dealer code ('D'); @WithZero 0 leaves out the positions squared off (net 0).
 -- Shared by the per-exchange position procedures below.
 CREATE PROCEDURE dbo.Proc_CommPosition
     @Segs varchar(60),
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = '',
-    @By char(1) = 'C'
+    @By char(1) = 'C',
+    @WithZero int = 1
 AS
 BEGIN
     SET NOCOUNT ON
@@ -236,6 +237,7 @@ BEGIN
     WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0
       AND (@ClientCode = '' OR (@By = 'C' AND P.ClientCode = @ClientCode) OR (@By = 'F' AND P.FamilyCode = @ClientCode)
            OR (@By = 'B' AND (P.BranchID = @ClientCode OR P.ClientCode = @ClientCode)) OR (@By = 'D' AND P.DealerCode = @ClientCode))
+      AND (@WithZero <> 0 OR P.NetQty <> 0)
     ORDER BY P.ClientCode, P.ScripName, P.Expiry
 END
 GO
@@ -896,6 +898,7 @@ CREATE PROCEDURE dbo.Proc_DGCXSummary
     @LoginID varchar(20) = '',
     @GroupBy int = 0
 AS
+    -- @GroupBy: the summary is one row per client; it holds no underlying to group by (Proc_DGCXClientPosnBod's 1).
     EXEC dbo.Proc_CommSummary '15', @LoginID
 GO
 IF OBJECT_ID('dbo.Proc_CUNSECurrSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUNSECurrSummary
@@ -917,13 +920,17 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXLatestSPAN
 GO
--- NCDEX latest SPAN: clsBusLogic.35 GetNCDEXLATESTSPAN (mdlReq_MCXNCDEX.15); @seg is the holiday variant asked for.
+-- NCDEX latest SPAN: clsBusLogic.35 GetNCDEXLATESTSPAN (mdlReq_MCXNCDEX.15); @seg the request's segment (ExchSegment),
+-- 0 NCDEX (6).
 CREATE PROCEDURE dbo.PROC_NCDEXLatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0,
     @seg int = 0
 AS
-    EXEC dbo.Proc_CommLatestSpan 6, @ExpiryDt, @Option
+BEGIN
+    IF @seg = 0 SET @seg = 6
+    EXEC dbo.Proc_CommLatestSpan @seg, @ExpiryDt, @Option
+END
 GO
 IF OBJECT_ID('dbo.PROC_UCXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_UCXLatestSPAN
 GO
@@ -1093,11 +1100,12 @@ IF OBJECT_ID('dbo.Proc_CommScripQty') IS NOT NULL DROP PROCEDURE dbo.Proc_CommSc
 GO
 -- The positions of the segments @Segs the login sees summed per contract (@ScripName '' for every underlying): BOD, buys,
 -- sells, averages, net quantity, turnover, intraday (squared) quantity and M2M at the last rate. Shared by the scrip-wise
--- quantity and turnover procedures below.
+-- quantity and turnover procedures below. @WithZero 0 leaves out the contracts with no trade today.
 CREATE PROCEDURE dbo.Proc_CommScripQty
     @Segs varchar(60),
     @ScripName varchar(50) = '',
-    @LoginID varchar(20) = ''
+    @LoginID varchar(20) = '',
+    @WithZero int = 1
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1113,6 +1121,7 @@ BEGIN
     FROM dbo.vwCommPosition P
     WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND (@ScripName = '' OR P.ScripName = @ScripName OR P.ScripCode = @ScripName)
     GROUP BY P.Seg, P.ScripCode, P.Expiry, P.StrikePrice
+    HAVING @WithZero <> 0 OR SUM(P.BuyQty + P.SellQty) <> 0
     ORDER BY MAX(P.ScripName), P.Expiry
 END
 GO
@@ -1141,11 +1150,13 @@ GO
 IF OBJECT_ID('dbo.Proc_CommBranchSumm') IS NOT NULL DROP PROCEDURE dbo.Proc_CommBranchSumm
 GO
 -- The day of the segments @Segs per branch (@BranchCode '') or, for one branch, per client of it: clients, buy and sell
--- values, turnover, M2M (ProfitLoss), margins and the ledger, under the names the branch-wise summaries read.
+-- values, turnover, M2M (ProfitLoss), margins and the ledger, under the names the branch-wise summaries read; @Traded 1
+-- lists only the branches (clients) that traded.
 CREATE PROCEDURE dbo.Proc_CommBranchSumm
     @Segs varchar(60),
     @BranchCode varchar(30) = '',
-    @LoginID varchar(20) = ''
+    @LoginID varchar(20) = '',
+    @Traded int = 0
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1162,6 +1173,7 @@ BEGIN
            SUM(ExposureMgn) AS OtherMgn, SUM(TotalMgn) AS TotalMgn, SUM(LedBal) AS LedgerBal, SUM(LedBal + M2M) AS NetLedger, SUM(NetValue) AS Holding
     FROM #B
     GROUP BY GroupKey
+    HAVING @Traded <> 1 OR SUM(TotalTurnOver) <> 0
     ORDER BY GroupKey
 END
 GO
@@ -1199,13 +1211,15 @@ GO
 IF OBJECT_ID('dbo.Proc_CommShort') IS NOT NULL DROP PROCEDURE dbo.Proc_CommShort
 GO
 -- The open positions of the segments @Segs the login sees of one underlying (@ScripName '' all) and expiry (@Expiry a D2N
--- time, 0 all): @LongShort 1 the short ones, 2 the long ones, 0 both; with the client's margins and ledger.
+-- time, 0 all): @LongShort 1 the short ones, 2 the long ones, 0 both; @ContractType 1 futures, 2 options, else both; with
+-- the client's margins and ledger.
 CREATE PROCEDURE dbo.Proc_CommShort
     @Segs varchar(60),
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
     @Expiry bigint = 0,
-    @LongShort int = 0
+    @LongShort int = 0,
+    @ContractType int = 0
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1217,6 +1231,7 @@ BEGIN
     WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND CHARINDEX(',' + CONVERT(varchar(5), P.Seg) + ',', ',' + @Segs + ',') > 0 AND P.NetQty <> 0
       AND (@ScripName = '' OR P.ScripName = @ScripName) AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
       AND (@LongShort = 0 OR (@LongShort = 1 AND P.NetQty < 0) OR (@LongShort = 2 AND P.NetQty > 0))
+      AND (@ContractType NOT IN (1, 2) OR (@ContractType = 1 AND ISNULL(P.OptionType, '') = '') OR (@ContractType = 2 AND ISNULL(P.OptionType, '') <> ''))
     ORDER BY P.ClientCode, P.ScripName
 END
 GO
@@ -1629,13 +1644,14 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DealerWiseIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseIntradayCombined
 GO
--- MCX and NCDEX positions of a dealer's clients: clsBusLogic.29 GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.2); @Flag is the grid's view.
+-- MCX and NCDEX positions of a dealer's clients: clsBusLogic.29 GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.2); @Flag
+-- (the request's DataWithZero) 0 leaves out the positions squared off.
 CREATE PROCEDURE dbo.Proc_DealerWiseIntradayCombined
     @DealerID varchar(30) = '',
     @Loginid varchar(20) = '',
     @Flag int = 0
 AS
-    EXEC dbo.Proc_CommPosition '4,6', @DealerID, @Loginid, 'D'
+    EXEC dbo.Proc_CommPosition '4,6', @DealerID, @Loginid, 'D', @Flag
 GO
 IF OBJECT_ID('dbo.Proc_CLCommIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_CLCommIntradayCombined
 GO
@@ -1648,13 +1664,18 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSSRM_CommodityTradesDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CSSRM_CommodityTradesDetails
 GO
--- A client's commodity trades of every exchange (@Segment the report type): clsDashBoard GetCommodityTrades (mdlReq_DashBoardNew).
+-- A client's commodity trades of the exchange @Segment names (fn_CommSegs; '' every commodity exchange): clsDashBoard
+-- GetCommodityTrades (mdlReq_DashBoardNew).
 CREATE PROCEDURE dbo.Proc_CSSRM_CommodityTradesDetails
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = '',
     @Segment varchar(10) = ''
 AS
-    EXEC dbo.Proc_CommTrades '4,5,6,7,9,10,11,12,15,17,18,20', @ClientCode, @LoginID
+BEGIN
+    DECLARE @Segs varchar(60)
+    SET @Segs = CASE WHEN ISNULL(@Segment, '') = '' THEN '4,5,6,7,9,10,11,12,15,17,18,20' ELSE @Segment END
+    EXEC dbo.Proc_CommTrades @Segs, @ClientCode, @LoginID
+END
 GO
 IF OBJECT_ID('dbo.PROC_CommBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummary
 GO
@@ -1677,24 +1698,25 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
 GO
--- Currency summary per branch (@Filter is the grid's view): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9).
+-- Currency summary per branch (@Filter 1 only the branches that traded): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = '',
     @Filter int = 0
 AS
-    EXEC dbo.Proc_CommBranchSumm @Segment, '', @LoginID
+    EXEC dbo.Proc_CommBranchSumm @Segment, '', @LoginID, @Filter
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
 GO
--- Currency summary per client of a branch: clsBusLogic.30 GetCurrBranchWiseSummaryDetails (mdlReq_Currency.9).
+-- Currency summary per client of a branch (@Filter 1 only the clients that traded): clsBusLogic.30
+-- GetCurrBranchWiseSummaryDetails (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
     @Segment varchar(10) = '',
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = '',
     @Filter int = 0
 AS
-    EXEC dbo.Proc_CommBranchSumm @Segment, @ClientCode, @LoginID
+    EXEC dbo.Proc_CommBranchSumm @Segment, @ClientCode, @LoginID, @Filter
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
 GO
@@ -1704,6 +1726,7 @@ CREATE PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
     @Exch varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
+    -- @Exch: MCX-SX is one exchange, which @Segment already names (the caller clears it for F&O).
     EXEC dbo.Proc_CommBranchSumm @Segment, '', @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetailMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
@@ -1715,6 +1738,7 @@ CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
     @Exch varchar(10) = '',
     @LoginID varchar(20) = ''
 AS
+    -- @Exch: MCX-SX is one exchange, which @Segment already names.
     EXEC dbo.Proc_CommBranchSumm @Segment, @BranchCode, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverMCXSX
@@ -1766,13 +1790,14 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_TurnOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TurnOverMCXSX
 GO
--- MCX-SX turnover per contract: clsBusLogic.7 GetTurnOverMCXSXData (mdlReq_MCXSX).
+-- MCX-SX turnover per contract: clsBusLogic.7 GetTurnOverMCXSXData (mdlReq_MCXSX); @StrikePriceOpt (the request's
+-- DataWithZero) 0 leaves out the contracts with no trade today, as GetTurnOverData's.
 CREATE PROCEDURE dbo.PROC_TurnOverMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = '',
     @StrikePriceOpt smallint = 0
 AS
-    EXEC dbo.Proc_CommScripQty @Segment, '', @LoginID
+    EXEC dbo.Proc_CommScripQty @Segment, '', @LoginID, @StrikePriceOpt
 GO
 IF OBJECT_ID('dbo.PROC_TerminalSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalSummaryMCXSX
 GO
@@ -1827,7 +1852,7 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Segs varchar(60)
     SET @Segs = CASE WHEN @Exchange = 0 THEN '4,6' ELSE CONVERT(varchar(5), @Exchange) END
-    EXEC dbo.Proc_CommShort @Segs, @LoginID, @ScripName, @Expiry, @LongShort
+    EXEC dbo.Proc_CommShort @Segs, @LoginID, @ScripName, @Expiry, @LongShort, @ContractType
 END
 GO
 IF OBJECT_ID('dbo.PROC_CombinedCurrShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCurrShort
@@ -1845,7 +1870,7 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Segs varchar(60)
     SET @Segs = CASE WHEN @Exchange = 0 THEN '3,5,16' ELSE CONVERT(varchar(5), @Exchange) END
-    EXEC dbo.Proc_CommShort @Segs, @LoginID, @ScripName, @Expiry, @LongShort
+    EXEC dbo.Proc_CommShort @Segs, @LoginID, @ScripName, @Expiry, @LongShort, @ContractType
 END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortMCXSXFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortMCXSXFNO
@@ -1859,7 +1884,8 @@ CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LongShort int = 0,
     @ExpiryOption int = 0
 AS
-    EXEC dbo.Proc_CommShort '14', @LoginID, @ScripName, @Expiry, @LongShort
+    -- @ExpiryOption: @Expiry (0 all) already says whether one expiry is asked for.
+    EXEC dbo.Proc_CommShort '14', @LoginID, @ScripName, @Expiry, @LongShort, @ContractType
 GO
 IF OBJECT_ID('dbo.Proc_CommodityClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
 GO
@@ -1929,7 +1955,8 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbritageI
 GO
--- Commodity positions per dealer (every dealer whatever @MyClients): clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11).
+-- Commodity positions per dealer: clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11). @MyClients is left unread:
+-- the caller passes no login whose clients it could keep.
 CREATE PROCEDURE dbo.Proc_CommArbritageI
     @Segment varchar(10) = '',
     @MyClients int = 0
@@ -1957,7 +1984,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CurrArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrArbritageI
 GO
--- Currency positions per dealer: clsBusLogic.29 GetCurrArbitrageRepIData (mdlReq_Currency).
+-- Currency positions per dealer: clsBusLogic.29 GetCurrArbitrageRepIData (mdlReq_Currency). @MyClients is left unread: the
+-- caller passes no login whose clients it could keep.
 CREATE PROCEDURE dbo.Proc_CurrArbritageI
     @Segment varchar(10) = '',
     @MyClients int = 0
@@ -2022,7 +2050,8 @@ GO
 IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
 GO
 -- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
--- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current 1 today's only, as the trades table holds.
+-- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History are left unread: the trades table holds today's trades
+-- alone, no history to choose.
 CREATE PROCEDURE dbo.PROC_RCMTradesData
     @LoginID varchar(20) = '',
     @Type varchar(10) = '',
@@ -2293,7 +2322,8 @@ GO
 IF OBJECT_ID('dbo.Proc_LongShortMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShortMCXSX
 GO
 -- MCX-SX F&O open positions per client (@BranchCode the login) split into long and short futures, calls and puts, in
--- quantity and value; @Expiry a D2N time or 0; @ContractType FUT or OPT (blank both). clsBusLogic.17 GetMCXSXLongShortReport (mdlReq_MCXSX).
+-- quantity and value; @Expiry a D2N time or 0; @ContractType FUT or OPT (blank both), with @ContractWise 1 one underlying.
+-- clsBusLogic.17 GetMCXSXLongShortReport (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_LongShortMCXSX
     @BranchCode varchar(20) = '',
     @Expiry bigint = 0,
@@ -2318,7 +2348,8 @@ BEGIN
            SUM(P.NetQty) AS Net, SUM(P.NetValue) AS NetAmt
     FROM dbo.vwCommPosition P
     WHERE dbo.LoginSeesClient(@BranchCode, P.BranchID) = 1 AND P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
-      AND (@ContractType = '' OR (@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))
+      AND (@ContractType = '' OR (@ContractWise = 1 AND P.ScripName = @ContractType)
+           OR (@ContractWise <> 1 AND ((@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))))
     GROUP BY P.ClientCode
     ORDER BY P.ClientCode
 END
@@ -2326,7 +2357,7 @@ GO
 IF OBJECT_ID('dbo.Proc_LongShortScripMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShortScripMCXSX
 GO
 -- MCX-SX F&O open positions per underlying split into long and short futures, calls and puts: clsBusLogic.17
--- GetLongShortScripMCXSXReport (mdlReq_MCXSX).
+-- GetLongShortScripMCXSXReport (mdlReq_MCXSX); @ContractType as Proc_LongShortMCXSX's.
 CREATE PROCEDURE dbo.Proc_LongShortScripMCXSX
     @LoginID varchar(20) = '',
     @Expiry bigint = 0,
@@ -2345,7 +2376,8 @@ BEGIN
            SUM(P.NetQty) AS Net
     FROM dbo.vwCommPosition P
     WHERE dbo.LoginSeesClient(@LoginID, P.BranchID) = 1 AND P.Seg = 14 AND P.NetQty <> 0 AND (@Expiry = 0 OR DATEDIFF(second, '1980-01-01', P.Expiry) = @Expiry)
-      AND (@ContractType = '' OR (@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))
+      AND (@ContractType = '' OR (@ContractWise = 1 AND P.ScripName = @ContractType)
+           OR (@ContractWise <> 1 AND ((@ContractType LIKE 'FUT%' AND P.OptionType = '') OR (@ContractType LIKE 'OPT%' AND P.OptionType <> ''))))
     GROUP BY P.ScripName
     ORDER BY P.ScripName
 END

@@ -473,7 +473,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CSSRM_RTCurrency') IS NOT NULL DROP PROCEDURE dbo.Proc_CSSRM_RTCurrency
 GO
--- clsBusLogic.getRTCurr (INTRA_DASHBOARD_REALTIME_COMM_REQ): the client's NSE currency positions.
+-- clsBusLogic.getRTCurr (INTRA_DASHBOARD_REALTIME_COMM_REQ): the client's currency positions of @Segment (U both exchanges,
+-- MCXU MCX-SX), else NSE's.
 CREATE PROCEDURE dbo.Proc_CSSRM_RTCurrency
     @ClientCode varchar(20),
     @Segment varchar(10),
@@ -481,12 +482,14 @@ CREATE PROCEDURE dbo.Proc_CSSRM_RTCurrency
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_ClientPositionBodCF @ClientCode, 'NCU', @LoginID
+    SET @Segment = CASE WHEN @Segment IN ('U', 'CU', 'MCXU') THEN @Segment ELSE 'NCU' END
+    EXEC dbo.Proc_ClientPositionBodCF @ClientCode, @Segment, @LoginID
 END
 GO
 IF OBJECT_ID('dbo.Proc_CSSRM_RTCommodity') IS NOT NULL DROP PROCEDURE dbo.Proc_CSSRM_RTCommodity
 GO
--- clsBusLogic.getRTComm (INTRA_DASHBOARD_REALTIME_REQ): the client's MCX positions.
+-- clsBusLogic.getRTComm (INTRA_DASHBOARD_REALTIME_REQ): the client's commodity positions of @Segment (M, C, CF MCX and
+-- NCDEX; NCDEX), else MCX's.
 CREATE PROCEDURE dbo.Proc_CSSRM_RTCommodity
     @ClientCode varchar(20),
     @Segment varchar(10),
@@ -494,7 +497,8 @@ CREATE PROCEDURE dbo.Proc_CSSRM_RTCommodity
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_ClientPositionBodCF @ClientCode, 'MCX', @LoginID
+    SET @Segment = CASE WHEN @Segment IN ('M', 'C', 'CF', 'NCDEX') THEN @Segment ELSE 'MCX' END
+    EXEC dbo.Proc_ClientPositionBodCF @ClientCode, @Segment, @LoginID
 END
 GO
 IF OBJECT_ID('dbo.Proc_DB_ClientPositionBod') IS NOT NULL DROP PROCEDURE dbo.Proc_DB_ClientPositionBod
@@ -928,12 +932,15 @@ GO
 -- Shared by the performance grids: for each RM, BM (branch), DEALER or SPERSON of DashTargets (@EntityType; @EntityID
 -- empty: all) the brokerage earned on its clients' trades between @From and @TO against the target, the clients that
 -- traded against the target, the deviations (actual / target - 1) and the clients' average ledger plus holdings (AvgAum),
--- under the names the grids read.
+-- under the names the grids read; only the clients login @Loginid sees ('' all) and, with @RMCode, those of that RM (and
+-- the entities that hold them).
 CREATE PROCEDURE dbo.Proc_DashPerf
     @EntityType varchar(10),
     @EntityID varchar(20),
     @From bigint,
-    @TO bigint
+    @TO bigint,
+    @Loginid varchar(20) = '',
+    @RMCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
@@ -943,6 +950,7 @@ BEGIN
            ISNULL((SELECT SUM(T.TradeValue) FROM dbo.DashTrades T WHERE T.ClientCode = C.ClientCode
                    AND (@From = 0 OR T.TradeTime >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeTime <= dbo.ntod(@TO))), 0) AS TurnOver
     INTO #Cl FROM dbo.DashClients C
+    WHERE (@Loginid = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid)) AND (@RMCode = '' OR C.RMCode = @RMCode)
     SELECT D.EntityID AS DealerID, ISNULL(D.EntityName, D.EntityID) AS DealerName, ISNULL(D.EntityName, D.EntityID) AS SPerson,
            D.TgtBrok AS TGTBROK, ISNULL(SUM(C.TurnOver), 0) * D.BrokPerc / 100 AS ACTBROK,
            CASE WHEN D.TgtBrok = 0 THEN 0 ELSE ISNULL(SUM(C.TurnOver), 0) * D.BrokPerc / 100 / D.TgtBrok - 1 END AS BROKDEV,
@@ -950,7 +958,7 @@ BEGIN
            CASE WHEN D.TgtAqs = 0 THEN 0 ELSE SUM(CASE WHEN C.TurnOver > 0 THEN 1.0 ELSE 0 END) / D.TgtAqs - 1 END AS ACTDEV,
            ISNULL(AVG(C.Aum), 0) AS AvgAum
     FROM dbo.DashTargets D LEFT JOIN #Cl C ON C.EntityID = D.EntityID
-    WHERE D.EntityType = @EntityType AND (@EntityID = '' OR D.EntityID = @EntityID)
+    WHERE D.EntityType = @EntityType AND (@EntityID = '' OR D.EntityID = @EntityID) AND (@RMCode = '' OR D.EntityID IN (SELECT EntityID FROM #Cl))
     GROUP BY D.EntityID, D.EntityName, D.TgtBrok, D.BrokPerc, D.TgtAqs ORDER BY D.EntityID
     DROP TABLE #Cl
 END
@@ -966,7 +974,8 @@ CREATE PROCEDURE dbo.Proc_CDB_RMPERF
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashPerf 'RM', '', @From, @TO
+    -- @UserRight (the request's iVal2) names no client set beyond the login's; left unread.
+    EXEC dbo.Proc_DashPerf 'RM', '', @From, @TO, @Loginid
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_RMBMPER') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_RMBMPER
@@ -980,12 +989,13 @@ CREATE PROCEDURE dbo.Proc_CDB_RMBMPER
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashPerf 'RM', @RMCode, @From, @TO
+    EXEC dbo.Proc_DashPerf 'RM', @RMCode, @From, @TO, @Loginid
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_BMPER') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_BMPER
 GO
--- clsBusLogic.41.GetBMPerform (GETRMBMPERF, second stream): the branch managers' trading clients against the target.
+-- clsBusLogic.41.GetBMPerform (GETRMBMPERF, second stream): the branch managers' trading clients against the target (of
+-- RM @RMCode's clients when given, as the first stream's RM).
 CREATE PROCEDURE dbo.Proc_CDB_BMPER
     @Loginid varchar(20),
     @RMCode varchar(20),
@@ -994,7 +1004,7 @@ CREATE PROCEDURE dbo.Proc_CDB_BMPER
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashPerf 'BM', '', @From, @TO
+    EXEC dbo.Proc_DashPerf 'BM', '', @From, @TO, @Loginid, @RMCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_DEALERPER') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_DEALERPER
@@ -1005,7 +1015,7 @@ CREATE PROCEDURE dbo.Proc_CDB_DEALERPER
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashPerf 'DEALER', '', 0, 0
+    EXEC dbo.Proc_DashPerf 'DEALER', '', 0, 0, @Loginid
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_spersperf') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_spersperf
@@ -1017,7 +1027,7 @@ CREATE PROCEDURE dbo.Proc_CDB_spersperf
 AS
 BEGIN
     SET NOCOUNT ON
-    EXEC dbo.Proc_DashPerf 'SPERSON', '', 0, 0
+    EXEC dbo.Proc_DashPerf 'SPERSON', '', 0, 0, @loginid
 END
 GO
 IF OBJECT_ID('dbo.Proc_DashMIS') IS NOT NULL DROP PROCEDURE dbo.Proc_DashMIS
@@ -1030,7 +1040,8 @@ CREATE PROCEDURE dbo.Proc_DashMIS
     @Loginid varchar(20),
     @Segment varchar(10),
     @From bigint,
-    @TO bigint
+    @TO bigint,
+    @Lineage varchar(500) = ''
 AS
 BEGIN
     SET NOCOUNT ON
@@ -1045,7 +1056,8 @@ BEGIN
            ISNULL((SELECT SUM(CASE WHEN P.BuyValue < P.SellValue THEN P.BuyValue ELSE P.SellValue END) * 2 FROM dbo.DashPosition P
                    WHERE P.ClientCode = C.ClientCode AND dbo.DashSegIn(@Segment, P.Segment) = 1), 0) AS IntradayTO
     INTO #Cl FROM dbo.DashClients C
-    WHERE @Loginid = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid)
+    WHERE (@Loginid = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @Loginid))
+      AND (ISNULL(@Lineage, '') = '' OR C.BranchID IN (SELECT EntityId FROM dbo.EntityMaster WHERE Lineage LIKE @Lineage + '%'))
     SELECT @AllTO = SUM(TurnOver) FROM #Cl
     SELECT C.BranchID AS [Group], ISNULL(B.BranchName, C.BranchID) AS ClientName, COUNT(*) AS TotalClients,
            SUM(CASE WHEN C.TurnOver > 0 THEN 1 ELSE 0 END) AS ClientsTraded, AVG(C.Aum) AS AvgAum,
@@ -1093,8 +1105,8 @@ GO
 IF OBJECT_ID('dbo.Proc_CDB_MISData') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_MISData
 GO
 -- clsBusLogic.41.GetMISData (GetBrokGridData): the MIS grid of the user's branches for one segment (@Segment; not
--- passed for all exchanges); Level names the branch's share of the turnover in words. @Lineage and @ETH narrow nothing
--- further here.
+-- passed for all exchanges) under entity path @Lineage ('' all); Level names the branch's share of the turnover in words.
+-- @ETH (the request's Eth) names no column or client set of the grid; left unread.
 CREATE PROCEDURE dbo.Proc_CDB_MISData
     @Lineage varchar(200),
     @UserID varchar(20),
@@ -1109,7 +1121,7 @@ BEGIN
     SET @iTo = CAST(@TO AS bigint)
     CREATE TABLE #MIS ([Group] varchar(15), ClientName varchar(100), TotalClients int, ClientsTraded int, AvgAum float, AvgRev float,
         AvgRevPerClient float, ActLevPer float, Level float, ClientTrades int, TurnOver float, IntradayTO float, DeliveryTO float)
-    INSERT INTO #MIS EXEC dbo.Proc_DashMIS @UserID, @Segment, @From, @iTo
+    INSERT INTO #MIS EXEC dbo.Proc_DashMIS @UserID, @Segment, @From, @iTo, @Lineage
     SELECT [Group], ClientName, AvgAum, AvgRev, ActLevPer, CONVERT(varchar(20), ROUND(Level * 100, 2)) + '%' AS Level FROM #MIS
     DROP TABLE #MIS
 END
@@ -1199,6 +1211,7 @@ CREATE PROCEDURE dbo.Proc_CDB_Commentary
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @Loginid: the commentary is the house's, for every login (DashCommentary keeps no reader); left unread.
     SELECT CommTex, ISNULL(EnteredBy, '') AS EnteredBy, CONVERT(varchar(20), EnteredAt, 108) AS EnteredAt
     FROM dbo.DashCommentary WHERE DATEDIFF(day, EnteredAt, GETDATE()) = 0 ORDER BY EnteredAt DESC
 END
@@ -1211,6 +1224,7 @@ CREATE PROCEDURE dbo.Proc_CDB_WebLink
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @Loginid: the links are the same for every login (DashWebLinks keeps no login); left unread.
     SELECT LinkName, Link FROM dbo.DashWebLinks ORDER BY LinkName
 END
 GO

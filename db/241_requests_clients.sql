@@ -115,6 +115,21 @@ GO
 
 -- ===== Client reports, one row per client (DashClientRisk) =====
 
+IF OBJECT_ID('dbo.DashFilterFits') IS NOT NULL DROP FUNCTION dbo.DashFilterFits
+GO
+-- 1 when a client fits the reports' @FilterType / @FilterOption pair (as PROC_CombinedMarginMonitor reads it): 1 the
+-- clients of family @FilterOption, 2 of branch @FilterOption, any other type (or no option) every client.
+CREATE FUNCTION dbo.DashFilterFits (@FilterType int, @FilterOption varchar(50), @FamilyCode varchar(20), @BranchID varchar(20))
+RETURNS int
+AS
+BEGIN
+    IF ISNULL(@FilterOption, '') = '' RETURN 1
+    IF @FilterType = 1 AND ISNULL(@FamilyCode, '') <> @FilterOption RETURN 0
+    IF @FilterType = 2 AND ISNULL(@BranchID, '') <> @FilterOption RETURN 0
+    RETURN 1
+END
+GO
+
 IF OBJECT_ID('dbo.Proc_AgriNonAgriRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_AgriNonAgriRiskReport
 GO
 -- clsBusLogic.23.GetAgriNonAgriRiskReportData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
@@ -313,6 +328,7 @@ BEGIN
            R.LedgerBal AS NBFCLedger, R.HoldValue AS NBFCValue, R.HoldAHC AS NBFCAfterAHC, R.DPAHC, R.BenAHC
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
+      AND (@BranchID = '' OR R.BranchID = @BranchID)
     ORDER BY R.ClientCode
 END
 GO
@@ -336,7 +352,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BPTRMSReport') IS NOT NULL DROP PROCEDURE dbo.Proc_BPTRMSReport
 GO
--- clsBusLogic.23.GetBPTRMsReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.23.GetBPTRMsReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType 1
+-- only the clients short of margin, 2 those in loss (as the commodity M2M reports).
 CREATE PROCEDURE dbo.Proc_BPTRMSReport
     @LoginId varchar(50),
     @FilterType int
@@ -361,6 +378,7 @@ BEGIN
            R.DPValue AS DPHolding, R.CashSellValue - R.CashBuyValue AS Adjst
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
+      AND (@FilterType <> 1 OR R.NetFund < 0) AND (@FilterType <> 2 OR R.TotalM2M < 0)
     ORDER BY R.ClientCode
 END
 GO
@@ -506,6 +524,8 @@ BEGIN
            R.FNOSellValue AS fnosell, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS Remarks
     FROM dbo.DashClientRisk R
     WHERE (@iRad = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+      AND (@sMgnSeg = '' OR EXISTS (SELECT 1 FROM dbo.DashMargin M WHERE M.ClientCode = R.ClientCode AND dbo.DashSegIn(@sMgnSeg, M.Segment) = 1
+                                    AND M.SpanMgn + M.ExposureMgn <> 0))
       AND (@sMTMPerC = '' OR R.M2MPerc >= CAST(@sMTMPerC AS float))
       AND (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
     ORDER BY R.ClientCode
@@ -531,6 +551,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE (@TRDTODAY <> 1 OR R.TurnOver > 0)
       AND R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
+      AND (@FilterOption = '' OR R.ClientCode = @FilterOption)
     ORDER BY R.ClientCode
 END
 GO
@@ -556,6 +577,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@Filter <> 1 OR R.NetFund < 0)
       AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
 END
@@ -570,6 +592,7 @@ CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @DP: the DP holding is in the reply (Holding) whichever way it is set; nothing says which clients it would keep.
     SELECT R.ClientCode, R.LedgerBal AS CashLedgerBal, R.LedgerBal AS FNOLedgerBal, R.InitTotalMgn,
            R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn, R.LedgerBal, R.ChequeRecd, R.HoldValue AS Holding,
            R.CashBuyValue AS CashBuy, R.CashSellValue AS CashSell, R.CashSellValue - R.CashBuyValue AS NetCash,
@@ -584,6 +607,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN 1 ELSE 0 END AS Flag
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
+      AND (@Sh <> 1 OR R.TurnOver > 0)
     ORDER BY R.ClientCode
 END
 GO
@@ -602,6 +626,7 @@ CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @Coll (the request's Eth) names no column or client set of the reply; left unread.
     SELECT R.ClientCode, R.LedgerBal AS CashLedBal, R.LedgerBal AS FNOLedBal, R.InitTotalMgn,
            R.TotalMgn - R.InitTotalMgn AS IncDecTotalMgn, R.LedgerBal AS LedBal, R.ChequeRecd, R.HoldValue AS Holding,
            R.CashBuyValue AS CashBuy, R.CashSellValue AS CashSell, R.CashSellValue - R.CashBuyValue AS NetCash,
@@ -627,6 +652,7 @@ BEGIN
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
       AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+      AND (@Filter <> 1 OR R.NetFund < 0)
       AND (@TradeToday <> 1 OR R.TurnOver > 0)
       AND (@Percent = 0 OR R.M2MPerc >= @Percent)
       AND (@GroupId = '' OR R.FamilyCode = @GroupId)
@@ -702,7 +728,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVexRiskDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVexRiskDetails
 GO
--- clsBusLogic.17.GetElmeVexDebitDetailsDtData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.17.GetElmeVexDebitDetailsDtData (mdlReq_EvlaLia): the clients of family @FamilyCode, which the caller fills
+-- with a client code (that client), from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ElmeVexRiskDetails
     @FamilyCode varchar(50),
     @Type int
@@ -719,7 +746,8 @@ BEGIN
            CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 15 THEN -R.LedgerBal ELSE 0 END AS T15,
            CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 30 THEN -R.LedgerBal ELSE 0 END AS T30
     FROM dbo.DashClientRisk R
-    WHERE (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
+    WHERE (@FamilyCode = '' OR R.FamilyCode = @FamilyCode OR R.ClientCode = @FamilyCode)
+      AND (@Type = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
 END
 GO
@@ -768,6 +796,7 @@ BEGIN
            CASE WHEN R.LedgerBal >= 0 THEN 0 ELSE R.HoldValue * 100 / -R.LedgerBal END AS PercentStockAHC
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
+      AND dbo.DashFilterFits(@FilterType, @FilterOption, R.FamilyCode, R.BranchID) = 1
     ORDER BY R.ClientCode
 END
 GO
@@ -782,6 +811,7 @@ CREATE PROCEDURE dbo.PROC_EnrichM2MReport
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @Value (the request's iFromDate, "for value only") names no column it bounds; left unread.
     SELECT R.BranchID, R.SubBrokerCode AS SubCode, R.ClientCode, R.ClientName, R.LedgerBal AS LedBal, R.ChequeRecd,
            R.CashBuyValue, R.CashSellValue, R.CashM2M, R.ShortSell, R.FNOSpan + R.FNOExp AS CurrentFNOMgn,
            R.FNOInitSpan + R.FNOInitExp AS PrevFNOMgn, R.FNOM2M, R.TotalM2M,
@@ -797,6 +827,8 @@ BEGIN
            CAST(0 AS float) AS NBFC
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
+      AND (@Segment = '' AND @Series = '' OR EXISTS (SELECT 1 FROM dbo.DashPosition P WHERE P.ClientCode = R.ClientCode
+           AND (@Segment = '' OR dbo.DashSegIn(@Segment, P.Segment) = 1) AND (@Series = '' OR P.Series = @Series)))
     ORDER BY R.ClientCode
 END
 GO
@@ -844,7 +876,7 @@ BEGIN
            R.TotalMgn AS TotalMargin, R.Category
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
-      AND (@TradedToday <> 1 OR R.TurnOver > 0)
+      AND (@TradedToday <> 1 OR R.TurnOver > 0) AND dbo.DashFilterFits(@FilterType, @FilterOption, R.FamilyCode, R.BranchID) = 1
     ORDER BY R.ClientCode
 END
 GO
@@ -875,7 +907,7 @@ BEGIN
            R.HoldAHC AS TotalHoldingAHC, R.LedgerBal AS MTFLedger, R.HoldValue AS MTFHolding, R.HoldAHC AS MTFHoldingAHC
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
-      AND (@TradedToday <> 1 OR R.TurnOver > 0)
+      AND (@TradedToday <> 1 OR R.TurnOver > 0) AND dbo.DashFilterFits(@FilterType, @FilterOption, R.FamilyCode, R.BranchID) = 1
     ORDER BY R.ClientCode
 END
 GO
@@ -901,7 +933,7 @@ BEGIN
            R.CollValue AS ReqColl, R.FNOSpan AS Span, R.TotalMgn AS totalReq, R.Category
     FROM dbo.DashClientRisk R
     WHERE (@BranchCode = '' OR R.BranchID = @BranchCode OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @BranchCode))
-      AND (@TradedToday <> 1 OR R.TurnOver > 0)
+      AND (@TradedToday <> 1 OR R.TurnOver > 0) AND dbo.DashFilterFits(@FilterType, @FilterOption, R.FamilyCode, R.BranchID) = 1
     ORDER BY R.ClientCode
 END
 GO
@@ -924,6 +956,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
       AND R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
+      AND dbo.DashFilterFits(@FilterType, @FilterOption, R.FamilyCode, R.BranchID) = 1
     ORDER BY R.ClientCode
 END
 GO
@@ -946,6 +979,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE (@TradedToday <> 1 OR R.TurnOver > 0)
       AND R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
+      AND dbo.DashFilterFits(@FilterType, @FilterOption, R.FamilyCode, R.BranchID) = 1
     ORDER BY R.ClientCode
 END
 GO
@@ -1063,6 +1097,7 @@ BEGIN
            R.TotalMgn AS TotalMargin, R.MarginPerc
     FROM dbo.DashClientRisk R
     WHERE (@sLoginID = '' OR R.BranchID = @sLoginID OR R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @sLoginID))
+      AND (@sSegType = '' OR EXISTS (SELECT 1 FROM dbo.DashPosition P WHERE P.ClientCode = R.ClientCode AND dbo.DashSegIn(@sSegType, P.Segment) = 1))
     ORDER BY R.ClientCode
 END
 GO
@@ -1284,6 +1319,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@FilterType <> 1 OR R.NetFund < 0) AND (@FilterType <> 2 OR R.TotalM2M < 0)
     ORDER BY R.ClientCode
 END
 GO
@@ -1344,6 +1380,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@UpdatedMgnAvail = '' OR R.NetFund <= CAST(@UpdatedMgnAvail AS float))
       AND (@ShowAll = 1 OR R.LedgerBal <> 0 OR R.TurnOver <> 0 OR R.TotalMgn <> 0 OR R.HoldValue <> 0)
     ORDER BY R.ClientCode
 END
@@ -1366,6 +1403,7 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
       AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@LiqValFilter = '' OR R.MarginPerc >= CAST(@LiqValFilter AS float))
     ORDER BY R.ClientCode
 END
 GO
@@ -1519,6 +1557,7 @@ CREATE PROCEDURE dbo.PROC_RiskReportCommodity
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @MyClients / @MyClients1: the reply holds only the login's own clients already; no other client set is named.
     SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
            R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
            R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,
@@ -1531,7 +1570,7 @@ BEGIN
            CASE WHEN R.NetFund < 0 THEN -R.NetFund ELSE 0 END AS ExcessMgnUtilised, R.FamilyCode
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
-      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode) AND (@Filter <> 1 OR R.NetFund < 0)
     ORDER BY R.ClientCode
 END
 GO
@@ -1547,6 +1586,7 @@ CREATE PROCEDURE dbo.PROC_RiskReportComparison
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @MyClients / @MyClients1: the reply holds only the login's own clients already; no other client set is named.
     SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
            R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
            R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,
@@ -1561,26 +1601,31 @@ BEGIN
            CASE WHEN R.LedgerBal < 0 AND R.LedAgeDays > 90 THEN -R.LedgerBal ELSE 0 END AS DebitAboveT90
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID)
-      AND (@ClientCode = '' OR R.ClientCode = @ClientCode)
+      AND (@ClientCode = '' OR R.ClientCode = @ClientCode) AND (@Filter <> 1 OR R.NetFund < 0)
     ORDER BY R.ClientCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_Shi_SummaryReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Shi_SummaryReport
 GO
--- clsBusLogic.25.GetGalroriaSummaryReportData (mdlReq_Galroria): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.25.GetGalroriaSummaryReportData (mdlReq_Galroria): one row per client from DashClientRisk (X), narrowed by the
+-- caller's SQL fragments: @SearchByBranch a WHERE on the client master (C), @SearchByMTMPerc a condition on X.MTMPerc,
+-- @SearchByLogin a JOIN and WHERE that keep the clients (T1) under the login's entities (EntityMaster).
 CREATE PROCEDURE dbo.Proc_Shi_SummaryReport
-    @SearchByBranch varchar(50),
-    @SearchByMTMPerc varchar(50),
-    @SearchByLogin varchar(50)
+    @SearchByBranch varchar(1000),
+    @SearchByMTMPerc varchar(1000),
+    @SearchByLogin varchar(1000)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT R.BranchID, R.ClientCode, R.LedgerBal, R.CollValue AS Collateral, R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc,
-           R.NetFund AS NetBal, R.CashBuyValue AS BuyValue, R.CashSellValue AS Sellvalue,
-           R.CashSellValue - R.CashBuyValue AS NetCash, R.InitTotalMgn AS PrevTotalMgn, R.TotalMgn AS CurrTotalMgn,
-           R.MarginPerc AS TotalUtilization
-    FROM dbo.DashClientRisk R
-    ORDER BY R.ClientCode
+    DECLARE @sql varchar(4000), @Where varchar(10)
+    SET @Where = CASE WHEN @SearchByBranch = '' AND @SearchByMTMPerc <> '' THEN ' WHERE ' ELSE ' ' END
+    SET @sql = 'SELECT X.* FROM (SELECT R.BranchID, R.ClientCode, R.LedgerBal, R.CollValue AS Collateral, R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc,'
+        + ' R.NetFund AS NetBal, R.CashBuyValue AS BuyValue, R.CashSellValue AS Sellvalue, R.CashSellValue - R.CashBuyValue AS NetCash,'
+        + ' R.InitTotalMgn AS PrevTotalMgn, R.TotalMgn AS CurrTotalMgn, R.MarginPerc AS TotalUtilization FROM dbo.DashClientRisk R) X'
+        + ' JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = X.ClientCode'
+        + ' JOIN (SELECT T1.ClientCode FROM dbo.CUSTOMERMASTER T1 ' + @SearchByLogin + ') L ON L.ClientCode = X.ClientCode '
+        + @SearchByBranch + @Where + @SearchByMTMPerc + ' ORDER BY X.ClientCode'
+    EXEC (@sql)
 END
 GO
 IF OBJECT_ID('dbo.PROC_SRE_CommodityMarginSummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryII
@@ -1623,7 +1668,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_SurveillanceData') IS NOT NULL DROP PROCEDURE dbo.Proc_SurveillanceData
 GO
--- clsBusLogic.23.GetSurveillanceData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.23.GetSurveillanceData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk, that traded
+-- between @FromDate and @ToDate (D2N; 0 open).
 CREATE PROCEDURE dbo.Proc_SurveillanceData
     @FromDate int,
     @ToDate int,
@@ -1639,6 +1685,8 @@ BEGIN
     FROM dbo.DashClientRisk R
     WHERE R.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId)
       AND (@Show <> 1 OR R.TurnOver > 0)
+      AND (@FromDate = 0 AND @ToDate = 0 OR EXISTS (SELECT 1 FROM dbo.DashTrades T WHERE T.ClientCode = R.ClientCode
+           AND (@FromDate = 0 OR T.TradeTime >= dbo.ntod(@FromDate)) AND (@ToDate = 0 OR T.TradeTime < DATEADD(day, 1, dbo.ntod(@ToDate)))))
     ORDER BY R.ClientCode
 END
 GO

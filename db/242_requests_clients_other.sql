@@ -99,15 +99,19 @@ GO
 IF OBJECT_ID('dbo.Proc_DashTerminalTO') IS NOT NULL DROP PROCEDURE dbo.Proc_DashTerminalTO
 GO
 -- Shared by the PROC_TMTOver family: per exchange terminal (TMCode) of the segments in @Segments (a list such as
--- ',NC,BC,') the trades, turnover and share (%) of the turnover of the login's clients.
+-- ',NC,BC,') the trades, turnover and share (%) of the turnover of the login's clients; @StrikePriceOpt 1 counts an option
+-- at its strike plus premium (as Proc_CommTurnOver).
 CREATE PROCEDURE dbo.Proc_DashTerminalTO
     @LoginID varchar(20),
-    @Segments varchar(50)
+    @Segments varchar(50),
+    @StrikePriceOpt int = 0
 AS
 BEGIN
     SET NOCOUNT ON
     DECLARE @Total float
-    SELECT T.TerminalID, T.DealerID, T.TradeValue INTO #TO FROM dbo.DashTrades T
+    SELECT T.TerminalID, T.DealerID,
+           CASE WHEN @StrikePriceOpt = 1 AND T.OptionType <> '' THEN (T.Rate + T.StrikePrice) * T.Qty ELSE T.TradeValue END AS TradeValue
+    INTO #TO FROM dbo.DashTrades T
     WHERE CHARINDEX(',' + T.Segment + ',', @Segments) > 0
       AND (@LoginID = '' OR T.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginID))
     SELECT @Total = SUM(TradeValue) FROM #TO
@@ -134,7 +138,7 @@ BEGIN
     SET @Login = CASE WHEN @BranchCode = '' THEN @LoginID ELSE @BranchCode END
     SET @Segments = CASE @Segment WHEN 'N' THEN ',NC,' WHEN 'B' THEN ',BC,' WHEN 'F' THEN ',NF,' WHEN 'C' THEN ',MCX,NCDEX,'
                     WHEN 'CF' THEN ',MCX,NCDEX,' ELSE ',NC,BC,NF,BF,' END
-    EXEC dbo.Proc_DashTerminalTO @Login, @Segments
+    EXEC dbo.Proc_DashTerminalTO @Login, @Segments, @StrikePriceOpt
 END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCommodity
@@ -165,7 +169,7 @@ BEGIN
     SET NOCOUNT ON
     DECLARE @Segments varchar(50)
     SET @Segments = CASE @Segment WHEN 'M' THEN ',MCXU,' ELSE ',NCU,' END
-    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments
+    EXEC dbo.Proc_DashTerminalTO @LoginID, @Segments, @StrikePrice
 END
 GO
 IF OBJECT_ID('dbo.Proc_GalvetroDealerwiseReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroDealerwiseReport
@@ -897,6 +901,7 @@ CREATE PROCEDURE dbo.Proc_dspPMLA
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @amdFlag: the display is read only; an add / modify / delete flag selects no rows.
     SELECT R.ClientCode, R.ClientName, R.BranchID, R.TurnOver, R.LedgerBal, R.HoldValue,
            CASE WHEN R.LedgerBal + R.HoldValue <= 0 THEN 0 ELSE R.TurnOver / (R.LedgerBal + R.HoldValue) END AS TurnOverTimes
     FROM dbo.DashClientRisk R

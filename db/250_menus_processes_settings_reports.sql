@@ -612,7 +612,8 @@ IF OBJECT_ID('dbo.Proc_PledgePROCESS0') IS NOT NULL DROP PROCEDURE dbo.Proc_Pled
 GO
 -- frmPledgeSettings.btnProc1_Click (the 1st allocation): covers each equity debit above the setting's ClientAbove with the
 -- value of the client's stock (pool stock, beneficiary stock too with @UnPledged 1), at the scrip master's last rate,
--- taken from the first company by priority; logs the run. The SHI installations pass only @Filter/@Filter1.
+-- taken from the first company by priority; logs the run. The SHI installations pass only @Filter/@Filter1: @Filter1 1
+-- (Debit All) covers every debit, whatever the setting's ClientAbove.
 CREATE PROCEDURE dbo.Proc_PledgePROCESS0
     @Filter smallint = 0,
     @Filter1 smallint = 0,
@@ -625,6 +626,10 @@ CREATE PROCEDURE dbo.Proc_PledgePROCESS0
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @Filter (SHI's Credit): this run covers debits; a client in credit has none to cover.
+    -- @Dt: the form never fills the field it sends (DataWithZero, 0).
+    -- @Pledged, @CompLimit: Stock keeps no pledged quantity and PledgeCompany's Value no unit the amounts could be held to.
+    -- @Source (manual 0 / software 1) and @PortfolioLimit (sent the process date, D2N): name no rows to allocate.
     DELETE FROM dbo.PledgeAllocation WHERE Source = 'PLEDGE'
     INSERT INTO dbo.PledgeAllocation (ClientCode, CompanyName, Source, Amount)
     SELECT L.ClientCode, (SELECT TOP 1 CompanyName FROM dbo.PledgeCompany ORDER BY Priority), 'PLEDGE',
@@ -634,7 +639,7 @@ BEGIN
                 FROM dbo.Stock S LEFT JOIN dbo.ScripNseBseMapping P ON P.LDCode = S.SCode
                 LEFT JOIN dbo.ScripMaster M ON M.Exch = 'N' AND M.ExchType = 'C' AND M.Name = ISNULL(P.NSESymbol, S.SCode)
                 GROUP BY S.CCode) V ON V.CCode = L.ClientCode
-    WHERE L.Segment = 'EQUITY' AND -L.LedBal > CONVERT(float, (SELECT TOP 1 ClientAbove FROM dbo.PledgeSetting))
+    WHERE L.Segment = 'EQUITY' AND -L.LedBal > CASE WHEN @Filter1 = 1 THEN 0 ELSE CONVERT(float, (SELECT TOP 1 ClientAbove FROM dbo.PledgeSetting)) END
         AND V.StockValue >= CONVERT(float, (SELECT TOP 1 MinimumStockValue FROM dbo.PledgeSetting)) AND V.StockValue > 0
     INSERT INTO dbo.XtremLog (LogName, Remarks) VALUES ('PledgeProcess', CONVERT(varchar(10), @@ROWCOUNT))
     SELECT ClientCode, CompanyName, Amount FROM dbo.PledgeAllocation WHERE Source = 'PLEDGE' ORDER BY ClientCode
@@ -674,6 +679,7 @@ CREATE PROCEDURE dbo.Proc_RevertPledgeProcess
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @LoginId: the form sends a new request's (empty) login; the allocation is the house's, not a login's.
     DELETE FROM dbo.PledgeAllocation WHERE DATEDIFF(day, AllocatedOn, GETDATE()) = 0
     DELETE FROM dbo.XtremLog WHERE LogName = 'PledgeProcess' AND DATEDIFF(day, DataDt, GETDATE()) = 0
     SELECT COUNT(*) AS Allocations FROM dbo.PledgeAllocation
@@ -796,6 +802,7 @@ CREATE PROCEDURE dbo.PROC_clientAmountDetails
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @LoginID: the reply names the login that saved the amount (LoginID), so it shows any login's saving.
     SELECT Amount, LoginID, UpdatedOn FROM dbo.FundUtilization WITH (NOLOCK) WHERE ClientCode = @ClientCode AND Segment = @Segment
 END
 GO
@@ -807,6 +814,7 @@ CREATE PROCEDURE dbo.PROC_GetScripNames
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @LoginID: the scrip master lists the same scrips to every login.
     SELECT DISTINCT Name AS NAME FROM dbo.ScripMaster WITH (NOLOCK) WHERE ExchType = 'C' AND AllowedInMaster = 'Y' ORDER BY Name
 END
 GO
@@ -939,6 +947,7 @@ CREATE PROCEDURE dbo.Proc_GetBODProcessData
 AS
 BEGIN
     SET NOCOUNT ON
+    -- @Loginid: FileImport keeps no login; the group's files are the same for every user.
     SELECT FileType, Extensions, FileName, TableName, Description, IgnoreFirstLine, Separator, Segment, PreSP, PostSP,
         IgnoreFooter, Fields, FileGroup AS GroupName, DBName
     FROM dbo.FileImport WITH (NOLOCK) WHERE FileGroup = @GroupName ORDER BY sequence
@@ -1030,7 +1039,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CorporateActEQ') IS NOT NULL DROP PROCEDURE dbo.PROC_CorporateActEQ
 GO
--- frmCorporateActEQ.UpdateData: an equity action on the cash BOD positions of the scrip (NSE symbol or BSE code).
+-- frmCorporateActEQ.UpdateData: an equity action on the cash BOD positions of the scrip (NSE symbol of series @Series, or BSE
+-- code).
 CREATE PROCEDURE dbo.PROC_CorporateActEQ
     @NSESymbol varchar(50),
     @Series varchar(10),
@@ -1042,7 +1052,7 @@ BEGIN
     SET NOCOUNT ON
     UPDATE dbo.ClientPositionDaily SET NetQty = NetQty * @iADjuFact, BuyQty = BuyQty * @iADjuFact, SellQty = SellQty * @iADjuFact,
         Rate = Rate / @iADjuFact
-    WHERE ExchType = 'C' AND (ScripCodeNse = @NSESymbol OR ScripCode = @BSEScripCode)
+    WHERE ExchType = 'C' AND ((ScripCodeNse = @NSESymbol AND (ISNULL(@Series, '') = '' OR Series = @Series)) OR ScripCode = @BSEScripCode)
     INSERT INTO dbo.CorporateAction (Underlying, Segment, Exch, RatioFrom, RatioTo, CrpActValue, Datadate, Effdate, Factor)
     VALUES (@NSESymbol, 'EQ', 'NSE & BSE', @iADjuFact, 1, @CorpActType, DATEDIFF(second, '1980-01-01', GETDATE()),
         DATEDIFF(second, '1980-01-01', GETDATE()), @iADjuFact)
@@ -1435,8 +1445,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoNEAT') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
 GO
--- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions (@MaalPhodoType: 0 normal,
--- 1 T30, the same positions).
+-- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions. @MaalPhodoType (0 normal,
+-- 1 T30) is left unread: it picks the clients (Proc_GetClients4MaalPhodo_Valtavo), not a client's positions.
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
     @MaalPhodoType int,
     @ClientCode varchar(20)
@@ -1448,7 +1458,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoBSE') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoBSE
 GO
--- GetClientPosition4MaalPhodo, the BSE square-off file: the client's BSE cash positions.
+-- GetClientPosition4MaalPhodo, the BSE square-off file: the client's BSE cash positions (@MaalPhodoType as the NEAT one's).
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoBSE
     @MaalPhodoType int,
     @ClientCode varchar(20)

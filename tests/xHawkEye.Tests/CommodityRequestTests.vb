@@ -31,6 +31,10 @@ Public Class CommodityRequestTests
             DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'CMX01'")
             DatabaseTests.Exec("INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('CMX01', 'Commodity One', 'BR01', 'A', 'FMX1', 'DLR1')")
             DatabaseTests.Exec("INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('CMX01', 'MCX', 'COMMODITY', GETDATE(), 200000, 'C')")
+            ' CMX02 of branch BR02 holds a BOD position in USDINR and has not traded today.
+            DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CMX02'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CMX02'",
+                "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('CMX02', 'Commodity Two', 'BR02', 'A', 'FMX2', 'DLR2')",
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, Expiry, NetQty, Rate) VALUES ('CMX02', 3, 'M', 'M', '1003', 'USDINR', 'FUT', 1486252800, 5, 60)")
             ' The MCX trade file: 37 comma separated fields, the scrip in field 4, the client in 19, the time in 24.
             Dim iExpiry As Integer = CInt((New Date(2027, 2, 5) - #1/1/1980#).TotalSeconds)
             Dim sTime As String = Format(Now, "dd MMM yyyy")
@@ -90,7 +94,8 @@ Public Class CommodityRequestTests
 
     ''' <summary>
     ''' The request of login CLIENT1 (a head-office login) for client sClient ("" every client): "P" a ClientPosnRequest,
-    ''' "D" a ClientPositionDataRequest, "N" a stClientPosnRequestNew, "E" a stEVNOBEXDataRequest.
+    ''' "D" a ClientPositionDataRequest, "N" a stClientPosnRequestNew, "E" a stEVNOBEXDataRequest; "F" a ClientPosnRequest
+    ''' with Filter 1.
     ''' </summary>
     Friend Shared Function Request(ByVal sKind As String, ByVal sClient As String) As Byte()
         If sKind = "N" Then
@@ -111,6 +116,7 @@ Public Class CommodityRequestTests
         Dim stReq As New ClientPosnRequest
         stReq.DealerID = "" : stReq.LoginID = "CLIENT1" : stReq.ClientCode = sClient : stReq.ScripName = "" : stReq.MktIncDec = ""
         stReq.BranchCode = "" : stReq.Series = "" : stReq.Segment = "" : stReq.Lineage = "" : stReq.Exch = ""
+        If sKind = "F" Then stReq.Filter = 1
         Return ClientServer.mdlCommon.Struct2Bytes(stReq)
     End Function
 
@@ -247,9 +253,12 @@ Public Class CommodityRequestTests
     <InlineData(MessageCodes.MCRequestCUNSESummaryReport, "P", "", MessageCodes.CU_Currency_Summary, "CMX01", 435.0)>
     <InlineData(MessageCodes.MCRequestCURREXM2MSummmary, "P", "", MessageCodes.CU_Currency_M2M_Summary, "CMX01", 860.0)>
     <InlineData(MessageCodes.MCRequestCurrencyTurnOver, "P", "", MessageCodes.CURR_TURNOVER, "NSE", 7200.0)>
+    <InlineData(MessageCodes.MCRequestCurrencyBrWiseSum, "F", "", MessageCodes.CURR_BRWISE_SUMMARY, "BR01", 1.0, "BR02")>
     Public Sub Currency_RequestAnswersFromTheRows(ByVal MsgCd As MessageCodes, ByVal sKind As String, ByVal sClient As String,
-                                                  ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double)
-        AssertReply(Ask(MsgCd, sKind, sClient, RepCd), sText, dValue)
+                                                  ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double, Optional ByVal sAbsent As String = "")
+        Dim aPayLoad() As Byte = Ask(MsgCd, sKind, sClient, RepCd)
+        AssertReply(aPayLoad, sText, dValue)
+        If sAbsent <> "" Then Assert.DoesNotContain(sAbsent, Text.Encoding.ASCII.GetString(aPayLoad))
     End Sub
 
     <Theory>

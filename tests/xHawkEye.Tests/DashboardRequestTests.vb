@@ -12,7 +12,8 @@ Imports xHawkEye.Tests.ServerRequestTests
 ''' procedures from the rows Seed puts in: two clients of branch DSHBR seen by the login DASHRM, their trades of the day
 ''' through the trade import (NSE cash DSH01 buys 10 RELIANCE at 2400 and sells 10 at 2500; NSE F&amp;O DSH01 buys 100 NIFTY
 ''' at 20100, DSH02 sells 50 at 20000 against 25 bought at 19800 the day before) and, by INSERT (their files are the back
-''' office's and xSPAN's), their BOD position, margins, ledgers, holdings and a cheque.
+''' office's and xSPAN's), their BOD position, margins, ledgers, holdings and a cheque; in the entity tree DSH01 stands under
+''' an entity of login DASHRM, DSH02 under one of OTHERRM (the login filter of the Galroria summary).
 ''' </summary>
 Public Class DashboardRequestTests
     Private Shared m_bSeeded As Boolean
@@ -32,7 +33,11 @@ Public Class DashboardRequestTests
             "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH01', 'NSE', 'EQUITY', GETDATE(), 400000, 'C')",
             "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH02', 'NSE', 'EQUITY', DATEADD(day, -40, GETDATE()), 25000, 'D')",
             "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('DSH01', 'RELIANCE', 50, 'BEN')",
-            "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('DSH02', '777', 15000)")
+            "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('DSH02', '777', 15000)",
+            "DELETE FROM EntityMaster WHERE EntityId IN ('DSHE1', 'DSHE2', 'DSH01', 'DSH02')",
+            "INSERT INTO EntityMaster (EntityId, ParentId, BackOfficeLogin) VALUES ('DSHE1', 'HO', '\DASHRM\')",
+            "INSERT INTO EntityMaster (EntityId, ParentId, BackOfficeLogin) VALUES ('DSHE2', 'HO', '\OTHERRM\')",
+            "INSERT INTO EntityMaster (EntityId, ParentId) VALUES ('DSH01', 'DSHE1')", "INSERT INTO EntityMaster (EntityId, ParentId) VALUES ('DSH02', 'DSHE2')")
         ' The day's trades come in through the trade import (clsReadTrdFile): NSE cash, then NSE F&O (NIFTY future).
         ImportTrades(0, {"1,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,1,10,2400,1,DSH01,P1,,,,{T},{T},11,0,{T},D01",
                          "2,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,2,10,2500,1,DSH01,P1,,,,{T},{T},12,0,{T},D01"})
@@ -187,6 +192,7 @@ Public Class DashboardRequestTests
     <InlineData("EVNOBEX", MessageCodes.REQ_EVNOBEX_NSECASH, GetType(stEVNOBEXDataRequest), "LoginID=DASHRM", MessageCodes.REQ_EVNOBEX_NSECASH, GetType(stNFNOSegResponse), "NFNOSegment[ClientCode=DSH01].CashLedBal", "40000000")>
     <InlineData("Alvomex", MessageCodes.SENDGROSSMARGINREQUEST, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.SENDGROSSMARGINREQUEST, GetType(stAlvomexGrossMargin), "stAlvomexGrossMarginDt[Segment=NF].Margin", "240000")>
     <InlineData("EvdeRia", MessageCodes.GET_JOBSTATUS, GetType(stEVNOBEXDataRequest), "LoginID=DASHRM;SymbolSeries=NSE", MessageCodes.GET_JOBSTATUS, GetType(stOptionGreekResponse), "OptionGreek(0).ClientCode", "1")>
+    <InlineData("Galroria", MessageCodes.SHILPASUMMARYREP, GetType(ClientPosnRequest), "LoginID=OTHERRM", MessageCodes.SHILPASUMMARYREP, GetType(stSummaryReportRepsonse), "SummaryData(0).ClientCode", "DSH02")>
     <InlineData("Raldavel", MessageCodes.RALDAVEL_REAL_TIME_RISK, GetType(ClientPositionDataRequest), "LoginID=DASHRM", MessageCodes.RALDAVEL_REAL_TIME_RISK, GetType(stRealTimeRiskDataResponse), "stSRealTime[ClientCode=DSH02].BODLedger", "-25000")>
     Public Sub ClientFamilies_Reports(ByVal sFamily As String, ByVal eReq As MessageCodes, ByVal tReq As Type, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal tRes As Type, ByVal sPath As String, ByVal sExpected As String)
         Assert.Equal(sExpected, Ask(eReq, tReq, sFields, eRes, tRes, sPath))
