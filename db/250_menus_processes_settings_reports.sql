@@ -940,17 +940,18 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetBODProcessData') IS NOT NULL DROP PROCEDURE dbo.Proc_GetBODProcessData
 GO
--- frmBODProcess.GetDatatoUpload (File > BOD Process): the files of a group (MasterData, BhavCopy, HoldingData, ...).
+-- frmBODProcess.GetDatatoUpload (File > BOD Process): the files of a group (MasterData, BhavCopy, HoldingData, ...) for a
+-- server user (@Loginid of ServerUsers), as Proc_GETFileImportRights gives the import form's.
 CREATE PROCEDURE dbo.Proc_GetBODProcessData
     @Loginid varchar(20),
     @GroupName varchar(50)
 AS
 BEGIN
     SET NOCOUNT ON
-    -- @Loginid: FileImport keeps no login; the group's files are the same for every user.
     SELECT FileType, Extensions, FileName, TableName, Description, IgnoreFirstLine, Separator, Segment, PreSP, PostSP,
         IgnoreFooter, Fields, FileGroup AS GroupName, DBName
-    FROM dbo.FileImport WITH (NOLOCK) WHERE FileGroup = @GroupName ORDER BY sequence
+    FROM dbo.FileImport WITH (NOLOCK) WHERE FileGroup = @GroupName AND EXISTS (SELECT 1 FROM dbo.ServerUsers U WHERE U.LoginID = @Loginid)
+    ORDER BY sequence
 END
 GO
 IF OBJECT_ID('dbo.Proc_RunMorningProcessAlririo') IS NOT NULL DROP PROCEDURE dbo.Proc_RunMorningProcessAlririo
