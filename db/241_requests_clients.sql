@@ -307,7 +307,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AlvomexM2MReportIII') IS NOT NULL DROP PROCEDURE dbo.PROC_AlvomexM2MReportIII
 GO
--- clsBusLogic.13.GetAlvomexM2MReportIIIData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.13.GetAlvomexM2MReportIIIData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk; @BranchID one
+-- branch ('' all).
 CREATE PROCEDURE dbo.PROC_AlvomexM2MReportIII
     @LoginID varchar(50),
     @BranchID varchar(50)
@@ -502,7 +503,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Consortium_MarginReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Consortium_MarginReport
 GO
--- clsBusLogic.22.GetConsortiumMarginReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.22.GetConsortiumMarginReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk; @sMgnSeg the
+-- clients with a margin in that segment (dbo.DashSegIn's codes; '' all).
 CREATE PROCEDURE dbo.Proc_Consortium_MarginReport
     @iRad int,
     @sMgnSeg varchar(50),
@@ -533,7 +535,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CURRENCYCOMBINEDREP') IS NOT NULL DROP PROCEDURE dbo.PROC_CURRENCYCOMBINEDREP
 GO
--- clsBusLogic.24.GetCurrencyCombinedReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.24.GetCurrencyCombinedReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterOption
+-- one client ('' all).
 CREATE PROCEDURE dbo.PROC_CURRENCYCOMBINEDREP
     @TRDTODAY int,
     @LoginID varchar(50),
@@ -557,7 +560,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReport
 GO
--- clsBusLogic.25.GetDorlalixCombinedReportData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.25.GetDorlalixCombinedReportData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk; @Filter 1
+-- only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReport
     @LoginID varchar(50),
     @ClientCode varchar(50),
@@ -584,7 +588,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIInew') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
 GO
--- clsBusLogic.26.GetDorlalixCombinedReportIINewData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.26.GetDorlalixCombinedReportIINewData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk; @Sh 1
+-- (the field the other combined report sends as @TradeToday) only the clients that traded today.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
     @LoginID varchar(50),
     @DP int,
@@ -613,7 +618,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
 GO
--- clsBusLogic.26.GetDorlalixCombinedReportIIData;clsBusLogic.45.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.26.GetDorlalixCombinedReportIIData;clsBusLogic.45.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
     @LoginID varchar(50) = '',
     @ClientCode varchar(50) = '',
@@ -771,7 +776,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_MarginData') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_MarginData
 GO
--- clsBusLogic.26.ElmeVexMarginData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.26.ElmeVexMarginData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk; @FilterType /
+-- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.PROC_ElmeVex_MarginData
     @LoginId varchar(50),
     @FilterOption varchar(50),
@@ -802,7 +808,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EnrichM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EnrichM2MReport
 GO
--- clsBusLogic.13.GetEnrichM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.13.GetEnrichM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk; @Segment and
+-- @Series keep the clients with a position of that segment (dbo.DashSegIn) and series ('' all).
 CREATE PROCEDURE dbo.PROC_EnrichM2MReport
     @LoginID varchar(50),
     @Segment varchar(50),
@@ -858,7 +865,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_evnobex_CashReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_CashReport
 GO
--- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.Proc_evnobex_CashReport
     @FilterType int,
     @FilterOption varchar(50),
@@ -882,7 +890,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_evnobex_CombinedReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_CombinedReport
 GO
--- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.Proc_evnobex_CombinedReport
     @FilterType int,
     @FilterOption varchar(50),
@@ -913,7 +922,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_evnobex_FnoReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_FnoReport
 GO
--- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.Proc_evnobex_FnoReport
     @FilterType int,
     @FilterOption varchar(50),
@@ -939,7 +949,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EVNOBEX_MCXReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_MCXReport
 GO
--- clsBusLogic.24.GetBPTMCXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.24.GetBPTMCXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.PROC_EVNOBEX_MCXReport
     @TradedToday int,
     @FilterType int,
@@ -962,7 +973,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EVNOBEX_NCDEXReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_NCDEXReport
 GO
--- clsBusLogic.24.GetBPTNCDEXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.24.GetBPTNCDEXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.PROC_EVNOBEX_NCDEXReport
     @TradedToday int,
     @FilterType int,
@@ -1086,7 +1098,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CurrencyM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CurrencyM2MSummary
 GO
--- clsBusLogic.26.GlobeCurrencyM2MSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.26.GlobeCurrencyM2MSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk; @sSegType
+-- the clients with a position of that segment (dbo.DashSegIn; '' all).
 CREATE PROCEDURE dbo.PROC_Globe_CurrencyM2MSummary
     @sSegType varchar(50),
     @sLoginID varchar(50)
@@ -1290,7 +1303,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_LKPRISKREPORT') IS NOT NULL DROP PROCEDURE dbo.PROC_LKPRISKREPORT
 GO
--- clsBusLogic.39.GetRiskMonitoring (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.39.GetRiskMonitoring (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @FilterType 1
+-- only the clients short of funds, 2 those in loss.
 CREATE PROCEDURE dbo.PROC_LKPRISKREPORT
     @LoginID varchar(50),
     @ClientCode varchar(50),
@@ -1361,7 +1375,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_M2MSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
 GO
--- clsBusLogic.24.GetKNAM2MSummaryReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.24.GetKNAM2MSummaryReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk; @UpdatedMgnAvail
+-- a figure: only the clients whose margin available is at most that ('' all).
 CREATE PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
     @LoginID varchar(50),
     @ClientCode varchar(50),
@@ -1387,7 +1402,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_RMSSnapshot') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
 GO
--- clsBusLogic.24.GetKNARMSSnapShotData (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.24.GetKNARMSSnapShotData (mdlReq_MINEZO): one row per client of the login, from DashClientRisk; @LiqValFilter a
+-- percent: only the clients whose LiqValPerc is at least that ('' or not passed: all).
 CREATE PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
     @LoginID varchar(50),
     @ClientCode varchar(50),
@@ -1547,7 +1563,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RiskReportCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskReportCommodity
 GO
--- clsBusLogic.39.GetRiskMonitoringCommodity (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.39.GetRiskMonitoringCommodity (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @Filter 1
+-- only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_RiskReportCommodity
     @LoginID varchar(50),
     @ClientCode varchar(50),
@@ -1576,7 +1593,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RiskReportComparison') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskReportComparison
 GO
--- clsBusLogic.39.GetRiskMonitoringComparison (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.39.GetRiskMonitoringComparison (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @Filter 1
+-- only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_RiskReportComparison
     @LoginID varchar(50),
     @ClientCode varchar(50),
