@@ -113,6 +113,7 @@ GO
 -- trades) find it; FileName is the last file chosen; TableName the staging table a configured upload loads; PreSP/PostSP
 -- run before/after it; IgnoreFirstLine counts header lines to skip; Segment is an ExchSegment.
 -- FileImportnew: the same files for the newer upload screens (frmFileImport1 keeps FileName equal in both).
+-- TradeMasterImport: the trade files of Transaction > All Trades (frmAllTrades; Segment the eUploadType; rows in db/260).
 DECLARE @Cols varchar(4000)
 SET @Cols =
     'FileGroup varchar(50) NOT NULL, FileType varchar(50) NOT NULL, FileName varchar(300) NULL DEFAULT '''', ' +
@@ -120,7 +121,7 @@ SET @Cols =
     'Extensions varchar(100) NULL DEFAULT ''*.*'', sequence int NOT NULL DEFAULT 0, Separator varchar(5) NULL DEFAULT '','', ' +
     'Segment int NOT NULL DEFAULT 0, PreSP varchar(100) NULL DEFAULT '''', PostSP varchar(100) NULL DEFAULT '''', ' +
     'IgnoreFooter bit NOT NULL DEFAULT 0, Fields varchar(1000) NULL DEFAULT ''*'', DBName varchar(50) NULL DEFAULT '''''
-EXEC dbo.CreateTables 'FileImport, FileImportnew', @Cols
+EXEC dbo.CreateTables 'FileImport, FileImportnew, TradeMasterImport', @Cols
 GO
 -- The files of the import screens: the SPAN files of frmScripMastImport (group MASTERUPDATE, TableName the reader's
 -- type), and the configured uploads (frmFileImport, frmFileImport1, clsUploadData) with the table each loads.

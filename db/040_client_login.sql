@@ -8,7 +8,7 @@ GO
 -- Users of the client program. UserRight is an eUserLevels value, ISHO 1 for a head-office user, IsIDBound 1 when the
 -- login sees only the clients bound to it (RM). The broadcast columns go into the login reply (BroadCastIP, iBCASTPort).
 -- Sent after the login: EmailID, ContactNo, CanCreateMaalFodo (user details), Rights ("|"-separated menus) and EntityType
--- (menu rights); PLM 'Y' once the user set it.
+-- (menu rights); PLM 'Y' once the user set it; Sno the login's number (frmMappedEntityID lists the logins by it).
 CREATE TABLE dbo.LoginMaster (
     LoginID varchar(20) NOT NULL PRIMARY KEY,
     Pwd varchar(40) NOT NULL,
@@ -28,7 +28,8 @@ CREATE TABLE dbo.LoginMaster (
     CanCreateMaalFodo smallint NOT NULL DEFAULT 0,
     Rights varchar(8000) NULL,
     EntityType varchar(25) NULL,
-    PLM char(1) NOT NULL DEFAULT 'N'
+    PLM char(1) NOT NULL DEFAULT 'N',
+    Sno int IDENTITY(1,1) NOT NULL
 )
 GO
 IF OBJECT_ID('dbo.UserLoginLogs') IS NOT NULL DROP TABLE dbo.UserLoginLogs

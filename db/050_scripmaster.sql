@@ -5,7 +5,8 @@
 IF OBJECT_ID('dbo.ScripMaster') IS NOT NULL DROP TABLE dbo.ScripMaster
 GO
 -- One row per scrip of a segment (Exch N/B/M/..., ExchType C/D/U/...). Expiry, RecordUpdatedOn and LastTradeTime count seconds from
--- 1980-01-01 (dbo.ntod, ClassLibrary D2N). AllowedInMaster 'Y' lists the scrip to the clients.
+-- 1980-01-01 (dbo.ntod, ClassLibrary D2N). AllowedInMaster 'Y' lists the scrip to the clients. InstrumentName the F&O
+-- contract's instrument (FUTSTK, OPTIDX, ...; frmBulkPortfolioFile).
 CREATE TABLE dbo.ScripMaster (
     Exch varchar(2) NOT NULL,
     ExchType varchar(2) NOT NULL,
@@ -28,6 +29,7 @@ CREATE TABLE dbo.ScripMaster (
     BrokerCirFilt varchar(50) NULL,
     TradeForTrade varchar(1) NULL,
     LastTradeTime int NULL DEFAULT 0,
+    InstrumentName varchar(20) NULL,
     PRIMARY KEY (Exch, ExchType, ScripCode)
 )
 GO

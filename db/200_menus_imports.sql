@@ -799,12 +799,15 @@ GO
 IF OBJECT_ID('dbo.Proc_scripMasterUploadFNO') IS NOT NULL DROP PROCEDURE dbo.Proc_scripMasterUploadFNO
 GO
 -- 006 clsNDMasterUpdate.ReadFNOMaster: the NSE F&O contracts (scripmastertempfno), the instrument (FUTIDX, OPTSTK, ...)
--- as their series: into ScripMaster (N/D).
+-- as their series and InstrumentName: into ScripMaster (N/D).
 CREATE PROCEDURE dbo.Proc_scripMasterUploadFNO
 AS
+BEGIN
     EXEC dbo.Proc_ScripMasterMerge 'ScripMaster', 'N', 'D',
         'scripcode, name, InstrumentName, expiry, cptype, strikerate, mktlot, ticksize, allowedtotrade, NULL
         FROM dbo.scripmastertempfno'
+    UPDATE dbo.ScripMaster SET InstrumentName = Series WHERE Exch = 'N' AND ExchType = 'D'
+END
 GO
 IF OBJECT_ID('dbo.Proc_scripMasterUploadNSECurr') IS NOT NULL DROP PROCEDURE dbo.Proc_scripMasterUploadNSECurr
 GO

@@ -96,6 +96,15 @@ BEGIN
     ORDER BY P.ClientCode, P.Symbol
 END
 GO
+IF OBJECT_ID('dbo.MarginCalcPositions') IS NOT NULL DROP VIEW dbo.MarginCalcPositions
+GO
+-- The open positions of every client as the what-if rows of the margin procedures of the segments (expiry yyyyMMdd), with
+-- the exchange and its type that pick a segment's rows.
+CREATE VIEW dbo.MarginCalcPositions AS
+SELECT ClientCode, Exch, ExchType, Symbol AS Contract, Symbol AS Contract1, OptionType AS opttype, CONVERT(varchar(8), dbo.ntod(Expiry), 112) AS expiry,
+       StrikePrice AS strikeprice, NetQty AS qty, LastRate
+FROM dbo.vwClientPosition WHERE NetQty <> 0
+GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNSECurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
 GO
 -- clsbuslogic.16 GetMarginCalcNSECurr (mdlReq_MarginData ProcessMarginCalcNSECurrNew, ...MCXCurrNew), xSPAN GetPositions
@@ -105,10 +114,74 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Symbol AS Contract, Symbol AS Contract1, OptionType AS opttype, CONVERT(varchar(8), dbo.ntod(Expiry), 112) AS expiry,
-           StrikePrice AS strikeprice, NetQty AS qty, LastRate
-    FROM dbo.vwClientPosition WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'U' AND NetQty <> 0
-    ORDER BY ClientCode, Symbol
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'U'
+    ORDER BY ClientCode, Contract
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetActualMarginCalcMCXCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcMCXCurr
+GO
+-- xSPAN mdlSPAN GetPositions (TX; File > Initial Margin): the open MCX-SX currency positions, expiry yyyyMMdd.
+CREATE PROCEDURE dbo.PROC_GetActualMarginCalcMCXCurr
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'M' AND ExchType = 'U'
+    ORDER BY ClientCode, Contract
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetActualMarginCalcBSEFO') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcBSEFO
+GO
+-- xSPAN mdlSPAN GetPositions (BF; File > Initial Margin): the open BSE F&O positions, expiry yyyyMMdd.
+CREATE PROCEDURE dbo.PROC_GetActualMarginCalcBSEFO
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'B' AND ExchType = 'D'
+    ORDER BY ClientCode, Contract
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetActualMarginCalcBSECurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcBSECurr
+GO
+-- xSPAN mdlSPAN GetPositions (BU; File > Initial Margin): the open BSE currency positions, expiry yyyyMMdd.
+CREATE PROCEDURE dbo.PROC_GetActualMarginCalcBSECurr
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'B' AND ExchType = 'U'
+    ORDER BY ClientCode, Contract
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetActualMarginCalcDGCX') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcDGCX
+GO
+-- xSPAN mdlSPAN GetPositions (DG; File > Initial Margin): the open DGCX positions, expiry yyyyMMdd.
+CREATE PROCEDURE dbo.PROC_GetActualMarginCalcDGCX
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'DG' AND ExchType = 'G'
+    ORDER BY ClientCode, Contract
+END
+GO
+IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNSEComm') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNSEComm
+GO
+-- xSPAN mdlSPAN GetPositions (NG; File > Initial Margin): the open NSE commodity positions, expiry yyyyMMdd.
+CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNSEComm
+    @ClientCode varchar(20)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'G'
+    ORDER BY ClientCode, Contract
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetLastRate') IS NOT NULL DROP PROCEDURE dbo.PROC_GetLastRate

@@ -54,7 +54,7 @@ Namespace C1.Win.C1FlexGrid
             m_Rows = New RowCollection(Me)
             m_Cols = New ColumnCollection(Me)
             Styles = New CellStyleCollection()
-            m_Rows.Count = 1
+            m_Rows.Count = 50   ' the designers write a count only where it differs (frmFileImport fills its format grid's rows before it sets one)
             m_Cols.Count = 10
             AutoScroll = True
             BackColor = SystemColors.AppWorkspace

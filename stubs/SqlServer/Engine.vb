@@ -67,7 +67,9 @@ Partial Public Class Engine
         RegisterFunctions()
         For Each s In {"CREATE TABLE IF NOT EXISTS sys_procs_ (id INTEGER PRIMARY KEY, name TEXT COLLATE NOCASE)",
                        "CREATE TABLE IF NOT EXISTS sys_proc_params_ (proc_id INTEGER, name TEXT COLLATE NOCASE, type TEXT, is_output INTEGER, ordinal INTEGER)",
-                       "CREATE VIEW IF NOT EXISTS sysobjects AS SELECT rowid AS id, name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' ELSE 'X' END AS xtype, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' ELSE 'X' END AS type FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT 1000000 + id, name, 'P', 'P' FROM sys_procs_",
+                       "CREATE VIEW IF NOT EXISTS sysobjects AS SELECT rowid AS id, name COLLATE NOCASE AS name, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' ELSE 'X' END AS xtype, CASE type WHEN 'table' THEN 'U' WHEN 'view' THEN 'V' ELSE 'X' END AS type FROM sqlite_master WHERE type IN ('table','view') UNION ALL SELECT 1000000 + id, name, 'P', 'P' FROM sys_procs_",
+                       "CREATE VIEW IF NOT EXISTS syscolumns AS SELECT m.rowid AS id, p.name COLLATE NOCASE AS name, p.cid + 1 AS colid, lower(trim(CASE WHEN instr(p.type, '(') > 0 THEN substr(p.type, 1, instr(p.type, '(') - 1) ELSE p.type END)) AS xtype, CASE WHEN lower(p.type) LIKE '%(max)%' THEN -1 WHEN instr(p.type, '(') > 0 THEN CAST(substr(p.type, instr(p.type, '(') + 1) AS INTEGER) ELSE 8 END AS length FROM sqlite_master m, pragma_table_info(m.name) p WHERE m.type = 'table'",
+                       "CREATE VIEW IF NOT EXISTS systypes AS SELECT DISTINCT xtype AS name, xtype FROM syscolumns",
                        "CREATE VIEW IF NOT EXISTS sys_objects AS SELECT id AS object_id, name, xtype AS type, CASE xtype WHEN 'U' THEN 'USER_TABLE' WHEN 'V' THEN 'VIEW' ELSE 'SQL_STORED_PROCEDURE' END AS type_desc FROM sysobjects",
                        "CREATE VIEW IF NOT EXISTS sys_tables AS SELECT object_id, name FROM sys_objects WHERE type = 'U'",
                        "CREATE VIEW IF NOT EXISTS sys_procedures AS SELECT object_id, name FROM sys_objects WHERE type = 'P'",

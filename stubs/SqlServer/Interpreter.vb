@@ -721,6 +721,14 @@ Partial Public Class Engine
     Private Function EvalCond(ByVal cond As List(Of Tok), ByVal c As Ctx) As Boolean
         Dim q As New List(Of Tok) From {New Tok("w"c, "SELECT"), New Tok("w"c, "CASE"), New Tok("w"c, "WHEN"), New Tok("p"c, "(")}
         q.AddRange(cond)
+        ' 'a ' = 'A': two literals compare as SQL Server's collation does, ignoring case and trailing blanks.
+        For k = q.Count - 2 To 5 Step -1
+            If q(k).IsP("=") AndAlso q(k - 1).Kind = "s"c AndAlso q(k + 1).Kind = "s"c Then
+                Dim bEq = String.Equals(q(k - 1).Text.TrimEnd(" "c), q(k + 1).Text.TrimEnd(" "c), StringComparison.OrdinalIgnoreCase)
+                q.RemoveRange(k - 1, 3)
+                q.InsertRange(k - 1, {New Tok("n"c, "1"), New Tok("p"c, "="), New Tok("n"c, If(bEq, "1", "0"))})
+            End If
+        Next
         q.AddRange({New Tok("p"c, ")"), New Tok("w"c, "THEN"), New Tok("n"c, "1"), New Tok("w"c, "ELSE"), New Tok("n"c, "0"), New Tok("w"c, "END")})
         Return Conv.ToLong(Eval(q.Skip(1).ToList(), c)) = 1
     End Function

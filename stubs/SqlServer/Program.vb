@@ -13,7 +13,7 @@
 ' UPDATE/DELETE ... FROM ... JOIN, WITH cte; TRUNCATE TABLE; CREATE PROCEDURE (parameters with types, defaults,
 ' OUTPUT) and scalar CREATE FUNCTION, run by an interpreter: DECLARE, SET, SELECT @v = ..., IF/ELSE, WHILE/BREAK/
 ' CONTINUE, BEGIN...END, BEGIN TRY/CATCH, RETURN, EXEC [@r =] proc (or a batch opening with its name), EXEC (@sql), sp_executesql, RAISERROR,
-' BEGIN TRAN/COMMIT/ROLLBACK, SET NOCOUNT; OBJECT_ID, sysobjects, sys.objects/tables/procedures/parameters,
+' BEGIN TRAN/COMMIT/ROLLBACK, SET NOCOUNT; OBJECT_ID, sysobjects/syscolumns/systypes, sys.objects/tables/procedures/parameters,
 ' INFORMATION_SCHEMA.TABLES/COLUMNS/ROUTINES; GETDATE, ISNULL, CONVERT/CAST (styles 101-121), LEN, LEFT, RIGHT,
 ' SUBSTRING, CHARINDEX, REPLICATE, SPACE, ISNUMERIC, DATEADD, DATEDIFF, DATEPART, DATENAME, YEAR/MONTH/DAY, NEWID,
 ' SCOPE_IDENTITY/@@IDENTITY, @@ROWCOUNT, @@TRANCOUNT, ERROR_MESSAGE/ERROR_NUMBER, and SQLite's own functions.

@@ -73,7 +73,7 @@ Public Class DatabaseTests
     End Sub
 
     ' The code names the folder Logs and logs alike: it is found whatever its case.
-    Private Shared Function ErrLogText() As String
+    Friend Shared Function ErrLogText() As String
         Dim sLogs As String = Directory.GetDirectories(Application.StartupPath).FirstOrDefault(Function(d) String.Equals(Path.GetFileName(d), "Logs", StringComparison.OrdinalIgnoreCase))
         Dim sLog As String = If(sLogs Is Nothing, "", Path.Combine(sLogs, "ErrLog" & Format(Now, "yyyyMMdd") & ".txt"))
         Return If(File.Exists(sLog), File.ReadAllText(sLog), "")

@@ -67,6 +67,17 @@ Public Class ServerMenuTests
     End Sub
 
     ''' <summary>
+    ''' Clicks the MDI window's menu item, answering No to each box the job shows.
+    ''' </summary>
+    Private Shared Sub ClickMenu(ByVal sName As String)
+        Using tmrAnswer As New Timer With {.Interval = 200}
+            AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+            tmrAnswer.Start()
+            ServerStartTests.MenuItem(sName).PerformClick()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' The mdlreq_Utils requests over a socket: the fund amount a user saves for a client comes back as the client's amount,
     ''' a stock update is saved, the scrip names end with the last listed cash scrip, and the ticks of a scrip come back in
     ''' one packet in quantity order.
@@ -371,7 +382,8 @@ Public Class ServerMenuTests
     ''' <summary>
     ''' Reports and exports, each through its form: File > Export Data writes the rows of the export's procedure, Online SMS
     ''' File Generation a line per client with a mobile and trades of the day, Day End RMS > Generate Files the limit file,
-    ''' Bulk PortFolio File lists the strikes of an option's expiry; each case looks for the test's values in what it gave.
+    ''' Bulk PortFolio File lists the strikes of an option's expiry and writes the option's order for each client (MyClients);
+    ''' each case looks for the test's values in what it gave.
     ''' </summary>
     <Fact>
     Public Sub ReportsAndExports_GiveTheRowsOfTheirProcedures()
@@ -426,8 +438,15 @@ Public Class ServerMenuTests
                                  SelectText(Ctl(Of ComboBox)(f, "cmbScripNames"), "BPTEST")
                                  Ctl(Of ComboBox)(f, "cmbExpiry").SelectedIndex = 0
                                  SelectText(Ctl(Of ComboBox)(f, "cmbCallPut"), "CALL")
+                                 Ctl(Of ComboBox)(f, "cmbStrikePrice").SelectedIndex = 0
+                                 SelectText(Ctl(Of ComboBox)(f, "cmbBuySell"), "Buy")
+                                 Ctl(Of Control)(f, "txtRate").Text = "12"
+                                 Ctl(Of Control)(f, "txtMktLot").Text = "2"
+                                 ClickIn(f, "btnSave")
                              End Sub, Action(Of Form)),
-                .Result = CType(Function(f As Form) Ctl(Of Control)(f, "txtQty").Text & "|" & String.Join(",", Ctl(Of ComboBox)(f, "cmbStrikePrice").Items.Cast(Of Object)), Func(Of Form, String)), .Expected = "75|450"}}
+                .Result = CType(Function(f As Form) Ctl(Of Control)(f, "txtQty").Text & "|" & String.Join(",", Ctl(Of ComboBox)(f, "cmbStrikePrice").Items.Cast(Of Object)) & "|" &
+                                    String.Join(",", File.ReadAllLines(Directory.GetFiles(Path.GetDirectoryName(sLimitFile), "BulkPortFolio*.txt").Max).First(Function(l) l.Contains(",SM01,")).Split(","c).Skip(6).Take(2)), Func(Of Form, String)),
+                .Expected = "75|450|OPTSTK,BPTEST"}}
         For Each oCase In aCases
             Using frm As Form = oCase.Form.Invoke()
                 oCase.Act.Invoke(frm)
@@ -516,5 +535,139 @@ Public Class ServerMenuTests
         End Using
         Dim sText As String = File.ReadAllText(Path.Combine(sDir, "MCXTrades.csv"))
         Assert.Equal({1, 1}, {"MXT1", "MXT2"}.Select(Function(t) sText.Split({t}, StringSplitOptions.None).Length - 1).ToArray)
+    End Sub
+
+    ''' <summary>
+    ''' Reports > Display Data (its VaR margin and dealer terminal views), Mapped EntityID and Search Data, each through its
+    ''' form: the report picked from its list (DISPLAYDATA, SEARCHDATA) runs its procedure and the grid's first row shows the
+    ''' test's row: an NSE VaR rate, a terminal's dealer, the entity a login is mapped to, the client whose name holds the text.
+    ''' </summary>
+    <Fact>
+    Public Sub ReportLists_ShowTheRowsOfTheirProcedures()
+        DatabaseTests.Exec("DELETE FROM VarMargin", "DELETE FROM DealerTerminalIDMapping", "DELETE FROM EntityMaster WHERE EntityId = 'RLBR'",
+             "DELETE FROM LoginMaster WHERE LoginID = 'RLLOGIN'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'RL01'",
+             "INSERT INTO VarMargin (SecSymbol, Series, ISIN, SecVar, IndexVar, VarMargin, AdhocMargin, TotalVarMarginRate) VALUES ('VMTEST', 'EQ', 'INVMTEST0001', 12.5, 0, 12.5, 0, 16)",
+             "INSERT INTO DealerTerminalIDMapping (TerminalID, DealerID) VALUES ('RLTERM', 'RLDLR')",
+             "INSERT INTO LoginMaster (LoginID, Pwd, BranchID, UserRight) VALUES ('RLLOGIN', 'X', 'RLBR', 2)",
+             "INSERT INTO EntityMaster (EntityId, EntityName, ParentId, BusinessType, Lineage, Depth, BackOfficeLogin) VALUES ('RLBR', 'Pune Branch', 'HO', 'BRANCH', '\HO\RLBR\', 1, '\RLLOGIN\')",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName) VALUES ('RL01', 'Reportlist Searched')")
+        NeedMdi()
+        Dim aCases = {
+            New With {.Form = CType(Function() New xHawkEyeServer.frmDisplayData, Func(Of Form)), .List = "cmbSelect", .Item = "VARMARGINNSE", .Text = "", .Button = "btnShow", .Grid = "c1fgDisplayData", .Expected = "VMTEST|EQ"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmDisplayData, Func(Of Form)), .List = "cmbSelect", .Item = "Dealer TerminalID Mapping", .Text = "", .Button = "btnShow", .Grid = "c1fgDisplayData", .Expected = "RLTERM|RLDLR"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmMappedEntityID, Func(Of Form)), .List = "cmbSelect", .Item = "RLLOGIN", .Text = "", .Button = "btnShow", .Grid = "c1fgMappedEntityID", .Expected = "RLBR|Pune Branch"},
+            New With {.Form = CType(Function() New xHawkEyeServer.frmSearch, Func(Of Form)), .List = "cmbTableName", .Item = "CLIENT", .Text = "Reportlist", .Button = "btnSearch", .Grid = "c1fgSearchData", .Expected = "RL01|Reportlist Searched"}}
+        For Each oCase In aCases
+            Using frm As Form = oCase.Form.Invoke()
+                frm.Show()
+                SelectText(Ctl(Of ComboBox)(frm, oCase.List), oCase.Item)
+                If oCase.Text <> "" Then Ctl(Of Control)(frm, "xtbCodeName").Text = oCase.Text
+                ClickIn(frm, oCase.Button)
+                Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, oCase.Grid)
+                Assert.Equal(oCase.Expected, CStr(c1fg(1, 0)) & "|" & CStr(c1fg(1, 1)))
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Help > Server Menus writes the menus as inserts into formmaster (run here, they give each menu's caption); Tools >
+    ''' Fund Transfer Day Update saves the days; the client bank import (frmCustBankImport) loads the file's accounts; and
+    ''' Transaction > All Trades lists the trade files of TradeMasterImport with the file last chosen.
+    ''' </summary>
+    <Fact>
+    Public Sub MenuTables_TakeAndListWhatTheFormsWrite()
+        Dim sBank As String = Path.Combine(Path.GetTempPath, "custbank.csv")
+        File.WriteAllText(sBank, "CB01,001122,SAVINGS,State Bank,BR1,SBIN0001,Y,NSE" & vbCrLf)
+        Dim sMenus As String = Path.Combine(Application.StartupPath, "FormMaster.csv")
+        File.Delete(sMenus)
+        DatabaseTests.Exec("DELETE FROM formmaster", "UPDATE TradeMasterImport SET FileName = '' WHERE FileType = 'NSE'")
+        NeedMdi()
+        ClickMenu("mnuHelp_ServerMenus")
+        DatabaseTests.Exec(File.ReadAllLines(sMenus))
+        Assert.Equal("Display Data", CStr(Scalar("SELECT FormCaption FROM formmaster WHERE FormClickName = 'mnuRep_DispData'")))
+        Using frm As New xHawkEyeServer.frmFundTrfDayUpdate
+            frm.Show()
+            Ctl(Of Control)(frm, "xtbFundTrfDay").Text = "3"
+            ClickIn(frm, "btnUpdate")
+        End Using
+        Assert.Equal(3, CInt(Scalar("SELECT FUNDTRFDAY FROM FUNDTRFDAYUPDATE")))
+        Using frm As New xHawkEyeServer.frmCustBankImport
+            frm.Show()
+            Ctl(Of Control)(frm, "xtbFileName").Text = sBank
+            ClickIn(frm, "btnImport")
+        End Using
+        Assert.Equal("001122|State Bank", CStr(Scalar("SELECT AccNo + '|' + BankName FROM Customer_BankMaster WHERE ClientCode = 'CB01'")))
+        DatabaseTests.Exec("UPDATE TradeMasterImport SET FileName = 'C:\Trades\nsecash.txt' WHERE FileType = 'NSE'")
+        Using frm As New xHawkEyeServer.frmAllTrades
+            frm.Show()
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "cfgAllTrades")
+            Assert.Equal(7, c1fg.Rows.Count)
+            Assert.Equal("NSE|\Trades\nsecash.txt|NCDEX", CStr(c1fg(1, 0)) & "|" & CStr(c1fg(1, 2)) & "|" & CStr(c1fg(6, 0)))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' File > Daily Import of the exposure margin file under an extension other than csv/txt, which clsUploadFile reads by
+    ''' its table's definition (GetTableDefn, from the catalogs): the File Type cell shows the table's layout, and the file's
+    ''' line lands in ExposureMargin with its total.
+    ''' </summary>
+    <Fact>
+    Public Sub DailyImport_ReadsTheFileByItsTablesDefinition()
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeELM")
+        Directory.CreateDirectory(sDir)
+        Dim sFile As String = sDir & "\ael_" & Format(Today, "ddMMyyyy") & ".dat"
+        File.WriteAllText(sFile, "Sr No,Symbol,Instrument Type,Normal ELM Margin,Additional ELM Margin,Total" & vbCrLf & "1,DITEST,OTHSTK,5,1,6" & vbCrLf)
+        DatabaseTests.Exec("DELETE FROM ExposureMargin WHERE ScripName = 'DITEST'", "UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'ExpMgn'")
+        xHawkEyeServer.mdlCommon.gblVar.Seg4Viewing = New xHawkEyeDataLayer.clsDAL(DatabaseTests.ConnStr()).getSegAllowed()
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmFileImport("ExpMgn")
+            frm.Show()
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "cfgImport")
+            Assert.True(ServerStartTests.WaitFor(Function() c1fg.Rows.Count = 2))
+            GetType(xHawkEyeServer.frmFileImport).GetMethod("cfgImport_CellButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm, {c1fg, New C1.Win.C1FlexGrid.RowColEventArgs(1, 1)})
+            Dim c1fgFormat = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "cfgFileFormat")
+            Assert.Equal("ScripName|50|varchar", CStr(c1fgFormat(0, 2)) & "|" & CStr(c1fgFormat(1, 2)) & "|" & CStr(c1fgFormat(2, 2)))
+            c1fg(1, 0) = True
+            ' The upload asks whether to go on with a name its extensions do not list (Yes), and ends on a box with its status.
+            Dim lbl = Ctl(Of Control)(frm, "lblStatus")
+            Dim iAnswered As Integer = 0
+            Using tmrAnswer As New Timer With {.Interval = 200}
+                AddHandler tmrAnswer.Tick, Sub()
+                                               If Application.OpenForms.Cast(Of Form).Any(Function(f) f.Modal) Then iAnswered += 1
+                                               AnswerYes(Nothing, EventArgs.Empty)
+                                           End Sub
+                tmrAnswer.Start()
+                ClickIn(frm, "btnImport")
+                Assert.True(ServerStartTests.WaitFor(Function() lbl.Text.EndsWith("Uploaded successfully")))
+                iAnswered = 0
+                Assert.True(ServerStartTests.WaitFor(Function() iAnswered > 0))
+            End Using
+            Assert.Equal(6.0, Convert.ToDouble(Scalar("SELECT TotalExpMgn FROM ExposureMargin WHERE ScripName = 'DITEST'")))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' File > Initial Margin, with a SPAN file's risk arrays in memory: the margins of every segment are computed afresh
+    ''' from the positions of its procedure (none of the nine is missing: no error 2812), e.g. a BSE F&amp;O position of 10
+    ''' whose worst scenario loses 300 a unit.
+    ''' </summary>
+    <Fact>
+    Public Sub InitialMargin_TakesThePositionsOfEverySegment()
+        Dim iExpiry As Long = ClassLibrary.mdlCommon.D2N(New Date(2026, 12, 31))
+        DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'IM01'", "DELETE FROM SPANExposureMgnBSE WHERE ClientCode = 'IM01'",
+             "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Expiry, NetQty, Rate) VALUES ('IM01', 8, 'B', 'D', '899001', 'IMTEST', " & iExpiry & ", 10, 500)")
+        Dim stRAD As New xSPAN.mdlCommon.RAD
+        stRAD.RA = New Single() {100, -100, 200, -200, 300, -300, 0, 0, 0, 0, 0, 0, 0, 0, 0, 0}
+        stRAD.Delta = 1
+        stRAD.Price = 500
+        xSPAN.mdlCommon.g_htRiskArrays("IMTEST20261231F0") = stRAD
+        xSPAN.mdlCommon.g_htContractDetails("IMTEST") = New xSPAN.mdlCommon.ContractDetails With {.Expiries = New String() {"20261231"}}
+        Dim iBefore As Integer = DatabaseTests.ErrLogText().Length
+        xSPAN.mdlCommon.g_sSpanConnStr = DatabaseTests.ConnStr()
+        NeedMdi()
+        ClickMenu("mnuFile_MorningSPAN")
+        Assert.DoesNotContain("2812", DatabaseTests.ErrLogText().Substring(iBefore))
+        Assert.Equal(3000.0, CDbl(Scalar("SELECT SpanMgn FROM SPANExposureMgnBSE WHERE ClientCode = 'IM01'")))
+        DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'IM01'", "DELETE FROM SPANExposureMgnBSE WHERE ClientCode = 'IM01'")
     End Sub
 End Class
