@@ -670,4 +670,25 @@ Public Class ServerMenuTests
         Assert.Equal(3000.0, CDbl(Scalar("SELECT SpanMgn FROM SPANExposureMgnBSE WHERE ClientCode = 'IM01'")))
         DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'IM01'", "DELETE FROM SPANExposureMgnBSE WHERE ClientCode = 'IM01'")
     End Sub
+
+    ''' <summary>
+    ''' The imports' file-name check (mdlCommon ValidateFilename, as File > Daily Import and the BOD process run it): an NSE
+    ''' position file must carry the broker's trading member code (TradingMemberCodeMaster) and the last trading day; another
+    ''' member's file is refused (the box asking whether to go on is answered No).
+    ''' </summary>
+    <Fact>
+    Public Sub PositionFileName_CarriesTheMembersCode()
+        DatabaseTests.Exec("UPDATE TradingMemberCodeMaster SET TMCode = '12345' WHERE Segment = 'EQUITY'")
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        Dim sDay As String = Today.AddDays(If(Today.DayOfWeek = DayOfWeek.Monday, -3, -1)).ToString("ddMMyyyy")
+        Try
+            Using tmrAnswer As New Timer With {.Interval = 200}
+                AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+                tmrAnswer.Start()
+                Assert.Equal({True, False}, {"12345", "99999"}.Select(Function(c) xHawkEyeServer.mdlCommon.ValidateFilename("F_PS03_" & c & "_" & sDay & ".CSV", "PS03")).ToArray)
+            End Using
+        Finally
+            DatabaseTests.Exec("UPDATE TradingMemberCodeMaster SET TMCode = '90001' WHERE Segment = 'EQUITY'")
+        End Try
+    End Sub
 End Class
