@@ -261,7 +261,7 @@ GO
 -- The layout a configured upload's file takes (frmFileImport, frmFileImport1 show it under the grid): its table's
 -- columns in order, with their length and type (the catalogs clsUploadFile GetTableDefn reads).
 CREATE VIEW dbo.uploadFileFormat AS
-SELECT o.name AS TableName, c.name AS ColumnName, c.length AS MaxLength, t.name AS DataType, 1 AS Active, c.colid AS ColID
+SELECT o.name AS TableName, c.name AS ColumnName, c.length AS MaxLength, t.name AS DataType, 1 AS Active
 FROM sysobjects o JOIN syscolumns c ON c.id = o.id JOIN systypes t ON t.xtype = c.xtype
 WHERE o.xtype = 'U'
 GO
