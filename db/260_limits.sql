@@ -513,7 +513,7 @@ CREATE PROCEDURE dbo.Proc_GetCustomerBanks
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, AccNo, BankAccountType, [Bank Name] AS BankName, BrCode, BankCode, Segment FROM dbo.Customer_BankMaster
+    SELECT ClientCode, AccNo, BankAccountType, BankName, BrCode, BankCode, Segment FROM dbo.Customer_BankMaster
     WHERE ClientCode = @ClientCode AND (ISNULL(@BSTYPE, '') = '' OR Segment = @BSTYPE) AND ISNULL(Active, 'Y') <> 'N'
 END
 GO
@@ -570,7 +570,7 @@ CREATE PROCEDURE dbo.Proc_GetCompBanks
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT [Bank Name] AS BankName, AccountNumber, LDCode FROM dbo.CompanyBankMaster WHERE [Type] = @Type ORDER BY [Bank Name]
+    SELECT BankName, AccountNumber, LDCode FROM dbo.CompanyBankMaster WHERE [Type] = @Type ORDER BY [Bank Name]
 END
 GO
 
