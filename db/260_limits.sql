@@ -570,7 +570,7 @@ CREATE PROCEDURE dbo.Proc_GetCompBanks
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT BankName, AccountNumber, LDCode FROM dbo.CompanyBankMaster WHERE [Type] = @Type ORDER BY [Bank Name]
+    SELECT [Bank Name] AS BankName, AccountNumber, LDCode FROM dbo.CompanyBankMaster WHERE [Type] = @Type ORDER BY [Bank Name]
 END
 GO
 
