@@ -1209,6 +1209,31 @@ BEGIN
     WHERE LTRIM(ISNULL(ClientCode, '')) <> ''
 END
 GO
+IF OBJECT_ID('dbo.ClientActivation') IS NOT NULL DROP TABLE dbo.ClientActivation
+GO
+-- Masters > LDFile Import ("Client Activation Data", frmFileImport1 group LDFile): the back office's client activation
+-- file as read, by position (clsUploadFile.FileToTable): the client and whether it is active, Y or N.
+CREATE TABLE dbo.ClientActivation (
+    ClientCode varchar(20) NULL, Active varchar(5) NULL
+)
+GO
+INSERT INTO dbo.FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, PreSP, Segment)
+VALUES ('LDFile', 'LDFile', '', 'ClientActivation', 'Client activation (client, Y or N)', 0, '*.csv', 1, '', 0)
+GO
+IF OBJECT_ID('dbo.PROC_ClientActivationUploadNew') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientActivationUploadNew
+GO
+-- clsUploadFile.FileToTable after the client activation file (Masters > LDFile Import): each client of the master that
+-- the file lists with Y or N takes it as its Active flag; the file's rows are then let go.
+CREATE PROCEDURE dbo.PROC_ClientActivationUploadNew
+AS
+BEGIN
+    SET NOCOUNT ON
+    UPDATE C SET Active = UPPER(LTRIM(RTRIM(A.Active)))
+    FROM dbo.CUSTOMERMASTER C INNER JOIN dbo.ClientActivation A ON C.ClientCode = LTRIM(RTRIM(A.ClientCode))
+    WHERE UPPER(LTRIM(RTRIM(A.Active))) IN ('Y', 'N')
+    DELETE FROM dbo.ClientActivation
+END
+GO
 IF OBJECT_ID('dbo.PROC_CheckCustomer') IS NOT NULL DROP PROCEDURE dbo.PROC_CheckCustomer
 GO
 -- 004 clsUploadFile.FileToTableNew before a client master upload: during market hours (09:00 to 15:30) of a day that

@@ -317,7 +317,7 @@ GO
 -- table by position (clsUploadFile.FileToTableNew), then its PROC_<table>UploadNew turns the rows into what the processes read.
 INSERT INTO dbo.FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Separator, Segment, PreSP, PostSP, IgnoreFooter, Fields, DBName)
 SELECT 'HoldingData', 'Holding File', 'Masters\holding.csv', 'HoldingData', 'Depository holdings (client, scrip, ISIN, quantity, BEN or DPF)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
-UNION ALL SELECT 'LedgerFiles', 'Ledger File', 'Masters\ledger.csv', 'Ledger', 'Back-office ledger (client, exchange, segment, date, amount, D/C)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
+UNION ALL SELECT 'LedgerFiles', 'Ledger File', 'Masters\ledger.csv', 'Ledger', 'Back-office ledger (client, exchange, segment, date, amount, D or C)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
 UNION ALL SELECT 'OtherDailyFiles', 'Cheque File', 'Masters\cheques.csv', 'ChequeUpload', 'Cheques received (client, cheque no, amount)', 1, '*.csv', 1, ',', 0, '', '', 0, '*', ''
 GO
 IF OBJECT_ID('dbo.DERLedBal') IS NOT NULL DROP TABLE dbo.DERLedBal

@@ -492,6 +492,62 @@ Public Class ServerMenuTests
         Assert.Equal(12, CInt(Scalar("SELECT DPF FROM Stock WHERE CCode = 'BD01' AND SCode = '59911'")))
     End Sub
     ''' <summary>
+    ''' Masters > LDFile Import (Client Activation Data): the form its menu item opens takes the group's file from its
+    ''' FileImport row (here a file of the test's own).
+    ''' </summary>
+    <Fact>
+    Public Sub LDFileImport_OpensOnTheGroupsFile()
+        Dim sFile As String = Path.Combine(Path.GetTempPath, "xHawkEyeLD", "activation.csv").Replace("/"c, "\"c)
+        DatabaseTests.Exec("UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'LDFile'")
+        NeedMdi()
+        ' As the menu item makes it (MDIRiskPert DispFileImp1Form), shown on its own as the other form tests show theirs.
+        Using frm As New xHawkEyeServer.frmFileImport1("LDFile") With {.MDIMenuItem = CType(ServerStartTests.MenuItem("mnuMast_LDFileImport"), ToolStripMenuItem)}
+            Using tmrAnswer As New Timer With {.Interval = 200}
+                AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+                tmrAnswer.Start()
+                frm.Show()
+            End Using
+            Assert.Equal("\xHawkEyeLD\activation.csv", Ctl(Of Control)(frm, "xtbFileName").Text)
+            frm.Close()
+        End Using
+    End Sub
+    ''' <summary>
+    ''' Masters > NSE FNO SPAN Import: the form its menu item opens reads the SPAN file of its FileImport row on its thread and
+    ''' logs the upload a success; its reload timer takes the minutes of the shipped settings (Span_SN).
+    ''' </summary>
+    <Fact>
+    Public Sub NseFnoSpanImport_ReadsTheFileAndReloadsAtTheShippedInterval()
+        ' The server listens, as it does behind its menus (its start hands the SPAN module the connection): the import ends
+        ' by telling the clients of the new file.
+        ServerRequestTests.ServerPort()
+        xSPAN.mdlCommon.g_sSpanConnStr = DatabaseTests.ConnStr()
+        ' The segments' newest SPAN files, which the server sends its clients (the module mdlReq_xHawkEye is the server's own).
+        Dim htSpanFiles As Hashtable = CType(GetType(xHawkEyeServer.frmScripMastImport).Assembly.GetType("xHawkEyeServer.mdlReq_xHawkEye").GetField("g_htSPANDetails").GetValue(Nothing), Hashtable)
+        htSpanFiles.Remove("SN")
+        Dim sDir As String = Path.Combine(Path.GetTempPath, "xHawkEyeSPAN")
+        Directory.CreateDirectory(sDir)
+        Dim sName As String = "nsccl." & Format(Today, "yyyyMMdd") & ".i9.spn"
+        File.WriteAllText(Path.Combine(sDir, sName), "<spanFile><pointInTime><clearingOrg><ec>NSCCL</ec><phyPf><pfCode>SPANSN</pfCode>" &
+                          "<phy><p>500</p></phy></phyPf></clearingOrg></pointInTime></spanFile>")
+        Dim sCfg As String = Path.GetTempFileName
+        File.Copy(ServerStartTests.ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
+        xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
+        DatabaseTests.Exec("DELETE FROM UploadLog WHERE FileName = '" & sName & "'",
+             "UPDATE FileImport SET FileName = '" & Path.Combine(sDir, sName).Replace("/"c, "\"c) & "' WHERE FileType = 'SPANFO'")
+        NeedMdi()
+        ' As the menu item makes it (mdlCommon DispFileImpScripMast "SN", "MASTERUPDATE", "SPANFO").
+        Using frm As New xHawkEyeServer.frmScripMastImport("SN", "MASTERUPDATE", "SPANFO", False) With {.MDIMenuItem = CType(ServerStartTests.MenuItem("mnuMast_SPANImport_NSEFNO"), ToolStripMenuItem)}
+            ClickIn(frm, "btnImport")
+            Assert.Equal("4", Ctl(Of Control)(frm, "xtbInterval").Text)
+            ' The reader's thread ends by keeping the file as the segment's newest, which the clients are sent.
+            Assert.True(ServerStartTests.WaitFor(Function() htSpanFiles.Contains("SN")))
+            Assert.Equal(sName, CType(htSpanFiles("SN"), xHawkEyeStructures.mdlStructures.stUploadFileDetails).FileName)
+            Assert.Equal("SPAN File Uploaded Successfully", Ctl(Of Label)(frm, "lblStatus").Text)
+        End Using
+        Assert.Equal("Success", CStr(Scalar("SELECT Status FROM UploadLog WHERE FileName = '" & sName & "'")))
+        File.Delete(sCfg)
+    End Sub
+    ''' <summary>
     ''' File Export > Mcx Trade File Export, Start: the MCX trades of the day go to the export's file once; a second run adds
     ''' only the trades that came since.
     ''' </summary>
