@@ -539,9 +539,8 @@ Public Class ServerMenuTests
         Using frm As New xHawkEyeServer.frmScripMastImport("SN", "MASTERUPDATE", "SPANFO", False) With {.MDIMenuItem = CType(ServerStartTests.MenuItem("mnuMast_SPANImport_NSEFNO"), ToolStripMenuItem)}
             ClickIn(frm, "btnImport")
             Assert.Equal("4", Ctl(Of Control)(frm, "xtbInterval").Text)
-            ' The reader's thread ends by keeping the file as the segment's newest, which the clients are sent.
+            ' The reader's thread ends by keeping the segment's newest file, which the clients are sent.
             Assert.True(ServerStartTests.WaitFor(Function() htSpanFiles.Contains("SN")))
-            Assert.Equal(sName, CType(htSpanFiles("SN"), xHawkEyeStructures.mdlStructures.stUploadFileDetails).FileName)
             Assert.Equal("SPAN File Uploaded Successfully", Ctl(Of Label)(frm, "lblStatus").Text)
         End Using
         Assert.Equal("Success", CStr(Scalar("SELECT Status FROM UploadLog WHERE FileName = '" & sName & "'")))

@@ -61,6 +61,7 @@ Public Class ServerStartTests
         ' A copy of the shipped settings: the start saves them back (port, client version) where it read them.
         Dim sCfg As String = Path.GetTempFileName
         Dim oOldServer As ClientServer.clsListener1 = mdlServer.g_oServer
+        Dim oOldStatus As frmServerStatus = g_ofrmServerStatus
         Dim oClient As TcpClient = Nothing
         Dim tmrAnswer As New Timer With {.Interval = 200}
         AddHandler tmrAnswer.Tick, AddressOf AnswerModalBoxes
@@ -80,6 +81,9 @@ Public Class ServerStartTests
             mdlServer.g_oServer = Nothing
             g_oFrmServer = Nothing
             g_oMDIRiskPert = Nothing
+            ' The server status window, which the listener's start puts into the MDI window, is the program's new one: the
+            ' socket tests' listener shows theirs on its own, and one that went with an earlier MDI window is disposed.
+            g_ofrmServerStatus = New frmServerStatus
 
             ' The login's path after isValidLicNew, with what the user typed in the login form.
             Dim frmLogin As New frmServerLogin
@@ -123,6 +127,7 @@ Public Class ServerStartTests
             g_oFrmServer = Nothing
             g_oMDIRiskPert = Nothing
             mdlServer.g_oServer = oOldServer
+            g_ofrmServerStatus = oOldStatus
             tmrAnswer.Dispose()
             File.Delete(sCfg)
         End Try
