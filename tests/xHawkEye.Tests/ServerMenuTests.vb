@@ -514,12 +514,16 @@ Public Class ServerMenuTests
     End Sub
     ''' <summary>
     ''' Masters > LDFile Import (Client Activation Data): the form its menu item opens takes the group's file from its
-    ''' FileImport row (here a file of the test's own).
+    ''' FileImport row (here a file of the test's own), loads it and sets the clients' Active flag from it.
     ''' </summary>
     <Fact>
-    Public Sub LDFileImport_OpensOnTheGroupsFile()
+    Public Sub LDFileImport_SetsTheClientsActiveFlag()
+        Directory.CreateDirectory(Path.Combine(Path.GetTempPath, "xHawkEyeLD"))
+        File.WriteAllText(Path.Combine(Path.GetTempPath, "xHawkEyeLD", "activation.csv"), "LD01,N" & vbCrLf)
         Dim sFile As String = Path.Combine(Path.GetTempPath, "xHawkEyeLD", "activation.csv").Replace("/"c, "\"c)
-        DatabaseTests.Exec("UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'LDFile'")
+        DatabaseTests.Exec("DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'LD01'",
+            "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, Active) VALUES ('LD01', 'Activation One', 'BR01', 'Y')",
+            "UPDATE FileImport SET FileName = '" & sFile & "' WHERE FileGroup = 'LDFile'")
         NeedMdi()
         ' As the menu item makes it (MDIRiskPert DispFileImp1Form), shown on its own as the other form tests show theirs.
         Using frm As New xHawkEyeServer.frmFileImport1("LDFile") With {.MDIMenuItem = CType(ServerStartTests.MenuItem("mnuMast_LDFileImport"), ToolStripMenuItem)}
@@ -529,8 +533,11 @@ Public Class ServerMenuTests
                 frm.Show()
             End Using
             Assert.Equal("\xHawkEyeLD\activation.csv", Ctl(Of Control)(frm, "xtbFileName").Text)
+            ClickIn(frm, "btnImport")
+            Assert.Equal("Client activation (client, Y or N) - Uploaded successfully", Ctl(Of Control)(frm, "lblStatus").Text)
             frm.Close()
         End Using
+        Assert.Equal("N", CStr(Scalar("SELECT Active FROM CUSTOMERMASTER WHERE ClientCode = 'LD01'")))
     End Sub
     ''' <summary>
     ''' Masters > NSE FNO SPAN Import: the form its menu item opens reads the SPAN file of its FileImport row on its thread and
