@@ -178,7 +178,11 @@ CREATE TABLE dbo.CUSTOMERMASTER (
     GroupCode varchar(20) NULL, FamilyCode varchar(20) NULL, SubBrokerCode varchar(20) NULL, DealerCode varchar(20) NULL,
     ProductCode int NULL DEFAULT 1, BusinessType char(1) NULL DEFAULT 'E', ExposureLimit float NULL DEFAULT 0,
     MarginLimit float NULL DEFAULT 0, Active char(1) NULL DEFAULT 'Y', Mobile varchar(20) NULL, Email varchar(100) NULL,
-    PAN varchar(20) NULL
+    PAN varchar(20) NULL,
+    -- what the client master screen saves and reads back (db/212 Proc_amdClientMaster)
+    CurrCode varchar(20) NULL, ClientPosnCat varchar(20) NULL, ExchName varchar(20) NULL, ClientType varchar(20) NULL, Seg int NULL,
+    Address1 varchar(100) NULL, Address2 varchar(100) NULL, Address3 varchar(100) NULL, Address4 varchar(100) NULL,
+    PhoneNo varchar(20) NULL, PositionLimitCPTM varchar(20) NULL
 )
 GO
 IF OBJECT_ID('dbo.CUSTOMERMASTERUPLOAD') IS NOT NULL DROP TABLE dbo.CUSTOMERMASTERUPLOAD

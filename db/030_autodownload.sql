@@ -128,13 +128,19 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_getLastSpanStatus') IS NOT NULL DROP PROCEDURE dbo.Proc_getLastSpanStatus
 GO
--- 001 getLastSpanStatus: FType, FName, DataDt of the last SPAN file uploaded (read by position too).
+-- 001 getLastSpanStatus: FType, FName, DataDt of the last SPAN file uploaded (read by position too) of the segment
+-- (@Seg, else the file code @Exch: SN NSE F&O, SC NSE currency, MC MCX, TX MCX currency, NX NCDEX), under the FType
+-- its import gives it (db/200 Proc_SPANImportRows).
 CREATE PROCEDURE dbo.Proc_getLastSpanStatus
     @Exch varchar(10),
     @Seg int = NULL
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT Top 1 FType,FName,DataDt FROM UploadFileName WITH(NOLOCK) WHERE FType='SPAN' ORDER BY DataDt Desc
+    SELECT Top 1 FType,FName,DataDt FROM UploadFileName WITH(NOLOCK)
+    WHERE FType = CASE WHEN @Seg = 3 OR (@Seg IS NULL AND @Exch LIKE 'SC%') THEN 'SPANNSECurr' WHEN @Seg = 4 OR (@Seg IS NULL AND @Exch = 'MC') THEN 'SPANMCX'
+                       WHEN @Seg = 5 OR (@Seg IS NULL AND @Exch = 'TX') THEN 'SPANMCXCurr' WHEN @Seg = 6 OR (@Seg IS NULL AND @Exch = 'NX') THEN 'SPANNCDEX'
+                       WHEN @Seg = 8 THEN 'SPANBSE' ELSE 'SPAN' END
+    ORDER BY DataDt Desc
 END
 GO

@@ -58,6 +58,7 @@ GO
 -- clsBusLogic.ValidateUser: one row; STATUSCD 0 lets the user in, any other value refuses with REMARKS as the message.
 -- The other columns fill the login reply (mdlRequestProcessing.ProcessLoginRequestNew); clientType and AppName come
 -- from the installation's Details row.
+-- @MachineID, @ITs_IP, @ServerIP, @ClientIP, @MACADD, @HDNo stay unread: no table holds a machine's ids and the login reads none back.
 CREATE PROCEDURE dbo.Proc_LoginUserNew
     @LoginID varchar(20),
     @Password varchar(40),

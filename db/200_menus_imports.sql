@@ -423,7 +423,7 @@ GO
 -- ReadSpanMaster): SPAN's rows get their lot (ScripMaster N/D), exposure and additional exposure margin per lot
 -- (ExposureMargin) and the columns frmDisplayData shows (margin per share, per lot, percent, total per lot). The
 -- commodity files (@Type NG, BM: SPANNEW) take their lot from ScripMaster (N/G, B/M) and the rate from ExposureMarginnew.
--- @Spread 1: the call after the risk arrays and spreads are stored, the same work again.
+-- @Spread 1 (the call after the risk arrays and spreads are stored) stays unread: the margins are the same work again.
 CREATE PROCEDURE dbo.Proc_SPANImportNew
     @FName varchar(200),
     @Seg int = 2,
@@ -467,7 +467,7 @@ GO
 IF OBJECT_ID('dbo.Proc_SPANMCXImportNew') IS NOT NULL DROP PROCEDURE dbo.Proc_SPANMCXImportNew
 GO
 -- The MCX commodity SPAN file (SPAN.vb "MC"): lots from ScripMasterMCX (by contract or underlying), exposure from
--- ExposureMarginMCX.
+-- ExposureMarginMCX. @Type stays unread: SPAN.vb calls it for the MCX file (MC) alone.
 CREATE PROCEDURE dbo.Proc_SPANMCXImportNew
     @Seg int = 4,
     @Type varchar(10) = 'MC',

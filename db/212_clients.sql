@@ -131,6 +131,7 @@ GO
 IF OBJECT_ID('dbo.PROC_ClientDetailsDataMemory') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientDetailsDataMemory
 GO
 -- clsBusLogic.GetClientMemoryData (mdlRequestProcessing.SendClientMemData, VALIDATE_ENTITY): the login's clients.
+-- @sTime (clients opened since then; the server sends 0) stays unread: the client master keeps no opening time.
 CREATE PROCEDURE dbo.PROC_ClientDetailsDataMemory
     @LoginId varchar(20),
     @sTime int
@@ -173,7 +174,7 @@ IF OBJECT_ID('dbo.Proc_amdClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amd
 GO
 -- clsBusLogic.47 AMDClientMaster (mdlReq_Masters.ProcessClientMaster): @AmdFlag 1 adds, 2 modifies (both answer with
 -- the client's row), 3 deletes, 4 views (answering Status and Msg). @Clientstatus 1 = active; @CPCode is the client's
--- sub-broker (trading member), @TradingCode its dealer.
+-- sub-broker (trading member), @TradingCode its dealer; the rest is kept as the screen (008 frmClientMaster) reads it back.
 CREATE PROCEDURE dbo.Proc_amdClientMaster
     @ClientCode varchar(20), @ClientName varchar(100), @RegionCode varchar(20), @BranchCode varchar(20),
     @FamilyCode varchar(20), @CurrCode varchar(20), @CLPosnCat varchar(20), @ExchName varchar(20), @TradingCode varchar(20),
@@ -196,6 +197,10 @@ BEGIN
         UPDATE dbo.CUSTOMERMASTER SET ClientName = @ClientName, BranchID = @BranchCode, GroupCode = @RegionCode,
                FamilyCode = @FamilyCode, SubBrokerCode = @CPCode, DealerCode = @TradingCode, Mobile = @MobNo, Email = @EmailId, Active = CASE WHEN @Clientstatus = 1 THEN 'Y' ELSE 'N' END
         WHERE ClientCode = @ClientCode
+    IF @AmdFlag IN (1, 2)
+        UPDATE dbo.CUSTOMERMASTER SET CurrCode = @CurrCode, ClientPosnCat = @CLPosnCat, ExchName = @ExchName, ClientType = @ClientType, Seg = @seg,
+               Address1 = @Add1, Address2 = @Add2, Address3 = @Add3, Address4 = @Add4, PhoneNo = @PhnNo, PositionLimitCPTM = @LimitType
+        WHERE ClientCode = @ClientCode
     IF @AmdFlag = 3
     BEGIN
         DELETE FROM dbo.CUSTOMERMASTER WHERE ClientCode = @ClientCode
@@ -211,7 +216,8 @@ BEGIN
     END
     SELECT ClientCode, ClientName, GroupCode AS RegionCode, BranchID AS BranchCode, FamilyCode, SubBrokerCode AS CPCode,
            DealerCode AS TradingCode, Mobile AS MobNo, Email AS EmailId,
-           CASE WHEN Active = 'Y' THEN 1 ELSE 0 END AS Clientstatus
+           CASE WHEN Active = 'Y' THEN 1 ELSE 0 END AS Clientstatus, CurrCode, ClientPosnCat, ExchName, ClientType, Seg,
+           Address1, Address2, Address3, Address4, PhoneNo, Mobile AS MobileNo, PositionLimitCPTM
     FROM dbo.CUSTOMERMASTER WITH (NOLOCK) WHERE ClientCode = @ClientCode
 END
 GO

@@ -115,7 +115,8 @@ GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFNew') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFNew
 GO
 -- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.2/.3, mdlReq_MCXSX, mdlReq_xHawkEye.30):
--- every client's BOD positions of a segment, filtered by client, underlying, option type, strike and expiry where given.
+-- every client's BOD positions of a segment (@IsBOD 0, getAllClientPositionCF's intraday call: the positions traded
+-- today), filtered by client, underlying, option type, strike and expiry where given.
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodCFNew
     @Segment varchar(10) = '', @ClientCode varchar(20) = '', @ScripName varchar(50) = '', @OptionType varchar(2) = '',
     @StrikePrice bigint = 0, @Expiry bigint = 0, @IsBOD smallint = 1, @LoginID varchar(20) = '', @USERCODE varchar(20) = ''
@@ -123,7 +124,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwPositionRows
-    WHERE BOD <> 0 AND dbo.SegMatches(@Segment, Exch, ExchType) = 1 AND (@ClientCode = '' OR ClientCode = @ClientCode)
+    WHERE ((@IsBOD <> 0 AND BOD <> 0) OR (@IsBOD = 0 AND (BuyQty <> 0 OR SellQty <> 0))) AND dbo.SegMatches(@Segment, Exch, ExchType) = 1 AND (@ClientCode = '' OR ClientCode = @ClientCode)
       AND (@ScripName = '' OR Symbol = @ScripName) AND (@OptionType = '' OR OptionType = @OptionType)
       AND (@StrikePrice = 0 OR StrikePrice = @StrikePrice) AND (@Expiry = 0 OR Expiry = @Expiry)
       AND dbo.LoginSeesClient(@LoginID + @USERCODE, BranchID) = 1
@@ -142,7 +143,7 @@ GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionIntCF') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionIntCF
 GO
 -- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni): every client's positions traded today in a segment, filtered
--- as Proc_AllClientPositionBodCFNew.
+-- as Proc_AllClientPositionBodCFNew; @IsBOD 1 adds the positions carried in.
 CREATE PROCEDURE dbo.Proc_AllClientPositionIntCF
     @Segment varchar(10) = '', @ClientCode varchar(20) = '', @ScripName varchar(50) = '', @OptionType varchar(2) = '',
     @StrikePrice bigint = 0, @Expiry bigint = 0, @IsBOD smallint = 0, @LoginID varchar(20) = '', @USERCODE varchar(20) = ''
@@ -150,7 +151,7 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwPositionRows
-    WHERE (BuyQty <> 0 OR SellQty <> 0) AND dbo.SegMatches(@Segment, Exch, ExchType) = 1 AND (@ClientCode = '' OR ClientCode = @ClientCode)
+    WHERE (BuyQty <> 0 OR SellQty <> 0 OR (@IsBOD <> 0 AND BOD <> 0)) AND dbo.SegMatches(@Segment, Exch, ExchType) = 1 AND (@ClientCode = '' OR ClientCode = @ClientCode)
       AND (@ScripName = '' OR Symbol = @ScripName) AND (@OptionType = '' OR OptionType = @OptionType)
       AND (@StrikePrice = 0 OR StrikePrice = @StrikePrice) AND (@Expiry = 0 OR Expiry = @Expiry)
       AND dbo.LoginSeesClient(@LoginID + @USERCODE, BranchID) = 1

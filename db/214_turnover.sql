@@ -52,12 +52,15 @@ IF OBJECT_ID('dbo.PROC_TotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_Total
 GO
 -- clsBusLogic.7 GetTotalTurnOver (mdlReq_xHawkEyeServer.ProcessTotalTurnOverRequest, Notifier.SendMessagetoClients reads
 -- the first three rows, of one branch, @BranchCode): the day's turnover, trade count and last trade time (D2N) of BSE
--- cash, NSE cash and NSE F&O.
+-- cash, NSE cash and NSE F&O; @StrikePriceOpt (the request's DataWithZero) 0 leaves out a segment with no trade today,
+-- the Notifier's call (no @StrikePriceOpt) keeps all three.
+-- @Filter stays unread: neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.PROC_TotalTurnOver
-    @LoginID varchar(20) = '', @StrikePriceOpt smallint = 0, @Filter smallint = 0, @BranchCode varchar(20) = ''
+    @LoginID varchar(20) = '', @StrikePriceOpt smallint = 1, @Filter smallint = 0, @BranchCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
+    SELECT * FROM (
     SELECT 'BSE Cash' AS Segment, ISNULL(SUM(Value), 0) AS TotalTurnOver, COUNT(*) AS TotalTrades, ISNULL(MAX(dbo.dton(Ordertime)), 0) AS LastTradeTime
     FROM dbo.vwTradeRows WHERE Exch = 'B' AND ExchType = 'C' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND (@BranchCode = '' OR BranchId = @BranchCode)
     UNION ALL
@@ -66,6 +69,7 @@ BEGIN
     UNION ALL
     SELECT 'NSE FNO', ISNULL(SUM(Value), 0), COUNT(*), ISNULL(MAX(dbo.dton(Ordertime)), 0)
     FROM dbo.vwTradeRows WHERE Exch = 'N' AND ExchType = 'D' AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND (@BranchCode = '' OR BranchId = @BranchCode)
+    ) X WHERE @StrikePriceOpt <> 0 OR X.TotalTrades > 0
 END
 GO
 IF OBJECT_ID('dbo.Proc_ScripSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripSummary

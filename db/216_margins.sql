@@ -270,7 +270,8 @@ GO
 -- clsBusLogic.14 GetOptionGreeksData, clsBusLogic.15 GetOptionGreekData, GetRiskManagerData, GetRiskViewerData
 -- (mdlReq_MarginData): the open option and futures contracts of an underlying per client of the login (the server works
 -- out their greeks), with the client as the risk manager's user and the underlying as its portfolio; @ShowAll 0 leaves
--- out squared-off contracts; @SpotPrice 0 takes the cash last rate.
+-- out squared-off contracts; @SpotPrice 0 takes the cash last rate; @Volatity (the risk viewer's TradedToday) 1 only the
+-- contracts traded today. @Maturity and @Return (its FilterType, Mode) stay unread: they feed the greeks the server works out.
 CREATE PROCEDURE dbo.PROC_OptionGreeks
     @LoginId varchar(20) = '', @SymbolSeries varchar(50) = '', @ClientCode varchar(20) = '', @Group varchar(20) = '',
     @UserName varchar(20) = '', @ShowAll int = 0, @Maturity int = 0, @Volatity int = 0, @Return int = 0, @SpotPrice float = 0
@@ -286,7 +287,7 @@ BEGIN
     FROM dbo.vwPositionRows P
     WHERE P.ExchType = 'D' AND (@SymbolSeries = '' OR P.Symbol = @SymbolSeries) AND (@ClientCode = '' OR P.ClientCode = @ClientCode)
       AND (@Group = '' OR P.Category = @Group) AND (@UserName = '' OR P.ClientCode = @UserName) AND (@ShowAll <> 0 OR P.NetQty <> 0)
-      AND dbo.LoginSeesClient(@LoginId, P.BranchID) = 1
+      AND dbo.LoginSeesClient(@LoginId, P.BranchID) = 1 AND (@Volatity = 0 OR P.BuyQty + P.SellQty <> 0)
     ORDER BY P.ClientCode, P.Symbol, P.StrikePrice
 END
 GO
@@ -318,6 +319,7 @@ IF OBJECT_ID('dbo.PROC_AddGreekPosn') IS NOT NULL DROP PROCEDURE dbo.PROC_AddGre
 GO
 -- clsBusLogic.15 AddposnData (mdlReq_MarginData ProcessAddGreekPosnRequest): an option contract of the scrip master to
 -- add to a greeks portfolio, with the spot (cash last rate) and the contract's last rate.
+-- @LoginId stays unread: the contract comes from the scrip master, which is the same for every login.
 CREATE PROCEDURE dbo.PROC_AddGreekPosn
     @LoginId varchar(20), @SymbolSeries varchar(50), @Strikerate int, @Cptype varchar(2)
 AS
@@ -335,6 +337,7 @@ IF OBJECT_ID('dbo.PROC_GreekStockFutureData') IS NOT NULL DROP PROCEDURE dbo.PRO
 GO
 -- clsBusLogic.15 GetGreekStockFutureData (mdlReq_MarginData ProcessStockFutureRequest): for one stock, its cash, futures,
 -- call and put positions: carried in (Prevbalance), the day's net (Todays), the net and the day's turnover (Trade).
+-- @SymbolSeries stays unread: the greeks requests carry the underlying there, which @NSESymbol already names.
 CREATE PROCEDURE dbo.PROC_GreekStockFutureData
     @NSESymbol varchar(50), @SymbolSeries varchar(50) = ''
 AS

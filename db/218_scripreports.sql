@@ -82,7 +82,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_IlliquidscripsTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_IlliquidscripsTrades
 GO
--- clsBusLogic.18 GetIlliquidScripsTrades (mdlReq_MoreReports.5): the login's clients' trades today in illiquid scrips.
+-- clsBusLogic.18 GetIlliquidScripsTrades (mdlReq_MoreReports.5): the login's clients' trades today in illiquid scrips of
+-- one exchange (@Seg TB BSE, TN NSE: its last letter).
 CREATE PROCEDURE dbo.Proc_IlliquidscripsTrades
     @Seg varchar(10), @LoginID varchar(20)
 AS
@@ -90,14 +91,15 @@ BEGIN
     SET NOCOUNT ON
     SELECT T.* FROM dbo.vwTradeRows T
     WHERE T.ExchType = 'C' AND EXISTS (SELECT 1 FROM dbo.ILLIQUIDSCRIPS I WHERE I.ScripCode = T.ScripCode OR I.ScripName = T.ScripCodeNse)
-      AND dbo.LoginSeesClient(@LoginID, T.BranchId) = 1
+      AND dbo.LoginSeesClient(@LoginID, T.BranchId) = 1 AND (@Seg = '' OR T.Exch = RIGHT(@Seg, 1))
     ORDER BY T.ClientCode, T.Ordertime
 END
 GO
 IF OBJECT_ID('dbo.Proc_Illiquidscripsummary') IS NOT NULL DROP PROCEDURE dbo.Proc_Illiquidscripsummary
 GO
 -- clsBusLogic.18 IlliquidScripsummary (mdlReq_MoreReports.5): per illiquid scrip (@ScripCode one, '' all) the login's
--- clients' cash position and their share of the exchange's traded quantity.
+-- clients' cash position and their share of the exchange's traded quantity, on exchange @ExchType (as ILLIQUIDSCRIPS:
+-- 0 BSE, 1 NSE).
 CREATE PROCEDURE dbo.Proc_Illiquidscripsummary
     @ScripCode varchar(20), @LoginID varchar(20), @ExchType int = 0
 AS
@@ -110,13 +112,14 @@ BEGIN
     FROM dbo.vwPositionRows P LEFT JOIN dbo.ExchScripStats E ON E.Exch = P.Exch AND E.Symbol = P.Symbol
     WHERE P.ExchType = 'C' AND EXISTS (SELECT 1 FROM dbo.ILLIQUIDSCRIPS I WHERE I.ScripCode = P.ScripCode OR I.ScripName = P.Symbol)
       AND (@ScripCode = '' OR P.ScripCode = @ScripCode OR P.Symbol = @ScripCode) AND dbo.LoginSeesClient(@LoginID, P.BranchID) = 1
+      AND P.Exch = CASE WHEN @ExchType = 1 THEN 'N' ELSE 'B' END
     GROUP BY P.Symbol ORDER BY P.Symbol
 END
 GO
 IF OBJECT_ID('dbo.PROC_IlliquidScripSummaryDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_IlliquidScripSummaryDetails
 GO
 -- clsBusLogic.18 GetIlliquidScripsummaryDetails (mdlReq_MoreReports.5): the login's clients' cash positions in one
--- illiquid scrip.
+-- illiquid scrip, on exchange @ExchType (0 BSE, 1 NSE).
 CREATE PROCEDURE dbo.PROC_IlliquidScripSummaryDetails
     @ScripCode varchar(20), @LoginID varchar(20), @ExchType int = 0
 AS
@@ -125,6 +128,7 @@ BEGIN
     SELECT BranchID, ClientCode, ScripCode, ScripCodeNSE, SymbolSeries, Series, BOD, Rate, BuyQty, BuyAvgRate, SellQty, SellAvgRate, LastRate
     FROM dbo.vwPositionRows
     WHERE ExchType = 'C' AND (ScripCode = @ScripCode OR Symbol = @ScripCode) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
+      AND Exch = CASE WHEN @ExchType = 1 THEN 'N' ELSE 'B' END
     ORDER BY ClientCode
 END
 GO
@@ -169,8 +173,8 @@ END
 GO
 IF OBJECT_ID('dbo.vwCrossTrades') IS NOT NULL DROP VIEW dbo.vwCrossTrades
 GO
--- Cross trades: a trade whose other side (same exchange trade number, scrip and segment) is another client of the
--- broker; each pair once, from its buy side, with the seller's fields under O*.
+-- Cross trades: a trade whose other side (same exchange trade number, scrip and segment) is a client of the broker
+-- (another one, or the same: a self trade); each pair once, from its buy side, with the seller's fields under O*.
 CREATE VIEW dbo.vwCrossTrades AS
 SELECT B.BranchId, B.ClientCode AS Clientcode, ISNULL(CB.ClientName, '') AS ClientName, B.Exch, B.ExchType,
        CASE WHEN B.Exch = 'B' THEN 'BSE' WHEN B.Exch = 'M' THEN 'MCX' WHEN B.ExchType = 'X' THEN 'NCDEX' ELSE 'NSE' END AS Exchange, B.ScripCode,
@@ -183,7 +187,7 @@ INNER JOIN dbo.vwTradeRows S ON S.TradeNo = B.TradeNo AND S.Exch = B.Exch AND S.
 LEFT JOIN dbo.CUSTOMERMASTER CB ON CB.ClientCode = B.ClientCode
 LEFT JOIN dbo.CUSTOMERMASTER CS ON CS.ClientCode = S.ClientCode
 LEFT JOIN dbo.ExchScripStats E ON E.Exch = B.Exch AND E.Symbol = B.ScripCodeNse
-WHERE B.BS = 'B' AND B.TradeNo <> '0' AND B.ClientCode <> S.ClientCode
+WHERE B.BS = 'B' AND B.TradeNo <> '0'
 GO
 IF OBJECT_ID('dbo.PROC_CrossTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CrossTrades
 GO
@@ -197,7 +201,7 @@ BEGIN
     SELECT * FROM dbo.vwCrossTrades
     WHERE Exch IN ('N', 'B') AND ExchType IN ('C', 'D') AND (@Type NOT IN ('C', 'F') OR (@Type = 'C' AND ExchType = 'C') OR (@Type = 'F' AND ExchType = 'D'))
       AND (@Filter IN ('', '0') OR Clientcode = @Filter OR OClientcode = @Filter) AND (@BranchFilter IN ('', '0') OR BranchId = @BranchFilter OR OBranchId = @BranchFilter)
-      AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+      AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND Clientcode <> OClientcode
     ORDER BY TradeTime
 END
 GO
@@ -212,13 +216,14 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwCrossTrades
     WHERE (Exch = 'M' OR ExchType = 'X') AND (@Type = '' OR Exchange = @Type) AND (@Filter IN ('', '0') OR Clientcode = @Filter OR OClientcode = @Filter)
-      AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+      AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 AND Clientcode <> OClientcode
     ORDER BY TradeTime
 END
 GO
 IF OBJECT_ID('dbo.PROC_CurrCrossTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrCrossTrades
 GO
--- clsBusLogic.17 GetCurrCrossTradesData (mdlReq_MoreReports.3): the currency cross trades of the login's clients.
+-- clsBusLogic.17 GetCurrCrossTradesData (mdlReq_MoreReports.3): the currency cross trades of the login's clients (@Type
+-- CurrCT: between two clients; CurrST, which the data layer calls Self: a client's own buy and sell).
 CREATE PROCEDURE dbo.PROC_CurrCrossTrades
     @Type varchar(10) = '', @LoginID varchar(20) = '', @Filter varchar(20) = ''
 AS
@@ -226,6 +231,7 @@ BEGIN
     SET NOCOUNT ON
     SELECT * FROM dbo.vwCrossTrades
     WHERE ExchType = 'U' AND (@Filter IN ('', '0') OR Clientcode = @Filter OR OClientcode = @Filter) AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+      AND CASE WHEN Clientcode = OClientcode THEN 'CurrST' ELSE 'CurrCT' END = CASE WHEN @Type = 'CurrST' THEN 'CurrST' ELSE 'CurrCT' END
     ORDER BY TradeTime
 END
 GO
@@ -253,7 +259,7 @@ GO
 -- clsBusLogic.20 GetCircuitObservationData (mdlReq_MoreReports.10): cash scrips whose move since the previous close
 -- (CurrPercentage) comes within @percent points of their circuit band (LowerCIR/UpperCIR of the scrip master);
 -- @Myscrips 1 only scrips the clients hold or traded, @BSE/@NSE the exchanges; the clients' quantities, booked and
--- open M2M.
+-- open M2M. @Filter1 stays unread: neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.PROC_CirCuit
     @Myscrips int = 0, @BSE int = 1, @NSE int = 1, @Filter1 int = 0, @percent int = 0
 AS
@@ -281,6 +287,7 @@ GO
 IF OBJECT_ID('dbo.Proc_CircuitObservationDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CircuitObservationDetails
 GO
 -- clsBusLogic.27 GetCircuitObservationDetails (mdlReq_MoreReports.10): the login's clients' positions in the scrip.
+-- @Filter1 stays unread: as in PROC_CirCuit, nothing says which rows its number picks.
 CREATE PROCEDURE dbo.Proc_CircuitObservationDetails
     @SymbolSeries varchar(50), @LoginID varchar(20), @Filter1 int = 0
 AS
@@ -319,7 +326,8 @@ GO
 IF OBJECT_ID('dbo.PROC_CirCuitObservationIIDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CirCuitObservationIIDetails
 GO
 -- clsBusLogic.20 GetCircuitObservationIIDetails (mdlReq_MoreReports.10): the login's clients' positions in the scrip with
--- their ledger, holdings, the scrip's weight in them and how far ledger and holdings cover the position.
+-- their ledger, holdings, the scrip's weight in them and how far ledger and holdings cover the position; the scrip only
+-- when it moved @CirCuitPerC percent (@CircuitPerCBy as in PROC_CirCuitObservationII).
 CREATE PROCEDURE dbo.PROC_CirCuitObservationIIDetails
     @LoginID varchar(20), @NSEScripCode varchar(50), @CirCuitPerC varchar(10) = '', @CircuitPerCBy int = 0, @Holding int = 0, @LongShort int = 0
 AS
@@ -338,6 +346,9 @@ BEGIN
     FROM dbo.vwPositionRows P LEFT JOIN dbo.LedgerBalance L ON L.ClientCode = P.ClientCode
     WHERE P.ExchType = 'C' AND P.Symbol = @NSEScripCode AND dbo.LoginSeesClient(@LoginID, P.BranchID) = 1
       AND (@LongShort = 0 OR (@LongShort = 1 AND P.NetQty > 0) OR (@LongShort = 2 AND P.NetQty < 0)) AND (@Holding <> 1 OR P.NetQty <> 0)
+      AND EXISTS (SELECT 1 FROM dbo.ScripMaster S WHERE S.Exch = P.Exch AND S.ExchType = 'C' AND S.Name = P.Symbol AND S.PreviousClose > 0
+                  AND ((@CircuitPerCBy IN (0, 1) AND (S.LastRate - S.PreviousClose) * 100 / S.PreviousClose >= CONVERT(float, ISNULL(NULLIF(@CirCuitPerC, ''), '0')))
+                    OR (@CircuitPerCBy IN (0, 2) AND (S.PreviousClose - S.LastRate) * 100 / S.PreviousClose >= CONVERT(float, ISNULL(NULLIF(@CirCuitPerC, ''), '0')))))
     ORDER BY P.ClientCode
 END
 GO
@@ -399,7 +410,8 @@ GO
 IF OBJECT_ID('dbo.Proc_LongShort') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShort
 GO
 -- clsbuslogic.16 GetLongShortReport (mdlReq_MoreReports): per client of the login (@BranchCode) its long and short
--- futures, calls and puts in quantity and value; @Expiry one expiry (0 all), @ContractType one underlying.
+-- futures, calls and puts in quantity and value; @Expiry one expiry (0 all), @ContractType one underlying when
+-- @ContractWise (the request's DataWithZero) is 1, else every underlying.
 CREATE PROCEDURE dbo.Proc_LongShort
     @BranchCode varchar(20), @Expiry bigint = 0, @ContractWise int = 0, @ContractType varchar(50) = ''
 AS
@@ -415,13 +427,14 @@ BEGIN
            SUM(CASE WHEN OptionType LIKE 'P%' AND NetQty > 0 THEN NetValue ELSE 0 END) AS LongPutAmt, SUM(CASE WHEN OptionType LIKE 'P%' AND NetQty < 0 THEN -NetValue ELSE 0 END) AS ShortPutAmt,
            SUM(NetValue) AS NetAmt, 1 AS NoofClients
     FROM dbo.vwPositionRows
-    WHERE ExchType = 'D' AND (@Expiry = 0 OR Expiry = @Expiry) AND (@ContractType = '' OR Symbol = @ContractType) AND dbo.LoginSeesClient(@BranchCode, BranchID) = 1
+    WHERE ExchType = 'D' AND (@Expiry = 0 OR Expiry = @Expiry) AND (@ContractWise <> 1 OR Symbol = @ContractType) AND dbo.LoginSeesClient(@BranchCode, BranchID) = 1
     GROUP BY ClientCode ORDER BY ClientCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_LongShortScrip') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShortScrip
 GO
--- clsBusLogic.17 GetLongShortScripReport (mdlReq_MoreReports): Proc_LongShort per underlying, with its number of clients.
+-- clsBusLogic.17 GetLongShortScripReport (mdlReq_MoreReports): Proc_LongShort per underlying, with its number of clients
+-- (@ContractWise 1: the underlying @ContractType alone).
 CREATE PROCEDURE dbo.Proc_LongShortScrip
     @LoginID varchar(20), @Expiry bigint = 0, @ContractWise int = 0, @ContractType varchar(50) = ''
 AS
@@ -433,7 +446,7 @@ BEGIN
            SUM(CASE WHEN OptionType LIKE 'P%' AND NetQty > 0 THEN NetQty ELSE 0 END) AS LongPut, SUM(CASE WHEN OptionType LIKE 'P%' AND NetQty < 0 THEN -NetQty ELSE 0 END) AS ShortPut,
            SUM(NetQty) AS Net, COUNT(DISTINCT ClientCode) AS NoofClients
     FROM dbo.vwPositionRows
-    WHERE ExchType = 'D' AND (@Expiry = 0 OR Expiry = @Expiry) AND (@ContractType = '' OR Symbol = @ContractType) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
+    WHERE ExchType = 'D' AND (@Expiry = 0 OR Expiry = @Expiry) AND (@ContractWise <> 1 OR Symbol = @ContractType) AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
     GROUP BY Symbol ORDER BY Symbol
 END
 GO
@@ -464,7 +477,8 @@ GO
 IF OBJECT_ID('dbo.PROC_NakedshortFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortFNO
 GO
 -- clsBusLogic.21 GetNakedShortFNOData (mdlReq_MoreReports.11): the login's clients' short F&O positions (@LongShort 1
--- long instead) in an underlying (@ScripName, '' all) and expiry (@Expiry, 0 all); @ContractType 1 futures, 2 options.
+-- long instead) in an underlying (@ScripName, '' all) and, with @ExpiryOption 1, one expiry (@Expiry; as
+-- Proc_InTheMoneyOutTheMoney); @ContractType 1 futures, 2 options.
 CREATE PROCEDURE dbo.PROC_NakedshortFNO
     @LoginID varchar(20), @ScripName varchar(50) = '', @Expiry bigint = 0, @ContractType int = 0, @LongShort int = 0, @ExpiryOption int = 0
 AS
@@ -473,7 +487,7 @@ BEGIN
     SELECT P.BranchID, P.BranchID AS BranchName, P.ClientCode, P.ClientName, ISNULL(L.LedgerBal, 0) AS LedBal, P.ScripCodeNSE, P.SymbolSeries, P.BOD, P.Rate,
            P.BuyQty, P.BuyAvgRate, P.BuyValue, P.SellQty, P.SellAvgRate, P.SellValue, P.LastRate, P.NetQty
     FROM dbo.vwPositionRows P LEFT JOIN dbo.LedgerBalance L ON L.ClientCode = P.ClientCode
-    WHERE P.ExchType = 'D' AND (@ScripName = '' OR P.Symbol = @ScripName) AND (@Expiry = 0 OR P.Expiry = @Expiry)
+    WHERE P.ExchType = 'D' AND (@ScripName = '' OR P.Symbol = @ScripName) AND (@ExpiryOption <> 1 OR P.Expiry = @Expiry)
       AND (@ContractType = 0 OR (@ContractType = 1 AND P.OptionType = '') OR (@ContractType = 2 AND P.OptionType <> ''))
       AND ((@LongShort = 1 AND P.NetQty > 0) OR (@LongShort <> 1 AND P.NetQty < 0)) AND dbo.LoginSeesClient(@LoginID, P.BranchID) = 1
     ORDER BY P.ClientCode, P.Symbol
@@ -682,6 +696,7 @@ IF OBJECT_ID('dbo.Proc_DorlalixClientPosition') IS NOT NULL DROP PROCEDURE dbo.P
 GO
 -- clsBusLogic.20 GetVenClientPosnData (mdlReq_ClientPosition.3 ProcessVenClientPosn): a client's holdings (of the
 -- clients the login sees) by DP, unreceived (VB), undelivered (SR), funded and collateral, with their rate and value.
+-- @Seg (the request's series) stays unread: holdings carry no segment or series.
 CREATE PROCEDURE dbo.Proc_DorlalixClientPosition
     @LoginID varchar(20), @ClientCode varchar(20), @Seg varchar(10) = ''
 AS
@@ -698,7 +713,8 @@ IF OBJECT_ID('dbo.Proc_ScripWiseFNOQty') IS NOT NULL DROP PROCEDURE dbo.Proc_Scr
 GO
 -- clsBusLogic.5 getScripWiseFNOQty (mdlReq_ClientPosition.3 ProcessScripWiseFNOQtyRequest): every client's F&O position
 -- in an underlying (@SN); the caller's filter (@whrClause, over C.Series, C.Expiry as a date and StrikePrice) and the
--- caller's join to EntityMaster and WHERE (@JOINSQL) are applied as it wrote them.
+-- caller's join to EntityMaster and WHERE (@JOINSQL) are applied as it wrote them. @LoginId stays unread: the caller
+-- builds the login's clients into @JOINSQL.
 CREATE PROCEDURE dbo.Proc_ScripWiseFNOQty
     @SN varchar(50), @whrClause varchar(1000), @JOINSQL varchar(1000), @LoginId varchar(20) = ''
 AS

@@ -81,6 +81,7 @@ GO
 IF OBJECT_ID('dbo.PROC_FNOCollateralReport') IS NOT NULL DROP PROCEDURE dbo.PROC_FNOCollateralReport
 GO
 -- clsBusLogic.28 getCollateralData (F&O): the collateral shares given for F&O margin, as PROC_CashCollateralReport.
+-- @Filter (the request's series: COLL or all shares in the cash report) stays unread: F&O takes the collateral alone.
 CREATE PROCEDURE dbo.PROC_FNOCollateralReport
     @ClientCode varchar(20), @LoginID varchar(20), @Filter varchar(10) = ''
 AS
@@ -198,7 +199,8 @@ IF OBJECT_ID('dbo.Proc_PledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_Pledg
 GO
 -- clsBusLogic.41 GetPledgeReportI (mdlReq_MoreReports.11): per scrip (@scripname one, '' all) the shares of the login's
 -- clients with a debit above @MaxAMt that can be pledged: their net quantity (holdings and the day's cash net), value
--- and the quantity to pledge to cover @Perc percent of the debit.
+-- and the quantity to pledge to cover @Perc percent of the debit; @Filter 1 (show all, as Proc_PledgeReportII) every
+-- client in debit, whatever @MaxAMt.
 CREATE PROCEDURE dbo.Proc_PledgeReportI
     @LoginID varchar(20), @scripname varchar(50) = '', @MaxAMt int = 0, @Perc int = 100, @Filter int = 0
 AS
@@ -208,13 +210,15 @@ BEGIN
            SUM((H.BEN + H.DP) * H.Rate) AS LiqValue, MAX(H.ISIN) AS ISIN,
            SUM(CASE WHEN H.Rate > 0 THEN CASE WHEN -R.LedgerBal * @Perc / 100 / H.Rate < H.BEN + H.DP THEN -R.LedgerBal * @Perc / 100 / H.Rate ELSE H.BEN + H.DP END ELSE 0 END) AS PledgingQty
     FROM dbo.vwHolding H INNER JOIN dbo.vwClientRisk R ON R.ClientCode = H.ClientCode
-    WHERE R.LedgerBal < -@MaxAMt AND H.BEN + H.DP > 0 AND (@scripname = '' OR H.Symbol = @scripname) AND dbo.LoginSeesClient(@LoginID, R.BranchID) = 1
+    WHERE R.LedgerBal < CASE WHEN @Filter = 1 THEN 0 ELSE -@MaxAMt END AND H.BEN + H.DP > 0 AND (@scripname = '' OR H.Symbol = @scripname)
+      AND dbo.LoginSeesClient(@LoginID, R.BranchID) = 1
     GROUP BY H.Symbol ORDER BY H.Symbol
 END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIDetails
 GO
--- clsBusLogic.41 GetPledgeReportIDetails (mdlReq_MoreReports.11): the clients of Proc_PledgeReportI for one scrip.
+-- clsBusLogic.41 GetPledgeReportIDetails (mdlReq_MoreReports.11): the clients of Proc_PledgeReportI for one scrip (@Filter
+-- as there).
 CREATE PROCEDURE dbo.Proc_PledgeReportIDetails
     @LoginID varchar(20), @SymbolSeries varchar(50), @MaxAMt int = 0, @Perc int = 100, @Filter int = 0
 AS
@@ -228,27 +232,29 @@ BEGIN
     FROM dbo.vwHolding H INNER JOIN dbo.vwClientRisk R ON R.ClientCode = H.ClientCode
     LEFT JOIN (SELECT ClientCode, Symbol, SUM(BuyQty) AS BuyQty, SUM(SellQty) AS SellQty FROM dbo.vwClientPosition WHERE ExchType = 'C' GROUP BY ClientCode, Symbol) P
            ON P.ClientCode = H.ClientCode AND P.Symbol = H.Symbol
-    WHERE R.LedgerBal < -@MaxAMt AND H.Symbol = @SymbolSeries AND dbo.LoginSeesClient(@LoginID, R.BranchID) = 1
+    WHERE R.LedgerBal < CASE WHEN @Filter = 1 THEN 0 ELSE -@MaxAMt END AND H.Symbol = @SymbolSeries AND dbo.LoginSeesClient(@LoginID, R.BranchID) = 1
     ORDER BY H.ClientCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportII') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportII
 GO
 -- clsBusLogic.42 GetPledgeReportII (mdlReq_MoreReports.11): per client of the login with a debit above @MaxAMt the amount
--- to pledge (@Perc percent of the debit), the day's net cash sale and the value of its shares that can be pledged.
+-- to pledge (@Perc percent of the debit), the day's net cash sale and the value of its shares that can be pledged;
+-- @Filter (the caller's showall) 1 every client in debit, whatever @MaxAMt.
 CREATE PROCEDURE dbo.Proc_PledgeReportII
     @LoginID varchar(20), @MaxAMt int = 0, @Perc int = 100, @Filter int = 0
 AS
 BEGIN
     SET NOCOUNT ON
     SELECT ClientCode, ClientName, LedgerBal AS LedBal, -LedgerBal * @Perc / 100 AS PledgingAmt, EQSell - EQBuy AS NetDaySell, Holding - Collateral AS PledgingValue
-    FROM dbo.vwClientRisk WHERE LedgerBal < -@MaxAMt AND dbo.LoginSeesClient(@LoginID, BranchID) = 1 ORDER BY ClientCode
+    FROM dbo.vwClientRisk WHERE LedgerBal < CASE WHEN @Filter = 1 THEN 0 ELSE -@MaxAMt END AND dbo.LoginSeesClient(@LoginID, BranchID) = 1 ORDER BY ClientCode
 END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIIDetails
 GO
 -- clsBusLogic.42 GetPledgeReportIIDetails (mdlReq_MoreReports.12): the shares of a client (@SymbolSeries the client
--- code) of Proc_PledgeReportII with the quantity to pledge.
+-- code) of Proc_PledgeReportII with the quantity to pledge, for a client in debit by more than @maxdebit (@filter 1: any
+-- debit). @filter1 stays unread: neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.Proc_PledgeReportIIDetails
     @LoginID varchar(20), @SymbolSeries varchar(50), @maxdebit int = 0, @perc int = 100, @filter int = 0, @filter1 int = 0
 AS
@@ -259,6 +265,7 @@ BEGIN
            H.Rate, (H.BEN + H.DP) * H.Rate AS PledgeValue, H.ISIN, H.ClientCode, H.BEN + H.DP AS TotalQty
     FROM dbo.vwHolding H INNER JOIN dbo.vwClientRisk R ON R.ClientCode = H.ClientCode
     WHERE (H.ClientCode = @SymbolSeries OR H.Symbol = @SymbolSeries) AND H.BEN + H.DP > 0 AND dbo.LoginSeesClient(@LoginID, R.BranchID) = 1
+      AND R.LedgerBal < CASE WHEN @filter = 1 THEN 0 ELSE -@maxdebit END
     ORDER BY H.ClientCode, H.Symbol
 END
 GO
@@ -368,13 +375,16 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DrClientTrading') IS NOT NULL DROP PROCEDURE dbo.Proc_DrClientTrading
 GO
--- clsBusLogic.45 GetProcessDebitClientTradingDetails (mdlReq_MoreReports.15): the day's trades of one debit client.
+-- clsBusLogic.45 GetProcessDebitClientTradingDetails (mdlReq_MoreReports.15): the day's trades of one debit client, whose
+-- debit is older than @Filter days (7, 15, 30 as Proc_T7DebitClient).
 CREATE PROCEDURE dbo.Proc_DrClientTrading
     @LoginID varchar(20), @Filter int = 7, @ClientCode varchar(20) = ''
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT * FROM dbo.vwTradeRows WHERE ClientCode = @ClientCode AND dbo.LoginSeesClient(@LoginID, BranchId) = 1 ORDER BY Ordertime
+    SELECT * FROM dbo.vwTradeRows WHERE ClientCode = @ClientCode AND dbo.LoginSeesClient(@LoginID, BranchId) = 1
+      AND EXISTS (SELECT 1 FROM dbo.vwClientRisk R WHERE R.ClientCode = @ClientCode AND CASE WHEN @Filter >= 30 THEN R.T_30 WHEN @Filter >= 15 THEN R.T_15 ELSE R.T_7 END < 0)
+    ORDER BY Ordertime
 END
 GO
 IF OBJECT_ID('dbo.Proc_CDispJMReport') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispJMReport
@@ -414,7 +424,8 @@ GO
 -- holdings (approved: collateral, unapproved: the rest), the day's equity buying, selling and short selling, margins and
 -- M2M per segment, its debit by age, and the risk: debit as a percent of its approved holdings and the shortfall;
 -- FO 1 for a client with F&O margin or M2M (the reply's colour flag); @Filter 1 only clients with a shortfall, @Percent
--- only those whose risk reaches it.
+-- only those whose risk reaches it. @Filter1 stays unread: neither the server nor the data layer says which rows its
+-- number picks.
 CREATE PROCEDURE dbo.Proc_PELVODOR_EQRMSReport
     @LoginID varchar(20), @Filter int = 0, @Percent int = 0, @Filter1 int = 0
 AS
@@ -643,15 +654,33 @@ BEGIN
     SELECT DISTINCT DataDt AS Datadt FROM dbo.ClientPositionHistory WITH (NOLOCK) WHERE dbo.SegMatches(@Segment, Exch, ExchType) = 1 ORDER BY 1 DESC
 END
 GO
+IF OBJECT_ID('dbo.fn_LedHistBal') IS NOT NULL DROP FUNCTION dbo.fn_LedHistBal
+GO
+-- A day-end ledger row's balance in the segment a history request names: EQ and LB equity (cash and F&O), NSECurrLB
+-- NSE currency, MCXCurrLB, MCXLB, NCDEXLB their own; '' the whole.
+CREATE FUNCTION dbo.fn_LedHistBal (@Segment varchar(10), @Cash float, @FNO float, @Curr float, @MCX float, @NCDEX float, @MCXCurr float)
+RETURNS float
+AS
+BEGIN
+    IF @Segment IN ('EQ', 'LB') RETURN @Cash + @FNO
+    IF @Segment = 'NSECurrLB' RETURN @Curr
+    IF @Segment = 'MCXCurrLB' RETURN @MCXCurr
+    IF @Segment = 'MCXLB' RETURN @MCX
+    IF @Segment = 'NCDEXLB' RETURN @NCDEX
+    RETURN @Cash + @FNO + @Curr + @MCX + @NCDEX + @MCXCurr
+END
+GO
 IF OBJECT_ID('dbo.Proc_GetLedgerBalHistoryDate') IS NOT NULL DROP PROCEDURE dbo.Proc_GetLedgerBalHistoryDate
 GO
--- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.9): the days kept in the ledger balance history.
+-- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.9): the days kept in the ledger balance history with a balance in
+-- segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_GetLedgerBalHistoryDate
     @Segment varchar(10) = ''
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT DISTINCT DataDt AS Datadt FROM dbo.LedgerBalanceHistory WITH (NOLOCK) ORDER BY 1 DESC
+    SELECT DISTINCT DataDt AS Datadt FROM dbo.LedgerBalanceHistory WITH (NOLOCK)
+    WHERE dbo.fn_LedHistBal(@Segment, CashLedBal, FNOLedBal, CurrLedBal, MCXLedBal, NCDEXLedBal, MCXCurrLedBal) <> 0 ORDER BY 1 DESC
 END
 GO
 IF OBJECT_ID('dbo.Proc_ShowClientPositionHISTORY') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowClientPositionHISTORY
@@ -674,7 +703,8 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowLedgerHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowLedgerHistory
 GO
--- clsBusLogic.19 GetClientledBalHistoryData (mdlReq_MoreReports.8): a client's day-end ledger balances per segment.
+-- clsBusLogic.19 GetClientledBalHistoryData (mdlReq_MoreReports.8): a client's day-end ledger balances per segment, the
+-- days with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowLedgerHistory
     @ClientCode varchar(20), @Segment varchar(10) = ''
 AS
@@ -683,13 +713,14 @@ BEGIN
     SELECT ClientCode, CashLedBal AS BOCash, FNOLedBal AS BOFNO, Collateral,
            CashLedBal + FNOLedBal + CurrLedBal + MCXLedBal + NCDEXLedBal + MCXCurrLedBal AS LedBal, CurrLedBal AS BOCurrency,
            MCXCurrLedBal AS BOMCXCurr, MCXLedBal AS BOMCX, NCDEXLedBal AS BONCDEX, DataDt AS Datadt
-    FROM dbo.LedgerBalanceHistory WITH (NOLOCK) WHERE ClientCode = @ClientCode ORDER BY DataDt DESC
+    FROM dbo.LedgerBalanceHistory WITH (NOLOCK) WHERE ClientCode = @ClientCode
+      AND dbo.fn_LedHistBal(@Segment, CashLedBal, FNOLedBal, CurrLedBal, MCXLedBal, NCDEXLedBal, MCXCurrLedBal) <> 0 ORDER BY DataDt DESC
 END
 GO
 IF OBJECT_ID('dbo.Proc_ShowBranchWiseLedgerHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowBranchWiseLedgerHistory
 GO
 -- clsBusLogic.19 GetBranchWiseledBalHistoryData (mdlReq_MoreReports.6): per branch of the login the day-end ledger
--- balances of its clients on a day.
+-- balances of its clients on a day, of the clients with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowBranchWiseLedgerHistory
     @LoginID varchar(20), @Segment varchar(10) = '', @DataDt varchar(20) = ''
 AS
@@ -700,12 +731,14 @@ BEGIN
            SUM(H.MCXCurrLedBal) AS MCXCurrLedBal, SUM(H.MCXLedBal) AS MCXLedBal, SUM(H.NCDEXLedBal) AS NCDEXLedBal
     FROM dbo.LedgerBalanceHistory H INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = H.ClientCode
     WHERE H.DataDt = CAST(@DataDt AS int) AND dbo.LoginSeesClient(@LoginID, C.BranchID) = 1
+      AND dbo.fn_LedHistBal(@Segment, H.CashLedBal, H.FNOLedBal, H.CurrLedBal, H.MCXLedBal, H.NCDEXLedBal, H.MCXCurrLedBal) <> 0
     GROUP BY ISNULL(C.BranchID, '') ORDER BY 1
 END
 GO
 IF OBJECT_ID('dbo.Proc_ShowLedgerBranchHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowLedgerBranchHistory
 GO
--- clsBusLogic.19 GetBranchWiseledBalHistoryDetails (mdlReq_MoreReports.9): the day-end ledger balances of a branch's clients.
+-- clsBusLogic.19 GetBranchWiseledBalHistoryDetails (mdlReq_MoreReports.9): the day-end ledger balances of a branch's clients
+-- with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowLedgerBranchHistory
     @BranchCode varchar(20), @DataDt varchar(20), @LoginID varchar(20) = '', @Segment varchar(10) = ''
 AS
@@ -716,6 +749,7 @@ BEGIN
            H.MCXCurrLedBal, H.MCXLedBal, H.NCDEXLedBal, H.DataDt
     FROM dbo.LedgerBalanceHistory H INNER JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = H.ClientCode
     WHERE H.DataDt = CAST(@DataDt AS int) AND ISNULL(C.BranchID, '') = @BranchCode AND dbo.LoginSeesClient(@LoginID, C.BranchID) = 1
+      AND dbo.fn_LedHistBal(@Segment, H.CashLedBal, H.FNOLedBal, H.CurrLedBal, H.MCXLedBal, H.NCDEXLedBal, H.MCXCurrLedBal) <> 0
     ORDER BY H.ClientCode
 END
 GO

@@ -565,7 +565,7 @@ GO
 IF OBJECT_ID('dbo.Proc_NseCommClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_NseCommClientPosition
 GO
 -- clsBusLogic.2 GetNseCommClientPosition (mdlReq_xHawkEye.30 ProcessNseCommClientPositionDataRequest): NSE commodity
--- (ExchSegment 17) positions; @Filter names one symbol ('' all).
+-- (ExchSegment 17) positions; @Filter names one symbol ('' all). @Segment stays unread: the segment is this procedure's own.
 CREATE PROCEDURE dbo.Proc_NseCommClientPosition @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20), @Filter varchar(50) = ''
 AS
 BEGIN
@@ -579,7 +579,7 @@ GO
 IF OBJECT_ID('dbo.Proc_BseCommClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_BseCommClientPosition
 GO
 -- clsBusLogic.2 GetBseCommClientPosition (mdlReq_xHawkEye.30 ProcessBseCommClientPositionDataRequest): BSE commodity
--- (ExchSegment 18) positions; @Filter names one symbol ('' all).
+-- (ExchSegment 18) positions; @Filter names one symbol ('' all). @Segment stays unread: the segment is this procedure's own.
 CREATE PROCEDURE dbo.Proc_BseCommClientPosition @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20), @Filter varchar(50) = ''
 AS
 BEGIN
@@ -665,7 +665,8 @@ GO
 IF OBJECT_ID('dbo.PROC_SLBMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_SLBMTradesData
 GO
 -- clsBusLogic.7 GetTradesSLBMData (mdlReq_xHawkEye.7 ProcessSLBMTradesData, mcReqSLBMTradeBoard with @Type TL): the
--- securities lending trades (instrument type SLB) of the clients login @BranchCode sees.
+-- securities lending trades (instrument type SLB) of the clients login @BranchCode sees. @Type stays unread: its one
+-- caller sends TL, the whole list.
 CREATE PROCEDURE dbo.PROC_SLBMTradesData @BranchCode varchar(20), @Type varchar(10)
 AS
 BEGIN
@@ -699,18 +700,20 @@ GO
 IF OBJECT_ID('dbo.PROC_AllTradesDataUpdate') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataUpdate
 GO
 -- clsBusLogic.7 GetTradesDataUpdate (mdlReq_xHawkEye.7 ProcessDealerTradesUpdateData): sets the dealer of the trades of
--- order or trade number @OrdTrdNo of segment @Segment.
+-- order or trade number @OrdTrdNo of segment @Segment, of the clients login @LoginId sees.
 CREATE PROCEDURE dbo.PROC_AllTradesDataUpdate @LoginId varchar(20), @OrdTrdNo varchar(30), @DealerId varchar(20), @Segment varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
     UPDATE dbo.Trades SET DealerID = @DealerId
     WHERE (OrderNo = @OrdTrdNo OR TradeNo = @OrdTrdNo) AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1
+      AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginId)
 END
 GO
 IF OBJECT_ID('dbo.PROC_AllTradesDataUpdateNew') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataUpdateNew
 GO
 -- clsBusLogic.7 GetTradesDataUpdateNew (mdlReq_xHawkEye.7 ProcessDealerTradesUpdateDataNew): sets the client's dealer.
+-- @SalesPerson stays unread: the client master holds no sales person and this job reads none back.
 CREATE PROCEDURE dbo.PROC_AllTradesDataUpdateNew @ClientCode varchar(20), @DealerId varchar(20), @SalesPerson varchar(50)
 AS
 BEGIN
@@ -840,8 +843,9 @@ GO
 -- Each client's day in segment @Segment (dbo.fn_MainSeg) for the clients login @LoginID sees, under entity @BranchCode (a branch; HO every branch) and
 -- under entity path @Lineage ('' all): buy and sell values, turnover and its share of all (PerCen), trades, BOD holding,
 -- P&L (M2M), margins, ledger, the cash squared off in the day (Intraday) and taken to delivery. @Level 1 sums them per branch.
+-- @WithZero (the turnover requests' DataWithZero) 0 leaves out the clients with no turnover in the segment.
 CREATE PROCEDURE dbo.PROC_MainClientSummRows
-    @LoginID varchar(20), @Segment varchar(20), @BranchCode varchar(20) = '', @Lineage varchar(500) = '', @Level int = 0
+    @LoginID varchar(20), @Segment varchar(20), @BranchCode varchar(20) = '', @Lineage varchar(500) = '', @Level int = 0, @WithZero int = 1
 AS
 BEGIN
     SET NOCOUNT ON
@@ -867,6 +871,7 @@ BEGIN
       AND (ISNULL(@Lineage, '') = '' OR E.Lineage LIKE @Lineage + '%')
       AND C.ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
     GROUP BY C.BranchID, C.BranchName, C.ClientCode, C.ClientName, C.GroupCode, C.FamilyCode, C.DealerCode, C.LedgerBal
+    HAVING @WithZero <> 0 OR SUM(P.BuyValue + P.SellValue) <> 0
     IF @Level = 1
         SELECT BranchId, BranchId AS BranchCode, MAX(BranchName) AS BranchName, SUM(BuyAmt) AS BuyAmt, SUM(SellAmt) AS SellAmt,
                SUM(BuyQty) AS BuyQty, SUM(SellQty) AS SellQty, SUM(LedgerBal) AS LedgerBal, SUM(Holding) AS Holding,
@@ -884,10 +889,11 @@ GO
 IF OBJECT_ID('dbo.PROC_CustTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOver
 GO
 -- clsbusLogic.8 GetCustWiseTOver (mdlReq_xHawkEye.8 ProcessCustTOverRequest: ClBuyTOver, ClSellTOver, ClFNOTOver,
--- ClCashTOver): each client's turnover in @Segment, its trades and share of the whole; of branch @BranchCode ('' all).
+-- ClCashTOver): each client's turnover in @Segment, its trades and share of the whole; of branch @BranchCode ('' all);
+-- @StrikePriceOpt 0 only the clients who traded in it.
 CREATE PROCEDURE dbo.PROC_CustTOver @LoginID varchar(20), @Segment varchar(20), @StrikePriceOpt smallint = 0, @BranchCode varchar(20) = ''
 AS
-    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode, '', 0, @StrikePriceOpt
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverCommodity
 GO
@@ -898,18 +904,18 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverCurrency') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverCurrency
 GO
--- clsBusLogic.9 GetCustWiseCurrTOver (mdlReq_xHawkEye.8 ProcessCustCurrTOverRequest): as PROC_CustTOver.
+-- clsBusLogic.9 GetCustWiseCurrTOver (mdlReq_xHawkEye.8 ProcessCustCurrTOverRequest): as PROC_CustTOver (@StrikePrice its @StrikePriceOpt).
 CREATE PROCEDURE dbo.PROC_CustTOverCurrency @LoginID varchar(20), @Segment varchar(20), @StrikePrice smallint = 0, @BranchCode varchar(20) = ''
 AS
-    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode, '', 0, @StrikePrice
 GO
 IF OBJECT_ID('dbo.PROC_GroupWiseTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_GroupWiseTOver
 GO
 -- clsBusLogic.9 GetGrpWiseTOver (mdlReq_xHawkEye.9 ProcessGrpWiseTOver: GrpBuyTOver, GrpSellTOver, GrpFNOTOver,
--- GrpCashTOver): the turnover of @Segment per branch.
+-- GrpCashTOver): the turnover of @Segment per branch; @StrikePriceOpt 0 counts only the clients who traded in it.
 CREATE PROCEDURE dbo.PROC_GroupWiseTOver @LoginID varchar(20), @Segment varchar(20), @StrikePriceOpt smallint = 0
 AS
-    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, '', '', 1
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, '', '', 1, @StrikePriceOpt
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseTOver
 GO
@@ -922,6 +928,7 @@ IF OBJECT_ID('dbo.PROC_BranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_B
 GO
 -- clsBusLogic.10 GetBranchWiseSummary (mdlReq_xHawkEye.11 ProcessBrWiseSummaryRequest: BrWiseClSummary, BrWiseFnfSummary):
 -- per branch the day's buys, sells, ledger, P&L and turnover of segment @Segment (exchange @Exch narrows it: N, B, M...).
+-- @Filter stays unread: neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.PROC_BranchWiseSummary @Segment varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
 AS
 BEGIN
@@ -935,7 +942,7 @@ GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetail
 GO
 -- clsBusLogic.12 GetBranchWiseSummaryDetail (mdlReq_xHawkEye.17 ProcessBrWiseSummaryDetailsRequest: BrWiseClSummaryDetails,
--- BrWiseFNFSummaryDetails): the clients of branch @BranchCode behind one row of PROC_BranchWiseSummary.
+-- BrWiseFNFSummaryDetails): the clients of branch @BranchCode behind one row of PROC_BranchWiseSummary (@Filter unread, as there).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetail @Segment varchar(20), @BranchCode varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
 AS
 BEGIN
@@ -1626,8 +1633,8 @@ GO
 IF OBJECT_ID('dbo.PROC_XTREM_M2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_XTREM_M2MReport
 GO
 -- clsBusLogic.12 GetXM2MReportData (mdlReq_xHawkEye.19 ProcessXM2MReportRequest, codes 207 and 725): each client's cash
--- and F&O M2M, margins and cover, of client @ClientCode, branch @BranchID and family @Family ('' all); @Filter1 1 only
--- the clients in loss.
+-- and F&O M2M, margins and cover, of client @ClientCode, branch @BranchID and family @Family ('' all); @Filter (the
+-- request's scrip name; not sent when blank) the clients with a position in it; @Filter1 1 only the clients in loss.
 CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20) = '', @Filter1 int = 0
 AS
 BEGIN
@@ -1639,6 +1646,7 @@ BEGIN
     WHERE ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @sLoginID) AND (NoOfScrips > 0 OR LedgerBal <> 0)
       AND (ISNULL(@ClientCode, '') = '' OR ClientCode = @ClientCode) AND (ISNULL(@BranchID, '') = '' OR BranchID = @BranchID)
       AND (ISNULL(@Family, '') = '' OR FamilyCode = @Family) AND (@Filter1 <> 1 OR M2M < 0)
+      AND (ISNULL(@Filter, '') = '' OR ClientCode IN (SELECT ClientCode FROM dbo.vwMainPosition WHERE Symbol = @Filter))
     ORDER BY BranchID, ClientCode
 END
 GO
@@ -2183,7 +2191,9 @@ GO
 IF OBJECT_ID('dbo.PROC_MarketTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketTurnOver
 GO
 -- clsBusLogic.20 GetMarketTurnOverData (mdlReq_xHawkEye.22, MarketTurnOver): the derivative trades per instrument type:
--- quantity (lakh), contracts, value (crore) and the put/call ratio of the option quantities.
+-- quantity (lakh), contracts, value (crore) and the put/call ratio of the option quantities; @LoginId (the caller puts
+-- the request's instrument name there) one instrument type, '' all. @Filter (the request's iTrends) stays unread:
+-- neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.PROC_MarketTurnOver @LoginId varchar(20), @Filter varchar(10)
 AS
 BEGIN
@@ -2191,7 +2201,7 @@ BEGIN
     SELECT InstType AS InstrumentName, SUM(Qty) / 100000.0 AS TradedQtyInLacs, COUNT(*) AS ContractTraded, SUM(Value) / 10000000.0 AS TradedvalueInCrs,
            CASE WHEN SUM(CASE WHEN OptionType IN ('CE', 'CA') THEN Qty ELSE 0 END) = 0 THEN 0
                 ELSE SUM(CASE WHEN OptionType IN ('PE', 'PA') THEN Qty ELSE 0 END) * 1.0 / SUM(CASE WHEN OptionType IN ('CE', 'CA') THEN Qty ELSE 0 END) END AS PCRatio
-    FROM dbo.Trades WHERE ExchType = 'D' GROUP BY InstType ORDER BY InstType
+    FROM dbo.Trades WHERE ExchType = 'D' AND (ISNULL(@LoginId, '') = '' OR InstType = @LoginId) GROUP BY InstType ORDER BY InstType
 END
 GO
 IF OBJECT_ID('dbo.PROC_DerivativesTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativesTrends
@@ -2511,7 +2521,8 @@ GO
 -- clsBusLogic.37 GetAgeingReportData, frmAgeing SubmitRequest (mdlReq_xHawkEye.31 ProcessAgeingReport): the clients whose
 -- ledger is in debit (@BalanceType 0, the form's first choice), in credit (1) or either, by more than @BalanceRs, whose oldest open voucher is more
 -- than @BalanceInfo days old and who have not traded for @TradesInfo days; Datadt that voucher's day (D2N). @ClientType
--- 1 only the clients with a position, 2 only those without; @ColData names no filter of its own here.
+-- 1 only the clients with a position, 2 only those without.
+-- @ColData stays unread: it is the form's column check boxes (frmAgeing GetColData), which pick no rows.
 CREATE PROCEDURE dbo.PROC_AgeingData @BalanceType int, @ClientType int, @BalanceInfo int, @TradesInfo int, @BalanceRs decimal(18, 2), @ColData varchar(500)
 AS
 BEGIN
@@ -2615,6 +2626,7 @@ GO
 IF OBJECT_ID('dbo.PROC_TickerSound') IS NOT NULL DROP PROCEDURE dbo.PROC_TickerSound
 GO
 -- clsBusLogic.6 getTickerSound (mdlReq_xHawkEye.43 ProcessTickersoundRequest, TickerSound): the alerts that sound (PROC_AmdAlerts).
+-- @LoginID stays unread: the alerts are the server's own, set once for every login.
 CREATE PROCEDURE dbo.PROC_TickerSound @LoginID varchar(20)
 AS
 BEGIN
@@ -2625,7 +2637,7 @@ GO
 IF OBJECT_ID('dbo.Proc_DTFileGen') IS NOT NULL DROP PROCEDURE dbo.Proc_DTFileGen
 GO
 -- clsBusLogic.10 GetDtFileGenData (mdlReq_xHawkEye.11 ProcessDTFileGenRequest, DTFileGen): the file format of serial @SrNo
--- ('' or 0 all).
+-- ('' or 0 all). @LoginID stays unread: the file formats are the server's own, the same for every login.
 CREATE PROCEDURE dbo.Proc_DTFileGen @LoginID varchar(20), @SrNo varchar(10)
 AS
 BEGIN
@@ -2883,7 +2895,8 @@ GO
 IF OBJECT_ID('dbo.Proc_getproDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_getproDetails
 GO
 -- clsBusLogic.6 getScripProDetails (mdlReq_xHawkEye.42 ProcessScripProDetailsRequest, sent as a table): the proprietary
--- trades (codes outside the client master) in symbol @Symbol ('' all); @Holding 1 the net per symbol instead.
+-- trades (codes outside the client master) in symbol @Symbol ('' all) of the branches login @LoginID sees; @Holding 1
+-- the net per symbol instead.
 CREATE PROCEDURE dbo.Proc_getproDetails @LoginID varchar(20), @Holding int, @Symbol varchar(50)
 AS
 BEGIN
@@ -2892,10 +2905,12 @@ BEGIN
         SELECT ScripCodeNse AS Symbol, SUM(CASE WHEN Side = 'B' THEN TradeQty ELSE -TradeQty END) AS NetQty,
                SUM(CASE WHEN Side = 'S' THEN TradeValue ELSE -TradeValue END) AS NetValue
         FROM dbo.vwMainTrades WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
+          AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
         GROUP BY ScripCodeNse ORDER BY ScripCodeNse
     ELSE
         SELECT ClientCode, Exchange, ScripCodeNse AS Symbol, Buysell, TradeQty, TrdPrice, TradeNo, Tradetime FROM dbo.vwMainTrades
         WHERE ClientCode NOT IN (SELECT ClientCode FROM dbo.CUSTOMERMASTER) AND (ISNULL(@Symbol, '') = '' OR ScripCodeNse = @Symbol)
+          AND dbo.LoginSeesClient(@LoginID, BranchID) = 1
         ORDER BY Tradetime
 END
 GO
@@ -3220,7 +3235,8 @@ IF OBJECT_ID('dbo.Proc_UnPledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_UnP
 GO
 -- clsBusLogic.3 getUnPledgeReportI (mdlReq_xHawkEye.17, UnPledgeReportI, sent as a table): the clients whose pledge passes
 -- their ledger debit, the excess that can be released (at most @MaxAmt when above 0) and its percent of the pledge,
--- @Perc percent or more; @Filter 1 only clients with no debit at all.
+-- @Perc percent or more; @Filter 1 only clients with no debit at all. @Filter1 stays unread: neither the server nor the
+-- data layer says which rows its number picks.
 CREATE PROCEDURE dbo.Proc_UnPledgeReportI @LoginID varchar(20), @MaxAmt int, @Perc int, @Filter int, @Filter1 int
 AS
 BEGIN
@@ -3303,7 +3319,8 @@ IF OBJECT_ID('dbo.Proc_CDB_DealerData') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_
 GO
 -- clsBusLogic.41 DealerData (mdlRMDashBoardNew ProcessDealerData, GetDealerData): per dealer its brokerage target
 -- (DashTargets) and the brokerage of its clients' trades from day @From to @TO (D2N; 0 every day) at its brokerage rate,
--- and the deviation from the target (a fraction).
+-- and the deviation from the target (a fraction), of the clients login @Loginid sees. @UserRight stays unread: the
+-- login's rights choose the dashboards it opens, not their rows.
 CREATE PROCEDURE dbo.Proc_CDB_DealerData @Loginid varchar(20), @UserRight varchar(20), @From bigint, @TO bigint
 AS
 BEGIN
@@ -3311,7 +3328,7 @@ BEGIN
     SELECT X.DealerName, X.TGTBROK, X.ACTBROK, CASE WHEN X.TGTBROK = 0 THEN 0 ELSE (X.ACTBROK - X.TGTBROK) / X.TGTBROK END AS BROKDEV
     FROM (SELECT ISNULL(D.EntityName, D.EntityID) AS DealerName, D.TgtBrok AS TGTBROK,
                  ISNULL((SELECT SUM(T.Value) FROM dbo.Trades T JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = T.ClientCode
-                         WHERE (C.DealerCode = D.EntityID OR T.DealerID = D.EntityID)
+                         WHERE (C.DealerCode = D.EntityID OR T.DealerID = D.EntityID) AND dbo.LoginSeesClient(@Loginid, C.BranchID) = 1
                            AND (@From = 0 OR T.TradeDate >= dbo.ntod(@From)) AND (@TO = 0 OR T.TradeDate <= dbo.ntod(@TO))), 0) * D.BrokPerc / 100 AS ACTBROK
           FROM dbo.DashTargets D) X
     ORDER BY X.DealerName
@@ -3320,7 +3337,9 @@ GO
 IF OBJECT_ID('dbo.Proc_DealerWiseCommReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseCommReport
 GO
 -- clsBusLogic.10 GetCommodityTurnOver (mdlReq_xHawkEye.12, CommodityTurnOver, sent as a table): the commodity turnover
--- per dealer terminal and symbol (@ScripName, '' all) with its percent of the whole, @Percent percent or more.
+-- per dealer terminal and symbol (@ScripName, '' all) with its percent of the whole, @Percent percent or more; @Series
+-- (the caller puts the request's iToDate there, a D2N day; '' or 0 none) the trades up to that day. @Filter and @Filter1
+-- stay unread: neither the server nor the data layer says which rows their numbers pick.
 CREATE PROCEDURE dbo.Proc_DealerWiseCommReport @LoginID varchar(20), @Segment varchar(20), @Percent int, @Filter1 int, @ScripName varchar(50), @Filter int, @Series varchar(20)
 AS
 BEGIN
@@ -3332,6 +3351,7 @@ BEGIN
     FROM dbo.vwMainTrades
     WHERE ExchType IN ('M', 'X') AND dbo.fn_MainSeg(@Segment, Seg, Exch, ExchType) = 1 AND (ISNULL(@ScripName, '') = '' OR ScripCodeNse = @ScripName)
       AND ClientCode IN (SELECT ClientCode FROM dbo.vwMainLoginClients WHERE LoginID = @LoginID)
+      AND (ISNULL(@Series, '') IN ('', '0') OR DATEDIFF(day, TradeDate, dbo.ntod(CONVERT(bigint, @Series))) >= 0)
     GROUP BY TerminalID, ScripCodeNse
     HAVING CASE WHEN ISNULL(@Total, 0) = 0 THEN 0 ELSE SUM(TradeValue) * 100 / @Total END >= @Percent
     ORDER BY 5 DESC

@@ -25,6 +25,10 @@ Public Class ReportRequestTests
                 "DELETE FROM Util_VoucherTransaction WHERE BranchId = 'BRRPT'", "DELETE FROM ScripMaster WHERE ScripCode IN (9901, 99011)",
                 "DELETE FROM HoldingData WHERE ClientCode = 'CLRPT1'", "DELETE FROM ScripMasterDetails WHERE ScripCode = 9901", "DELETE FROM SPANExposureMgn WHERE ClientCode = 'CLRPT1'",
                 "DELETE FROM ExchScripStats WHERE Symbol = 'RPTSCRIP'", "DELETE FROM FOBanScrips WHERE Symbol = 'RPTSCRIP'",
+                "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CLRPT3'", "DELETE FROM Trades WHERE ClientCode = 'CLRPT3'", "DELETE FROM ILLIQUIDSCRIPS WHERE ScripCode IN ('9901', '9903')",
+                "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('CLRPT3', 'Other Branch Client', 'BRRP3')",
+                "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'B', 'C', GETDATE(), GETDATE(), 'CLRPT3', 'BRRP3', '9903', 'RPTBSE', 'EQ', 'B', 5, 50, 250, '104', '1003')",
+                "INSERT INTO ILLIQUIDSCRIPS (ScripCode, ScripName, ExchType) VALUES ('9901', 'RPTSCRIP', 1)", "INSERT INTO ILLIQUIDSCRIPS (ScripCode, ScripName, ExchType) VALUES ('9903', 'RPTBSE', 0)",
                 "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, LastRate, PreviousClose, AllowedInMaster) VALUES ('N', 'C', 9901, 'RPTSCRIP', 1, 110, 100, 'Y')",
                 "INSERT INTO HoldingData (ClientCode, ScripCode, Qty, HoldingType) VALUES ('CLRPT1', '9901', 20, 'DP')",
                 "INSERT INTO ScripMasterDetails (Exch, ExchType, ScripCode, HairCut) VALUES ('N', 'C', 9901, 25)",
@@ -90,8 +94,8 @@ Public Class ReportRequestTests
         Loop
     End Function
 
-    ''' <summary>Logs in as CLIENT1, sends the request and checks that its reply holds sText and the number dNumber.</summary>
-    Private Shared Sub AssertReply(ByVal MsgCd As MessageCodes, ByVal oReq As Object, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, Optional ByVal bCompressed As Boolean = False, Optional ByVal sNote As String = "")
+    ''' <summary>Logs in as CLIENT1, sends the request and checks that its reply holds sText and the number dNumber, and not sAbsent.</summary>
+    Private Shared Sub AssertReply(ByVal MsgCd As MessageCodes, ByVal oReq As Object, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, Optional ByVal bCompressed As Boolean = False, Optional ByVal sNote As String = "", Optional ByVal sAbsent As String = "")
         Seed()
         Using oClient As TcpClient = ServerRequestTests.Connect()
             Dim ns As NetworkStream = oClient.GetStream
@@ -99,6 +103,7 @@ Public Class ReportRequestTests
             Dim aReply() As Byte = Request(ns, MsgCd, oReq, ReplyCd, bCompressed, sNote)
             Dim sReply As String = Text.Encoding.GetEncoding(28591).GetString(aReply)
             Assert.Contains(sText, sReply)
+            If sAbsent <> "" Then Assert.DoesNotContain(sAbsent, sReply)
             If dNumber <> 0 Then
                 Dim colForms As New List(Of Byte()) From {BitConverter.GetBytes(dNumber), BitConverter.GetBytes(CSng(dNumber)),
                     BitConverter.GetBytes(CLng(dNumber))}
@@ -156,7 +161,7 @@ Public Class ReportRequestTests
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.VIEW, MessageCodes.Error_Msg, "CLRPT1 Report Client BRRPT")>
-    <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.MODIFY, MessageCodes.eClientMasterReq, "rpt@example.com")>
+    <InlineData(MessageCodes.eClientMasterReq, eAMDFlag.MODIFY, MessageCodes.eClientMasterReq, "12 Report Road")>
     <InlineData(MessageCodes.eGetSMTPSettings, eAMDFlag.Added, MessageCodes.eGetSMTPSettings, "risk@reports.test")>
     <InlineData(MessageCodes.eExchangeMasterReq, eAMDFlag.Added, MessageCodes.eExchangeMasterReq, "XRPT|Report Exchange")>
     Public Sub Masters_ReadBackWhatWasSaved(ByVal MsgCd As MessageCodes, ByVal AMDFlag As eAMDFlag, ByVal ReplyCd As MessageCodes, ByVal sText As String)
@@ -165,6 +170,7 @@ Public Class ReportRequestTests
             Dim stReq As New ClientMasterRequest
             stReq.ClientCode = "CLRPT1" : stReq.ClientName = "Report Client" : stReq.BranchCode = "BRRPT" : stReq.FamilyCode = "FMRPT"
             stReq.RegionCode = "RGRPT" : stReq.CPCode = "CPRPT" : stReq.TradingCode = "DLRPT" : stReq.MobNo = "9800011111" : stReq.EmailId = "rpt@example.com" : stReq.AMDFlag = AMDFlag
+            stReq.Add1 = "12 Report Road"
             oReq = stReq
         ElseIf MsgCd = MessageCodes.eExchangeMasterReq Then
             Dim stReq As New MasterRequest
@@ -258,7 +264,8 @@ Public Class ReportRequestTests
     ''' <summary>
     ''' mdlReq_MoreReports, mdlReq_MarginData and mdlReq_mYReports: long futures per scrip, the stake in the exchange's
     ''' 440 traded (11, 2.5% sent as 250), the ban scrips traded, the F&amp;O M2M summary (50 futures at 210), the MTM summary's ledger
-    ''' and the equity RMS report's buying (both sent times 100).
+    ''' and the equity RMS report's buying (both sent times 100). The filters narrow: the NSE illiquid trades hold CLRPT1's
+    ''' RPTSCRIP, not the BSE one of CLRPT3 (another branch); the M2M report of scrip RPTSCRIP holds CLRPT1, not CLRPT3.
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.ReqScripwise_Futures_Option_Posns, MessageCodes.ReqScripwise_Futures_Option_Posns_Res, "RPTSCRIP", 50)>
@@ -267,7 +274,11 @@ Public Class ReportRequestTests
     <InlineData(CType(190, MessageCodes), CType(190, MessageCodes), "CLRPT1", 1050000)>
     <InlineData(CType(19283, MessageCodes), CType(19283, MessageCodes), "CLRPT1", 250000)>
     <InlineData(MessageCodes.MSG_CODE_EQRMS_REQ, MessageCodes.MSG_CODE_EQRMS_REQ, "CLRPT1", 100000)>
-    Public Sub MoreAndMarginReports_ComputedFromTheRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
-        AssertReply(MsgCd, If(CInt(MsgCd) = 190, CObj(New TradesRequest), PosnRequest("CLIENT1")), ReplyCd, sText, dNumber)
+    <InlineData(MessageCodes.ReqIlliquidscrip_NSE_Trds, MessageCodes.MT_TARDERWISE_POSITION_N, "CLRPT1", 0, "CLRPT3")>
+    <InlineData(CType(207, MessageCodes), MessageCodes.XM2MReportFCRes, "CLRPT1", 0, "CLRPT3")>
+    Public Sub MoreAndMarginReports_ComputedFromTheRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, Optional ByVal sAbsent As String = "")
+        Dim stReq As ClientPosnRequest = PosnRequest("CLIENT1")
+        If CInt(MsgCd) = 207 Then stReq.ScripName = "RPTSCRIP"
+        AssertReply(MsgCd, If(CInt(MsgCd) = 190, CObj(New TradesRequest), stReq), ReplyCd, sText, dNumber, False, "", sAbsent)
     End Sub
 End Class
