@@ -1,5 +1,5 @@
 -- The scrip master download of the client program (004 clsMastReq.GetMasterData, ProcessCashMasterDwnldReq): the per-scrip
--- details the download carries beside 050's ScripMaster, the procedure, and a few NSE cash scrips.
+-- details the download carries beside 050's ScripMaster, and the procedure. No scrips ship here: the scrip-master imports write them.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO); after 050_scripmaster.sql.
 
 IF OBJECT_ID('dbo.ScripMasterDetails') IS NOT NULL DROP TABLE dbo.ScripMasterDetails
@@ -67,42 +67,4 @@ BEGIN
       AND (@LastUpdatedOn = 0 OR S.RecordUpdatedOn > @LastUpdatedOn)
     ORDER BY S.ScripCode
 END
-GO
-
--- Three NSE cash scrips and three BSE cash scrips listed to the clients.
-INSERT INTO dbo.ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, TickSize, RecordUpdatedOn, AllowedToTrade, AllowedInMaster, ISIN, TradeForTrade)
-VALUES ('N', 'C', 2885, 'RELIANCE', 'EQ', 1, 2450.5, 0.05, 0, 'Y', 'Y', 'INE002A01018', 'N')
-GO
-INSERT INTO dbo.ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, TickSize, RecordUpdatedOn, AllowedToTrade, AllowedInMaster, ISIN, TradeForTrade)
-VALUES ('N', 'C', 11536, 'TCS', 'EQ', 1, 3520.25, 0.05, 0, 'Y', 'Y', 'INE467B01029', 'N')
-GO
-INSERT INTO dbo.ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, TickSize, RecordUpdatedOn, AllowedToTrade, AllowedInMaster, ISIN, TradeForTrade)
-VALUES ('N', 'C', 1594, 'INFY', 'EQ', 1, 1480.1, 0.05, 0, 'Y', 'Y', 'INE009A01021', 'N')
-GO
-INSERT INTO dbo.ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, TickSize, RecordUpdatedOn, AllowedToTrade, AllowedInMaster, ISIN, TradeForTrade)
-VALUES ('B', 'C', 500325, 'RELIANCE', 'A', 1, 2451.0, 0.05, 0, 'Y', 'Y', 'INE002A01018', 'N')
-GO
-INSERT INTO dbo.ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, TickSize, RecordUpdatedOn, AllowedToTrade, AllowedInMaster, ISIN, TradeForTrade)
-VALUES ('B', 'C', 532540, 'TCS', 'A', 1, 3519.8, 0.05, 0, 'Y', 'Y', 'INE467B01029', 'N')
-GO
-INSERT INTO dbo.ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, TickSize, RecordUpdatedOn, AllowedToTrade, AllowedInMaster, ISIN, TradeForTrade)
-VALUES ('B', 'C', 500209, 'INFY', 'A', 1, 1480.35, 0.05, 0, 'Y', 'Y', 'INE009A01021', 'N')
-GO
-INSERT INTO dbo.ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose, Category, AllowedInPreOpen, GrpName, HairCut)
-VALUES ('N', 'C', 2885, 10, '', 'A', 'Y', 'A', 12.5)
-GO
-INSERT INTO dbo.ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose, Category, AllowedInPreOpen, GrpName, HairCut)
-VALUES ('N', 'C', 11536, 1, '', 'A', 'Y', 'A', 12.5)
-GO
-INSERT INTO dbo.ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose, Category, AllowedInPreOpen, GrpName, HairCut)
-VALUES ('N', 'C', 1594, 5, 'DIVIDEND', 'A', 'N', 'A', 12.5)
-GO
-INSERT INTO dbo.ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose, Category, AllowedInPreOpen, GrpName, HairCut)
-VALUES ('B', 'C', 500325, 10, '', 'A', 'Y', 'A', 12.5)
-GO
-INSERT INTO dbo.ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose, Category, AllowedInPreOpen, GrpName, HairCut)
-VALUES ('B', 'C', 532540, 1, '', 'A', 'Y', 'A', 12.5)
-GO
-INSERT INTO dbo.ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose, Category, AllowedInPreOpen, GrpName, HairCut)
-VALUES ('B', 'C', 500209, 5, 'DIVIDEND', 'A', 'N', 'A', 12.5)
 GO

@@ -19,7 +19,7 @@ Public Class MainRequestTests
     ''' <summary>
     ''' Client MR01 (branch BR01) holds 10 TCS from yesterday (BOD at 3500), buys 100 RELIANCE at 2400 and sells 40 at 2460
     ''' on NSE cash, buys 250 RELIANCE 2400 calls at 80, and has 50000 credit in the ledger; client MR02 holds 100 TCS (BOD at 3500) and owes 400000. No job of the server writes trades or the ledger from a socket
-    ''' request, so the rows go in as the imports leave them.
+    ''' request, so the rows go in as the imports leave them, the two cash scrips (closed at 2450.5 and 3520.25) as the scrip-master import does.
     ''' </summary>
     Private Shared Sub AddRows()
         SyncLock m_oLock
@@ -37,7 +37,10 @@ Public Class MainRequestTests
                 "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('MR02', 'Debit Client', 'BR01', 'G1', 'F2', 'D1')",
                 "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('MR02', 0, 'N', 'C', '11536', 'TCS', 'TCSEQ', 'EQ', 100, 100, 3500, 350000)",
                 "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MR02', 'NSE', 'EQUITY', 400000, 'D')",
-                "DELETE FROM ExposureMargin WHERE ScripName = 'RELIANCE'", "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('RELIANCE', 20)"}
+                "DELETE FROM ExposureMargin WHERE ScripName = 'RELIANCE'", "INSERT INTO ExposureMargin (ScripName, ExposureMgn) VALUES ('RELIANCE', 20)",
+                "DELETE FROM ScripMaster WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode IN (2885, 11536)",
+                "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, AllowedInMaster) VALUES ('N', 'C', 2885, 'RELIANCE', 'EQ', 1, 2450.5, 'Y')",
+                "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, PreviousClose, AllowedInMaster) VALUES ('N', 'C', 11536, 'TCS', 'EQ', 1, 3520.25, 'Y')"}
             DatabaseTests.Exec(aSql)
             m_bRows = True
         End SyncLock

@@ -74,7 +74,8 @@ Public Class ServerMenuTests
     <Fact>
     Public Sub UtilRequests_AnswerFromTheRowsTheySaveAndRead()
         DatabaseTests.Exec("DELETE FROM FundUtilization WHERE ClientCode = 'UT01'", "DELETE FROM ClientStock WHERE ClientCode = 'UT01'",
-             "DELETE FROM TickData WHERE ScripCode = 9901",
+             "DELETE FROM TickData WHERE ScripCode = 9901", "DELETE FROM ScripMaster WHERE ScripCode = 49911",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, AllowedInMaster) VALUES ('N', 'C', 49911, 'ZZUTEST', 'EQ', 1, 'Y')",
              "INSERT INTO TickData (ScripCode, TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low) VALUES (9901, GETDATE(), 101.5, 10, 36000, 20, 101, 102, 100)",
              "INSERT INTO TickData (ScripCode, TickDt, LastRate, LastQty, LastTime, TotalQty, ATP, High, Low) VALUES (9901, GETDATE(), 100.25, 10, 35000, 10, 100.25, 100.25, 100.25)")
         Dim stRemarks As New stClientRemarksRequest With {.LoginID = "CLIENT1", .ClientCode = "UT01", .Remarks = "5000", .DataDt = "", .Segment = "NSE"}
@@ -84,7 +85,7 @@ Public Class ServerMenuTests
             New With {.MsgCd = MessageCodes.FundUtilizationRequest, .Req = CObj(stRemarks), .ResCd = MessageCodes.Error_Msg, .ResType = GetType(ErrorMessage), .Field = "ErrorMessage", .Expected = "Amount is Save Successfully"},
             New With {.MsgCd = MessageCodes.clientAmountDetailsReq, .Req = CObj(stRemarks), .ResCd = MessageCodes.clientAmountDetailsRes, .ResType = GetType(stClientAmountDetails), .Field = "Remarks", .Expected = "5000"},
             New With {.MsgCd = MessageCodes.StockUpdateRequest, .Req = CObj(stStock), .ResCd = MessageCodes.Error_Msg, .ResType = GetType(ErrorMessage), .Field = "ErrorMessage", .Expected = "Stock is Update Successfully"},
-            New With {.MsgCd = MessageCodes.getScripNamesReq, .Req = CObj(stRemarks), .ResCd = MessageCodes.getScripNamesRes, .ResType = GetType(stGetScripNames), .Field = "Name", .Expected = "TCS"},
+            New With {.MsgCd = MessageCodes.getScripNamesReq, .Req = CObj(stRemarks), .ResCd = MessageCodes.getScripNamesRes, .ResType = GetType(stGetScripNames), .Field = "Name", .Expected = "ZZUTEST"},
             New With {.MsgCd = MessageCodes.TickDataStatus, .Req = CObj(stTick), .ResCd = MessageCodes.TickDataCount, .ResType = GetType(xHawkEyeStructures.Custom.TickDataPktsCount), .Field = "pktsCnt", .Expected = "1"}}
         Using oClient As TcpClient = ServerRequestTests.Connect()
             Dim ns As NetworkStream = oClient.GetStream

@@ -124,6 +124,11 @@ Public Class ServerRequestTests
 
     <Fact>
     Public Sub MasterDownload_BSECash_SendsSizeThenTheScripsOfTheMaster()
+        DatabaseTests.Exec("DELETE FROM ScripMaster WHERE Exch = 'B' AND ExchType = 'C'", "DELETE FROM ScripMasterDetails WHERE Exch = 'B' AND ExchType = 'C'",
+            "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, AllowedInMaster, ISIN) VALUES ('B', 'C', 500325, 'RELIANCE', 'A', 1, 'Y', 'INE002A01018')",
+            "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, AllowedInMaster, ISIN) VALUES ('B', 'C', 532540, 'TCS', 'A', 1, 'Y', 'INE467B01029')",
+            "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, AllowedInMaster, ISIN) VALUES ('B', 'C', 500209, 'INFY', 'A', 1, 'Y', 'INE009A01021')",
+            "INSERT INTO ScripMasterDetails (Exch, ExchType, ScripCode, FaceValue, Purpose) VALUES ('B', 'C', 500209, 5, 'DIVIDEND')")
         Using oClient As TcpClient = Connect()
             Dim ns As NetworkStream = oClient.GetStream
             Assert.True(Login(ns, "CLIENT@123").Success)
@@ -133,7 +138,7 @@ Public Class ServerRequestTests
 
             Dim stSize As xHawkEyeStructures.Custom.MasterDownloadResponseSize = CType(ClientServer.mdlCommon.Bytes2Struct(ReadUntil(ns, MessageCodes.MASTER_FILE_SIZE_RESPONSE), GetType(xHawkEyeStructures.Custom.MasterDownloadResponseSize)), xHawkEyeStructures.Custom.MasterDownloadResponseSize)
             Assert.Equal(xHawkEyeStructures.Custom.ExchSegment.BSE, stSize.Segment)
-            ' The size message carries the row count less one: db/060_client_master.sql lists three BSE cash scrips.
+            ' The size message carries the row count less one: the three BSE cash scrips put in above.
             Assert.Equal(2, stSize.RecdSize)
 
             Dim stRes As xHawkEyeStructures.Custom.MasterDownloadResponse = CType(ClientServer.mdlCommon.Bytes2Struct(ReadUntil(ns, MessageCodes.MASTER_FILE_RESPONSE_CASH), GetType(xHawkEyeStructures.Custom.MasterDownloadResponse)), xHawkEyeStructures.Custom.MasterDownloadResponse)
