@@ -80,12 +80,12 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_FNOCollateralReport') IS NOT NULL DROP PROCEDURE dbo.PROC_FNOCollateralReport
 GO
--- clsBusLogic.28 getCollateralData (F&O): the collateral shares given for F&O margin, as PROC_CashCollateralReport.
--- @Filter (the request's series: COLL or all shares in the cash report) stays unread: F&O takes the collateral alone.
+-- clsBusLogic.28 getCollateralData (F&O): the same request as PROC_CashCollateralReport, the same rows; @Filter (the
+-- request's series) COLL only the collateral shares, as there.
 CREATE PROCEDURE dbo.PROC_FNOCollateralReport
     @ClientCode varchar(20), @LoginID varchar(20), @Filter varchar(10) = ''
 AS
-EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, 'COLL'
+EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, @Filter
 GO
 IF OBJECT_ID('dbo.PROC_CashCollateralDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CashCollateralDetails
 GO

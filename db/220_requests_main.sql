@@ -928,7 +928,7 @@ IF OBJECT_ID('dbo.PROC_BranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_B
 GO
 -- clsBusLogic.10 GetBranchWiseSummary (mdlReq_xHawkEye.11 ProcessBrWiseSummaryRequest: BrWiseClSummary, BrWiseFnfSummary):
 -- per branch the day's buys, sells, ledger, P&L and turnover of segment @Segment (exchange @Exch narrows it: N, B, M...).
--- @Filter stays unread: neither the server nor the data layer says which rows its number picks.
+-- @Filter 1 only the branches that traded (as PROC_CurrBranchWiseSummary, its currency twin).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummary @Segment varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
 AS
 BEGIN
@@ -936,13 +936,15 @@ BEGIN
     DECLARE @Seg varchar(20)
     SET @Seg = @Segment
     IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + CASE @Segment WHEN 'F' THEN 'D' ELSE @Segment END
-    EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, '', '', 1
+    DECLARE @WithZero int
+    SET @WithZero = CASE WHEN @Filter = 1 THEN 0 ELSE 1 END
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, '', '', 1, @WithZero
 END
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetail
 GO
 -- clsBusLogic.12 GetBranchWiseSummaryDetail (mdlReq_xHawkEye.17 ProcessBrWiseSummaryDetailsRequest: BrWiseClSummaryDetails,
--- BrWiseFNFSummaryDetails): the clients of branch @BranchCode behind one row of PROC_BranchWiseSummary (@Filter unread, as there).
+-- BrWiseFNFSummaryDetails): the clients of branch @BranchCode behind one row of PROC_BranchWiseSummary (@Filter 1 only those that traded).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetail @Segment varchar(20), @BranchCode varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
 AS
 BEGIN
@@ -950,7 +952,9 @@ BEGIN
     DECLARE @Seg varchar(20)
     SET @Seg = @Segment
     IF ISNULL(@Exch, '') <> '' AND LEN(@Segment) = 1 SET @Seg = LEFT(@Exch, 1) + '' + CASE @Segment WHEN 'F' THEN 'D' ELSE @Segment END
-    EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, @BranchCode
+    DECLARE @WithZero int
+    SET @WithZero = CASE WHEN @Filter = 1 THEN 0 ELSE 1 END
+    EXEC dbo.PROC_MainClientSummRows @LoginID, @Seg, @BranchCode, '', 0, @WithZero
 END
 GO
 IF OBJECT_ID('dbo.PROC_EntityWiseBranchSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_EntityWiseBranchSummary

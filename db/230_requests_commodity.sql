@@ -1875,7 +1875,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortMCXSXFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortMCXSXFNO
 GO
--- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX).
+-- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX); @ExpiryOption 1 one expiry (@Expiry),
+-- else every expiry, as PROC_NakedshortFNO.
 CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -1884,8 +1885,10 @@ CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LongShort int = 0,
     @ExpiryOption int = 0
 AS
-    -- @ExpiryOption: @Expiry (0 all) already says whether one expiry is asked for.
+BEGIN
+    IF ISNULL(@ExpiryOption, 0) <> 1 SET @Expiry = 0
     EXEC dbo.Proc_CommShort '14', @LoginID, @ScripName, @Expiry, @LongShort, @ContractType
+END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
 GO

@@ -1574,7 +1574,7 @@ CREATE PROCEDURE dbo.PROC_RiskReportCommodity
 AS
 BEGIN
     SET NOCOUNT ON
-    -- @MyClients / @MyClients1: the reply holds only the login's own clients already; no other client set is named.
+    -- @MyClients / @MyClients1: the caller's flags have no meaning the code states for this report (the same request's fields are PROC_LiveMarketBulkDeals' BSE / NSE choice); left unread.
     SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
            R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
            R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,
@@ -1604,7 +1604,7 @@ CREATE PROCEDURE dbo.PROC_RiskReportComparison
 AS
 BEGIN
     SET NOCOUNT ON
-    -- @MyClients / @MyClients1: the reply holds only the login's own clients already; no other client set is named.
+    -- @MyClients / @MyClients1: the caller's flags have no meaning the code states for this report (the same request's fields are PROC_LiveMarketBulkDeals' BSE / NSE choice); left unread.
     SELECT R.ClientCode, CASE WHEN R.NetFund < 0 THEN 'Shortfall' ELSE 'Covered' END AS ClientStatus, R.ClientName,
            R.BranchID, R.BranchName AS ZoneCode, R.LedgerBal AS LedBal, R.ChequeRecd, R.CashBuyValue, R.CashSellValue,
            R.ShortSell, R.OptBuyPrem, R.OptSellPrem, R.FutM2M,

@@ -28,6 +28,9 @@ Public Class ReportRequestTests
                 "DELETE FROM ExchScripStats WHERE Symbol = 'RPTSCRIP'", "DELETE FROM FOBanScrips WHERE Symbol = 'RPTSCRIP'",
                 "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CLRPT3'", "DELETE FROM Trades WHERE ClientCode = 'CLRPT3'", "DELETE FROM ILLIQUIDSCRIPS WHERE ScripCode IN ('9901', '9903')",
                 "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('CLRPT3', 'Other Branch Client', 'BRRP3')",
+                "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CLRPT4'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'CLRPT4'",
+                "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('CLRPT4', 'Idle Branch Client', 'BRRP4')",
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, NetQty, Rate) VALUES ('CLRPT4', 0, 'N', 'C', '9904', 'RPTIDLE', 'EQ', 5, 90)",
                 "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, TerminalID) VALUES (1, 'B', 'C', GETDATE(), GETDATE(), 'CLRPT3', 'BRRP3', '9903', 'RPTBSE', 'EQ', 'B', 5, 50, 250, '104', '1003')",
                 "INSERT INTO ILLIQUIDSCRIPS (ScripCode, ScripName, ExchType) VALUES ('9901', 'RPTSCRIP', 1)", "INSERT INTO ILLIQUIDSCRIPS (ScripCode, ScripName, ExchType) VALUES ('9903', 'RPTBSE', 0)",
                 "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, MktLot, LastRate, PreviousClose, AllowedInMaster) VALUES ('N', 'C', 9901, 'RPTSCRIP', 1, 110, 100, 'Y')",
@@ -273,7 +276,8 @@ Public Class ReportRequestTests
     ''' <summary>
     ''' mdlReq_ClientPosition(s) and mdlReq_ClientData: a client's position nets the BOD 5 with the day's 10 bought and 4
     ''' sold (11 at the last 110: 1210, sent as 12100000), 61 across cash and the 50 futures, the dealer's F&amp;O turnover
-    ''' (10000, sent times 100) and the segment's BOD exchanges.
+    ''' (10000, sent times 100) and the segment's BOD exchanges. The cash branch summary with Filter 1 holds BRRPT, whose
+    ''' client traded, not BRRP4, whose client only holds a BOD position.
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.ClientwiseCashPosition, MessageCodes.MSG_CLIENT_POSITIONDATA_RESP_BOD_C, "RPTSCRIP", 12100000)>
@@ -281,14 +285,19 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.ArbitReport3Request, MessageCodes.ArbitrageR3, "CLRPT1", 61)>
     <InlineData(MessageCodes.DealerwisePositionRequest, MessageCodes.DEALER_WISE_TURNOVER_RESPONSE, "DLRPT", 1000000)>
     <InlineData(MessageCodes.GetClientBOSegment, MessageCodes.GET_CLIENT_BO_SEGMENT, "NSE", 0)>
-    Public Sub ClientPositions_NetBODAndTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
+    <InlineData(MessageCodes.BrWiseClSummary, MessageCodes.g_k_stBrachwiseSummDataresponse_CM, "BRRPT", 0, "BRRP4")>
+    Public Sub ClientPositions_NetBODAndTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, Optional ByVal sAbsent As String = "")
         Dim oReq As Object = PosnRequest("CLIENT1")
         If MsgCd = MessageCodes.ClientwiseCashPosition Then
             Dim stReq As New ClientPositionDataRequest
             stReq.LoginID = "CLIENT1" : stReq.ClientCode = "CLRPT1" : stReq.Segment = "C" : stReq.Filter = "" : stReq.IsBod = 1
             oReq = stReq
+        ElseIf MsgCd = MessageCodes.BrWiseClSummary Then
+            Dim stReq As ClientPosnRequest = PosnRequest("CLIENT1")
+            stReq.Filter = 1
+            oReq = stReq
         End If
-        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber)
+        AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber, False, "", sAbsent)
     End Sub
 
     ''' <summary>mdlReq_CSS: the client service screen reads the client's details, holding (20 at 110, 25% haircut) and margin.</summary>
