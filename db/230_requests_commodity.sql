@@ -1875,8 +1875,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortMCXSXFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortMCXSXFNO
 GO
--- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX); @ExpiryOption 1 one expiry (@Expiry),
--- else every expiry, as PROC_NakedshortFNO.
+-- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX), filled as GetNakedShortFNOData and read
+-- as PROC_NakedshortFNO: the short positions (@LongShort 1 the long ones instead), @ExpiryOption 1 one expiry (@Expiry).
 CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -1887,6 +1887,7 @@ CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
 AS
 BEGIN
     IF ISNULL(@ExpiryOption, 0) <> 1 SET @Expiry = 0
+    SET @LongShort = CASE WHEN @LongShort = 1 THEN 2 ELSE 1 END
     EXEC dbo.Proc_CommShort '14', @LoginID, @ScripName, @Expiry, @LongShort, @ContractType
 END
 GO

@@ -34,7 +34,8 @@ Public Class CommodityRequestTests
             ' CMX02 of branch BR02 holds a BOD position in USDINR and has not traded today.
             DatabaseTests.Exec("DELETE FROM ClientPositionDaily WHERE ClientCode = 'CMX02'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'CMX02'",
                 "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID, GroupCode, FamilyCode, DealerCode) VALUES ('CMX02', 'Commodity Two', 'BR02', 'A', 'FMX2', 'DLR2')",
-                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, Expiry, NetQty, Rate) VALUES ('CMX02', 3, 'M', 'M', '1003', 'USDINR', 'FUT', 1486252800, 5, 60)")
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, Expiry, NetQty, Rate) VALUES ('CMX02', 3, 'M', 'M', '1003', 'USDINR', 'FUT', 1486252800, 5, 60)",
+                "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, Expiry, NetQty, Rate) VALUES ('CMX02', 14, 'M', 'M', '1114', 'SXOTHER', 'FUT', 1488672000, 5, 60)")
             ' The MCX trade file: 37 comma separated fields, the scrip in field 4, the client in 19, the time in 24.
             Dim iExpiry As Integer = CInt((New Date(2027, 2, 5) - #1/1/1980#).TotalSeconds)
             Dim sTime As String = Format(Now, "dd MMM yyyy")
@@ -95,7 +96,7 @@ Public Class CommodityRequestTests
     ''' <summary>
     ''' The request of login CLIENT1 (a head-office login) for client sClient ("" every client): "P" a ClientPosnRequest,
     ''' "D" a ClientPositionDataRequest, "N" a stClientPosnRequestNew, "E" a stEVNOBEXDataRequest; "F" a ClientPosnRequest
-    ''' with Filter 1.
+    ''' with Filter 1; "X" with Filter 1, Filter1 1 and the Expiry of the seeded trades (5 Feb 2027).
     ''' </summary>
     Friend Shared Function Request(ByVal sKind As String, ByVal sClient As String) As Byte()
         If sKind = "N" Then
@@ -116,7 +117,8 @@ Public Class CommodityRequestTests
         Dim stReq As New ClientPosnRequest
         stReq.DealerID = "" : stReq.LoginID = "CLIENT1" : stReq.ClientCode = sClient : stReq.ScripName = "" : stReq.MktIncDec = ""
         stReq.BranchCode = "" : stReq.Series = "" : stReq.Segment = "" : stReq.Lineage = "" : stReq.Exch = ""
-        If sKind = "F" Then stReq.Filter = 1
+        If sKind = "F" OrElse sKind = "X" Then stReq.Filter = 1
+        If sKind = "X" Then stReq.Filter1 = 1 : stReq.Expiry = CLng((New Date(2027, 2, 5) - #1/1/1980#).TotalSeconds)
         Return ClientServer.mdlCommon.Struct2Bytes(stReq)
     End Function
 
@@ -242,9 +244,12 @@ Public Class CommodityRequestTests
     <InlineData(MessageCodes.MCXSX_CUSTOMER_WISE_TURNOVER_FN, "P", "", MessageCodes.MCXSX_CUSTOMER_WISE_TURNOVER_RES_FN, "CMX01", 7200.0)>
     <InlineData(MessageCodes.MCXSX_Long_Short_Report, "P", "", MessageCodes.MCXSX_Long_Short_Report_Res, "CMX01", 3660.0)>
     <InlineData(MessageCodes.MCXSX_Req_Scrip_Wise_Margin, "P", "", MessageCodes.MCXSX_Req_Scrip_Wise_Margin_Res, "SXFUT", 435.0)>
+    <InlineData(MessageCodes.MCXSX_Req_Naked_Short, "X", "", MessageCodes.MCXSX_Req_Naked_Short_Res, "CMX01", 100.0, "CMX02")>
     Public Sub MCXSX_RequestAnswersFromTheRows(ByVal MsgCd As MessageCodes, ByVal sKind As String, ByVal sClient As String,
-                                               ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double)
-        AssertReply(Ask(MsgCd, sKind, sClient, RepCd), sText, dValue)
+                                               ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double, Optional ByVal sAbsent As String = "")
+        Dim aPayLoad() As Byte = Ask(MsgCd, sKind, sClient, RepCd)
+        AssertReply(aPayLoad, sText, dValue)
+        If sAbsent <> "" Then Assert.DoesNotContain(sAbsent, Text.Encoding.ASCII.GetString(aPayLoad))
     End Sub
 
     <Theory>
