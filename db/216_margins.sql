@@ -341,10 +341,10 @@ GO
 IF OBJECT_ID('dbo.PROC_OptionGreeks') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionGreeks
 GO
 -- clsBusLogic.14 GetOptionGreeksData, clsBusLogic.15 GetOptionGreekData, GetRiskManagerData, GetRiskViewerData
--- (mdlReq_MarginData): the open option and futures contracts of an underlying per client of the login (the server works
--- out their greeks), with the client as the risk manager's user and the underlying as its portfolio; @ShowAll 0 leaves
+-- (mdlReq_MarginData): the open option and futures contracts of an underlying per client of the login (the greek columns
+-- stay 0: nothing in the server computes them), with the client as the risk manager's user and the underlying as its portfolio; @ShowAll 0 leaves
 -- out squared-off contracts; @SpotPrice 0 takes the cash last rate; @Volatity (the risk viewer's TradedToday) 1 only the
--- contracts traded today. @Maturity and @Return (its FilterType, Mode) stay unread: they feed the greeks the server works out.
+-- contracts traded today. @Maturity and @Return (its FilterType, Mode) stay unread: the caller's values have no meaning the code states.
 CREATE PROCEDURE dbo.PROC_OptionGreeks
     @LoginId varchar(20) = '', @SymbolSeries varchar(50) = '', @ClientCode varchar(20) = '', @Group varchar(20) = '',
     @UserName varchar(20) = '', @ShowAll int = 0, @Maturity int = 0, @Volatity int = 0, @Return int = 0, @SpotPrice float = 0
@@ -410,7 +410,8 @@ IF OBJECT_ID('dbo.PROC_GreekStockFutureData') IS NOT NULL DROP PROCEDURE dbo.PRO
 GO
 -- clsBusLogic.15 GetGreekStockFutureData (mdlReq_MarginData ProcessStockFutureRequest): for one stock, its cash, futures,
 -- call and put positions: carried in (Prevbalance), the day's net (Todays), the net and the day's turnover (Trade).
--- @SymbolSeries stays unread: the greeks requests carry the underlying there, which @NSESymbol already names.
+-- @SymbolSeries stays unread: beside @NSESymbol the caller's value has no meaning the code states (the other greeks
+-- requests carry the underlying in their SymbolSeries).
 CREATE PROCEDURE dbo.PROC_GreekStockFutureData
     @NSESymbol varchar(50), @SymbolSeries varchar(50) = ''
 AS

@@ -2054,8 +2054,8 @@ GO
 IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
 GO
 -- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
--- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History are left unread: the trades table holds today's trades
--- alone, no history to choose.
+-- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History (the request's Filter and DataWithZero) are left unread:
+-- the caller's values have no meaning the code states (which value picks today's or earlier trades).
 CREATE PROCEDURE dbo.PROC_RCMTradesData
     @LoginID varchar(20) = '',
     @Type varchar(10) = '',

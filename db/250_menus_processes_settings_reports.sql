@@ -1447,8 +1447,9 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoNEAT') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
 GO
--- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions. @MaalPhodoType (0 normal,
--- 1 T30) is left unread: it picks the clients (Proc_GetClients4MaalPhodo_Valtavo), not a client's positions.
+-- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions. @MaalPhodoType (the client
+-- list's TypeOfRequest, eMaalPhodoType1: 0 normal, 1 T30, 2 T7) is left unread: it qualifies the client, whom the client
+-- program's list has already chosen (mdlReq_EvlaLia, VelveFenPhodoFileData), not the client's positions.
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
     @MaalPhodoType int,
     @ClientCode varchar(20)
