@@ -1875,7 +1875,8 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortMCXSXFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortMCXSXFNO
 GO
--- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX).
+-- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX), filled as GetNakedShortFNOData and read
+-- as PROC_NakedshortFNO: the short positions (@LongShort 1 the long ones instead), @ExpiryOption 1 one expiry (@Expiry).
 CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -1884,8 +1885,11 @@ CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LongShort int = 0,
     @ExpiryOption int = 0
 AS
-    -- @ExpiryOption: @Expiry (0 all) already says whether one expiry is asked for.
+BEGIN
+    IF ISNULL(@ExpiryOption, 0) <> 1 SET @Expiry = 0
+    SET @LongShort = CASE WHEN @LongShort = 1 THEN 2 ELSE 1 END
     EXEC dbo.Proc_CommShort '14', @LoginID, @ScripName, @Expiry, @LongShort, @ContractType
+END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
 GO
@@ -2050,8 +2054,8 @@ GO
 IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
 GO
 -- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
--- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History are left unread: the trades table holds today's trades
--- alone, no history to choose.
+-- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History (the request's Filter and DataWithZero) are left unread:
+-- the caller's values have no meaning the code states (which value picks today's or earlier trades).
 CREATE PROCEDURE dbo.PROC_RCMTradesData
     @LoginID varchar(20) = '',
     @Type varchar(10) = '',
