@@ -276,9 +276,9 @@ Public Class CommodityRequestTests
     Public Sub DailyImportForm_ListsTheFilesOfItsGroup()
         DatabaseTests.Exec("DELETE FROM FileImport WHERE FileGroup = 'DailyImport'")
         DatabaseTests.Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
-             "VALUES ('DailyImport', 'NCDEXTrades', 'ncdex.txt', 'TradesNCDEXUpload', 'NCDEX trades', 0, '*.txt', 2, 6)")
+             "VALUES ('DailyImport', 'NCDEXTrades', 'C:\Trades\ncdex.txt', 'TradesNCDEXUpload', 'NCDEX trades', 0, '*.txt', 2, 6)")
         DatabaseTests.Exec("INSERT INTO FileImport (FileGroup, FileType, FileName, TableName, Description, IgnoreFirstLine, Extensions, sequence, Segment) " &
-             "VALUES ('DailyImport', 'MCXTrades', 'mcx.txt', 'TradesMCXUpload', 'MCX trades', 0, '*.txt', 1, 4)")
+             "VALUES ('DailyImport', 'MCXTrades', 'C:\Trades\mcx.txt', 'TradesMCXUpload', 'MCX trades', 0, '*.txt', 1, 4)")
         xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
         xHawkEyeServer.mdlCommon.gblVar.UserID = "ADMIN"
         ' The segments the installation allows, as the login reads them (frmServerLogin popGblVar).
@@ -290,6 +290,8 @@ Public Class CommodityRequestTests
             Assert.Equal("MCXTrades", CStr(cfg(1, 1)))
             Assert.Equal("NCDEXTrades", CStr(cfg(2, 1)))
             Assert.Equal("*.txt", CStr(cfg(1, 3)))
+            ' The file's folder and name, as the form's own file dialog saves them.
+            Assert.Equal("\Trades\mcx.txt", CStr(cfg(1, 2)))
         End Using
     End Sub
 End Class

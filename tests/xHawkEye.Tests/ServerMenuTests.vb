@@ -472,7 +472,9 @@ Public Class ServerMenuTests
     End Sub
     ''' <summary>
     ''' Tools > FNO Settlement Rate, Reload: the settlement price file is downloaded from the address of the setting (a local
-    ''' HTTP server here), loaded, and the F&O scrip of its underlying and expiry takes the price as its previous close.
+    ''' HTTP server here), loaded, and the F&O scrip of its underlying and expiry takes the price as its previous close. The
+    ''' upload runs on a thread of its own, which shows its box and then tells the window (kept where the menu item keeps it)
+    ''' that the file was uploaded: the test answers the box and waits for that before it lets the windows go.
     ''' </summary>
     <Fact>
     Public Sub FNOSettlementRate_SetsThePreviousCloseOfTheContract()
@@ -484,11 +486,16 @@ Public Class ServerMenuTests
             oHttp.Files("/FOSett_prce.csv") = Text.Encoding.ASCII.GetBytes("DATE,INSTRUMENT,UNDERLYING,EXPIRY DATE,MTM SETTLEMENT PRICE" & vbCrLf & "14-Dec-2026,FUTSTK,STTEST,31-Dec-2026,123.45" & vbCrLf)
             DatabaseTests.Exec("UPDATE SettlementFileSetting SET webadd = '" & oHttp.BaseUrl & "FOSett_prce.csv'")
             Try
-                Using frm As New xHawkEyeServer.frmFNOSettlementRate
+                Using frm As New xHawkEyeServer.frmFNOSettlementRate, tmrAnswer As New Timer With {.Interval = 200}
+                    xHawkEyeServer.mdlCommon.g_ofrmFNOSettlementRate = frm
+                    AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+                    tmrAnswer.Start()
                     ClickIn(frm, "btnReload")
-                    Assert.True(ServerStartTests.WaitFor(Function() Convert.ToDouble(Scalar("SELECT PreviousClose FROM ScripMaster WHERE ScripCode = 49910")) = 123.45))
+                    Assert.True(ServerStartTests.WaitFor(Function() Ctl(Of Control)(frm, "LBLFO").Text = "FOSett_prce.csv Uploaded."))
+                    Assert.Equal(123.45, Convert.ToDouble(Scalar("SELECT PreviousClose FROM ScripMaster WHERE ScripCode = 49910")))
                 End Using
             Finally
+                xHawkEyeServer.mdlCommon.g_ofrmFNOSettlementRate = Nothing
                 DatabaseTests.Exec("UPDATE SettlementFileSetting SET webadd = 'http://127.0.0.1:8088/FOSett_prce_{ddMMyyyy}.csv'")
             End Try
         End Using

@@ -4,7 +4,7 @@
 ''' SPAN file made for the test, then xSPAN's margin on what it read. The file holds the contracts
 ''' SpanTests puts in the tables by hand, so the same hand calculation applies: a key, value or
 ''' field the reader stores differently from what xSPAN looks up changes the margin.
-''' No database: the reader's database steps fail and are logged; the tables are filled before them.
+''' The reader's database steps run as behind the login (its connection, SPAN_Spread found), on the SQL Server stand-in.
 ''' </summary>
 <Collection("xSPAN tables")>
 Public Class SpanReaderTests
@@ -52,7 +52,10 @@ Public Class SpanReaderTests
         Dim oRead As New xHawkEyeServer.clsReadSpan
         oRead.FilePath = sFile.Replace("/"c, "\"c)
         oRead.Segment = "SN"
-        oRead.ConStr = ""
+        ' What the login (frmServerLogin popGblVar) and the reader's start (mdlCommon StartReadingSpan) give the reader.
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        xHawkEyeServer.mdlCommon.gblPref.SPANSpreadExist = New xHawkEyeDataLayer.clsDAL(DatabaseTests.ConnStr()).isTblExists("SPAN_Spread")
+        oRead.ConStr = xHawkEyeServer.mdlCommon.g_sConnStr
         oRead.Seg = xHawkEyeStructures.Custom.ExchSegment.NSEFO
         ' Read on this thread: a reader on a short-lived thread of its own leaves Mono's WinForms bound to that thread,
         ' and the later tests' windows then never get their async work back.
