@@ -29,11 +29,16 @@ Public Class ServerStartTests
 
     ''' <summary>
     ''' Answers No to each modal box the start shows (ReleaseNewVersion's " Client Updated successfully"); No, because
-    ''' the console's closing question Ends the process on any other answer. The timer ticks inside the box's own loop.
+    ''' the console's closing question Ends the process on any other answer. The timer ticks inside the box's own loop; a box
+    ''' that a worker thread shows (the settlement rate upload's) is answered on its own thread, which its loop then sees.
     ''' </summary>
     Friend Shared Sub AnswerModalBoxes(ByVal sender As Object, ByVal e As EventArgs)
         For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList
-            If frm.Modal Then frm.DialogResult = DialogResult.No
+            If frm.Modal AndAlso frm.InvokeRequired Then
+                frm.BeginInvoke(New Action(Sub() frm.DialogResult = DialogResult.No))
+            ElseIf frm.Modal Then
+                frm.DialogResult = DialogResult.No
+            End If
         Next
     End Sub
 
