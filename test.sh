@@ -13,7 +13,7 @@ mkdir -p TestResults && rm -f TestResults/results.xml
 dotnet build stubs/SqlServer/SqlServer.vbproj -nologo -v q || exit 1
 if ! (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null; then dotnet stubs/SqlServer/bin/Debug/net10.0/SqlServer.dll --port 14330 --db db > TestResults/sqlserver.log 2>&1 & SQLSERVER_PID=$!; trap 'kill $SQLSERVER_PID 2>/dev/null' EXIT; fi
 for i in $(seq 1 120); do (echo > /dev/tcp/127.0.0.1/14330) 2>/dev/null && break; sleep 0.5; done
-xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$TESTBIN/xunit.console.exe" "$TESTBIN/xHawkEye.Tests.dll" -noshadow -xml TestResults/results.xml
+xvfb-run -a -s "-screen 0 1280x1024x24 -noreset" mono "$TESTBIN/xunit.console.exe" "$TESTBIN/xHawkEye.Tests.dll" -noshadow -noappdomain -xml TestResults/results.xml
 RC=$?
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
