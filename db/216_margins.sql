@@ -105,6 +105,19 @@ SELECT ClientCode, Exch, ExchType, Symbol AS Contract, Symbol AS Contract1, Opti
        StrikePrice AS strikeprice, NetQty AS qty, LastRate
 FROM dbo.vwClientPosition WHERE NetQty <> 0
 GO
+IF OBJECT_ID('dbo.PROC_GetActualMarginCalcSeg') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcSeg
+GO
+-- The what-if rows of one segment (its exchange and exchange type) for the segments' margin procedures below.
+CREATE PROCEDURE dbo.PROC_GetActualMarginCalcSeg
+    @ClientCode varchar(20), @Exch varchar(5), @ExchType char(1)
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
+    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = @Exch AND ExchType = @ExchType
+    ORDER BY ClientCode, Contract
+END
+GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNSECurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
 GO
 -- clsbuslogic.16 GetMarginCalcNSECurr (mdlReq_MarginData ProcessMarginCalcNSECurrNew, ...MCXCurrNew), xSPAN GetPositions
@@ -114,9 +127,7 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
-    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'U'
-    ORDER BY ClientCode, Contract
+    EXEC dbo.PROC_GetActualMarginCalcSeg @ClientCode, 'N', 'U'
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcMCXCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcMCXCurr
@@ -127,9 +138,7 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcMCXCurr
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
-    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'M' AND ExchType = 'U'
-    ORDER BY ClientCode, Contract
+    EXEC dbo.PROC_GetActualMarginCalcSeg @ClientCode, 'M', 'U'
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcBSEFO') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcBSEFO
@@ -140,9 +149,7 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcBSEFO
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
-    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'B' AND ExchType = 'D'
-    ORDER BY ClientCode, Contract
+    EXEC dbo.PROC_GetActualMarginCalcSeg @ClientCode, 'B', 'D'
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcBSECurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcBSECurr
@@ -153,9 +160,7 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcBSECurr
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
-    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'B' AND ExchType = 'U'
-    ORDER BY ClientCode, Contract
+    EXEC dbo.PROC_GetActualMarginCalcSeg @ClientCode, 'B', 'U'
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcDGCX') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcDGCX
@@ -166,9 +171,7 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcDGCX
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
-    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'DG' AND ExchType = 'G'
-    ORDER BY ClientCode, Contract
+    EXEC dbo.PROC_GetActualMarginCalcSeg @ClientCode, 'DG', 'G'
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNSEComm') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNSEComm
@@ -179,9 +182,7 @@ CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNSEComm
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, Contract, Contract1, opttype, expiry, strikeprice, qty, LastRate
-    FROM dbo.MarginCalcPositions WHERE (@ClientCode = '' OR ClientCode = @ClientCode) AND Exch = 'N' AND ExchType = 'G'
-    ORDER BY ClientCode, Contract
+    EXEC dbo.PROC_GetActualMarginCalcSeg @ClientCode, 'N', 'G'
 END
 GO
 IF OBJECT_ID('dbo.PROC_GetLastRate') IS NOT NULL DROP PROCEDURE dbo.PROC_GetLastRate
