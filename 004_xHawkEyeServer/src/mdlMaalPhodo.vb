@@ -181,7 +181,11 @@ Module mdlMaalPhodo
                 Next
                 Dim oalMaalfodo As New ArrayList
                 oalMaalfodo.Add(xMaalFodoRequest)
-
+                If CreateMaalPhodo(oalMaalfodo, sCreatedBy, iSelected) Then
+                    MsgBox("Square Off File Created")
+                Else
+                    MsgBox("Unable to Square Off File Created")
+                End If
             End If
         Catch ex As Exception
             ErrorLog(ex)
@@ -208,7 +212,11 @@ Module mdlMaalPhodo
                 Next
                 Dim oalMaalfodo As New ArrayList
                 oalMaalfodo.Add(xMaalFodoRequest)
-
+                If CreateMaalPhodo(oalMaalfodo, sCreatedBy, iSelected) Then
+                    MsgBox("Square Off File Created")
+                Else
+                    MsgBox("Unable to Square Off File Created")
+                End If
             End If
         Catch ex As Exception
             ErrorLog(ex)
@@ -2173,7 +2181,7 @@ Module mdlMaalPhodo
 
 
                 sRequesteBy = GetLoginId(iSocketID).Trim
-
+                Return CreateMaalPhodo(oalMaalfodo, sRequesteBy, iMaalFodoType)
             Else
                 SendErrorMsg(iSocketID, "No Client for Creating Maalfodo after excluding exceptional Clients", MsgCd)
             End If
@@ -2390,6 +2398,82 @@ Module mdlMaalPhodo
         End Try
     End Function
 
+
+    ''' <summary>
+    ''' For every client with a negative ledger balance (scaled by 100 by the intraday, five-day and request paths), loads
+    ''' the open positions for iMaalFodoType, works out the square-off orders in the layout of the client's customer type
+    ''' and collects them per layout. At the end it writes the Online, Offline and Third orders, and the OMNYSYS ones for
+    ''' ClientType UNI, each with a log file. Returns True unless something throws.
+    ''' </summary>
+    Public Function CreateMaalPhodo(ByVal oalMaalPhodoClients As ArrayList, ByVal sOrderPlacedBy As String, ByVal iMaalFodoType As Integer) As Boolean
+        Try
+            Dim dtONLINE, dtOFF, dtTHIRD, dtOMNYSYS As DataTable
+            Dim dtTest As DataTable : Dim dsMaalPhodo As DataSet
+            dtONLINE = New DataTable
+            dtOFF = New DataTable
+            dtTHIRD = New DataTable
+            dtOMNYSYS = New DataTable
+            For Trav As Integer = 0 To oalMaalPhodoClients.Count - 1
+                Dim xMaalFodoReq As New xHawkEyeStructures.mdlStructures.MaalFodoRequest
+                xMaalFodoReq = oalMaalPhodoClients(Trav)
+                If Not IsNothing(g_ofrmCreateMaalFodoFile) Then
+                    g_ofrmCreateMaalFodoFile.pgb.Maximum = xMaalFodoReq.MaalFodoReqDet.GetUpperBound(0)
+                    g_ofrmCreateMaalFodoFile.pgb.Value = 0
+                    g_ofrmCreateMaalFodoFile.pgb.Minimum = 0
+                End If
+                For iCnt As Integer = 0 To xMaalFodoReq.MaalFodoReqDet.GetUpperBound(0)
+                    If Not IsNothing(g_ofrmCreateMaalFodoFile) Then
+                        g_ofrmCreateMaalFodoFile.pgb.Value = iCnt
+                        g_ofrmCreateMaalFodoFile.pgb.Refresh()
+                    End If
+                    If Not IsNothing(xMaalFodoReq.MaalFodoReqDet(iCnt).m_ClientCode) AndAlso Not xMaalFodoReq.MaalFodoReqDet(iCnt).ClientCode = "" AndAlso Not xMaalFodoReq.MaalFodoReqDet(iCnt).LedgBal >= 0 Then
+                        Dim sCustType As eCustomerType
+                        sCustType = getCustomerType(xMaalFodoReq.MaalFodoReqDet(iCnt).ClientCode)
+                        dtTest = GetClientPosition4MaalPhodo(xMaalFodoReq.MaalFodoReqDet(iCnt).ClientCode, iMaalFodoType)
+
+                        If Not IsNothing(dtTest) AndAlso dtTest.Rows.Count > 0 Then
+                            ' The shortfall is the negated balance with the scaling by 100 undone.
+                            dsMaalPhodo = getMaalPhodoDetailsNew(dtTest, CDbl(xMaalFodoReq.MaalFodoReqDet(iCnt).LedgBal / -100), xMaalFodoReq.MaalFodoReqDet(iCnt).ClientCode, sCustType, sOrderPlacedBy, iMaalFodoType)
+                            If dsMaalPhodo.Tables.Count >= 1 Then
+                                If sCustType = eCustomerType.Online Then
+                                    dtONLINE.Merge(dsMaalPhodo.Tables(0))
+                                ElseIf sCustType = eCustomerType.Offline Then
+                                    dtOFF.Merge(dsMaalPhodo.Tables(0))
+                                ElseIf sCustType = eCustomerType.Third Then
+                                    dtTHIRD.Merge(dsMaalPhodo.Tables(0))
+                                End If
+                            End If
+                            If dsMaalPhodo.Tables.Count >= 2 Then
+                                dtOMNYSYS.Merge(dsMaalPhodo.Tables(1))
+                            End If
+                        End If
+                    End If
+                Next
+            Next
+
+            If dtONLINE.Rows.Count >= 1 Then
+                CreateMaalphodoFile("Online", dtONLINE, "csv")
+                CreateMaalphodoLogFile("Online", dtONLINE)
+            End If
+            If dtOFF.Rows.Count >= 1 Then
+                CreateMaalphodoFile("Offline", dtOFF, "csv")
+                CreateMaalphodoLogFile("Offline", dtOFF)
+            End If
+            If dtTHIRD.Rows.Count >= 1 Then
+                CreateMaalphodoFile("Third", dtTHIRD, "csv")
+                CreateMaalphodoLogFile("Third", dtTHIRD)
+            End If
+            If dtOMNYSYS.Rows.Count >= 1 Then
+                CreateMaalphodoFileold("OMNYSYS", dtOMNYSYS, "csv")
+                CreateMaalphodoLogFile("OMNYSYS", dtOMNYSYS)
+            End If
+
+            Return True
+        Catch ex As Exception
+            ErrorLog(ex)
+            Return False
+        End Try
+    End Function
 
     ''' <summary>
     ''' Works on a copy, so the caller's table keeps Identifier and NewScrip. Writes to the folder
