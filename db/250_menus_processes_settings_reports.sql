@@ -1353,12 +1353,14 @@ GO
 IF OBJECT_ID('dbo.ClientNetPosition') IS NOT NULL DROP VIEW dbo.ClientNetPosition
 GO
 -- Each client's open position per contract: the BOD position plus today's trades (DayQty, DayValue: today's trades alone),
--- valued at cost (Value) and at the scrip master's last rate (MktValue), with its lot.
+-- valued at cost (Value) and at the scrip master's last rate (MktValue), with its lot and its instrument (FUTSTK, OPTIDX, ...:
+-- the trades' own, else the scrip master's).
 CREATE VIEW dbo.ClientNetPosition AS
 SELECT T.ClientCode, T.Exch, T.ExchType, T.ScripCode, MAX(T.Symbol) AS Symbol, T.Series, T.Expiry, T.StrikePrice, T.OptionType,
     SUM(T.BuyQty - T.SellQty) AS DayQty, SUM(T.BuyValue - T.SellValue) AS DayValue, SUM(T.BOD + T.BuyQty - T.SellQty) AS NetQty,
     SUM(T.BODValue + T.BuyValue - T.SellValue) AS Value, MAX(ISNULL(M.LastRate, 0)) AS LastRate,
-    SUM(T.BOD + T.BuyQty - T.SellQty) * MAX(ISNULL(M.LastRate, 0)) AS MktValue, MAX(ISNULL(M.MktLot, 1)) AS MktLot
+    SUM(T.BOD + T.BuyQty - T.SellQty) * MAX(ISNULL(M.LastRate, 0)) AS MktValue, MAX(ISNULL(M.MktLot, 1)) AS MktLot,
+    MAX(COALESCE(NULLIF(T.Inst, ''), M.InstrumentName, '')) AS InstType
 FROM dbo.PositionLegs T
 LEFT JOIN dbo.ScripMaster M ON M.Exch = T.Exch AND M.ExchType = T.ExchType AND CONVERT(varchar(20), M.ScripCode) = T.ScripCode
 WHERE T.Intraday = 0 OR DATEDIFF(day, T.TradeDate, GETDATE()) = 0
@@ -1397,8 +1399,10 @@ GO
 IF OBJECT_ID('dbo.Proc_MaalFodoClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPosition
 GO
 -- mdlMaalPhodo/clsBusLogic GetClientPosition4MaalPhodo (Maal Phodo > Online Clients, Normal): the client's open positions in
--- square-off order: priority 1 cash (AZCat A/B from the exchange), 2 futures, 3 options (AZCat F); status B long, S short;
--- EachLot the value of one lot at the last rate. @Intraday 1 takes today's trades alone, @Exch one exchange's cash only.
+-- square-off order: priority 1 cash (AZCat the scrip's BSE group, ScripNseBseMapping; ScripCodeNSE the BSE code for a BSE
+-- scrip, else the NSE symbol), 2 futures, 3 options (AZCat F); NetPosition the quantity to square off and status its
+-- order's side (S sells a long position, B buys back a short one); EachLot the value of one lot at the last rate.
+-- @Intraday 1 takes today's trades alone, @Exch one exchange's cash only.
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPosition
     @ClientCode varchar(20),
     @Intraday int = 0,
@@ -1407,13 +1411,14 @@ AS
 BEGIN
     SET NOCOUNT ON
     SELECT 0 AS identifier, CASE WHEN ExchType = 'C' THEN 1 WHEN OptionType = '' THEN 2 ELSE 3 END AS priority,
-        Symbol AS ScripCodeNSE, ScripCode, Symbol AS SymbolSeries, CASE WHEN ExchType = 'C' THEN Series ELSE OptionType END AS NewSeries,
-        Series, dbo.ntod(Expiry) AS Expiry, StrikePrice,
-        CASE WHEN ExchType = 'C' THEN 'EQ' WHEN OptionType = '' THEN 'FUTSTK' ELSE 'OPTSTK' END AS InstrumentType,
-        LastRate, CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END AS NetPosition, MktLot, MktLot * LastRate AS EachLot,
-        CASE WHEN (CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END) > 0 THEN 'B' ELSE 'S' END AS status,
-        CASE WHEN ExchType <> 'C' THEN 'F' WHEN Exch = 'B' THEN 'B' ELSE 'A' END AS AZCat, '' AS Participant
-    FROM dbo.ClientNetPosition
+        CASE WHEN Exch = 'B' AND ExchType = 'C' THEN ScripCode ELSE Symbol END AS ScripCodeNSE, ScripCode, Symbol AS SymbolSeries,
+        CASE WHEN ExchType = 'C' THEN Series ELSE OptionType END AS NewSeries, Series, dbo.ntod(Expiry) AS Expiry, StrikePrice,
+        InstType AS InstrumentType, LastRate, ABS(CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END) AS NetPosition, MktLot,
+        MktLot * LastRate AS EachLot, CASE WHEN (CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END) > 0 THEN 'S' ELSE 'B' END AS status,
+        CASE WHEN ExchType <> 'C' THEN 'F' ELSE ISNULL((SELECT MAX(B.AorZCat) FROM dbo.ScripNseBseMapping B
+            WHERE (P.Exch = 'B' AND B.ScripCode = P.ScripCode) OR (P.Exch <> 'B' AND B.NSESymbol = P.Symbol)), '') END AS AZCat,
+        '' AS Participant
+    FROM dbo.ClientNetPosition P
     WHERE ClientCode = @ClientCode AND (CASE WHEN @Intraday = 1 THEN DayQty ELSE NetQty END) <> 0
         AND (@Exch = '' OR (Exch = @Exch AND ExchType = 'C'))
     ORDER BY priority, ABS(MktValue) DESC
@@ -1448,10 +1453,11 @@ GO
 IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoNEAT') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
 GO
 -- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions. @MaalPhodoType (the client
--- list's TypeOfRequest, eMaalPhodoType1: 0 normal, 1 T30, 2 T7) is left unread: it qualifies the client, whom the client
--- program's list has already chosen (mdlReq_EvlaLia, VelveFenPhodoFileData), not the client's positions.
+-- list's TypeOfRequest, eMaalPhodoType1: 0 normal, 1 T30, 2 T7; mdlMaalPhodo's call for CreateMaalPhodo4Valtavo passes
+-- none) is left unread: it qualifies the client, whom the client program's list has already chosen (mdlReq_EvlaLia,
+-- VelveFenPhodoFileData), not the client's positions.
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
-    @MaalPhodoType int,
+    @MaalPhodoType int = 0,
     @ClientCode varchar(20)
 AS
 BEGIN
@@ -1463,7 +1469,7 @@ IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoBSE') IS NOT NULL DROP PROCE
 GO
 -- GetClientPosition4MaalPhodo, the BSE square-off file: the client's BSE cash positions (@MaalPhodoType as the NEAT one's).
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoBSE
-    @MaalPhodoType int,
+    @MaalPhodoType int = 0,
     @ClientCode varchar(20)
 AS
 BEGIN
