@@ -1449,9 +1449,10 @@ IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoNEAT') IS NOT NULL DROP PROC
 GO
 -- GetClientPosition4MaalPhodo, the NSE (NEAT) square-off file: the client's NSE cash positions. @MaalPhodoType (the client
 -- list's TypeOfRequest, eMaalPhodoType1: 0 normal, 1 T30, 2 T7) is left unread: it qualifies the client, whom the client
--- program's list has already chosen (mdlReq_EvlaLia, VelveFenPhodoFileData), not the client's positions.
+-- program's list has already chosen (mdlReq_EvlaLia, VelveFenPhodoFileData), not the client's positions; the server's
+-- CreateMaalPhodo4Valtavo (mdlMaalPhodo) passes none.
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoNEAT
-    @MaalPhodoType int,
+    @MaalPhodoType int = 0,
     @ClientCode varchar(20)
 AS
 BEGIN
@@ -1463,7 +1464,7 @@ IF OBJECT_ID('dbo.Proc_MaalFodoClientPositionValtavoBSE') IS NOT NULL DROP PROCE
 GO
 -- GetClientPosition4MaalPhodo, the BSE square-off file: the client's BSE cash positions (@MaalPhodoType as the NEAT one's).
 CREATE PROCEDURE dbo.Proc_MaalFodoClientPositionValtavoBSE
-    @MaalPhodoType int,
+    @MaalPhodoType int = 0,
     @ClientCode varchar(20)
 AS
 BEGIN
@@ -1473,12 +1474,12 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetClients4MaalFodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClients4MaalFodo
 GO
--- mdlMaalPhodo.GetMaalPhodo4ReqClients: the clients in debit (NetMargin below 0), the largest debit first.
+-- mdlMaalPhodo.GetMaalPhodo4ReqClients: of the requested clients it has staged in MaalFodoCl, those in debit (NetMargin below 0).
 CREATE PROCEDURE dbo.Proc_GetClients4MaalFodo
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, NetMargin FROM dbo.ClientNetMargin WHERE NetMargin < 0 ORDER BY NetMargin
+    SELECT ClientCode, NetMargin FROM dbo.MaalFodoCl WHERE NetMargin < 0
 END
 GO
 IF OBJECT_ID('dbo.Proc_GetClient45DaysDebit4MaalFodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClient45DaysDebit4MaalFodo

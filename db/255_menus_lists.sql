@@ -221,6 +221,10 @@ CREATE TABLE dbo.MaalFodoCl (
     ClientCode varchar(20) NOT NULL, NetMargin money NULL
 )
 GO
+-- The folder of the maal phodo square-off logs and OMNYSYS files (mdlMaalPhodo CreateMaalphodoLogFile, CreateMaalphodoFileold
+-- append the file name to FileName): Maalphodo under the program's folder, where CreateMaalphodoFile writes the orders.
+INSERT INTO dbo.FileImport (FileGroup, FileType, FileName, TableName) VALUES ('MaalPhodo', 'MaalPhodo', 'Maalphodo\', 'MaalPhodo')
+GO
 IF OBJECT_ID('dbo.DebitClientInGSove') IS NOT NULL DROP TABLE dbo.DebitClientInGSove
 GO
 -- Clients in debit whose stock goes out as DPF (frmProcess BEN/DPF files, mdlMaalPhodo getdelflag).

@@ -65,7 +65,7 @@ Public Class clsMaalfodoLog
         End Try
     End Function
     ''' <summary>
-    ''' The layout match ignores case. Any FileType other than ONLINE, NBANGNEAT or NBANGBSE falls
+    ''' The layout match ignores case. Any FileType other than ONLINE, ELMEVEXNEAT or ELMEVEXBSE falls
     ''' through to the CLIENT_ID layout. Each layout reads its own source column names, so a table
     ''' missing one of them throws and yields an empty string.
     ''' </summary>
@@ -86,7 +86,7 @@ Public Class clsMaalfodoLog
                     sb.Append(mDt.Rows(iRow).Item("Scrip").ToString & SpaceSep)
                     sb.Append(mDt.Rows(iRow).Item("Quantity").ToString & SpaceSep)
                     sb.Append(mDt.Rows(iRow).Item("Price_Value").ToString & SpaceSep)
-                ElseIf sType.ToString.ToUpper = "NBANGNEAT" Then
+                ElseIf sType.ToString.ToUpper = "ELMEVEXNEAT" Then
                     sb.Append(mDt.Rows(iRow).Item("ACNO").ToString & SpaceSep)
                     ' These layouts have no exchange column, so the Exchange field is left empty
                     ' and the column count stays the same.
@@ -95,7 +95,7 @@ Public Class clsMaalfodoLog
                     sb.Append(mDt.Rows(iRow).Item("NewScrip").ToString & SpaceSep)
                     sb.Append(mDt.Rows(iRow).Item("QTY").ToString & SpaceSep)
                     sb.Append(mDt.Rows(iRow).Item("Price").ToString & SpaceSep)
-                ElseIf sType.ToString.ToUpper = "NBANGBSE" Then
+                ElseIf sType.ToString.ToUpper = "ELMEVEXBSE" Then
                     sb.Append(mDt.Rows(iRow).Item("ClientCode").ToString & SpaceSep)
                     sb.Append("" & SpaceSep)
                     sb.Append(mDt.Rows(iRow).Item("Buy/Sell").ToString & SpaceSep)
