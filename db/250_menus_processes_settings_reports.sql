@@ -1479,12 +1479,12 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetClients4MaalFodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClients4MaalFodo
 GO
--- mdlMaalPhodo.GetMaalPhodo4ReqClients: the clients in debit (NetMargin below 0), the largest debit first.
+-- mdlMaalPhodo.GetMaalPhodo4ReqClients: of the requested clients it has staged in MaalFodoCl, those in debit (NetMargin below 0).
 CREATE PROCEDURE dbo.Proc_GetClients4MaalFodo
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT ClientCode, NetMargin FROM dbo.ClientNetMargin WHERE NetMargin < 0 ORDER BY NetMargin
+    SELECT ClientCode, NetMargin FROM dbo.MaalFodoCl WHERE NetMargin < 0
 END
 GO
 IF OBJECT_ID('dbo.Proc_GetClient45DaysDebit4MaalFodo') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClient45DaysDebit4MaalFodo
