@@ -271,6 +271,42 @@ Public Class ServerMenuTests
         End Using
     End Sub
     ''' <summary>
+    ''' Maal Phodo > Create Maal Fodo File, type Intraday: an Online client in debit whose future bought today lost gets, in
+    ''' Maalphodo\Online&lt;yyyyMMdd&gt;.csv, the order for the fewest lots whose value covers its shortfall.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateMaalFodoFile_IntradayWritesTheLotsThatCoverTheShortfall()
+        ' The orders go to Maalphodo under the program's folder, the log to FileImport's MaalPhodo folder (Maalphodo\ there too).
+        Dim sDir As String = Path.Combine(Application.StartupPath, "Maalphodo")
+        Dim sFile As String = Path.Combine(sDir, "Online" & Now.ToString("yyyyMMdd"))
+        If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        DatabaseTests.Exec("DELETE FROM DERLedBal WHERE ClientCode = 'MF02'", "DELETE FROM Trades WHERE ClientCode = 'MF02'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MF02'",
+             "DELETE FROM ScripMaster WHERE ScripCode = 49912",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, Expiry, CPType, StrikeRate, LastRate, InstrumentName) VALUES ('N', 'D', 49912, 'MFFUT', '', 50, DATEDIFF(second, '1980-01-01', '2031-12-25'), '', 0, 90, 'FUTSTK')",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('MF02', 'Maal Phodo Intraday', 2, 'E', 'Y')",
+             "INSERT INTO DERLedBal (ClientCode, Segment, LedBal) VALUES ('MF02', 'EQUITY', -10000)",
+             "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, ScripCode, Symbol, Series, InstType, Expiry, BuySell, Qty, Rate, Value, TradeNo, UploadType) VALUES (2, 'N', 'D', CONVERT(date, GETDATE()), GETDATE(), 'MF02', '49912', 'MFFUT', '', 'FUTSTK', DATEDIFF(second, '1980-01-01', '2031-12-25'), 'B', 200, 100, 20000, 'MFT1', 1)")
+        xHawkEyeServer.mdlCommon.gblVar.ClientType = "" ' as the shipped ServerConfig.cfg leaves it
+        NeedMdi()
+        ' The form as the menu item sets it up, shown on its own: Mono loads no child of the MDI window while that is hidden.
+        xHawkEyeServer.mdlCommon.g_ofrmCreateMaalFodoFile = New xHawkEyeServer.frmCreateMaalFodo
+        Using frm As Form = xHawkEyeServer.mdlCommon.g_ofrmCreateMaalFodoFile
+            frm.Show()
+            Ctl(Of Control)(frm, "xtbPercent").Text = "10"
+            Ctl(Of Control)(frm, "xtbMaalPhodoCreatedby").Text = "ADMIN"
+            SelectText(Ctl(Of ComboBox)(frm, "cmbTradeTime"), "Intraday")
+            ClickIn(frm, "btnMaalFodo")
+        End Using
+        ' Picked: MTM 200 x 90 - 20000 = -2000 < 0 with ledger + stock -10000 <= 0. NetMargin -10000 - 2000 - 0 (margin) = -12000:
+        ' shortfall 12000. A lot is 50 x 90 = 4500 (EachLot), 4 held (18000 > 12000), so CalcBestFit: Int(12000 / 4500) + 1 = 3
+        ' lots (13500, 1500 over: less than a lot, none given back), 3 x 50 = 150, sold (S) out of the long position.
+        Dim aRows = File.ReadAllLines(sFile & ".csv").Where(Function(s) s.StartsWith("MF02,")).Select(Function(s) s.Split(","c))
+        Assert.Equal({"MF02|S|MFFUT~F:25-Dec-31|150"}, aRows.Select(Function(a) String.Join("|", a(0), a(2), a(3), a(4))).ToArray)
+        ' The log is written on a worker thread.
+        Assert.True(ServerStartTests.WaitFor(Function() File.Exists(sFile & "Log.csv")))
+        Directory.Delete(sDir, True)
+    End Sub
+    ''' <summary>
     ''' The processes File > Holding Import, Cheque Upload, Master Data Import, Masters > NSE BSE Mapping and Day End RMS >
     ''' Zero Balance Process, each from its menu item, answering Yes: each turns the test's uploaded rows into what the
     ''' reports read (stock, ledger balance, mapping, zero-balance clients).
