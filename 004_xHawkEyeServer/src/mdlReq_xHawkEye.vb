@@ -131,6 +131,8 @@ Partial Module mdlReq_xHawkEye
                     ProcessMaalFileRequest1(BytesRes, SocketID, Msgcd)
                 Case mdlStructures.MessageCodes.MaalPhodoFile
                     ProcessMaalPhodoFile(BytesRes, SocketID, Msgcd)
+                Case mdlStructures.MessageCodes.MaalFodoRequest
+                    ProcessMaalFodoRequest(BytesRes, SocketID, Msgcd)
                 Case mdlStructures.MessageCodes.NewMaalPhodoProc1
                     ProcessMaalProc1Request(BytesRes, SocketID, Msgcd)
                 Case mdlStructures.MessageCodes.NewMaalPhodoProc2

@@ -183,6 +183,52 @@ Public Class MainRequestTests
     End Sub
 
     ''' <summary>
+    ''' The maal fodo request (mdlMaalPhodo.GetMaalPhodo4ReqClients) stages its clients with the balance sent: online client
+    ''' MQ01 (10 MQTEST at 100, no debit of its own) sent 250 in debit gets its order in the day's Online file (and its log), 3 shares
+    ''' (10 * 250 / 1000 rounded up); sent in credit, no client is left and the request gets the code's message.
+    ''' </summary>
+    <Theory>
+    <InlineData(-250L, "MQ01|MQTESTEQ|3")>
+    <InlineData(250L, "No Client for Creating Maalfodo after excluding exceptional Clients")>
+    Public Sub MaalFodoRequest_SquaresOffTheStagedDebitClient(ByVal lLedgBal As Long, ByVal sExpected As String)
+        DatabaseTests.Exec("DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MQ01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'MQ01'", "DELETE FROM ScripMaster WHERE ScripCode = 49931",
+            "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode) VALUES ('MQ01', 'Maal Fodo Request', 2)",
+            "INSERT INTO ClientPositionDaily (ClientCode, Seg, Exch, ExchType, ScripCode, ScripCodeNse, Series, NetQty, Rate) VALUES ('MQ01', 0, 'N', 'C', '49931', 'MQTEST', 'EQ', 10, 100)",
+            "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49931, 'MQTEST', 'EQ', 1, 100)")
+        Dim stReq As New MaalFodoRequest
+        ReDim stReq.MaalFodoReqDet(MaalFodoRequest.cNOOFREQ - 1)
+        For iCnt As Integer = 0 To stReq.MaalFodoReqDet.GetUpperBound(0)
+            stReq.MaalFodoReqDet(iCnt).ClientCode = If(iCnt = 0, "MQ01", "")
+        Next
+        stReq.MaalFodoReqDet(0).LedgBal = lLedgBal
+        stReq.isLastPacket = 1
+        Dim sFile As String = Path.Combine(Application.StartupPath, "Maalphodo", "Online" & Now.ToString("yyyyMMdd") & ".csv")
+        Dim sLog As String = sFile.Replace(".csv", "Log.csv")
+        File.Delete(sFile) : File.Delete(sLog)
+        Using oClient As TcpClient = ServerRequestTests.Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Assert.True(ServerRequestTests.Login(ns, "CLIENT@123").Success)
+            ServerRequestTests.SendMsg(ns, MessageCodes.MaalFodoRequest, ClientServer.mdlCommon.Struct2Bytes(stReq))
+            If lLedgBal >= 0 Then
+                Dim stErr As ErrorMessage
+                Do ' the login's own error messages come first
+                    stErr = CType(ClientServer.mdlCommon.Bytes2Struct(ServerRequestTests.ReadUntil(ns, MessageCodes.Error_Msg), GetType(ErrorMessage)), ErrorMessage)
+                Loop Until stErr.MsgCd = MessageCodes.MaalFodoRequest
+                Assert.Equal(sExpected, stErr.ErrorMessage)
+            Else
+                Try
+                    ' The log (FileImport's MaalPhodo folder, the same one) is written after the file, on a pool thread.
+                    Assert.True(ServerStartTests.WaitFor(Function() File.Exists(sLog) AndAlso File.ReadAllText(sFile).Contains("MQ01")))
+                    Dim aRow() As String = File.ReadAllLines(sFile).Select(Function(s) s.Split(","c)).First(Function(a) a(0) = "MQ01")
+                    Assert.Equal(sExpected, String.Join("|", aRow(0), aRow(3), aRow(4)))
+                Finally
+                    File.Delete(sFile) : File.Delete(sLog)
+                End Try
+            End If
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Each form test leaves no MDI window behind (the listener's start goes on into the console's start when it finds one).
     ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
