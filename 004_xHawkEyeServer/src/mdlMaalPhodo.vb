@@ -2118,7 +2118,8 @@ Module mdlMaalPhodo
 
     ''' <summary>
     ''' Stages the requested clients in MaalFodoCl and reads back the ones Proc_GetClients4MaalFodo
-    ''' keeps. When none remain, an error message goes to socket iSocketID with MsgCd.
+    ''' keeps (the staged ones in debit), and CreateMaalPhodo writes their square-off files under the login's name. When
+    ''' none remain, an error message goes to socket iSocketID with MsgCd.
     ''' </summary>
     Public Function GetMaalPhodo4ReqClients(ByVal oalMaalPhodoClients As ArrayList, Optional ByVal iSocketID As Int32 = -1, Optional ByVal sOrderPlacedby As String = "", Optional ByVal iMaalFodoType As Integer = eMaalPhodoType.Normal, Optional ByVal MsgCd As xHawkEyeStructures.mdlStructures.MessageCodes = 131) As Boolean
         Try
