@@ -307,6 +307,51 @@ Public Class ServerMenuTests
         Directory.Delete(sDir, True)
     End Sub
     ''' <summary>
+    ''' Maal Phodo > Create Maal Fodo File for ClientType MIRETOR, type Normal, segment NEAT: a NEAT client whose debit is
+    ''' within the percent range of its stock gets, in Maalphodo\ElmevexNEAT&lt;yyyyMMdd&gt;.csv, the order that sells enough of
+    ''' its NSE cash position to cover the debit, and its log that order's row, with no error logged.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateMaalFodoFile_ValtavoWritesTheNeatOrderAndItsLog()
+        Dim sDir As String = Path.Combine(Application.StartupPath, "Maalphodo")
+        Dim sFile As String = Path.Combine(sDir, "ElmevexNEAT" & Now.ToString("yyyyMMdd"))
+        If Directory.Exists(sDir) Then Directory.Delete(sDir, True)
+        DatabaseTests.Exec("DELETE FROM DERLedBal WHERE ClientCode = 'VT01'", "DELETE FROM Stock WHERE CCode = 'VT01'", "DELETE FROM ClientPositionDaily WHERE ClientCode = 'VT01'",
+             "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'VT01'", "DELETE FROM ScripMaster WHERE ScripCode = 49913",
+             "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, LastRate) VALUES ('N', 'C', 49913, 'VTTEST', 'EQ', 1, 120)",
+             "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, ProductCode, BusinessType, Active) VALUES ('VT01', 'Maal Phodo Valtavo', 6, 'E', 'Y')",
+             "INSERT INTO DERLedBal (ClientCode, Segment, LedBal) VALUES ('VT01', 'EQUITY', -20000)",
+             "INSERT INTO Stock (CCode, SCode, DPF) VALUES ('VT01', 'VTTEST', 40)",
+             "INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, ScripCodeNse, SymbolSeries, Series, BuyQty, NetQty, Rate, Value) VALUES ('VT01', 'TN', 0, 'N', 'C', '49913', 'VTTEST', 'VTTEST', 'EQ', 200, 200, 100, 20000)")
+        Dim iBefore As Integer = DatabaseTests.ErrLogText().Length
+        xHawkEyeServer.mdlCommon.gblVar.ClientType = "MIRETOR"
+        Try
+            NeedMdi()
+            ' The form as the menu item sets it up, shown on its own (see the intraday test above).
+            xHawkEyeServer.mdlCommon.g_ofrmCreateMaalFodoFile = New xHawkEyeServer.frmCreateMaalFodo
+            Using frm As Form = xHawkEyeServer.mdlCommon.g_ofrmCreateMaalFodoFile
+                frm.Show()
+                SelectText(Ctl(Of ComboBox)(frm, "cmbNbType"), "Normal")
+                ' Stock 40 x 120 = 4800; NetMargin -20000 + 4800 + 200 x (120 - 100) (MTM) = -11200: 11200 x 100 / 4800 = 233.3%.
+                Ctl(Of Control)(frm, "xtbPercFrom").Text = "230"
+                Ctl(Of Control)(frm, "xtbPercTo").Text = "240"
+                SelectText(Ctl(Of ComboBox)(frm, "cmbSegment"), "NEAT")
+                ClickIn(frm, "btnMaalFodo")
+            End Using
+        Finally
+            xHawkEyeServer.mdlCommon.gblVar.ClientType = ""
+        End Try
+        ' Shortfall 11200 against the position's 200 x 120 = 24000 (EachLot 120 a share, MktLot 1): a part of it, Ceiling(200 / 1
+        ' x 11200 / 24000) = Ceiling(93.33) = 94 shares (11280, 80 over: less than a share, none given back), sold (Buy/Sell 1).
+        Dim aRows = File.ReadAllLines(sFile & ".csv").Select(Function(s) s.Split(","c)).Where(Function(a) a(15) = "VT01")
+        Assert.Equal({"VT01|1|VTTEST|94"}, aRows.Select(Function(a) String.Join("|", a(15), a(2), a(3), a(11))).ToArray)
+        ' The log is written on a worker thread, after the layout's rows are read.
+        Assert.True(ServerStartTests.WaitFor(Function() File.Exists(sFile & "Log.csv")))
+        Assert.Contains(File.ReadAllLines(sFile & "Log.csv"), Function(s) s.StartsWith("VT01,,1,") AndAlso s.Split(","c)(4) = "94")
+        Assert.Equal("", DatabaseTests.ErrLogText().Substring(iBefore))
+        Directory.Delete(sDir, True)
+    End Sub
+    ''' <summary>
     ''' The processes File > Holding Import, Cheque Upload, Master Data Import, Masters > NSE BSE Mapping and Day End RMS >
     ''' Zero Balance Process, each from its menu item, answering Yes: each turns the test's uploaded rows into what the
     ''' reports read (stock, ledger balance, mapping, zero-balance clients).
