@@ -38,11 +38,9 @@ namespace xHawkeyeClientUtil
                     if (saveAsFile.ShowDialog() == DialogResult.OK)
                         sFlPath = saveAsFile.FileName;
 
-                    // This check uses the dialog's FileName, not sFlPath, so on Cancel it is
-                    // empty, File.Exists returns false, and the export is still attempted; that
-                    // failure goes to the catch. A file that already exists is skipped silently,
-                    // even if the dialog confirmed overwriting it.
-                    if (!File.Exists(saveAsFile.FileName))
+                    // The export runs only when the dialog returned a file; an existing file is
+                    // overwritten once the dialog has confirmed it.
+                    if (sFlPath != "")
                     {
                         XlsxExportOptions o = new XlsxExportOptions();
                         o.ExportHyperlinks = false;
@@ -84,7 +82,7 @@ namespace xHawkeyeClientUtil
                     if (saveAsFile.ShowDialog() == DialogResult.OK)
                         sFlPath = saveAsFile.FileName;
 
-                    if (!File.Exists(saveAsFile.FileName))
+                    if (sFlPath != "")
                     {
                         XlsxExportOptions o = new XlsxExportOptions();
                         o.ExportHyperlinks = false;
@@ -121,8 +119,7 @@ namespace xHawkeyeClientUtil
         /// <summary>
         /// Writes the grid's DataTable as comma-separated text, one objWLog.Add call per data row.
         /// It writes nothing unless the data source is a DataTable with at least one row. Values
-        /// are neither quoted nor escaped, so a comma or line break inside a value shifts the
-        /// columns.
+        /// containing a comma, quote or line break are quoted, with inner quotes doubled.
         /// </summary>
         public void SaveCSVDevXNew(DevExpress.XtraGrid.GridControl grdCtrlRMSReport, string sFlPath = "")
         {
@@ -142,7 +139,7 @@ namespace xHawkeyeClientUtil
                     if (saveAsFile.ShowDialog() == DialogResult.OK)
                         sFlPath = saveAsFile.FileName;
 
-                    if (!File.Exists(saveAsFile.FileName))
+                    if (sFlPath != "")
                     {
                         // Matches the runtime type by its simple name only, so a subclass of
                         // DataTable is skipped.
@@ -152,6 +149,7 @@ namespace xHawkeyeClientUtil
                             clsWriteLog objWLog = new clsWriteLog(saveAsFile.FileName);
                             if (dtab != null && dtab.Rows.Count > 0)
                             {
+                                File.Delete(saveAsFile.FileName);
                                 int i = 0;
                                 for (int j = 0; j <= dtab.Rows.Count - 1; j++)
                                 {
@@ -173,7 +171,7 @@ namespace xHawkeyeClientUtil
                                     }
                                     for (int Col = 0; Col <= dl; Col++)
                                     {
-                                        datatext.Append(dtab.Rows[j][Col].ToString());
+                                        datatext.Append(CsvField(dtab.Rows[j][Col].ToString()));
                                         if (Col != dl)
                                             datatext.Append(DL);
                                     }
@@ -192,6 +190,13 @@ namespace xHawkeyeClientUtil
             {
                 mdlCommon.ErrorLog(ex);
             }
+        }
+
+        private static string CsvField(string s)
+        {
+            if (s.IndexOfAny(new[] { ',', '"', '\r', '\n' }) < 0)
+                return s;
+            return "\"" + s.Replace("\"", "\"\"") + "\"";
         }
 
     }
