@@ -13,10 +13,10 @@ namespace xHawkeyeClientUtil
 	public partial class frmAdvClientMaster
 	{
 		public xHawkEyeStructures.mdlStructures.AdvClientMasterRequest oAdvClientMasterRequest = new xHawkEyeStructures.mdlStructures.AdvClientMasterRequest();
-		public DataTable dtSPAN = new DataTable();
-		public DataTable dtExposure = new DataTable();
-		public DataTable dtMTM = new DataTable();
-		public DataTable dtPositionLimit = new DataTable();
+		public DataTable dtSPAN;
+		public DataTable dtExposure;
+		public DataTable dtMTM;
+		public DataTable dtPositionLimit;
 
 		public frmAdvClientMaster()
 		{

@@ -14,6 +14,10 @@ namespace xHawkeyeClientUtil
 #region Custom Event Handlers
         private void btnSave_Click(object sender, System.EventArgs e)
         {
+			if (cmbExchName.SelectedItem == null || cmbStatus.SelectedItem == null) {
+				System.Windows.Forms.MessageBox.Show("Select an exchange and a status.");
+				return;
+			}
 			stReq = new xHawkEyeStructures.mdlStructures.ClientMasterRequest();
 			stReq.ClientCode = txtClientCd.Text;
 			stReq.ClientName = txtClientName.Text;
@@ -25,8 +29,8 @@ namespace xHawkeyeClientUtil
 
 			object[] sEISSegments = xHawkEyeStructures.Custom.GetAllSegmentsAllowed(gblvar);
 
-			// Requires an exchange and a status to be selected. A null SelectedItem throws here,
-			// and this handler has no try/catch around it.
+			// Requires an exchange and a status to be selected; the check at the top returns
+			// before this point when either is missing.
 			stReq.Seg = ((xHawkEyeStructures.Custom.ExchSegment)(((ClassLibrary.clsValDescPair)(cmbExchName.SelectedItem)).Value));
 			stReq.TradingCode = txtTradingCode.Text;
 			stReq.CPCode = txtCPCode.Text;
@@ -42,17 +46,18 @@ namespace xHawkeyeClientUtil
             stReq.Status = ((xHawkEyeStructures.mdlStructures.eClientStatus)(((ClassLibrary.clsValDescPair)(cmbStatus.SelectedItem)).Value));
 			stReq.AMDFlag = xHawkEyeStructures.mdlStructures.eAMDFlag.Insert;
             
-			// The advanced window owns the edited margin settings once it exists, so its objects
-			// replace this form's before the save. The client code is copied again so it matches
+			// The advanced window owns the edited margin settings once it exists, so its request
+			// replaces this form's before the save, and so do the tables it was handed when shown
+			// (a window never shown holds none). The client code is copied again so it matches
 			// the code that is being saved.
 			if ((m_ofrmAdvClientMaster != null)) 
             {
 				oAdvClientMasterRequest = m_ofrmAdvClientMaster.oAdvClientMasterRequest;
 				oAdvClientMasterRequest.ClientCode = stReq.ClientCode;
-				dtSPAN = m_ofrmAdvClientMaster.dtSPAN;
-				dtExposure = m_ofrmAdvClientMaster.dtExposure;
-				dtMTM = m_ofrmAdvClientMaster.dtMTM;
-				dtPositionLimit = m_ofrmAdvClientMaster.dtPositionLimit;
+				dtSPAN = m_ofrmAdvClientMaster.dtSPAN ?? dtSPAN;
+				dtExposure = m_ofrmAdvClientMaster.dtExposure ?? dtExposure;
+				dtMTM = m_ofrmAdvClientMaster.dtMTM ?? dtMTM;
+				dtPositionLimit = m_ofrmAdvClientMaster.dtPositionLimit ?? dtPositionLimit;
 			}
 
             if ((m_ofrmCMTMLink != null)) 
@@ -392,8 +397,7 @@ namespace xHawkeyeClientUtil
 
 							// The advanced window is created here if it is missing, so the loaded
 							// settings go into it before the user opens it. From then on
-							// btnSave_Click takes its request object and tables rather than this
-							// form's own.
+							// btnSave_Click takes its request object rather than this form's own.
 							if (!(m_ofrmAdvClientMaster != null && !m_ofrmAdvClientMaster.IsDisposed))
 								m_ofrmAdvClientMaster = new frmAdvClientMaster();
 							// Only loads the window; it is shown later by btnAdvSettings_Click.
