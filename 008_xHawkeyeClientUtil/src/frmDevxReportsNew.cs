@@ -972,6 +972,11 @@ namespace xHawkeyeClientUtil
                 {
                     this.m_ParentMenu.Enabled = true;
                 }
+                if (this.m_bAutoRefresh)
+                {
+                    this.SetAutoRefresh();
+                    this.m_bAutoRefresh = false;
+                }
                 this.GridView1.GridControl.MainView.SaveLayoutToXml(this.m_regKeyClPosn, OptionsLayoutBase.FullLayout);
             }
             catch (Exception exception1)
