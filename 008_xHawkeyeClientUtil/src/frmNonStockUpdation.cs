@@ -160,8 +160,7 @@ namespace xHawkeyeClientUtil
 					this.GridView1.PopulateColumns();
 
 					for (int i = 0; i < this.GridView1.Columns.Count - 1; i++)
-						if (this.GridView1.Columns[i].Name.ToUpper() != "CLIENTCODE")
-							this.GridView1.Columns[i].OptionsColumn.AllowEdit = true;
+						this.GridView1.Columns[i].OptionsColumn.AllowEdit = this.GridView1.Columns[i].FieldName.ToUpper() != "CLIENTCODE";
 				}
 			}
 			catch (System.Exception ex)
