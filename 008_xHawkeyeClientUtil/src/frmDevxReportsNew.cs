@@ -1378,7 +1378,7 @@ namespace xHawkeyeClientUtil
                         int num2 = 0;
                         while (num2 < (this.GridView1.Columns.Count - 1))
                         {
-                            if (this.GridView1.Columns[num2].Name.ToUpper() != "CLIENTCODE")
+                            if (this.GridView1.Columns[num2].FieldName.ToUpper() != "CLIENTCODE")
                             {
                                 this.GridView1.Columns[num2].OptionsColumn.AllowEdit = false;
                             }
