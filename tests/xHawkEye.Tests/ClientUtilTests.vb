@@ -120,20 +120,33 @@ Public Class ClientUtilTests
             frm.gblvar = gblVar()
             Dim stSaved As ClientMasterRequest
             Dim oAdvSaved As AdvClientMasterRequest
+            Dim dtSPANSaved As DataTable = Nothing
             Dim iSaved As Integer = 0
             AddHandler frm.DataSave, Sub(stReq, oAdvReq, dtSPAN, dtExposure, dtMTM, dtPositionLimit, dtCMTMLink)
                                          stSaved = stReq
                                          oAdvSaved = oAdvReq
+                                         dtSPANSaved = dtSPAN
                                          iSaved += 1
                                      End Sub
             frm.Show()
-            ' The host's reply to a client's details: the form's fields and the advanced settings.
+            ' Save with no exchange or status chosen: the form says so (the box is answered) and sends nothing.
+            Using tmrAnswer As New Timer With {.Interval = 200}
+                AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+                tmrAnswer.Start()
+                CType(Find(frm, "btnSave"), Button).PerformClick()
+            End Using
+            Assert.Equal(0, iSaved)
+            ' The host's reply to a client's details: the form's fields and the advanced settings, then the SPAN table.
             Dim dt As New DataTable
             dt.Columns.Add("ClientName")
             dt.Columns.Add("InterestRate", GetType(Single))
             dt.Columns.Add("SPAN", GetType(Short))
             dt.Rows.Add("First Client", 12.5F, 1S)
             frm.PopulateData(dt)
+            Dim dtSPANLoaded As New DataTable
+            dtSPANLoaded.Columns.Add("Seg")
+            dtSPANLoaded.Rows.Add("NSEFO")
+            frm.PopulateDataSPAN(dtSPANLoaded)
             Find(frm, "txtClientCd").Text = "C001"
             CType(Find(frm, "cmbExchName"), ComboBox).SelectedIndex = 1
             CType(Find(frm, "cmbStatus"), ComboBox).SelectedIndex = 1
@@ -147,6 +160,8 @@ Public Class ClientUtilTests
             Assert.Equal("C001", oAdvSaved.ClientCode.Trim())
             Assert.Equal(12.5F, oAdvSaved.InterestRate)
             Assert.True(oAdvSaved.SPAN)
+            ' The advanced window was never opened: the host's SPAN table is saved as it came.
+            Assert.Same(dtSPANLoaded, dtSPANSaved)
         End Using
     End Sub
 
