@@ -1,4 +1,4 @@
--- Schema of the server's start and login (read by 005 clsDAL and 004 frmServerLogin / MDIRiskPert).
+-- Schema of the server's start and login (read by xHawkEyeDataLayer clsDAL and xHawkEyeServer frmServerLogin / MDIRiskPert).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 -- Core tables of the imports (wt-imports), read by every report family:
 --   FileImport, FileImportnew   where each import form finds its file (FileGroup + FileType -> FileName, TableName, ...).

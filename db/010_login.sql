@@ -1,4 +1,4 @@
--- Procedures of the server's start and login (005 clsDAL, 004 mdlCommon isValidLicNew).
+-- Procedures of the server's start and login (xHawkEyeDataLayer clsDAL, xHawkEyeServer mdlCommon isValidLicNew).
 
 IF OBJECT_ID('dbo.Proc_SERVERUSERLOGIN') IS NOT NULL DROP PROCEDURE dbo.Proc_SERVERUSERLOGIN
 GO
@@ -41,7 +41,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_getServerUserRights') IS NOT NULL DROP PROCEDURE dbo.Proc_getServerUserRights
 GO
--- clsDAL.getSegAllowed and 003 mdlCommon: the mask of allowed segments.
+-- clsDAL.getSegAllowed and AutoDownload mdlCommon: the mask of allowed segments.
 CREATE PROCEDURE dbo.Proc_getServerUserRights
 AS
 BEGIN
@@ -51,7 +51,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetUserCnt') IS NOT NULL DROP PROCEDURE dbo.Proc_GetUserCnt
 GO
--- 004 mdlCommon.isValidLicNew: the number of users, compared with the licence.
+-- xHawkEyeServer mdlCommon.isValidLicNew: the number of users, compared with the licence.
 CREATE PROCEDURE dbo.Proc_GetUserCnt
 AS
 BEGIN

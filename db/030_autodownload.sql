@@ -1,4 +1,4 @@
--- Schema of the downloads: 003 AutoDownload (frmAutoDownload, mdlCommon) and 001 xAutoProcess (mdlCommon1).
+-- Schema of the downloads: AutoDownload (frmAutoDownload, mdlCommon) and xAutoProcess (mdlCommon1).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 -- The sample rows point at an HTTP server on 127.0.0.1:8088 (README: python3 -m http.server 8088 --bind 127.0.0.1).
 
@@ -41,7 +41,7 @@ CREATE TABLE dbo.InternetSetting (
 GO
 IF OBJECT_ID('dbo.SpanDownloadURL') IS NOT NULL DROP TABLE dbo.SpanDownloadURL
 GO
--- 001 GetURL: where an exchange's SPAN files are fetched from; URL ends with its separator (the file name is appended).
+-- xAutoProcess GetURL: where an exchange's SPAN files are fetched from; URL ends with its separator (the file name is appended).
 CREATE TABLE dbo.SpanDownloadURL (
     Exch varchar(10) NOT NULL,
     Seg int NULL,
@@ -54,7 +54,7 @@ INSERT INTO dbo.SpanDownloadURL (Exch, Seg, URL, UsrName, Pwd) VALUES ('SN', 2, 
 GO
 IF OBJECT_ID('dbo.SpanDownloadFiles') IS NOT NULL DROP TABLE dbo.SpanDownloadFiles
 GO
--- 001 GetNextFile2Download: the SPAN files an exchange publishes, in the order they are taken.
+-- xAutoProcess GetNextFile2Download: the SPAN files an exchange publishes, in the order they are taken.
 CREATE TABLE dbo.SpanDownloadFiles (
     Exch varchar(10) NOT NULL,
     Seg int NULL,
@@ -75,7 +75,7 @@ CREATE TABLE dbo.UploadFileName (
 GO
 IF OBJECT_ID('dbo.PROC_GetInternetSetting') IS NOT NULL DROP PROCEDURE dbo.PROC_GetInternetSetting
 GO
--- 003 PopulateGrid, 001 SetGlobalProxyVar: columns ProxyIP, ProxyPort, ProxyUserName, ProxyPwd of the first row.
+-- AutoDownload PopulateGrid, xAutoProcess SetGlobalProxyVar: columns ProxyIP, ProxyPort, ProxyUserName, ProxyPwd of the first row.
 CREATE PROCEDURE dbo.PROC_GetInternetSetting
 AS
 BEGIN
@@ -85,7 +85,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_UpdateAutoDownload') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateAutoDownload
 GO
--- 003 cfgDownload_DoubleClick: new credentials of a row; @SrNo is the grid key, "Key" followed by sno.
+-- AutoDownload cfgDownload_DoubleClick: new credentials of a row; @SrNo is the grid key, "Key" followed by sno.
 CREATE PROCEDURE dbo.Proc_UpdateAutoDownload
     @SrNo varchar(20),
     @UserName varchar(100),
@@ -100,7 +100,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetNextFile2Dn') IS NOT NULL DROP PROCEDURE dbo.Proc_GetNextFile2Dn
 GO
--- 001 GetNextFile2Download: column FName, the exchange's first SPAN file not yet uploaded; no row when none is pending.
+-- xAutoProcess GetNextFile2Download: column FName, the exchange's first SPAN file not yet uploaded; no row when none is pending.
 CREATE PROCEDURE dbo.Proc_GetNextFile2Dn
     @Exch varchar(10),
     @Seg int = NULL
@@ -115,7 +115,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetURL') IS NOT NULL DROP PROCEDURE dbo.Proc_GetURL
 GO
--- 001 GetURL: columns URL, UsrName, Pwd of the exchange's SPAN source.
+-- xAutoProcess GetURL: columns URL, UsrName, Pwd of the exchange's SPAN source.
 CREATE PROCEDURE dbo.Proc_GetURL
     @Exch varchar(10),
     @Seg int = NULL
@@ -128,7 +128,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_getLastSpanStatus') IS NOT NULL DROP PROCEDURE dbo.Proc_getLastSpanStatus
 GO
--- 001 getLastSpanStatus: FType, FName, DataDt of the last SPAN file uploaded (read by position too) of the segment
+-- xAutoProcess getLastSpanStatus: FType, FName, DataDt of the last SPAN file uploaded (read by position too) of the segment
 -- (@Seg, else the file code @Exch: SN NSE F&O, SC NSE currency, MC MCX, TX MCX currency, NX NCDEX), under the FType
 -- its import gives it (db/200 Proc_SPANImportRows).
 CREATE PROCEDURE dbo.Proc_getLastSpanStatus

@@ -1,4 +1,4 @@
--- The client program's first steps on the server's socket (004 mdlRequestProcessing, frmxHawkEyeServer; 005 clsBusLogic):
+-- The client program's first steps on the server's socket (xHawkEyeServer mdlRequestProcessing, frmxHawkEyeServer; xHawkEyeDataLayer clsBusLogic):
 -- the login (Proc_LoginUserNew, Proc_UserLoginLogs) and the request log written after every request (PROC_ClientRequestLogs).
 -- The scrip master download is in 060_client_master.sql (it reads 050's ScripMaster).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

@@ -1,5 +1,5 @@
 -- Schema of the scrip masters: the master table the server reads (004/005 "FROM scripmaster") and the staging table
--- and procedure of 006 MasterUpdates' NSE cash reader (clsNCMasterUpdate.ReadCMMaster).
+-- and procedure of MasterUpdates' NSE cash reader (clsNCMasterUpdate.ReadCMMaster).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
 IF OBJECT_ID('dbo.ScripMaster') IS NOT NULL DROP TABLE dbo.ScripMaster
@@ -78,7 +78,7 @@ END
 GO
 IF OBJECT_ID('dbo.ScripMasterImport') IS NOT NULL DROP TABLE dbo.ScripMasterImport
 GO
--- The files of the scrip master import screen (006 frmMasterImport): one row per master file, under its FileGroup
+-- The files of the scrip master import screen (MasterUpdates frmMasterImport): one row per master file, under its FileGroup
 -- ("Masters"). Segment is the ExchSegment that ProcessScripMasterUpdate takes; FileName is the last file imported.
 CREATE TABLE dbo.ScripMasterImport (
     FileGroup varchar(50) NOT NULL,
@@ -110,7 +110,7 @@ VALUES ('Masters', 'NSE Cash Master', 'Masters\security.txt', 0, 'scripmastertem
 GO
 IF OBJECT_ID('dbo.PROC_GetAllScripMasters') IS NOT NULL DROP PROCEDURE dbo.PROC_GetAllScripMasters
 GO
--- 006 clsFormFunction.PopulateData: the files of a group; @Segment is "-1" for every segment or a comma list ("0,2").
+-- MasterUpdates clsFormFunction.PopulateData: the files of a group; @Segment is "-1" for every segment or a comma list ("0,2").
 CREATE PROCEDURE dbo.PROC_GetAllScripMasters
     @FileGroup varchar(50),
     @Segment varchar(200) = '-1'
@@ -126,7 +126,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_UpdateFileImport') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateFileImport
 GO
--- 006 frmMasterImport closing: keeps the file last picked for a file type, the next opening's default.
+-- MasterUpdates frmMasterImport closing: keeps the file last picked for a file type, the next opening's default.
 CREATE PROCEDURE dbo.Proc_UpdateFileImport
     @FullPath varchar(300),
     @Filetype varchar(100),

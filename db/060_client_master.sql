@@ -1,4 +1,4 @@
--- The scrip master download of the client program (004 clsMastReq.GetMasterData, ProcessCashMasterDwnldReq): the per-scrip
+-- The scrip master download of the client program (xHawkEyeServer clsMastReq.GetMasterData, ProcessCashMasterDwnldReq): the per-scrip
 -- details the download carries beside 050's ScripMaster, and the procedure. No scrips ship here: the scrip-master imports write them.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO); after 050_scripmaster.sql.
 

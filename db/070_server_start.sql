@@ -1,5 +1,5 @@
--- What the server's start reads once the login has passed (004 ShowServerScreen, LoadServer, frmxHawkEyeServer
--- ServerStartUP and its timers, frmServerStatus; 005 clsDAL, clsBusLogic): the status screen's uploads, backups,
+-- What the server's start reads once the login has passed (xHawkEyeServer ShowServerScreen, LoadServer, frmxHawkEyeServer
+-- ServerStartUP and its timers, frmServerStatus; xHawkEyeDataLayer clsDAL, clsBusLogic): the status screen's uploads, backups,
 -- morning process and settlement rates, the preference grids, the alerts sent to the clients every 60 s, the MCX
 -- scrip master and RBI reference rates loaded into memory, and the login-to-entity map.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

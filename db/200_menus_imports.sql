@@ -1,6 +1,6 @@
--- Procedures of the server's imports (issue 17): the trade files (004 clsReadTrdFile, clsTrades), the SPAN files
--- (SPAN.vb, SPANNEW.vb, SpanFile.vb, clsReadSpan), the scrip masters (006 cls*MasterUpdate) and the configured file
--- uploads (clsUploadFile, clsUploadData, frmFileImport, frmFileImport1, 003 clsFileImporter). Their tables are in
+-- Procedures of the server's imports (issue 17): the trade files (xHawkEyeServer clsReadTrdFile, clsTrades), the SPAN files
+-- (SPAN.vb, SPANNEW.vb, SpanFile.vb, clsReadSpan), the scrip masters (MasterUpdates cls*MasterUpdate) and the configured file
+-- uploads (clsUploadFile, clsUploadData, frmFileImport, frmFileImport1, AutoDownload clsFileImporter). Their tables are in
 -- 001_tables.sql (see the list at its top); the ones only these procedures use are below.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
@@ -564,7 +564,7 @@ BEGIN
     UPDATE dbo.Trades SET Exported = 0 WHERE Seg = 4
 END
 GO
--- Staging of the BSE derivatives series file (006 clsBFMasterUpdate.ReadBFMaster): every field a varchar column named as the reader names it.
+-- Staging of the BSE derivatives series file (MasterUpdates clsBFMasterUpdate.ReadBFMaster): every field a varchar column named as the reader names it.
 DECLARE @ColNames varchar(8000)
 SET @ColNames =
     'exch,exchtype,ProductID,AssetID,Scripcode,MultipleFactor,BCastNumber,MarketLot,CeilingDepth,StrikePrice,' +
@@ -674,7 +674,7 @@ EXEC dbo.CreateTables 'ICEXScripmaster', '', 0, @ColNames
 GO
 IF OBJECT_ID('dbo.scripmastertempfno') IS NOT NULL DROP TABLE dbo.scripmastertempfno
 GO
--- Staging of the NSE F&O contract file (006 clsNDMasterUpdate.ReadFNOMaster): expiry in seconds from 1980 as the file
+-- Staging of the NSE F&O contract file (MasterUpdates clsNDMasterUpdate.ReadFNOMaster): expiry in seconds from 1980 as the file
 -- gives it, strike and tick in rupees.
 CREATE TABLE dbo.scripmastertempfno (
     exch varchar(2) NULL, exchtype varchar(2) NULL, scripcode int NULL, name varchar(50) NULL, series varchar(10) NULL,
@@ -798,7 +798,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_scripMasterUploadFNO') IS NOT NULL DROP PROCEDURE dbo.Proc_scripMasterUploadFNO
 GO
--- 006 clsNDMasterUpdate.ReadFNOMaster: the NSE F&O contracts (scripmastertempfno), the instrument (FUTIDX, OPTSTK, ...)
+-- MasterUpdates clsNDMasterUpdate.ReadFNOMaster: the NSE F&O contracts (scripmastertempfno), the instrument (FUTIDX, OPTSTK, ...)
 -- as their series and InstrumentName: into ScripMaster (N/D).
 CREATE PROCEDURE dbo.Proc_scripMasterUploadFNO
 AS
@@ -993,7 +993,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ScripISINMasterUpload') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripISINMasterUpload
 GO
--- 006 clsBDMasterupdate.ReadBCDetails/ReadBCDetailsold/ReadBCISIN, clsBFMasterUpdate.ReadBCDetailsold/ReadBCISIN: the
+-- MasterUpdates clsBDMasterupdate.ReadBCDetails/ReadBCDetailsold/ReadBCISIN, clsBFMasterUpdate.ReadBCDetailsold/ReadBCISIN: the
 -- ISIN (and, where the file gives one, the tick size) of each BSE cash scrip (scripmastertempbc) into ScripMaster.
 CREATE PROCEDURE dbo.Proc_ScripISINMasterUpload
 AS
@@ -1035,7 +1035,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_GetExch') IS NOT NULL DROP PROCEDURE dbo.proc_GetExch
 GO
--- 005 clsBusLogic.GetExch (006 clsMasterUpdates, 004 mdlCommon): the exchanges and segments the scrip masters hold,
+-- xHawkEyeDataLayer clsBusLogic.GetExch (MasterUpdates clsMasterUpdates, xHawkEyeServer mdlCommon): the exchanges and segments the scrip masters hold,
 -- with the number of scrips of each.
 CREATE PROCEDURE dbo.proc_GetExch
 AS
@@ -1051,7 +1051,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_GetScripDetails
 GO
--- 005 clsBusLogic.GetScripMasterDetails (004 clsOrders, clsTrades): the scrip master rows of a scrip code (or name);
+-- xHawkEyeDataLayer clsBusLogic.GetScripMasterDetails (xHawkEyeServer clsOrders, clsTrades): the scrip master rows of a scrip code (or name);
 -- InstrumentName is the derivative's series (FUTIDX, OPTSTK, ...).
 CREATE PROCEDURE dbo.Proc_GetScripDetails
     @ScripCode varchar(50)
@@ -1067,7 +1067,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CheckFileImport') IS NOT NULL DROP PROCEDURE dbo.Proc_CheckFileImport
 GO
--- 004 mdlCommon.ValidateFilename, 006 frmMasterImport.ValidateFilename: ISValid 1 when the file name fits what the
+-- xHawkEyeServer mdlCommon.ValidateFilename, MasterUpdates frmMasterImport.ValidateFilename: ISValid 1 when the file name fits what the
 -- configured import of @TableName (or @FileType) takes: its extensions (FileImport.Extensions, "*.csv;*.txt"), else any.
 CREATE PROCEDURE dbo.Proc_CheckFileImport
     @FileName varchar(300),
@@ -1091,7 +1091,7 @@ END
 GO
 IF OBJECT_ID('dbo.XmlField') IS NOT NULL DROP FUNCTION dbo.XmlField
 GO
--- The text of element <@Tag> in one row of a DataTable's XML (004 SaveThruXML: DataTable.WriteXml), unescaped; ''
+-- The text of element <@Tag> in one row of a DataTable's XML (xHawkEyeServer SaveThruXML: DataTable.WriteXml), unescaped; ''
 -- where the row has no such element (WriteXml leaves out empty values).
 CREATE FUNCTION dbo.XmlField (@Row nvarchar(4000), @Tag varchar(100))
 RETURNS nvarchar(1000)
@@ -1108,7 +1108,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_UpdateISINMasterXML') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateISINMasterXML
 GO
--- 004 frmFileImport1 btnImport_Click (group NSEBSEMapping): the mapping file's rows as XML (elements ISINMasterData);
+-- xHawkEyeServer frmFileImport1 btnImport_Click (group NSEBSEMapping): the mapping file's rows as XML (elements ISINMasterData);
 -- each ISIN's row in ScripNseBseMapping is replaced by the file's.
 CREATE PROCEDURE dbo.Proc_UpdateISINMasterXML
     @ISINMasterData nvarchar(max)
@@ -1137,7 +1137,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_UpdateTradesFNOXML') IS NOT NULL DROP PROCEDURE dbo.Proc_UpdateTradesFNOXML
 GO
--- 004 frmFileImport1 btnImport_Click (group TradenseFNO): an NSE F&O trade file's rows as XML (elements TradesFNOData,
+-- xHawkEyeServer frmFileImport1 btnImport_Click (group TradenseFNO): an NSE F&O trade file's rows as XML (elements TradesFNOData,
 -- the columns of TradeNSEFNOUpload), staged and moved into Trades as the trade reader's pass is (Proc_TradeNSEFNOUpload).
 CREATE PROCEDURE dbo.Proc_UpdateTradesFNOXML
     @TradesFNOData nvarchar(max)
@@ -1165,7 +1165,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TRUNCATETEMPTABLE') IS NOT NULL DROP PROCEDURE dbo.PROC_TRUNCATETEMPTABLE
 GO
--- The pre-step of a configured upload (004 clsUploadData, frmFileImport, frmBODProcess DoPreSPProcess): the table the
+-- The pre-step of a configured upload (xHawkEyeServer clsUploadData, frmFileImport, frmBODProcess DoPreSPProcess): the table the
 -- file is loaded into is emptied first.
 CREATE PROCEDURE dbo.PROC_TRUNCATETEMPTABLE
     @TableName varchar(100)
@@ -1239,7 +1239,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CheckCustomer') IS NOT NULL DROP PROCEDURE dbo.PROC_CheckCustomer
 GO
--- 004 clsUploadFile.FileToTableNew before a client master upload: during market hours (09:00 to 15:30) of a day that
+-- xHawkEyeServer clsUploadFile.FileToTableNew before a client master upload: during market hours (09:00 to 15:30) of a day that
 -- already has trades it returns that day's trade count, and the upload is refused; otherwise no result.
 CREATE PROCEDURE dbo.PROC_CheckCustomer
 AS
@@ -1252,7 +1252,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_FileUploadLogs') IS NOT NULL DROP PROCEDURE dbo.Proc_FileUploadLogs
 GO
--- 004 clsUploadFile.FileToTableNew after a configured upload (@FileName: the upload's description): today's upload log
+-- xHawkEyeServer clsUploadFile.FileToTableNew after a configured upload (@FileName: the upload's description): today's upload log
 -- lines of that upload, written into its log file.
 CREATE PROCEDURE dbo.Proc_FileUploadLogs
     @FileName varchar(300)
@@ -1269,7 +1269,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AfterFilesUploadDaily') IS NOT NULL DROP PROCEDURE dbo.PROC_AfterFilesUploadDaily
 GO
--- 001 clsUploadFile.FileToTable, after each daily file's own procedure: the carried-forward positions take their net
+-- xAutoProcess clsUploadFile.FileToTable, after each daily file's own procedure: the carried-forward positions take their net
 -- quantity and value, and their exchange from the back office's segment code where the file gave none.
 CREATE PROCEDURE dbo.PROC_AfterFilesUploadDaily
 AS
@@ -1284,7 +1284,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetFileImportNew') IS NOT NULL DROP PROCEDURE dbo.Proc_GetFileImportNew
 GO
--- 003 clsFileImporter.New: the configured uploads of a download (@Key: its process name, or a file group), with what
+-- AutoDownload clsFileImporter.New: the configured uploads of a download (@Key: its process name, or a file group), with what
 -- the download gives them (file saved, upload category, dated name).
 CREATE PROCEDURE dbo.Proc_GetFileImportNew
     @Key varchar(100)

@@ -1,5 +1,5 @@
--- The client program's login-time requests and its session, settings and master requests (004 mdlRequestProcessing,
--- mdlReq_Masters; 005 clsBusLogic.vb, .47, .48, .50): user details, menu rights, menu names, dynamic reports, e-mail
+-- The client program's login-time requests and its session, settings and master requests (xHawkEyeServer mdlRequestProcessing,
+-- mdlReq_Masters; xHawkEyeDataLayer clsBusLogic.vb, .47, .48, .50): user details, menu rights, menu names, dynamic reports, e-mail
 -- settings, the client lists and expiry dates sent after the login, password and PLM changes, remarks.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 

@@ -1,4 +1,4 @@
--- The utility requests (004 mdlReq_Utilities; 005 clsBusLogic.31, .32, .33, clsBusLogic_Part): payment, circular, JV,
+-- The utility requests (xHawkEyeServer mdlReq_Utilities; xHawkEyeDataLayer clsBusLogic.31, .32, .33, clsBusLogic_Part): payment, circular, JV,
 -- journal, asset, CMS and voucher entries that a branch makes and the head office accepts or rejects. The tables keep the
 -- names and columns of the code's own SQL text (the lists and the accept/reject updates); dates are D2N numbers.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

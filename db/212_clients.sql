@@ -1,5 +1,5 @@
--- The client lists a client program gets at login and the client master requests (004 mdlRequestProcessing,
--- mdlReq_Masters, mdlReq_CSS; 005 clsBusLogic.vb, .47, .48, clsDashBoard): clients, branches, families, ledger balances
+-- The client lists a client program gets at login and the client master requests (xHawkEyeServer mdlRequestProcessing,
+-- mdlReq_Masters, mdlReq_CSS; xHawkEyeDataLayer clsBusLogic.vb, .47, .48, clsDashBoard): clients, branches, families, ledger balances
 -- and expiry dates of the login, the client master's add/modify/delete and its RMS settings, non-stock collateral, and the
 -- client service screen. Clients come from CUSTOMERMASTER and ledgers from Ledger (db/001), scrips from the scrip
 -- masters (050, 070).
@@ -174,7 +174,7 @@ IF OBJECT_ID('dbo.Proc_amdClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amd
 GO
 -- clsBusLogic.47 AMDClientMaster (mdlReq_Masters.ProcessClientMaster): @AmdFlag 1 adds, 2 modifies (both answer with
 -- the client's row), 3 deletes, 4 views (answering Status and Msg). @Clientstatus 1 = active; @CPCode is the client's
--- sub-broker (trading member), @TradingCode its dealer; the rest is kept as the screen (008 frmClientMaster) reads it back.
+-- sub-broker (trading member), @TradingCode its dealer; the rest is kept as the screen (xHawkeyeClientUtil frmClientMaster) reads it back.
 CREATE PROCEDURE dbo.Proc_amdClientMaster
     @ClientCode varchar(20), @ClientName varchar(100), @RegionCode varchar(20), @BranchCode varchar(20),
     @FamilyCode varchar(20), @CurrCode varchar(20), @CLPosnCat varchar(20), @ExchName varchar(20), @TradingCode varchar(20),

@@ -1,6 +1,6 @@
 -- Client positions: BOD positions (ClientPositionDaily) and the day's trades (Trades) netted per client and contract, and
--- the position, turnover and arbitrage requests read from them (004 mdlReq_ClientPosition*, mdlReq_xHawkEyeServer,
--- mdlReq_TradeData, mdlReq_CSS; 005 clsBusLogic.2, .4, .5, .7, .8, .28, .30, .31, clsDashBoard).
+-- the position, turnover and arbitrage requests read from them (xHawkEyeServer mdlReq_ClientPosition*, mdlReq_xHawkEyeServer,
+-- mdlReq_TradeData, mdlReq_CSS; xHawkEyeDataLayer clsBusLogic.2, .4, .5, .7, .8, .28, .30, .31, clsDashBoard).
 -- Segments as the requests name them (dbo.SegMatches); money as rupees, quantities in units.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 

@@ -1,5 +1,5 @@
 -- Turnover, trade and trading-member requests read from the day's trades and the positions of db/213 (004
--- mdlReq_xHawkEyeServer, mdlReq_TradeData, Notifier, mdlReq_CSS, mdlReq_DashBoard(New); 005 clsBusLogic.7, .8, clsDashBoard).
+-- mdlReq_xHawkEyeServer, mdlReq_TradeData, Notifier, mdlReq_CSS, mdlReq_DashBoard(New); xHawkEyeDataLayer clsBusLogic.7, .8, clsDashBoard).
 -- A trading member (TM) is the sub-broker a client trades through (CUSTOMERMASTER.SubBrokerCode); client code PRO marks
 -- the member's own trades.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

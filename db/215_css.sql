@@ -1,4 +1,4 @@
--- The client service screen (004 mdlReq_CSS, mdlReq_Dorlalix, mdlReq_DashBoard(New); 005 clsDashBoard, clsBusLogic.43):
+-- The client service screen (xHawkEyeServer mdlReq_CSS, mdlReq_Dorlalix, mdlReq_DashBoard(New); xHawkEyeDataLayer clsDashBoard, clsBusLogic.43):
 -- a client's details, positions, trades, holdings, margins, limits and ledger, and the naked short sales, read from the
 -- client master, the positions and trades of db/213 and db/214, the ledger balances of db/212 and the holdings of the
 -- depository holding file (HoldingData).

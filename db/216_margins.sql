@@ -1,4 +1,4 @@
--- The margin requests (004 mdlReq_MarginData, mdlReq_mYReports; 005 clsBusLogic.14, .15, .16, .44, .46, .48): margins of
+-- The margin requests (xHawkEyeServer mdlReq_MarginData, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.14, .15, .16, .44, .46, .48): margins of
 -- a client per underlying (SPANExposureMgn* of db/001, written by xSPAN after each SPAN import), F&O M2M summaries, MTM
 -- and shortfall reports, option greeks' positions and pledges, read from the positions of db/213, the ledger balances
 -- and holdings of db/212 and db/215.

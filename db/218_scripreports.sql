@@ -1,5 +1,5 @@
--- More reports per scrip (004 mdlReq_MoreReports*, mdlReq_ClientPosition.3/.6/.7, mdlReq_xHawkEye.18, mdlReq_MCXNCDEX.10;
--- 005 clsBusLogic.4, .5, .12, .17 - .21, .28, .42): ban-period and illiquid scrips, BSE groups, cross trades, bulk deals,
+-- More reports per scrip (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition.3/.6/.7, mdlReq_xHawkEye.18, mdlReq_MCXNCDEX.10;
+-- xHawkEyeDataLayer clsBusLogic.4, .5, .12, .17 - .21, .28, .42): ban-period and illiquid scrips, BSE groups, cross trades, bulk deals,
 -- circuit observation, the broker's market share and stakes, long/short, naked short, open interest, branch and family
 -- reports. Positions and trades from db/213 and db/214, the exchange's figures from ExchScripStats (db/217).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

@@ -1,5 +1,5 @@
--- More reports over holdings, collateral, pledges, ledgers and their history (004 mdlReq_MoreReports*,
--- mdlReq_ClientPosition.6/.7, mdlReq_mYReports; 005 clsBusLogic.19, .28, .40 - .45, .49): collateral and holding
+-- More reports over holdings, collateral, pledges, ledgers and their history (xHawkEyeServer mdlReq_MoreReports*,
+-- mdlReq_ClientPosition.6/.7, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.19, .28, .40 - .45, .49): collateral and holding
 -- details, pledge reports, physical delivery, debit clients, risk reports, and the day-end history of positions and
 -- ledger balances. Holdings from ClientHolding (db/215), ledgers from LedgerBalance (db/212), positions from db/213.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

@@ -1,4 +1,4 @@
--- The client program's main reports over the socket (004 mdlReq_xHawkEye*.vb through 005 clsBusLogic.N.vb): the tables
+-- The client program's main reports over the socket (xHawkEyeServer mdlReq_xHawkEye*.vb through xHawkEyeDataLayer clsBusLogic.N.vb): the tables
 -- only these requests use, then their procedures. Positions, trades, margins and turnover are computed from the core
 -- tables of db/001_tables.sql (trades, client master, BOD positions, scrip masters, SPAN and exposure margins).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

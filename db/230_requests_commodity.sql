@@ -1,5 +1,5 @@
--- The commodity and currency requests of the client program (004 mdlReq_MCXNCDEX, mdlReq_ACE, mdlReq_AllCommodity,
--- mdlReq_UCX, mdlReq_SPOT, mdlReq_ICEX, mdlReq_DGCX, mdlReq_MCXSX, mdlReq_Currency, mdlReq_CDEq; 005 clsBusLogic.*):
+-- The commodity and currency requests of the client program (xHawkEyeServer mdlReq_MCXNCDEX, mdlReq_ACE, mdlReq_AllCommodity,
+-- mdlReq_UCX, mdlReq_SPOT, mdlReq_ICEX, mdlReq_DGCX, mdlReq_MCXSX, mdlReq_Currency, mdlReq_CDEq; xHawkEyeDataLayer clsBusLogic.*):
 -- positions, trades, terminal and client summaries, SPAN and margins per exchange, computed from the imports' tables
 -- (Trades, ClientPositionDaily, CUSTOMERMASTER, SPAN*, ExposureMargin*), the ledger and the entity tree.
 -- Segments are ExchSegment numbers (Trades.Seg): 3 NSE currency, 4 MCX, 5 MCX currency (MXU, MCX-SX currency), 6 NCDEX,

@@ -1,5 +1,5 @@
--- The dashboards the client program asks the server for (004 mdlReq_DashBoard, mdlReq_DashBoardNew, mdlReqRMDashBoard,
--- mdlRMDashBoardNew; 005 clsDashBoard, clsBusLogic.40/.41): turnover, active traders, margins, top scrips and clients,
+-- The dashboards the client program asks the server for (xHawkEyeServer mdlReq_DashBoard, mdlReq_DashBoardNew, mdlReqRMDashBoard,
+-- mdlRMDashBoardNew; xHawkEyeDataLayer clsDashBoard, clsBusLogic.40/.41): turnover, active traders, margins, top scrips and clients,
 -- M2M, position in lots, client details and holdings, and the RM / sales MIS grids.
 -- They read the day's trades and positions through the views DashTrades and DashPosition below (over the imports'
 -- trade, BOD position, client master and scrip master tables), the client margins of SPANExposureMgn, the ledger

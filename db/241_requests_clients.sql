@@ -1,6 +1,6 @@
--- The client-specific report families the client program asks the server for (004 mdlReq_ClientSpecific and the
+-- The client-specific report families the client program asks the server for (xHawkEyeServer mdlReq_ClientSpecific and the
 -- mdlReq_<client> modules: Lanvira, DALNELIX, MINEZO, EVNOBEX, Galroria, Globe, Dorlalix, Consortium, EvlaLia, Raldavel,
--- Alvomex, Enrich, SRE, EvdeRia, Synergy, Galvetro; 005 clsBusLogic.*). Most are one row per client of the login with
+-- Alvomex, Enrich, SRE, EvdeRia, Synergy, Galvetro; xHawkEyeDataLayer clsBusLogic.*). Most are one row per client of the login with
 -- its ledger, the day's cash and F&O figures, margins and holdings under the names each report reads; they select them
 -- from the view DashClientRisk below, built on 240's views of the trades, positions, margins, ledger and holdings.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO); after 240.

@@ -1,4 +1,4 @@
--- The server's other menus (004 MDIRiskPert and its forms): settings (corporate action, pledge, auto save, zone remarks,
+-- The server's other menus (xHawkEyeServer MDIRiskPert and its forms): settings (corporate action, pledge, auto save, zone remarks,
 -- symbol change, details table, server detail), the day processes (morning process, BOD, reload trades, day reset, day
 -- end RMS), reports and exports, maal phodo, alerts, and the mdlreq_Utils requests.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).

@@ -1,4 +1,4 @@
--- The limit, withdrawal (payout) and cheque calls of the data layer (005 clsLimit*, ClsLimit.7, clsUser; public calls that
+-- The limit, withdrawal (payout) and cheque calls of the data layer (xHawkEyeDataLayer clsLimit*, ClsLimit.7, clsUser; public calls that
 -- clsBusLogic inherits): a client's limit request paid by cheque, DD or net transfer, its approvals by the branch (status 2),
 -- RMS (5, 6) and accounts (7, 8, 9, 17), the LD files, the limit release requests, and the withdrawal (payout) requests with
 -- their processing. The tables keep the names and columns of the code's own SQL text; dates are D2N numbers (seconds from

@@ -3,9 +3,9 @@ Imports System.Reflection
 
 ''' <summary>
 ''' Wire structures of the order gateway ("Pointer") connection that the server keeps per dealer
-''' (004 mdlClient, mdlReqPointer, clsOrders, clsTrades). Every request goes out as a ReqHeader
+''' (xHawkEyeServer mdlClient, mdlReqPointer, clsOrders, clsTrades). Every request goes out as a ReqHeader
 ''' followed by one of the request structures; every reply comes back as a RespHeader, MsgLen
-''' payload bytes and, when ErrorCode is not 0, one ErrorMessage block (004 mdlClient.ProcessBytes).
+''' payload bytes and, when ErrorCode is not 0, one ErrorMessage block (xHawkEyeServer mdlClient.ProcessBytes).
 ''' The structures are turned into bytes by ClientServer.mdlCommon.Struct2Bytes/Bytes2Struct, so
 ''' each is Sequential, Pack 1, ANSI, with fixed-length strings. Dates travel as seconds from
 ''' 01-Jan-1980 in the Integer fields whose names start with "_".
@@ -44,9 +44,9 @@ Public Module mdlPointer
     End Enum
 
     ''' <summary>
-    ''' Client-program message codes that 004 mdlReqPointer.ProcessBytesResPointer dispatches
+    ''' Client-program message codes that xHawkEyeServer mdlReqPointer.ProcessBytesResPointer dispatches
     ''' (Select Case CType(Msgcd, PointerCodes)). They are the codes the structures project names
-    ''' MessageCodes.LoginToPointer, ChgPointerPwd and VerifyOrder_Pointer (007 mdlStructures.23.vb).
+    ''' MessageCodes.LoginToPointer, ChgPointerPwd and VerifyOrder_Pointer (xHawkEyeStructures mdlStructures.23.vb).
     ''' </summary>
     Public Enum PointerCodes As UInt16
         CPointerLoginreq = 19286
@@ -190,7 +190,7 @@ Public Module mdlPointer
         End Function
     End Structure
 
-    ''' <summary>One record of the trade report; also built from stored net positions (004 mdlClient.ProcessTrdRep).</summary>
+    ''' <summary>One record of the trade report; also built from stored net positions (xHawkEyeServer mdlClient.ProcessTrdRep).</summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Ansi)> _
     Public Structure TradeRep
         Public Exch As Char
@@ -211,7 +211,7 @@ Public Module mdlPointer
 #End Region
 
 #Region "Orders"
-    ''' <summary>Contract part of a derivatives order: InstType 1 FUTIDX, 2 OPTIDX, 3 FUTSTK, 4 OPTSTK; CPType 0 future, 3 call, 4 put (004 clsOrders).</summary>
+    ''' <summary>Contract part of a derivatives order: InstType 1 FUTIDX, 2 OPTIDX, 3 FUTSTK, 4 OPTSTK; CPType 0 future, 3 call, 4 put (xHawkEyeServer clsOrders).</summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1, CharSet:=CharSet.Ansi)> _
     Public Structure DerivInfo
         Public InstType As Byte

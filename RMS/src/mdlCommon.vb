@@ -3,7 +3,7 @@ Imports xSPAN.mdlCommon
 
 ''' <summary>
 ''' Start-up load of the SPAN tables from the copy the SPAN readers keep in the database when spread
-''' storage is on (SPAN_RiskArray and SPAN_Spread, written by 004 SPAN.vb UpdateDtRiskArray /
+''' storage is on (SPAN_RiskArray and SPAN_Spread, written by xHawkEyeServer SPAN.vb UpdateDtRiskArray /
 ''' UpdateDtSpreads / UpdateSPANData), so margins can be calculated after a restart without a new
 ''' upload. Entries an upload has already put in memory are kept.
 ''' </summary>

@@ -1,7 +1,7 @@
 Imports xHawkEyeStructures.Custom
 
 ''' <summary>
-''' Entry point of the 004 SPANNEW reader (NSE gold, BSE commodities, PS04 files) into the one SPAN
+''' Entry point of the xHawkEyeServer SPANNEW reader (NSE gold, BSE commodities, PS04 files) into the one SPAN
 ''' calculation, xSPAN.mdlSPAN.CalcSpanExp.
 ''' </summary>
 Public Module mdlSPANNEW
@@ -21,8 +21,8 @@ Public Module mdlSPANNEW
 
     ''' <summary>
     ''' Recalculates and (bUpdateDB) saves the margins of segment seg, or of the segment code sSegCode
-    ''' when one is given ("M", "MTM": 004 SPANNEW.UpdatePS04SPANExp), for one client or (sClientCode
-    ''' "") all. NSE and BSE commodities go to SPANExposureMgnNew (004 SpanFile.UpdateAllPS03SPANExp).
+    ''' when one is given ("M", "MTM": xHawkEyeServer SPANNEW.UpdatePS04SPANExp), for one client or (sClientCode
+    ''' "") all. NSE and BSE commodities go to SPANExposureMgnNew (xHawkEyeServer SpanFile.UpdateAllPS03SPANExp).
     ''' </summary>
     Public Sub CalcSpanExp(ByVal seg As ExchSegment, ByVal bUpdateDB As Boolean, ByVal bLastRate As Boolean, ByVal sClientCode As String, _
                            ByVal iDealerID As Integer, ByVal eProd As eProdType, ByVal sSegCode As String)
@@ -44,7 +44,7 @@ Public Module mdlSPANNEW
         End Try
     End Sub
 
-    ''' <summary>Recalculates and saves segment seg; bLastRate values futures at the last rate (004 SpanFile.UpdateAllPS03SPANExp).</summary>
+    ''' <summary>Recalculates and saves segment seg; bLastRate values futures at the last rate (xHawkEyeServer SpanFile.UpdateAllPS03SPANExp).</summary>
     Public Sub CalcSpanExp(ByVal seg As ExchSegment, ByVal bLastRate As Boolean)
         CalcSpanExp(seg, True, bLastRate, "", 0, eProdType.Self, "")
     End Sub

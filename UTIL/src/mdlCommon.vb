@@ -6,9 +6,9 @@ Imports ClassLibrary.mdlCommon
 ''' <summary>
 ''' The upload log and the export-file writers the server's menus call.
 ''' - CreateUploadLog writes the UploadLog rows that Tools > File Upload Status lists
-'''   (004 frmProcess.LoadFileUploadStatus: FileName, FileType, Status, UploadedOn, today's rows).
+'''   (xHawkEyeServer frmProcess.LoadFileUploadStatus: FileName, FileType, Status, UploadedOn, today's rows).
 ''' - GenCSVFile/GenCSVFile3/GenCSPFile/GenCSPNewFile/GenACERFile write the files of Generate File
-'''   (004 frmProcess.DoGenerateFileProcess) and of the report export (004 frmExportReport.ExportData):
+'''   (xHawkEyeServer frmProcess.DoGenerateFileProcess) and of the report export (xHawkEyeServer frmExportReport.ExportData):
 '''   one line per row, fields joined by commas. Where the caller names no file, the file is
 '''   "Output Files\" + key + yyyyMMdd under the program folder, as the callers name theirs.
 ''' </summary>
@@ -52,7 +52,7 @@ Public Module mdlCommon
 
     ''' <summary>
     ''' Writes a table to a CSV file: a header line of column names when bHeader, then one line per
-    ''' row. bAppend adds to an existing file instead of replacing it (004 frmExportReport passes
+    ''' row. bAppend adds to an existing file instead of replacing it (xHawkEyeServer frmExportReport passes
     ''' True, False: header, new file).
     ''' </summary>
     Public Function GenCSVFile(ByVal dt As DataTable, ByVal sFileName As String, ByVal bHeader As Boolean, ByVal bAppend As Boolean) As Boolean
@@ -77,7 +77,7 @@ Public Module mdlCommon
     End Function
 
     ''' <summary>
-    ''' Runs a SELECT and writes its rows to sFileName (004 frmProcess OLDSTOCK, NEWCTCLSTOCK).
+    ''' Runs a SELECT and writes its rows to sFileName (xHawkEyeServer frmProcess OLDSTOCK, NEWCTCLSTOCK).
     ''' The key names the run in the upload log.
     ''' </summary>
     Public Function GenCSVFile(ByVal sKey As String, ByVal sSQL As String, ByVal sFileName As String, ByVal sConnStr As String, ByVal bHeader As Boolean) As Boolean
@@ -85,7 +85,7 @@ Public Module mdlCommon
     End Function
 
     ''' <summary>
-    ''' Runs a stored procedure and writes its rows to sFileName (004 frmProcess OLDLIMIT,
+    ''' Runs a stored procedure and writes its rows to sFileName (xHawkEyeServer frmProcess OLDLIMIT,
     ''' OLDSCHEME, CTCLLIMIT, CTCLSCHEME), no header line.
     ''' </summary>
     Public Function GenCSVFile3(ByVal sKey As String, ByVal sSP As String, ByVal sFileName As String, ByVal sConnStr As String) As Boolean
@@ -109,7 +109,7 @@ Public Module mdlCommon
 
     ''' <summary>
     ''' Runs a SELECT whose columns are already the record layout (record type first, e.g. '03',
-    ''' and 'USL' last: 004 frmProcess AMR, BEN, DPF, FNO) and writes Output Files\&lt;key&gt;&lt;yyyyMMdd&gt;.TXT.
+    ''' and 'USL' last: xHawkEyeServer frmProcess AMR, BEN, DPF, FNO) and writes Output Files\&lt;key&gt;&lt;yyyyMMdd&gt;.TXT.
     ''' </summary>
     Public Function GenACERFile(ByVal sKey As String, ByVal sSQL As String, ByVal sConnStr As String) As Boolean
         Return GenFile(sKey, sSQL, CommandType.Text, OutputFile(sKey, ".TXT"), sConnStr, False, "")

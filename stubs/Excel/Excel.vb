@@ -1,5 +1,5 @@
 ' Stand-in for Microsoft.Office.Interop.Excel: Excel is a host program that can't run here. Holds
-' only what 004 clsUploadFile.ConvertXLS2CSVNew calls: ApplicationClass, Workbooks.Open/Item,
+' only what xHawkEyeServer clsUploadFile.ConvertXLS2CSVNew calls: ApplicationClass, Workbooks.Open/Item,
 ' Workbook.SaveAs(xlCSV)/Close, Quit. Opening reads the workbook's first (active) sheet through the
 ' ExcelDataReader package; SaveAs writes that sheet as comma-separated text.
 Imports System.Globalization

@@ -1,5 +1,5 @@
 ' Stand-in for the WinSCP .NET assembly (it drives the WinSCP program, which can't run here). Holds
-' only what 003 AutoDownload clsWinScp calls: Session (Open, FileExists, ListDirectory, GetFiles,
+' only what AutoDownload clsWinScp calls: Session (Open, FileExists, ListDirectory, GetFiles,
 ' Close, Abort and its events), SessionOptions, the Protocol/FtpSecure/TransferMode enums,
 ' TransferOptions and the results. FTP and FTPS transfers are done by the FluentFTP package.
 Imports System.IO

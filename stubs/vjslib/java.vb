@@ -1,5 +1,5 @@
 ' Stand-in for J#'s vjslib: the java.io streams and java.util.zip classes that the unzip path of
-' 003 AutoDownload (frmAutoDownload, archives named "VAR...zip") calls, written from that caller
+' AutoDownload (frmAutoDownload, archives named "VAR...zip") calls, written from that caller
 ' over System.IO and System.IO.Compression. Streams move signed bytes (SByte) as the caller's
 ' buffer is; read returns -1 at the end.
 Imports System.IO

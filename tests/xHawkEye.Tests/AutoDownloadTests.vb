@@ -1,4 +1,4 @@
-' Tests of 003 AutoDownload and 001 xAutoProcess: each fetches a file that its database rows name from an HTTP
+' Tests of AutoDownload and xAutoProcess: each fetches a file that its database rows name from an HTTP
 ' server on 127.0.0.1 (an HttpListener in the test). They need the SQL Server stand-in that ./test.sh starts on the
 ' port db/xHawkEye.udl names; the programs read that file from Application.StartupPath.
 Imports System.Data.SqlClient

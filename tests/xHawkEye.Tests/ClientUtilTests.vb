@@ -1,4 +1,4 @@
-' Tests of 008 xHawkeyeClientUtil (the client program's forms, C#): each form is driven as its host drives it,
+' Tests of xHawkeyeClientUtil (the client program's forms, C#): each form is driven as its host drives it,
 ' through its events (DataReq, DataSave) and replies (PopulateData), and its controls as a user would.
 Imports System.Windows.Forms
 Imports xHawkeyeClientUtil

@@ -1,7 +1,7 @@
 Imports xHawkEyeDataLayer
 
 ''' <summary>
-''' The server's login through the data layer (005 clsDAL) against the SQL Server stand-in and the user of db/001_tables.sql.
+''' The server's login through the data layer (xHawkEyeDataLayer clsDAL) against the SQL Server stand-in and the user of db/001_tables.sql.
 ''' </summary>
 Public Class DatabaseLoginTests
 

@@ -1,4 +1,4 @@
-' Tests of 002 GridSettings: a form's and a grid's saved layout, and the grid settings dialog. The settings file is
+' Tests of GridSettings: a form's and a grid's saved layout, and the grid settings dialog. The settings file is
 ' Settings\<user>.set under Application.StartupPath; each test uses its own user and removes its file.
 Imports System.Drawing
 Imports System.Windows.Forms

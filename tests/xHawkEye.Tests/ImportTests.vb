@@ -25,7 +25,7 @@ Public Class ImportTests
     Private Shared ReadOnly ExpiryN As Integer = CInt((Expiry - #1/1/1980#).TotalSeconds)
 
     ''' <summary>
-    ''' A scrip master file of its own through the scrip master import (006 ProcessScripMasterUpdate, as frmMasterImport
+    ''' A scrip master file of its own through the scrip master import (MasterUpdates ProcessScripMasterUpdate, as frmMasterImport
     ''' runs it) for a segment: its reader stages the contract and the segment's procedure carries it into the master.
     ''' {N} is the expiry in seconds from 1980 (NSE files), {D} as MCX writes it.
     ''' </summary>
@@ -115,7 +115,7 @@ Public Class ImportTests
     End Sub
 
     ''' <summary>
-    ''' A configured upload (group sGroup of FileImport) of a file of its own through its class (004 clsUploadData, as
+    ''' A configured upload (group sGroup of FileImport) of a file of its own through its class (xHawkEyeServer clsUploadData, as
     ''' frmFileImport and the automatic uploads run it), the upload's settings read from its FileImport row.
     ''' </summary>
     Private Shared Function UploadFile(ByVal sGroup As String, ByVal sFileName As String, ByVal asLines() As String) As Boolean
@@ -165,7 +165,7 @@ Public Class ImportTests
     End Sub
 
     ''' <summary>
-    ''' An NSE F&amp;O SPAN file of its own through the server's SPAN reader (004 clsReadSpan, as the SPAN import runs it),
+    ''' An NSE F&amp;O SPAN file of its own through the server's SPAN reader (xHawkEyeServer clsReadSpan, as the SPAN import runs it),
     ''' after the contract's scrip master and exposure margin files: Proc_SPANImportNew gives the contract its lot (25),
     ''' its exposure (3 %) and additional exposure (1 %) per lot at the close of 1000, and its total per lot.
     ''' </summary>

@@ -1,4 +1,4 @@
-' Tests of 006 MasterUpdates: a scrip master file read into its staging table and carried into ScripMaster by its
+' Tests of MasterUpdates: a scrip master file read into its staging table and carried into ScripMaster by its
 ' procedure, through the SQL Server stand-in that ./test.sh starts (db/050_scripmaster.sql).
 Imports System.Windows.Forms
 Imports ClassLibrary

@@ -391,7 +391,7 @@ Public Class ServerMenuTests
     Public Sub SettingsForms_SaveWhatTheUserEntered()
         Dim sCfg As String = Path.GetTempFileName
         Dim sBackup As String = Path.Combine(Path.GetTempPath, "xHawkEyeBackup")
-        File.Copy(ServerStartTests.ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
+        File.Copy(ServerStartTests.ShippedFile(Path.Combine("xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
         DatabaseTests.Exec("DELETE FROM ScripMaster WHERE ScripCode = 49908", "DELETE FROM DatabaseBackup",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot) VALUES ('N', 'C', 49908, 'SYTEST', 'EQ', 1)")
         xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
@@ -647,7 +647,7 @@ Public Class ServerMenuTests
         File.WriteAllText(Path.Combine(sDir, sName), "<spanFile><pointInTime><clearingOrg><ec>NSCCL</ec><phyPf><pfCode>SPANSN</pfCode>" &
                           "<phy><p>500</p></phy></phyPf></clearingOrg></pointInTime></spanFile>")
         Dim sCfg As String = Path.GetTempFileName
-        File.Copy(ServerStartTests.ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
+        File.Copy(ServerStartTests.ShippedFile(Path.Combine("xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
         xHawkEyeServer.mdlCommon.g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
         DatabaseTests.Exec("DELETE FROM UploadLog WHERE FileName = '" & sName & "'",
              "UPDATE FileImport SET FileName = '" & Path.Combine(sDir, sName).Replace("/"c, "\"c) & "' WHERE FileType = 'SPANFO'")

@@ -74,7 +74,7 @@ Public Class ServerStartTests
         Try
             ' What the program has at its start: the shipped settings and database link, no listener and no windows yet.
             ' The port is a free one, set in the settings popGblVar reads it from.
-            File.Copy(ShippedFile(Path.Combine("004_xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
+            File.Copy(ShippedFile(Path.Combine("xHawkEyeServer", "src", "ServerConfig.cfg")), sCfg, True)
             g_oUserINFO = New ClassLibrary.clsPersistValues(sCfg)
             g_sConnStr = DatabaseTests.ConnStr()
             g_oDAL = New xHawkEyeDataLayer.clsDAL(g_sConnStr)

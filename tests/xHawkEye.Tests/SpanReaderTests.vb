@@ -1,6 +1,6 @@
 
 ''' <summary>
-''' The server's own SPAN reader (004 clsReadSpan → SPAN.ReadSpanFile) on a small NSE F&amp;O ("SN")
+''' The server's own SPAN reader (xHawkEyeServer clsReadSpan → SPAN.ReadSpanFile) on a small NSE F&amp;O ("SN")
 ''' SPAN file made for the test, then xSPAN's margin on what it read. The file holds the contracts
 ''' SpanTests puts in the tables by hand, so the same hand calculation applies: a key, value or
 ''' field the reader stores differently from what xSPAN looks up changes the margin.

@@ -1,7 +1,7 @@
 Imports xSPAN.mdlCommon
 
 ''' <summary>
-''' SPAN margin over a small SPAN file made for the test. The server's reader (004 SPAN.vb
+''' SPAN margin over a small SPAN file made for the test. The server's reader (xHawkEyeServer SPAN.vb
 ''' ReadSpanFile) needs the whole server (forms, database, preferences), so the tables are filled
 ''' here the way its UpdateRiskArrays / UpdateContDet / UpdateExpiry / ReadPhyPfInfo and SpanFile's
 ''' UpdateExposureMargin fill them for an NSE F&amp;O ("SN") file holding:

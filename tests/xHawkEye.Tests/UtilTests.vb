@@ -1,5 +1,5 @@
 ''' <summary>
-''' UTIL.mdlCommon.GenCSVFile as 004 frmExportReport.ExportData calls it: (table, file, True, False)
+''' UTIL.mdlCommon.GenCSVFile as xHawkEyeServer frmExportReport.ExportData calls it: (table, file, True, False)
 ''' writes a header line of column names and one comma-separated line per row into a new file.
 ''' </summary>
 Public Class UtilTests

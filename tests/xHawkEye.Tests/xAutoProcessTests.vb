@@ -1,4 +1,4 @@
-' Test of 001 xAutoProcess: the timed SPAN download fetches the file the database names next from an HTTP server on
+' Test of xAutoProcess: the timed SPAN download fetches the file the database names next from an HTTP server on
 ' 127.0.0.1 (an HttpListener in the test) into SPAN\. Needs the SQL Server stand-in that ./test.sh starts; the
 ' helpers (AutoDownloadTestDb, LocalHttpServer) stand in AutoDownloadTests.vb.
 Imports System.Threading
@@ -21,7 +21,7 @@ Public Class xAutoProcessTests
             AutoDownloadTestDb.Exec(sConn, "INSERT INTO SpanDownloadURL (Exch, Seg, URL, UsrName, Pwd) VALUES ('SN', 2, @url, '', '')", "@url", oHttp.BaseUrl & "span/")
             AutoDownloadTestDb.Exec(sConn, "INSERT INTO SpanDownloadFiles (Exch, Seg, SeqNo, FName) VALUES ('SN', 2, 1, @fname)", "@fname", sFile)
 
-            ' As the server starts it (004 mdlCommon): an MDI parent, Segment, Seg and the connection.
+            ' As the server starts it (xHawkEyeServer mdlCommon): an MDI parent, Segment, Seg and the connection.
             ' The program's UI thread posts WebClient's completion through WinForms, not through the test runner's context.
             Dim oContext As SynchronizationContext = SynchronizationContext.Current
             SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())

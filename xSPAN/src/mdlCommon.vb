@@ -1,21 +1,21 @@
 Imports ClassLibrary.mdlCommon
 
 ''' <summary>
-''' The in-memory SPAN tables. The server's SPAN readers fill them (004 SPAN.vb, SPANNEW.vb,
+''' The in-memory SPAN tables. The server's SPAN readers fill them (xHawkEyeServer SPAN.vb, SPANNEW.vb,
 ''' SpanFile.vb) and the margin calculation in mdlSPAN reads them. RMS.mdlFNORMS hands out the same
 ''' tables under its own names (htRiskArrays, htContractDetails, htStrikePrices), so both readers
-''' fill one set and both calculations read it; 004 MDIRiskPert.7 reads the entries of these tables
+''' fill one set and both calculations read it; xHawkEyeServer MDIRiskPert.7 reads the entries of these tables
 ''' as RMS.mdlFNORMS types, which shows the two names are one set.
 ''' </summary>
 Public Module mdlCommon
 
     ''' <summary>
     ''' Risk array of one contract, keyed by underlying + expiry + suffix (futures) or underlying +
-    ''' expiry + [type] + call/put + strike (options); see 004 SPAN.vb ReadFuturesInfo/ReadOptionsInfo.
+    ''' expiry + [type] + call/put + strike (options); see xHawkEyeServer SPAN.vb ReadFuturesInfo/ReadOptionsInfo.
     ''' RA holds the scenario losses of one long unit (the reader's &lt;a&gt; values). Futures carry
     ''' ANOV 0, Delta = &lt;d&gt; and Price = settlement; options carry ANOV = premium × cvf,
-    ''' Delta = &lt;d&gt; and Price 0 (004 SPAN.vb UpdateRiskArrays). The Double rates are fractions of
-    ''' the contract value set from the exchange margin tables (004 SpanFile.vb UpdateExposureMarginMCX*).
+    ''' Delta = &lt;d&gt; and Price 0 (xHawkEyeServer SPAN.vb UpdateRiskArrays). The Double rates are fractions of
+    ''' the contract value set from the exchange margin tables (xHawkEyeServer SpanFile.vb UpdateExposureMarginMCX*).
     ''' </summary>
     Public Structure RAD
         Public ContDesc As String
@@ -40,7 +40,7 @@ Public Module mdlCommon
     ''' <summary>
     ''' Per underlying (and per underlying + leg expiries for spread rates): the expiries seen, the
     ''' inter-month spread charge (IntraSpreads), short option minimum (SOM), IM multiplier, the
-    ''' underlying price (phyPf) and the exposure rates as fractions (004 SPAN.vb ReadCCDefInfo,
+    ''' underlying price (phyPf) and the exposure rates as fractions (xHawkEyeServer SPAN.vb ReadCCDefInfo,
     ''' ReadPhyPfInfo, UpdateExpiry; SpanFile.vb UpdateExposureMargin).
     ''' </summary>
     Public Structure ContractDetails
@@ -60,7 +60,7 @@ Public Module mdlCommon
         Public Seg As Integer
     End Structure
 
-    ''' <summary>Strikes listed for underlying + expiry + call/put (004 SPAN.vb UpdateStrikePrices, SortData).</summary>
+    ''' <summary>Strikes listed for underlying + expiry + call/put (xHawkEyeServer SPAN.vb UpdateStrikePrices, SortData).</summary>
     Public Structure StrikePrices
         Public ContDesc As String
         Public StrikePrice() As Single
@@ -81,15 +81,15 @@ Public Module mdlCommon
     Public g_htContractDetails As New Hashtable
     Public g_htStrikePrices As New Hashtable
     Public g_htUnderlyingDetails As New Hashtable
-    ''' <summary>Contract name → token number, used by the readers to find scrip codes (004 SPAN.vb, SPANNEW.vb).</summary>
+    ''' <summary>Contract name → token number, used by the readers to find scrip codes (xHawkEyeServer SPAN.vb, SPANNEW.vb).</summary>
     Public g_htNMTokens As New Hashtable
     ''' <summary>Underlying → RBIRefRate, loaded by LoadRBIRefRate2Memory.</summary>
     Public g_htRBIRefRate As New Hashtable
-    ''' <summary>Set by the server at start (004 MDIRiskPert.3/.6) before any calculation reads or writes the database.</summary>
+    ''' <summary>Set by the server at start (xHawkEyeServer MDIRiskPert.3/.6) before any calculation reads or writes the database.</summary>
     Public g_sSpanConnStr As String = ""
 
     ''' <summary>
-    ''' Loads table RBIRefRate (UnderLying, RBIRefRate, OptExpMgn: the columns 004 frmRBIRefRate
+    ''' Loads table RBIRefRate (UnderLying, RBIRefRate, OptExpMgn: the columns xHawkEyeServer frmRBIRefRate
     ''' edits) into g_htRBIRefRate. Currency options take their notional from the RBI rate.
     ''' </summary>
     Public Sub LoadRBIRefRate2Memory()

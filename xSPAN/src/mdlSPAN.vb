@@ -13,22 +13,22 @@ Imports xHawkEyeStructures.Custom
 ''' 1. Scanning risk: per client and underlying, the loss of each risk-array scenario is summed over
 '''    the positions (RA(i) × net quantity, a long unit losing RA(i)); the scanning risk is the worst
 '''    scenario, not below 0. The readers store one long unit's scenario values in RAD.RA and put
-'''    GetMax(RA) in SPANMgnPerLot (004 SPAN.vb ReadFuturesInfo/UpdateDt), i.e. one long unit's margin
+'''    GetMax(RA) in SPANMgnPerLot (xHawkEyeServer SPAN.vb ReadFuturesInfo/UpdateDt), i.e. one long unit's margin
 '''    is its worst scenario.
 ''' 2. Calendar spread charge: net delta (RAD.Delta × quantity) per expiry; long months are paired
 '''    with short months, front months first, and each paired delta unit is charged the dSpread rate
 '''    the reader stores for that leg pair (key underlying + leg1 + leg2, either order) or, without
-'''    one, the underlying's base rate (004 SPAN.vb ReadCCDefInfo → ContractDetails.IntraSpreads).
-''' 3. Short option minimum: ContractDetails.SOM (somTiers, 004 SPAN.vb ReadCCDefInfo) per unit of
+'''    one, the underlying's base rate (xHawkEyeServer SPAN.vb ReadCCDefInfo → ContractDetails.IntraSpreads).
+''' 3. Short option minimum: ContractDetails.SOM (somTiers, xHawkEyeServer SPAN.vb ReadCCDefInfo) per unit of
 '''    short option quantity.
-''' 4. Net option value: RAD.ANOV (premium × cvf, 004 SPAN.vb ReadOptionsInfo) × net quantity; long
+''' 4. Net option value: RAD.ANOV (premium × cvf, xHawkEyeServer SPAN.vb ReadOptionsInfo) × net quantity; long
 '''    options lower the requirement, short options raise it.
 '''    SpanMgn = Max(scanning risk + spread charge, SOM) − NOV, not below 0.
 ''' 5. Exposure margin on futures and short options: contract value × the exposure rate, which is
-'''    RAD.NCDEXExpMgn where the exchange margin table gave one per contract (MCX/NCDEX, 004 SpanFile.vb
+'''    RAD.NCDEXExpMgn where the exchange margin table gave one per contract (MCX/NCDEX, xHawkEyeServer SpanFile.vb
 '''    UpdateExposureMarginMCX*), else RAD.ELMMarginLong/Short by side, else ContractDetails.ExpMgn of
-'''    the underlying (NSE/BSE, 004 SpanFile.vb UpdateExposureMargin(BSE)). Currency options use the
-'''    RBI reference rate and its OptExpMgn (table RBIRefRate, 004 frmRBIRefRate). AddExpMgn uses
+'''    the underlying (NSE/BSE, xHawkEyeServer SpanFile.vb UpdateExposureMargin(BSE)). Currency options use the
+'''    RBI reference rate and its OptExpMgn (table RBIRefRate, xHawkEyeServer frmRBIRefRate). AddExpMgn uses
 '''    ContractDetails.AddExpMgn the same way.
 ''' 6. Commodity add-ons (the TendMgn, AddMgn, SpecialMgn columns of the MCX/NCDEX tables, 004
 '''    SpanFile.vb UpdateAllPS03SPANExp): AddMgn = value × AddLong/AddShort by side plus
@@ -36,15 +36,15 @@ Imports xHawkEyeStructures.Custom
 '''    (TenderMgn + DeliveryLongMgn/DeliveryShortMgn by side). The exchange files carry tender and
 '''    delivery rates only for contracts in that period, so they apply as loaded.
 ''' Contract value = |quantity| × price: futures at the last rate when the caller asks for it
-''' (LASTRATE setting, 004 SpanFile.vb UpdateAllPS03SPANExp) and at the SPAN settlement price
+''' (LASTRATE setting, xHawkEyeServer SpanFile.vb UpdateAllPS03SPANExp) and at the SPAN settlement price
 ''' otherwise; options at the underlying price (phyPf).
 ''' </summary>
 Public Module mdlSPAN
 
-    ''' <summary>MCX scrip name (upper case) → underlying, loaded by Underlying2Memory and merged by 004 MDIRiskPert.10.</summary>
+    ''' <summary>MCX scrip name (upper case) → underlying, loaded by Underlying2Memory and merged by xHawkEyeServer MDIRiskPert.10.</summary>
     Public g_htScripMaster As New Hashtable
 
-    ''' <summary>The reader's suffix types (004 SPAN.vb): the key of a contract carries the type of the file it came from.</summary>
+    ''' <summary>The reader's suffix types (xHawkEyeServer SPAN.vb): the key of a contract carries the type of the file it came from.</summary>
     Private ReadOnly m_aTypes() As String = {"SN", "SC", "MC", "TX", "NX", "NG", "BF", "BU", "DG", ""}
 
     ''' <summary>Margin components of one client and underlying.</summary>
@@ -67,7 +67,7 @@ Public Module mdlSPAN
         Public LastRate As Double
     End Class
 
-    ''' <summary>The largest scenario value of a risk array; 0 for none (004 SPAN.vb UpdateDt: SPANMgnPerLot).</summary>
+    ''' <summary>The largest scenario value of a risk array; 0 for none (xHawkEyeServer SPAN.vb UpdateDt: SPANMgnPerLot).</summary>
     Public Function GetMax(ByVal a() As Single) As Single
         Dim sngMax As Single = 0
         Try
@@ -85,7 +85,7 @@ Public Module mdlSPAN
 #Region "Entry points"
     ''' <summary>
     ''' Recalculates every client's margins of one segment code (F, FTM, FDW, C, M, MTM, E, NTM, X, B,
-    ''' BU, DG, NG, BM, ...: 004 SPAN.vb and SpanFile.vb) and, when bUpdateDB, writes them to the
+    ''' BU, DG, NG, BM, ...: xHawkEyeServer SPAN.vb and SpanFile.vb) and, when bUpdateDB, writes them to the
     ''' segment's SPANExposureMgn* table. bLastRate values futures at the last rate.
     ''' </summary>
     Public Sub CalcSpanExp(ByVal sSeg As String, Optional ByVal bUpdateDB As Boolean = True, Optional ByVal bLastRate As Boolean = False, Optional ByVal sClientCode As String = "")
@@ -103,7 +103,7 @@ Public Module mdlSPAN
         End Try
     End Sub
 
-    ''' <summary>Recalculates every segment code of a segment (ExchSegment.All: all of them), e.g. the morning SPAN run (004 MDIRiskPert.3).</summary>
+    ''' <summary>Recalculates every segment code of a segment (ExchSegment.All: all of them), e.g. the morning SPAN run (xHawkEyeServer MDIRiskPert.3).</summary>
     Public Sub CalcSpanExp(ByVal bUpdateDB As Boolean, ByVal bLastRate As Boolean, ByVal Seg As ExchSegment)
         Try
             For Each sCode As String In SegCodes(Seg)
@@ -117,7 +117,7 @@ Public Module mdlSPAN
     ''' <summary>
     ''' Recalculates the margins of the clients found in a batch of trades (column sClientCol; the
     ''' scrip column only names the contracts traded, and a client's margin depends on all of his
-    ''' positions, so all of them are taken) and writes them (004 clsReadTrdFile, clsTrades). The
+    ''' positions, so all of them are taken) and writes them (xHawkEyeServer clsReadTrdFile, clsTrades). The
     ''' flags, as the callers pass them: bSPAN writes SpanMgn, bExposure the exposure columns,
     ''' bLastRate values futures at the last rate, bComm writes the commodity add-on columns, bGuru
     ''' uses the MCX GURU table (MGU), bTM the clearing-member (TM) table, bNSEComm/bBSEComm the NSE/BSE
@@ -144,7 +144,7 @@ Public Module mdlSPAN
         End Try
     End Sub
 
-    ''' <summary>NCDEX trades (004 clsReadTrdFile, clsTrades): table SPANExposureMgnNCDEX.</summary>
+    ''' <summary>NCDEX trades (xHawkEyeServer clsReadTrdFile, clsTrades): table SPANExposureMgnNCDEX.</summary>
     Public Sub CalcSpanNCDEX(ByVal dt As DataTable, ByVal sScripCol As String, ByVal sClientCol As String, ByVal bSPAN As Boolean, ByVal bExposure As Boolean)
         CalcForClients(dt, sClientCol, "", "E", bSPAN, bExposure, False)
     End Sub
@@ -160,7 +160,7 @@ Public Module mdlSPAN
     End Sub
 
     ''' <summary>
-    ''' BSE trades (004 clsReadTrdFile): bFO True for F&amp;O (SPANExposureMgnBSE), False for currency
+    ''' BSE trades (xHawkEyeServer clsReadTrdFile): bFO True for F&amp;O (SPANExposureMgnBSE), False for currency
     ''' (SPANExposureMgnBSECurr). The second client column is read where the first is blank.
     ''' </summary>
     Public Sub CalcSpanExpBSE(ByVal dt As DataTable, ByVal sScripCol As String, ByVal sClientCol As String, ByVal sClientCol2 As String, _
@@ -170,7 +170,7 @@ Public Module mdlSPAN
 
     ''' <summary>
     ''' What-if margins of the positions in dt (columns ClientCode, Contract, opttype, expiry,
-    ''' strikeprice, qty, LastRate: 004 mdlReq_MarginData) for NSE F&amp;O. Returns one row per client and
+    ''' strikeprice, qty, LastRate: xHawkEyeServer mdlReq_MarginData) for NSE F&amp;O. Returns one row per client and
     ''' underlying: ClientCode, ScripName, SpanMgn, ExposureMgn, AddExpMgn, TendMgn, AddMgn, SpecialMgn.
     ''' Nothing is written.
     ''' </summary>
@@ -195,7 +195,7 @@ Public Module mdlSPAN
 
     ''' <summary>
     ''' Loads the MCX scrip names and their underlyings into g_htScripMaster (ScripMasterMCX, the
-    ''' query 004 MDIRiskPert.10 uses to refresh the same table). Runs on a pool thread at start.
+    ''' query xHawkEyeServer MDIRiskPert.10 uses to refresh the same table). Runs on a pool thread at start.
     ''' </summary>
     Public Sub Underlying2Memory(ByVal state As Object)
         Try
@@ -237,7 +237,7 @@ Public Module mdlSPAN
         End Select
     End Function
 
-    ''' <summary>The clearing-member code of a segment code (004 SPAN.vb: F→FTM, C→CTM, M→MTM, X→XTM, E→NTM, BU→TBU).</summary>
+    ''' <summary>The clearing-member code of a segment code (xHawkEyeServer SPAN.vb: F→FTM, C→CTM, M→MTM, X→XTM, E→NTM, BU→TBU).</summary>
     Private Function TMCode(ByVal sCode As String) As String
         Select Case sCode
             Case "E" : Return "NTM"
@@ -246,7 +246,7 @@ Public Module mdlSPAN
         End Select
     End Function
 
-    ''' <summary>The margin table of a segment code (004 SPAN.vb ReadSpanFile, SpanFile.vb UpdateAllPS03SPANExp).</summary>
+    ''' <summary>The margin table of a segment code (xHawkEyeServer SPAN.vb ReadSpanFile, SpanFile.vb UpdateAllPS03SPANExp).</summary>
     Private Function MarginTable(ByVal sCode As String) As String
         Select Case sCode.ToUpper
             Case "F" : Return "SPANExposureMgn"
@@ -305,7 +305,7 @@ Public Module mdlSPAN
     ''' <summary>
     ''' Net positions of a segment code, of one client or (sClientCode "") of all, in the columns
     ''' CalcSpanExpSingleClient takes. They come from the margin-calculation procedures the data layer
-    ''' already calls per client for the what-if screens (005 mdlCommon g_SP_PROC_GetActualMarginCalc*,
+    ''' already calls per client for the what-if screens (xHawkEyeDataLayer mdlCommon g_SP_PROC_GetActualMarginCalc*,
     ''' parameter @ClientCode); segments without one follow the same naming.
     ''' </summary>
     Private Function GetPositions(ByVal sCode As String, ByVal sClientCode As String) As DataTable
@@ -457,7 +457,7 @@ Public Module mdlSPAN
         Dim oPosn As New clsPosn
         Dim dt As DataTable = dr.Table
         oPosn.Underlying = dr("Contract").ToString.Trim.ToUpper
-        ' A commodity scrip name is priced under its underlying (004 MDIRiskPert.10 g_htScripMaster).
+        ' A commodity scrip name is priced under its underlying (xHawkEyeServer MDIRiskPert.10 g_htScripMaster).
         If Not g_htContractDetails.ContainsKey(oPosn.Underlying) Then
             If dt.Columns.Contains("Underlying") AndAlso dr("Underlying").ToString.Trim <> "" Then
                 oPosn.Underlying = dr("Underlying").ToString.Trim.ToUpper
@@ -602,7 +602,7 @@ Public Module mdlSPAN
     End Function
 
     ''' <summary>
-    ''' The risk array of a position under the keys the readers build (004 SPAN.vb ReadFuturesInfo,
+    ''' The risk array of a position under the keys the readers build (xHawkEyeServer SPAN.vb ReadFuturesInfo,
     ''' ReadOptionsInfo; SPANNEW.vb): futures U+E+"F0", U+E+type+"0", U+E+type+"F0", U+E+"B0",
     ''' U+Left(E,8)+"BUF0"; options U+E+type+CP+strike("#0.00"), U+E+CP+strike, U+E+"BU"+CP+strike,
     ''' U+E+CP+strike("#.00"). The segment's own type is tried first.
