@@ -1,4 +1,4 @@
--- Procedures of the server's imports (issue 17): the trade files (xHawkEyeServer clsReadTrdFile, clsTrades), the SPAN files
+-- Procedures of the server's imports: the trade files (xHawkEyeServer clsReadTrdFile, clsTrades), the SPAN files
 -- (SPAN.vb, SPANNEW.vb, SpanFile.vb, clsReadSpan), the scrip masters (MasterUpdates cls*MasterUpdate) and the configured file
 -- uploads (clsUploadFile, clsUploadData, frmFileImport, frmFileImport1, AutoDownload clsFileImporter). Their tables are in
 -- 001_tables.sql (see the list at its top); the ones only these procedures use are below.

@@ -1,4 +1,4 @@
-' Tests of the server's import jobs (issue 17) through their own classes and forms, each on a small file of its own,
+' Tests of the server's import jobs through their own classes and forms, each on a small file of its own,
 ' against the SQL Server stand-in that ./test.sh starts (db/001_tables.sql, db/200_menus_imports.sql).
 Imports ClassLibrary
 Imports xHawkEyeServer
