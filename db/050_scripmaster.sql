@@ -1,4 +1,4 @@
--- Schema of the scrip masters: the master table the server reads (004/005 "FROM scripmaster") and the staging table
+-- Schema of the scrip masters: the master table the server reads (xHawkEyeServer/xHawkEyeDataLayer "FROM scripmaster") and the staging table
 -- and procedure of MasterUpdates' NSE cash reader (clsNCMasterUpdate.ReadCMMaster).
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 

@@ -1,6 +1,6 @@
 ' Stand-in for CheckComboBoxTest.CheckedComboBox, an outside control not in the repo (nothing in
 ' the repo stands for it under another name). Written from the segment pickers that use it
-' (AutoDownload frmAutoDownload, xHawkEyeServer frmChgSym/frmDayReset/frmFileImport/frmSMSFileGeneration, 006
+' (AutoDownload frmAutoDownload, xHawkEyeServer frmChgSym/frmDayReset/frmFileImport/frmSMSFileGeneration, MasterUpdates
 ' frmMasterImport): a combo box that drops down a checked list; its text is the checked items
 ' joined by ValueSeparator, and it raises TextChanged when the checks change and ItemCheck before
 ' a check changes (the handler may alter e.NewValue).

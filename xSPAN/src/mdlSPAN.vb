@@ -30,7 +30,7 @@ Imports xHawkEyeStructures.Custom
 '''    the underlying (NSE/BSE, xHawkEyeServer SpanFile.vb UpdateExposureMargin(BSE)). Currency options use the
 '''    RBI reference rate and its OptExpMgn (table RBIRefRate, xHawkEyeServer frmRBIRefRate). AddExpMgn uses
 '''    ContractDetails.AddExpMgn the same way.
-''' 6. Commodity add-ons (the TendMgn, AddMgn, SpecialMgn columns of the MCX/NCDEX tables, 004
+''' 6. Commodity add-ons (the TendMgn, AddMgn, SpecialMgn columns of the MCX/NCDEX tables, xHawkEyeServer
 '''    SpanFile.vb UpdateAllPS03SPANExp): AddMgn = value × AddLong/AddShort by side plus
 '''    AddPreExpiryMargin; SpecialMgn = value × SpCashMarginLong/Short by side; TendMgn = value ×
 '''    (TenderMgn + DeliveryLongMgn/DeliveryShortMgn by side). The exchange files carry tender and
