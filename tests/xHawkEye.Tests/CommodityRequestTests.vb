@@ -163,9 +163,9 @@ Public Class CommodityRequestTests
     End Sub
 
     <Theory>
-    <InlineData(MessageCodes.REQ_CMDTY_CLIENTBO_MCX_EXCEL, "P", "CMX01", CType(606, MessageCodes), "GOLD", 100000.0)>
+    <InlineData(MessageCodes.REQ_CMDTY_CLIENTBO_MCX_EXCEL, "P", "CMX01", MessageCodes.MCXClPosnwithBOD, "GOLD", 100000.0)>
     <InlineData(MessageCodes.REQ_MCX_CLIENT_TRADES, "P", "CMX01", MessageCodes.Recieved_Customer_Trade_Position_MCX, "GOLD", 60500.0)>
-    <InlineData(MessageCodes.REQ_MCX_TERMINAL_WISE_SUMMARY, "P", "", CType(609, MessageCodes), "", 6000000.0)>
+    <InlineData(MessageCodes.REQ_MCX_TERMINAL_WISE_SUMMARY, "P", "", MessageCodes.MCXTerminalWiseSummary, "", 6000000.0)>
     <InlineData(MessageCodes.REQ_MCX_SUMMARY, "P", "", MessageCodes.MCXSummary611, "CMX01", 350000.0)>
     <InlineData(MessageCodes.REQ_MCX_LATESTSPAN, "P", "", MessageCodes.MCXLatestSPAN657, "GOLD", 50000.0)>
     <InlineData(MessageCodes.REQ_NCDEX_CLIENTBO_ALLCLIENTS, "P", "", MessageCodes.NCDEX_ALL_POSN_BOD_RESPONSE, "GUARSEED", 860.0)>

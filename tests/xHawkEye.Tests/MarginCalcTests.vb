@@ -38,8 +38,8 @@ Public Class MarginCalcTests
         Using oClient As TcpClient = ServerRequestTests.Connect()
             Dim ns As NetworkStream = oClient.GetStream
             Assert.True(ServerRequestTests.Login(ns, "CLIENT@123").Success)
-            ServerRequestTests.SendMsg(ns, CType(177, MessageCodes), ClientServer.mdlCommon.Struct2Bytes(stReq))
-            Dim stRes As M2MSummaryRes = CType(ClientServer.mdlCommon.Bytes2Struct(ServerRequestTests.ReadUntil(ns, CType(177, MessageCodes)), GetType(M2MSummaryRes)), M2MSummaryRes)
+            ServerRequestTests.SendMsg(ns, MessageCodes.MarginActualCalc, ClientServer.mdlCommon.Struct2Bytes(stReq))
+            Dim stRes As M2MSummaryRes = CType(ClientServer.mdlCommon.Bytes2Struct(ServerRequestTests.ReadUntil(ns, MessageCodes.MarginActualCalc), GetType(M2MSummaryRes)), M2MSummaryRes)
             Assert.Equal("MGNIDX", stRes.M2MCFSummary(0).SymbolSeries)
             Assert.Equal(2250000L, stRes.M2MCFSummary(0).InitSMgn)
             Assert.Equal(155000L, stRes.M2MCFSummary(0).InitEMgn)

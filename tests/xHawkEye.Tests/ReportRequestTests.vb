@@ -263,11 +263,11 @@ Public Class ReportRequestTests
     <Theory>
     <InlineData(MessageCodes.mcReqTurnOverData_FNO, CType(222, MessageCodes), "RPTSCRIP", 44000)>
     <InlineData(MessageCodes.mcReqTurnOverData_Cash_Contract, CType(220, MessageCodes), "RPTSCRIP", 144000)>
-    <InlineData(MessageCodes.mcReqTotalTOData, CType(218, MessageCodes), "NSE Cash", 0)>
+    <InlineData(MessageCodes.mcReqTotalTOData, MessageCodes.TotalTurnover, "NSE Cash", 0)>
     <InlineData(MessageCodes.TotalTurnover, MessageCodes.TotalTurnover, "BSE CASH", 0)>
-    <InlineData(MessageCodes.mcReqPosnLimitMarketWide_CombQty, CType(265, MessageCodes), "RPTSCRIP", 500)>
-    <InlineData(MessageCodes.mcReqPosnLimitTradingMember_CombQty, CType(269, MessageCodes), "RPTSCRIP", 2500)>
-    <InlineData(MessageCodes.mcReqTradeWTPANNo, CType(256, MessageCodes), "CLRPT1", 11000)>
+    <InlineData(MessageCodes.mcReqPosnLimitMarketWide_CombQty, MessageCodes.MarketWidePosnLimit, "RPTSCRIP", 500)>
+    <InlineData(MessageCodes.mcReqPosnLimitTradingMember_CombQty, MessageCodes.TradingMemberPosnLimit, "RPTSCRIP", 2500)>
+    <InlineData(MessageCodes.mcReqTradeWTPANNo, MessageCodes.TradesWTPANNo, "CLRPT1", 11000)>
     <InlineData(MessageCodes.mcReqTradingMemberIData, MessageCodes.mcReqTradingMemberIData, "CPRPT", -1056000)>
     Public Sub TurnoverAndTradingMember_ComputedFromTheTrades(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double)
         AssertReply(MsgCd, PosnRequest("CLIENT1"), ReplyCd, sText, dNumber)
@@ -324,8 +324,8 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.ReqScripwise_Futures_Option_Posns, MessageCodes.ReqScripwise_Futures_Option_Posns_Res, "RPTSCRIP", 50)>
     <InlineData(MessageCodes.reqstakereport, MessageCodes.EMSG_STAKE_REPORT, "CLRPT1", 250)>
     <InlineData(MessageCodes.Reqbanscrip_BGN_SM, MessageCodes.REQ_BANSCRIPS_TRD, "RPTSCRIP", 0)>
-    <InlineData(CType(190, MessageCodes), CType(190, MessageCodes), "CLRPT1", 1050000)>
-    <InlineData(CType(19283, MessageCodes), CType(19283, MessageCodes), "CLRPT1", 250000)>
+    <InlineData(MessageCodes.M2MFNOSummaryI, MessageCodes.M2MFNOSummaryI, "CLRPT1", 1050000)>
+    <InlineData(MessageCodes.MTMReportSummary, MessageCodes.MTMReportSummary, "CLRPT1", 250000)>
     <InlineData(MessageCodes.MSG_CODE_EQRMS_REQ, MessageCodes.MSG_CODE_EQRMS_REQ, "CLRPT1", 100000)>
     <InlineData(MessageCodes.MgnHistoryDetails, MessageCodes.MgnHistoryDetails, "CLRPT1", 100000)>
     <InlineData(MessageCodes.MTMFNOSUMMARY, MessageCodes.MTMFNOSUMMARY, "CLRPT1", 1200000)>
@@ -333,12 +333,12 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.Trades_Difference_Report, MessageCodes.MT_TRADEDIFFERENCWISE_POSITION, "CLRPT1", 11000)>
     <InlineData(MessageCodes.ReqHighDeliviriesDet2, MessageCodes.CF_SP4, "RPTSCRIP", 4400000)>
     <InlineData(MessageCodes.ReqIlliquidscrip_NSE_Trds, MessageCodes.MT_TARDERWISE_POSITION_N, "CLRPT1", 0, "CLRPT3")>
-    <InlineData(CType(207, MessageCodes), MessageCodes.XM2MReportFCRes, "CLRPT1", 0, "CLRPT3")>
+    <InlineData(MessageCodes.XM2MReport, MessageCodes.XM2MReportFCRes, "CLRPT1", 0, "CLRPT3")>
     Public Sub MoreAndMarginReports_ComputedFromTheRows(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes, ByVal sText As String, ByVal dNumber As Double, Optional ByVal sAbsent As String = "")
         Dim oReq As Object = PosnRequest("CLIENT1")
         Select Case MsgCd
-            Case CType(190, MessageCodes) : oReq = New TradesRequest
-            Case CType(207, MessageCodes)
+            Case MessageCodes.M2MFNOSummaryI : oReq = New TradesRequest
+            Case MessageCodes.XM2MReport
                 Dim stReq As ClientPosnRequest = PosnRequest("CLIENT1")
                 stReq.ScripName = "RPTSCRIP"
                 oReq = stReq
