@@ -19,22 +19,22 @@ Public Module mdlCommon
         Public SeqNo As Integer
         Public NoOfBytes As Short
         <MarshalAs(UnmanagedType.I1)> Public SendComp As Boolean
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=8000)> Public Content() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=clsSendRecvDT.PACKET_SIZE)> Public Content() As Byte
     End Structure
 
     ''' <summary>
     ''' The change password request of a client.
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)> Public Structure ChangePasswordRequest
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _LoginID() As Byte
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _OldPassword() As Byte
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=20)> Private _NewPassword() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=SizeConst20)> Private _LoginID() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=SizeConst20)> Private _OldPassword() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=SizeConst20)> Private _NewPassword() As Byte
         Public Property LoginID() As String
             Get
                 Return Byte2String(_LoginID).Trim.Replace(vbNullChar, "")
             End Get
             Set(ByVal value As String)
-                _LoginID = String2Bytes(value, 20)
+                _LoginID = String2Bytes(value, SizeConst20)
             End Set
         End Property
         Public Property OldPassword() As String
@@ -42,7 +42,7 @@ Public Module mdlCommon
                 Return Byte2String(_OldPassword).Trim.Replace(vbNullChar, "")
             End Get
             Set(ByVal value As String)
-                _OldPassword = String2Bytes(value, 20)
+                _OldPassword = String2Bytes(value, SizeConst20)
             End Set
         End Property
         Public Property NewPassword() As String
@@ -50,7 +50,7 @@ Public Module mdlCommon
                 Return Byte2String(_NewPassword).Trim.Replace(vbNullChar, "")
             End Get
             Set(ByVal value As String)
-                _NewPassword = String2Bytes(value, 20)
+                _NewPassword = String2Bytes(value, SizeConst20)
             End Set
         End Property
     End Structure
@@ -60,13 +60,13 @@ Public Module mdlCommon
     ''' </summary>
     <StructLayout(LayoutKind.Sequential, Pack:=1)> Public Structure ChangePasswordResponse
         Public ReturnStatus As Byte
-        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=100)> Private _Message() As Byte
+        <MarshalAs(UnmanagedType.ByValArray, SizeConst:=SizeConst100)> Private _Message() As Byte
         Public Property Message() As String
             Get
                 Return Byte2String(_Message).Trim.Replace(vbNullChar, "")
             End Get
             Set(ByVal value As String)
-                _Message = String2Bytes(value, 100)
+                _Message = String2Bytes(value, SizeConst100)
             End Set
         End Property
     End Structure
