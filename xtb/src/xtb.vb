@@ -174,7 +174,7 @@ Public Class xtb
         End Get
         Set(ByVal value As eAlign)
             m_eAlignment = value
-            Me.TextAlign = CType(CInt(value), HorizontalAlignment)
+            Me.TextAlign = CType(value, HorizontalAlignment)
         End Set
     End Property
 
