@@ -116,7 +116,7 @@ Public Class xtb
     Private m_bEditable As Boolean = True
     Private m_eAlignment As eAlign = eAlign.Left
     Private m_eAppearance As eAppearance = eAppearance.Regular
-    Private m_iBorderStyle1 As Integer = 1
+    Private m_iBorderStyle1 As Integer = eBorderStyle.FixedSingle
     Private m_bHasFocus As Boolean
 
     Public Sub New(ByVal container As IContainer)
