@@ -174,7 +174,7 @@ IF OBJECT_ID('dbo.CUSTOMERMASTER') IS NOT NULL DROP TABLE dbo.CUSTOMERMASTER
 GO
 -- The client master: branch, group, family, sub-broker and dealer the client belongs to, ProductCode (2 = commodity in
 -- frmProcess), BusinessType ('E' equity), the limits (exposure and margin allowed), Active 'Y'/'N', and the client's marketing
--- associate (MACode, MAName) and relationship manager (RMCode, RMName) that the day-end margin text of clsBusLogic.31 names.
+-- associate (MACode, MAName) and relationship manager (RMCode, RMName) that the day-end margin text of clsBusLogic.ArbitrageAndUtilityRequests names.
 CREATE TABLE dbo.CUSTOMERMASTER (
     ClientCode varchar(20) NOT NULL PRIMARY KEY, ClientName varchar(100) NULL, BranchID varchar(20) NULL,
     GroupCode varchar(20) NULL, FamilyCode varchar(20) NULL, SubBrokerCode varchar(20) NULL, DealerCode varchar(20) NULL,

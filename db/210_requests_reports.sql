@@ -1,5 +1,5 @@
 -- The client program's login-time requests and its session, settings and master requests (xHawkEyeServer mdlRequestProcessing,
--- mdlReq_Masters; xHawkEyeDataLayer clsBusLogic.vb, .47, .48, .50): user details, menu rights, menu names, dynamic reports, e-mail
+-- mdlReq_Masters; xHawkEyeDataLayer clsBusLogic.vb, .ClientMaster, .MastersAlertsAndApprovals, .MenusAndDynamicReports): user details, menu rights, menu names, dynamic reports, e-mail
 -- settings, the client lists and expiry dates sent after the login, password and PLM changes, remarks.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
@@ -89,7 +89,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DynamicReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DynamicReport
 GO
--- clsBusLogic.50 GetDynamicReport(sLoginID) (mdlRequestProcessing.SendDynamicMenus): the reports offered to the login,
+-- clsBusLogic.MenusAndDynamicReports GetDynamicReport(sLoginID) (mdlRequestProcessing.SendDynamicMenus): the reports offered to the login,
 -- sent to the client as a table.
 CREATE PROCEDURE dbo.Proc_DynamicReport
     @Loginid varchar(20)
@@ -114,7 +114,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdEmailSettings') IS NOT NULL DROP PROCEDURE dbo.Proc_amdEmailSettings
 GO
--- clsBusLogic.50 AMDEMailSettings (mdlReq_Masters.ProcessEmailSettings): @amdFlag 1 reads the segment's settings, any
+-- clsBusLogic.MenusAndDynamicReports AMDEMailSettings (mdlReq_Masters.ProcessEmailSettings): @amdFlag 1 reads the segment's settings, any
 -- other value saves them and answers with msG.
 CREATE PROCEDURE dbo.Proc_amdEmailSettings
     @EmailIDs varchar(1024), @CC varchar(1024), @BCC varchar(1024), @SMTPServer varchar(255), @PORT int,
@@ -137,7 +137,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdAlertSettings') IS NOT NULL DROP PROCEDURE dbo.Proc_amdAlertSettings
 GO
--- clsBusLogic.48 AMDAlertSettings (mdlReq_Masters.ProcessAlertSettings): @amdFlag 1 reads the segment's settings, any
+-- clsBusLogic.MastersAlertsAndApprovals AMDAlertSettings (mdlReq_Masters.ProcessAlertSettings): @amdFlag 1 reads the segment's settings, any
 -- other value saves them and answers with msG.
 CREATE PROCEDURE dbo.Proc_amdAlertSettings
     @Ticker int, @Popup int, @Sound int, @Email int, @Seg int, @amdFlag int
@@ -223,7 +223,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientRemark') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientRemark
 GO
--- clsBusLogic.2 ClientRemarks (mdlReq_MoreReports, mdlreq_Utils): saves a user's remark on a client.
+-- clsBusLogic.ClientPositionsAndRemarks ClientRemarks (mdlReq_MoreReports, mdlreq_Utils): saves a user's remark on a client.
 CREATE PROCEDURE dbo.PROC_ClientRemark
     @ClientCode varchar(20),
     @Remark varchar(500),
@@ -273,7 +273,7 @@ CREATE TABLE dbo.ExpiryMaster (
 GO
 IF OBJECT_ID('dbo.Proc_amdeExchangeMasterReq') IS NOT NULL DROP PROCEDURE dbo.Proc_amdeExchangeMasterReq
 GO
--- clsBusLogic.47 AMDMaster for eExchangeMasterReq ("Proc_amd" & the code's name): @AmdFlag 1 adds, 2 modifies, 3 deletes
+-- clsBusLogic.ClientMaster AMDMaster for eExchangeMasterReq ("Proc_amd" & the code's name): @AmdFlag 1 adds, 2 modifies, 3 deletes
 -- (answering Status and Msg); adding, modifying and viewing answer with the segment's exchanges.
 CREATE PROCEDURE dbo.Proc_amdeExchangeMasterReq
     @ExchCode varchar(20), @ExchName varchar(255), @Desc varchar(1024), @Status int, @seg int, @AmdFlag int
@@ -294,7 +294,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdeUnderlyingMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdeUnderlyingMaster
 GO
--- clsBusLogic.47 AMDMaster for eUnderlyingMaster: as Proc_amdeExchangeMasterReq, for the segment's underlyings.
+-- clsBusLogic.ClientMaster AMDMaster for eUnderlyingMaster: as Proc_amdeExchangeMasterReq, for the segment's underlyings.
 CREATE PROCEDURE dbo.Proc_amdeUnderlyingMaster
     @Symbol varchar(255), @Desc varchar(1024), @MgnRatePerc decimal(18, 4), @NoOfDays int, @TenderType int, @seg int, @AmdFlag int
 AS
@@ -316,7 +316,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdeExpiryMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdeExpiryMaster
 GO
--- clsBusLogic.47 AMDMaster for eExpiryMaster: as Proc_amdeExchangeMasterReq, for the expiry dates of the segment.
+-- clsBusLogic.ClientMaster AMDMaster for eExpiryMaster: as Proc_amdeExchangeMasterReq, for the expiry dates of the segment.
 CREATE PROCEDURE dbo.Proc_amdeExpiryMaster
     @Symbol varchar(255), @Date int, @seg int, @AmdFlag int
 AS
@@ -336,7 +336,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AutoSaveTime') IS NOT NULL DROP PROCEDURE dbo.PROC_AutoSaveTime
 GO
--- clsBusLogic.20 GetAutoSaveTimeData (mdlRequestProcessing.ProcessAutoSaveTime, at a MINEZO client's login).
+-- clsBusLogic.OpenInterestAndCircuits GetAutoSaveTimeData (mdlRequestProcessing.ProcessAutoSaveTime, at a MINEZO client's login).
 CREATE PROCEDURE dbo.PROC_AutoSaveTime
 AS
 BEGIN

@@ -1,4 +1,4 @@
--- The utility requests (xHawkEyeServer mdlReq_Utilities; xHawkEyeDataLayer clsBusLogic.31, .32, .33, clsBusLogic_Part): payment, circular, JV,
+-- The utility requests (xHawkEyeServer mdlReq_Utilities; xHawkEyeDataLayer clsBusLogic.ArbitrageAndUtilityRequests, .AssetsAndCMS, .VouchersAndCTCL, clsBusLogic_Part): payment, circular, JV,
 -- journal, asset, CMS and voucher entries that a branch makes and the head office accepts or rejects. The tables keep the
 -- names and columns of the code's own SQL text (the lists and the accept/reject updates); dates are D2N numbers.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
@@ -194,7 +194,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_Util_SavePayReq') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SavePayReq
 GO
--- clsBusLogic.31 SavePaymentReq, clsBusLogic_Part SavePaymentRequestwithChq (the cheque image is saved under iPSrNo).
+-- clsBusLogic.ArbitrageAndUtilityRequests SavePaymentReq, clsBusLogic_Part SavePaymentRequestwithChq (the cheque image is saved under iPSrNo).
 CREATE PROCEDURE dbo.Proc_Util_SavePayReq
     @PUId bigint, @PartyName varchar(100), @PUAmount money, @DtOfPayment bigint, @ReqBy varchar(20)
 AS
@@ -245,7 +245,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_SaveAsset') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SaveAsset
 GO
--- clsBusLogic.32 SaveAsset: a new asset (@AssetId '' or 0) gets the next number, a known one is updated and set pending
+-- clsBusLogic.AssetsAndCMS SaveAsset: a new asset (@AssetId '' or 0) gets the next number, a known one is updated and set pending
 -- again; answers with the asset's number and Msg.
 CREATE PROCEDURE dbo.Proc_Util_SaveAsset
     @AssetId varchar(20), @GrpId varchar(10), @SubGrpId varchar(10), @Descriptn varchar(500), @Supplier varchar(100),
@@ -269,7 +269,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_SaveCMSReq') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SaveCMSReq
 GO
--- clsBusLogic.32 CMSSaveReq.
+-- clsBusLogic.AssetsAndCMS CMSSaveReq.
 CREATE PROCEDURE dbo.Proc_Util_SaveCMSReq
     @CMSBal bigint, @CMSAmount bigint, @BranchId varchar(15), @ReqBy varchar(20)
 AS
@@ -281,7 +281,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NEXTVOUCHERNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NEXTVOUCHERNO
 GO
--- clsBusLogic.33 GetNextVchr: the branch's next voucher number, "<branch>/<n>".
+-- clsBusLogic.VouchersAndCTCL GetNextVchr: the branch's next voucher number, "<branch>/<n>".
 CREATE PROCEDURE dbo.PROC_NEXTVOUCHERNO
     @Branch varchar(15)
 AS
@@ -293,7 +293,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_SaveVoucher') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SaveVoucher
 GO
--- clsBusLogic.33 SaveVoucher.
+-- clsBusLogic.VouchersAndCTCL SaveVoucher.
 CREATE PROCEDURE dbo.Proc_Util_SaveVoucher
     @VoucherNo varchar(30), @Amount money, @ExpendId int, @AccTypeId int, @Remarks varchar(500), @EmpCd varchar(20),
     @Enteredby varchar(20), @BranchId varchar(15), @StatusId smallint
@@ -320,7 +320,7 @@ BEGIN
 END
 GO
 
--- ===== The statuses and required fields of the utility screens (clsBusLogic.32 Util_GetStatus, GetFields) =====
+-- ===== The statuses and required fields of the utility screens (clsBusLogic.AssetsAndCMS Util_GetStatus, GetFields) =====
 IF OBJECT_ID('dbo.Util_StatusMaster') IS NOT NULL DROP TABLE dbo.Util_StatusMaster
 GO
 -- The StatusId of every *Transaction table above: its name (Status) and, for the vouchers, its description (StatusDesc).

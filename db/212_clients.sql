@@ -1,5 +1,5 @@
 -- The client lists a client program gets at login and the client master requests (xHawkEyeServer mdlRequestProcessing,
--- mdlReq_Masters, mdlReq_CSS; xHawkEyeDataLayer clsBusLogic.vb, .47, .48, clsDashBoard): clients, branches, families, ledger balances
+-- mdlReq_Masters, mdlReq_CSS; xHawkEyeDataLayer clsBusLogic.vb, .ClientMaster, .MastersAlertsAndApprovals, clsDashBoard): clients, branches, families, ledger balances
 -- and expiry dates of the login, the client master's add/modify/delete and its RMS settings, non-stock collateral, and the
 -- client service screen. Clients come from CUSTOMERMASTER and ledgers from Ledger (db/001), scrips from the scrip
 -- masters (050, 070).
@@ -46,7 +46,7 @@ GROUP BY ClientCode
 GO
 IF OBJECT_ID('dbo.tmp_RMSCheckDtls') IS NOT NULL DROP TABLE dbo.tmp_RMSCheckDtls
 GO
--- Staging of a client's RMS checks per exchange (clsBusLogic.47 bulk copies the client's table, by position, before
+-- Staging of a client's RMS checks per exchange (clsBusLogic.ClientMaster bulk copies the client's table, by position, before
 -- each Proc_amdClientMaster<Type>): Checked 1 = the check applies, Value its limit.
 CREATE TABLE dbo.tmp_RMSCheckDtls (
     Exchange varchar(20) NULL,
@@ -81,7 +81,7 @@ CREATE TABLE dbo.ClientAdvSettings (
 GO
 IF OBJECT_ID('dbo.tmp_NonStockData') IS NOT NULL DROP TABLE dbo.tmp_NonStockData
 GO
--- Staging of the non-stock collateral the client program sends (clsBusLogic.48 AMDNonStockUpdation bulk copies it).
+-- Staging of the non-stock collateral the client program sends (clsBusLogic.MastersAlertsAndApprovals AMDNonStockUpdation bulk copies it).
 CREATE TABLE dbo.tmp_NonStockData (
     ClientCode varchar(20) NULL,
     Particulars varchar(100) NULL,
@@ -172,7 +172,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_amdClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMaster
 GO
--- clsBusLogic.47 AMDClientMaster (mdlReq_Masters.ProcessClientMaster): @AmdFlag 1 adds, 2 modifies (both answer with
+-- clsBusLogic.ClientMaster AMDClientMaster (mdlReq_Masters.ProcessClientMaster): @AmdFlag 1 adds, 2 modifies (both answer with
 -- the client's row), 3 deletes, 4 views (answering Status and Msg). @Clientstatus 1 = active; @CPCode is the client's
 -- sub-broker (trading member), @TradingCode its dealer; the rest is kept as the screen (xHawkeyeClientUtil frmClientMaster) reads it back.
 CREATE PROCEDURE dbo.Proc_amdClientMaster
@@ -223,7 +223,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_getClientMasterData') IS NOT NULL DROP PROCEDURE dbo.Proc_getClientMasterData
 GO
--- clsBusLogic.47 getClientMasterData (mdlReq_Masters.SendClientMasterData): the client's RMS checks of one @Type.
+-- clsBusLogic.ClientMaster getClientMasterData (mdlReq_Masters.SendClientMasterData): the client's RMS checks of one @Type.
 CREATE PROCEDURE dbo.Proc_getClientMasterData
     @Clientcode varchar(20),
     @Type varchar(20)
@@ -251,42 +251,42 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdClientMasterSPAN') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterSPAN
 GO
--- clsBusLogic.47 AMDClientMasterSPAN (mdlReq_Masters eClientMasterSPAN).
+-- clsBusLogic.ClientMaster AMDClientMasterSPAN (mdlReq_Masters eClientMasterSPAN).
 CREATE PROCEDURE dbo.Proc_amdClientMasterSPAN @Clientcode varchar(20)
 AS
 EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'SPAN'
 GO
 IF OBJECT_ID('dbo.Proc_amdClientMasterExposure') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterExposure
 GO
--- clsBusLogic.47 AMDClientMasterExposure (mdlReq_Masters eClientMasterExposure).
+-- clsBusLogic.ClientMaster AMDClientMasterExposure (mdlReq_Masters eClientMasterExposure).
 CREATE PROCEDURE dbo.Proc_amdClientMasterExposure @Clientcode varchar(20)
 AS
 EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'Exposure'
 GO
 IF OBJECT_ID('dbo.Proc_amdClientMasterMTM') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterMTM
 GO
--- clsBusLogic.47 AMDClientMasterMTM (mdlReq_Masters eClientMasterMTM).
+-- clsBusLogic.ClientMaster AMDClientMasterMTM (mdlReq_Masters eClientMasterMTM).
 CREATE PROCEDURE dbo.Proc_amdClientMasterMTM @Clientcode varchar(20)
 AS
 EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'MTM'
 GO
 IF OBJECT_ID('dbo.Proc_amdClientMasterPositionLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterPositionLimit
 GO
--- clsBusLogic.47 AMDClientMasterPositionLimit (mdlReq_Masters eClientMasterPositionLimit).
+-- clsBusLogic.ClientMaster AMDClientMasterPositionLimit (mdlReq_Masters eClientMasterPositionLimit).
 CREATE PROCEDURE dbo.Proc_amdClientMasterPositionLimit @Clientcode varchar(20)
 AS
 EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'PositionLimit'
 GO
 IF OBJECT_ID('dbo.Proc_amdClientMasterCMTMLink') IS NOT NULL DROP PROCEDURE dbo.Proc_amdClientMasterCMTMLink
 GO
--- clsBusLogic.47 AMDClientMasterCMTMLink (mdlReq_Masters eClientMasterCMTMLink).
+-- clsBusLogic.ClientMaster AMDClientMasterCMTMLink (mdlReq_Masters eClientMasterCMTMLink).
 CREATE PROCEDURE dbo.Proc_amdClientMasterCMTMLink @Clientcode varchar(20)
 AS
 EXEC dbo.Proc_amdClientMasterRMS @Clientcode, 'CMTMLink'
 GO
 IF OBJECT_ID('dbo.Proc_amdAdvClientMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_amdAdvClientMaster
 GO
--- clsBusLogic.47 AMDClientMasterAdv (mdlReq_Masters.ProcessAdvClientMaster): saves the client's settings of an exchange.
+-- clsBusLogic.ClientMaster AMDClientMasterAdv (mdlReq_Masters.ProcessAdvClientMaster): saves the client's settings of an exchange.
 CREATE PROCEDURE dbo.Proc_amdAdvClientMaster
     @ClientCode varchar(20), @ExchName varchar(20), @ExcludeFromBrokerMargin int, @CrossMargin int, @InterestRate float,
     @MTMinFundDeploy int, @MarginAlert float, @PositionLimitAlert float, @ConsiderinMarginUtilisation varchar(20),
@@ -310,7 +310,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_getNonStockData') IS NOT NULL DROP PROCEDURE dbo.Proc_getNonStockData
 GO
--- clsBusLogic.48 getNonStockData (mdlReq_Masters eNonStockMasterReq): every client's non-stock collateral.
+-- clsBusLogic.MastersAlertsAndApprovals getNonStockData (mdlReq_Masters eNonStockMasterReq): every client's non-stock collateral.
 CREATE PROCEDURE dbo.Proc_getNonStockData
 AS
 BEGIN
@@ -322,7 +322,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdNonStockData') IS NOT NULL DROP PROCEDURE dbo.Proc_amdNonStockData
 GO
--- clsBusLogic.48 AMDNonStockUpdation (mdlReq_Masters eNonStockMasterUpdation): the staged rows replace the collateral of
+-- clsBusLogic.MastersAlertsAndApprovals AMDNonStockUpdation (mdlReq_Masters eNonStockMasterUpdation): the staged rows replace the collateral of
 -- the clients they name.
 CREATE PROCEDURE dbo.Proc_amdNonStockData
 AS

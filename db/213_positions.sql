@@ -1,6 +1,6 @@
 -- Client positions: BOD positions (ClientPositionDaily) and the day's trades (Trades) netted per client and contract, and
 -- the position, turnover and arbitrage requests read from them (xHawkEyeServer mdlReq_ClientPosition*, mdlReq_xHawkEyeServer,
--- mdlReq_TradeData, mdlReq_CSS; xHawkEyeDataLayer clsBusLogic.2, .4, .5, .7, .8, .28, .30, .31, clsDashBoard).
+-- mdlReq_TradeData, mdlReq_CSS; xHawkEyeDataLayer clsBusLogic.ClientPositionsAndRemarks, .AllClientPositions, .ScripWiseQtyAndBranchMargin, .TradesAndTurnover, .RiskyClientsAndPosnLimits, .CurrencyPositionsAndCollateral, .BranchSummariesAndArbitrage, .ArbitrageAndUtilityRequests, clsDashBoard).
 -- Segments as the requests name them (dbo.SegMatches); money as rupees, quantities in units.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
 
@@ -80,7 +80,7 @@ LEFT JOIN dbo.SPANExposureMgn M ON M.ClientCode = P.ClientCode AND M.ScripName =
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionData') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionData
 GO
--- clsBusLogic.2 GetClientPositionData, clsBusLogic.30 getClientFNOQTYPosition (mdlReq_ClientPosition.2/.3,
+-- clsBusLogic.ClientPositionsAndRemarks GetClientPositionData, clsBusLogic.BranchSummariesAndArbitrage getClientFNOQTYPosition (mdlReq_ClientPosition.2/.3,
 -- mdlReq_xHawkEye.22/.29): a client's positions in a segment; @IsBOD 1 every open or traded contract, 0 the contracts
 -- traded today; @Scripname one underlying.
 CREATE PROCEDURE dbo.Proc_ClientPositionData
@@ -97,7 +97,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataMCXSX
 GO
--- clsBusLogic.2 GetClientPositionMCXSXFNOData, clsBusLogic.30 getClientMCXSXFNOQTYPosition (mdlReq_MCXSX,
+-- clsBusLogic.ClientPositionsAndRemarks GetClientPositionMCXSXFNOData, clsBusLogic.BranchSummariesAndArbitrage getClientMCXSXFNOQTYPosition (mdlReq_MCXSX,
 -- mdlReq_ClientPosition.3): as Proc_ClientPositionData, for MCX-SX (Exch M, ExchType C cash, D F&O): @Segment C cash,
 -- F/FQ F&O, CF and '' both.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataMCXSX
@@ -114,7 +114,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFNew') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFNew
 GO
--- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.2/.3, mdlReq_MCXSX, mdlReq_xHawkEye.30):
+-- clsBusLogic.AllClientPositions getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.2/.3, mdlReq_MCXSX, mdlReq_xHawkEye.30):
 -- every client's BOD positions of a segment (@IsBOD 0, getAllClientPositionCF's intraday call: the positions traded
 -- today), filtered by client, underlying, option type, strike and expiry where given.
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodCFNew
@@ -133,7 +133,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFRM') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFRM
 GO
--- clsBusLogic.4 getAllClientPositionCFUni, ...MCXSXUni with a login (@USERCODE): the BOD positions of its clients.
+-- clsBusLogic.AllClientPositions getAllClientPositionCFUni, ...MCXSXUni with a login (@USERCODE): the BOD positions of its clients.
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodCFRM
     @USERCODE varchar(20) = '', @Segment varchar(10) = '', @ClientCode varchar(20) = '', @ScripName varchar(50) = '',
     @OptionType varchar(2) = '', @StrikePrice bigint = 0, @Expiry bigint = 0
@@ -142,7 +142,7 @@ EXEC dbo.Proc_AllClientPositionBodCFNew @Segment, @ClientCode, @ScripName, @Opti
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionIntCF') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionIntCF
 GO
--- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni): every client's positions traded today in a segment, filtered
+-- clsBusLogic.AllClientPositions getAllClientPositionCF(...Uni, MCXSXUni): every client's positions traded today in a segment, filtered
 -- as Proc_AllClientPositionBodCFNew; @IsBOD 1 adds the positions carried in.
 CREATE PROCEDURE dbo.Proc_AllClientPositionIntCF
     @Segment varchar(10) = '', @ClientCode varchar(20) = '', @ScripName varchar(50) = '', @OptionType varchar(2) = '',
@@ -160,7 +160,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionIntCFQTY') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionIntCFQTY
 GO
--- clsBusLogic.5 GetAllClScripWiseQtyData (mdlReq_ClientPosition.3 ProcessAllClScripWiseQtyRequest): every client's
+-- clsBusLogic.ScripWiseQtyAndBranchMargin GetAllClScripWiseQtyData (mdlReq_ClientPosition.3 ProcessAllClScripWiseQtyRequest): every client's
 -- position in one underlying (@ScripName) of a segment.
 CREATE PROCEDURE dbo.Proc_AllClientPositionIntCFQTY
     @Segment varchar(10), @ScripName varchar(50), @LoginID varchar(20)

@@ -1,5 +1,5 @@
 -- Turnover, trade and trading-member requests read from the day's trades and the positions of db/213 (004
--- mdlReq_xHawkEyeServer, mdlReq_TradeData, Notifier, mdlReq_CSS, mdlReq_DashBoard(New); xHawkEyeDataLayer clsBusLogic.7, .8, clsDashBoard).
+-- mdlReq_xHawkEyeServer, mdlReq_TradeData, Notifier, mdlReq_CSS, mdlReq_DashBoard(New); xHawkEyeDataLayer clsBusLogic.TradesAndTurnover, .RiskyClientsAndPosnLimits, clsDashBoard).
 -- A trading member (TM) is the sub-broker a client trades through (CUSTOMERMASTER.SubBrokerCode); client code PRO marks
 -- the member's own trades.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
@@ -30,7 +30,7 @@ GO
 
 IF OBJECT_ID('dbo.PROC_TurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TurnOver
 GO
--- clsBusLogic.7 GetTurnOverData (mdlReq_xHawkEyeServer.ProcessTurnOverDataRequest): turnover and quantities per scrip
+-- clsBusLogic.TradesAndTurnover GetTurnOverData (mdlReq_xHawkEyeServer.ProcessTurnOverDataRequest): turnover and quantities per scrip
 -- of a segment; @StrikePriceOpt 0 leaves out scrips with no trade today.
 CREATE PROCEDURE dbo.PROC_TurnOver
     @Segment varchar(10), @LoginID varchar(20), @StrikePriceOpt smallint = 0
@@ -50,7 +50,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TotalTurnOver
 GO
--- clsBusLogic.7 GetTotalTurnOver (mdlReq_xHawkEyeServer.ProcessTotalTurnOverRequest, Notifier.SendMessagetoClients reads
+-- clsBusLogic.TradesAndTurnover GetTotalTurnOver (mdlReq_xHawkEyeServer.ProcessTotalTurnOverRequest, Notifier.SendMessagetoClients reads
 -- the first three rows, of one branch, @BranchCode): the day's turnover, trade count and last trade time (D2N) of BSE
 -- cash, NSE cash and NSE F&O; @StrikePriceOpt (the request's DataWithZero) 0 leaves out a segment with no trade today,
 -- the Notifier's call (no @StrikePriceOpt) keeps all three.
@@ -74,7 +74,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ScripSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripSummary
 GO
--- clsBusLogic.7 GetScripWiseTurnOverData (mdlReq_xHawkEyeServer.ProcessScripWiseCombTODataRequest): per underlying the
+-- clsBusLogic.TradesAndTurnover GetScripWiseTurnOverData (mdlReq_xHawkEyeServer.ProcessScripWiseCombTODataRequest): per underlying the
 -- quantity traded, turnover and MTM in BSE cash, NSE cash and NSE F&O, and the option premium sold less bought.
 CREATE PROCEDURE dbo.Proc_ScripSummary
     @segment varchar(10) = '', @LoginID varchar(20) = ''
@@ -102,7 +102,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TradesWithoutPANNo') IS NOT NULL DROP PROCEDURE dbo.PROC_TradesWithoutPANNo
 GO
--- clsBusLogic.7 GetTradesWTPANNo (mdlReq_xHawkEyeServer.ProcessTradesWTPANNoRequest): the day's trades of clients with
+-- clsBusLogic.TradesAndTurnover GetTradesWTPANNo (mdlReq_xHawkEyeServer.ProcessTradesWTPANNoRequest): the day's trades of clients with
 -- no PAN in the client master, of the clients the login (@BranchCode) sees.
 CREATE PROCEDURE dbo.PROC_TradesWithoutPANNo
     @BranchCode varchar(20)
@@ -114,7 +114,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarketWidePosition') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketWidePosition
 GO
--- clsbusLogic.8 GetMarketWidePosnLimitData (mdlReq_xHawkEyeServer.ProcessMarketWidePosnLimitRequest): the open F&O
+-- clsBusLogic.RiskyClientsAndPosnLimits GetMarketWidePosnLimitData (mdlReq_xHawkEyeServer.ProcessMarketWidePosnLimitRequest): the open F&O
 -- quantity and value of the login's clients per underlying against its market-wide limit, in percent.
 CREATE PROCEDURE dbo.PROC_MarketWidePosition
     @LoginID varchar(20)
@@ -130,7 +130,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MWPosnTradingMemberLimit') IS NOT NULL DROP PROCEDURE dbo.PROC_MWPosnTradingMemberLimit
 GO
--- clsbusLogic.8 GetTradingMemberLimitData (mdlReq_xHawkEyeServer.ProcessTradingMemberLimitRequest): the open cash and
+-- clsBusLogic.RiskyClientsAndPosnLimits GetTradingMemberLimitData (mdlReq_xHawkEyeServer.ProcessTradingMemberLimitRequest): the open cash and
 -- F&O quantity per underlying against the trading member's limits, in percent.
 CREATE PROCEDURE dbo.PROC_MWPosnTradingMemberLimit
     @LoginID varchar(20)
@@ -148,7 +148,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TradingMemberI') IS NOT NULL DROP PROCEDURE dbo.PROC_TradingMemberI
 GO
--- clsbusLogic.8 GetTradingMemberData "I" (mdlReq_TradeData.ProcessTradingMemberIRequest): each trading member's bought
+-- clsBusLogic.RiskyClientsAndPosnLimits GetTradingMemberData "I" (mdlReq_TradeData.ProcessTradingMemberIRequest): each trading member's bought
 -- and sold quantity and value and its net obligation (sold - bought).
 CREATE PROCEDURE dbo.PROC_TradingMemberI
 AS
@@ -163,7 +163,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TradingMemberII') IS NOT NULL DROP PROCEDURE dbo.PROC_TradingMemberII
 GO
--- clsbusLogic.8 GetTradingMemberData "II" (mdlReq_TradeData.ProcessTradingMemberIIRequest): each trading member's
+-- clsBusLogic.RiskyClientsAndPosnLimits GetTradingMemberData "II" (mdlReq_TradeData.ProcessTradingMemberIIRequest): each trading member's
 -- turnover for clients and on its own account (PRO), and their shares in percent.
 CREATE PROCEDURE dbo.PROC_TradingMemberII
 AS
@@ -178,7 +178,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TradingMemberIII') IS NOT NULL DROP PROCEDURE dbo.PROC_TradingMemberIII
 GO
--- clsbusLogic.8 GetTradingMemberData "III" (mdlReq_TradeData.ProcessTradingMemberIIIRequest): each trading member's
+-- clsBusLogic.RiskyClientsAndPosnLimits GetTradingMemberData "III" (mdlReq_TradeData.ProcessTradingMemberIIIRequest): each trading member's
 -- quantity and turnover in BSE cash, NSE cash and NSE F&O.
 CREATE PROCEDURE dbo.PROC_TradingMemberIII
 AS

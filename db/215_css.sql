@@ -1,4 +1,4 @@
--- The client service screen (xHawkEyeServer mdlReq_CSS, mdlReq_Dorlalix, mdlReq_DashBoard(New); xHawkEyeDataLayer clsDashBoard, clsBusLogic.43):
+-- The client service screen (xHawkEyeServer mdlReq_CSS, mdlReq_Dorlalix, mdlReq_DashBoard(New); xHawkEyeDataLayer clsDashBoard, clsBusLogic.WelvinorAndDorlalixReports):
 -- a client's details, positions, trades, holdings, margins, limits and ledger, and the naked short sales, read from the
 -- client master, the positions and trades of db/213 and db/214, the ledger balances of db/212 and the holdings of the
 -- depository holding file (HoldingData).
@@ -165,7 +165,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DISPLAYNAKEDSELL') IS NOT NULL DROP PROCEDURE dbo.PROC_DISPLAYNAKEDSELL
 GO
--- clsBusLogic.43 GetNakedSellData (mdlReq_CSS, mdlReq_Dorlalix ProcessNakedSellRequest): per client and scrip of the
+-- clsBusLogic.WelvinorAndDorlalixReports GetNakedSellData (mdlReq_CSS, mdlReq_Dorlalix ProcessNakedSellRequest): per client and scrip of the
 -- login, the BOD and the day's NSE and BSE cash trades, where the net quantity with the holdings is short; LiqdValue
 -- the short quantity at the last rate.
 CREATE PROCEDURE dbo.PROC_DISPLAYNAKEDSELL

@@ -1,4 +1,4 @@
--- The margin requests (xHawkEyeServer mdlReq_MarginData, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.14, .15, .16, .44, .46, .48): margins of
+-- The margin requests (xHawkEyeServer mdlReq_MarginData, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.FNOM2MSummaryAndScripMargin, .OptionGreeksAndSpan, .MarginCalcAndShortfall, .ConcentrationAndGlobalSurveillance, .PledgeAndOnlineMonitor, .MastersAlertsAndApprovals): margins of
 -- a client per underlying (SPANExposureMgn* of db/001, written by xSPAN after each SPAN import), F&O M2M summaries, MTM
 -- and shortfall reports, option greeks' positions and pledges, read from the positions of db/213, the ledger balances
 -- and holdings of db/212 and db/215.
@@ -49,7 +49,7 @@ GO
 
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalc') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalc
 GO
--- clsBusLogic.15 GetActualMarginCalc (mdlReq_MarginData ProcessActualMarginCalc(New)), xSPAN mdlSPAN GetPositions (SN):
+-- clsBusLogic.OptionGreeksAndSpan GetActualMarginCalc (mdlReq_MarginData ProcessActualMarginCalc(New)), xSPAN mdlSPAN GetPositions (SN):
 -- the open NSE F&O positions of a client ('' every client) as the what-if rows, expiry yyyyMM as ProcessActualMarginCalc writes it.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalc
     @ClientCode varchar(20)
@@ -64,7 +64,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcMCXComm') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcMCXComm
 GO
--- clsbuslogic.16 GetMarginCalcMCXComm (mdlReq_MarginData ProcessMarginCalcCommNew), xSPAN GetPositions (MC): the open MCX
+-- clsBusLogic.MarginCalcAndShortfall GetMarginCalcMCXComm (mdlReq_MarginData ProcessMarginCalcCommNew), xSPAN GetPositions (MC): the open MCX
 -- commodity positions with the scrip's underlying (ScripMasterMCX), expiry yyyyMMdd.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalcMCXComm
     @ClientCode varchar(20)
@@ -81,7 +81,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNCDEXComm') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNCDEXComm
 GO
--- clsbuslogic.16 GetMarginCalcNCDEXComm (mdlReq_MarginData ProcessMarginCalcNCDEXCommNew), xSPAN GetPositions (NX): the
+-- clsBusLogic.MarginCalcAndShortfall GetMarginCalcNCDEXComm (mdlReq_MarginData ProcessMarginCalcNCDEXCommNew), xSPAN GetPositions (NX): the
 -- open NCDEX positions with the underlying and last rate of ScripMasterNCDEX (else the last trade's), expiry yyyyMMdd.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNCDEXComm
     @ClientCode varchar(20)
@@ -120,7 +120,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetActualMarginCalcNSECurr') IS NOT NULL DROP PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
 GO
--- clsbuslogic.16 GetMarginCalcNSECurr (mdlReq_MarginData ProcessMarginCalcNSECurrNew, ...MCXCurrNew), xSPAN GetPositions
+-- clsBusLogic.MarginCalcAndShortfall GetMarginCalcNSECurr (mdlReq_MarginData ProcessMarginCalcNSECurrNew, ...MCXCurrNew), xSPAN GetPositions
 -- (SC): the open NSE currency positions, expiry yyyyMMdd.
 CREATE PROCEDURE dbo.PROC_GetActualMarginCalcNSECurr
     @ClientCode varchar(20)
@@ -187,7 +187,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetLastRate') IS NOT NULL DROP PROCEDURE dbo.PROC_GetLastRate
 GO
--- clsBusLogic.15 GetLastRateCalc (mdlReq_MarginData ProcessActualMarginCalcNew): the last rate of a contract (underlying,
+-- clsBusLogic.OptionGreeksAndSpan GetLastRateCalc (mdlReq_MarginData ProcessActualMarginCalcNew): the last rate of a contract (underlying,
 -- expiry as D2N; @Instrument FUT... or OPT...).
 CREATE PROCEDURE dbo.PROC_GetLastRate
     @Expiry int, @Instrument varchar(20), @ScripName varchar(50)
@@ -201,7 +201,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_M2MFNOSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MFNOSummary
 GO
--- clsBusLogic.14 GetM2MFnoSummary (mdlReq_MarginData ProcessM2MFnoSummary): per client its F&O ledger, futures position
+-- clsBusLogic.FNOM2MSummaryAndScripMargin GetM2MFnoSummary (mdlReq_MarginData ProcessM2MFnoSummary): per client its F&O ledger, futures position
 -- and M2M, options position, premiums and M2M, the change of its margin since the morning (IncDecMargin) and the
 -- ledger short of the margin (PDReq) and of the exposure (PDExp).
 CREATE PROCEDURE dbo.Proc_M2MFNOSummary
@@ -217,7 +217,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_M2MFNOSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MFNOSummaryDetail
 GO
--- clsBusLogic.14 GetM2MFnoSummaryDetail (mdlReq_MarginData ProcessM2MFnoSummaryDetail): a client's F&O contracts with
+-- clsBusLogic.FNOM2MSummaryAndScripMargin GetM2MFnoSummaryDetail (mdlReq_MarginData ProcessM2MFnoSummaryDetail): a client's F&O contracts with
 -- their position, M2M and premiums and the underlying's margins.
 CREATE PROCEDURE dbo.Proc_M2MFNOSummaryDetail
     @ClientCode varchar(20)
@@ -233,7 +233,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_M2MFNOSummaryANTDetail') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MFNOSummaryANTDetail
 GO
--- clsBusLogic.14 GetM2MFnoSummaryAntDetail (mdlReq_MarginData ProcessM2MFnoSummaryAntDetail): as
+-- clsBusLogic.FNOM2MSummaryAndScripMargin GetM2MFnoSummaryAntDetail (mdlReq_MarginData ProcessM2MFnoSummaryAntDetail): as
 -- Proc_M2MFNOSummaryDetail, with the morning margins and the lot.
 CREATE PROCEDURE dbo.Proc_M2MFNOSummaryANTDetail
     @ClientCode varchar(20)
@@ -250,7 +250,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_M2MFNOSummaryAnt') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MFNOSummaryAnt
 GO
--- clsBusLogic.14 GetFNOM2MSummaryIII (mdlReq_MarginData ProcessFNOM2MSummaryIII, mdlReq_mYReports ProcessFNOM2MSummaryVnew):
+-- clsBusLogic.FNOM2MSummaryAndScripMargin GetFNOM2MSummaryIII (mdlReq_MarginData ProcessFNOM2MSummaryIII, mdlReq_mYReports ProcessFNOM2MSummaryVnew):
 -- per client of the login its F&O M2M summary with margins, collateral and obligations; @filter 1 only clients whose
 -- ledger, M2M and collateral fall short of the margin.
 CREATE PROCEDURE dbo.Proc_M2MFNOSummaryAnt
@@ -277,7 +277,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MTMSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MTMSummaryReport
 GO
--- clsBusLogic.44 GetMTMReportSummary (mdlReq_MarginData ProcessMTMReportSummary): per client of the login its ledger,
+-- clsBusLogic.ConcentrationAndGlobalSurveillance GetMTMReportSummary (mdlReq_MarginData ProcessMTMReportSummary): per client of the login its ledger,
 -- holdings, the day's bought, sold and net values, booked (squared-off) and open MTM and how far the ledger and
 -- collateral cover the net exposure; @filter a client code, or '' / 0 for all.
 CREATE PROCEDURE dbo.PROC_MTMSummaryReport
@@ -305,7 +305,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarginShortFallReply') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFallReply
 GO
--- clsbuslogic.16 GetMarginShortfallReplyData (mdlReq_MarginData ProcessMarginShortfallReplyRequest): per client of the
+-- clsBusLogic.MarginCalcAndShortfall GetMarginShortfallReplyData (mdlReq_MarginData ProcessMarginShortfallReplyRequest): per client of the
 -- login the day's margins of NSE F&O, NSE/MCX currency and BSE F&O with option premiums, its ledgers per segment,
 -- holdings and collateral, and what is left after the margins (TOTALBALANCE).
 CREATE PROCEDURE dbo.PROC_MarginShortFallReply
@@ -341,7 +341,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OptionGreeks') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionGreeks
 GO
--- clsBusLogic.14 GetOptionGreeksData, clsBusLogic.15 GetOptionGreekData, GetRiskManagerData, GetRiskViewerData
+-- clsBusLogic.FNOM2MSummaryAndScripMargin GetOptionGreeksData, clsBusLogic.OptionGreeksAndSpan GetOptionGreekData, GetRiskManagerData, GetRiskViewerData
 -- (mdlReq_MarginData): the open option and futures contracts of an underlying per client of the login (the greek columns
 -- stay 0: nothing in the server computes them), with the client as the risk manager's user and the underlying as its portfolio; @ShowAll 0 leaves
 -- out squared-off contracts; @SpotPrice 0 takes the cash last rate; @Volatity (the risk viewer's TradedToday) 1 only the
@@ -367,7 +367,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OptionGreeksDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionGreeksDetails
 GO
--- clsBusLogic.43 GetOptionGreeksDetailsData, GetOptionGreeksPortfolioData: the F&O underlyings and their lots.
+-- clsBusLogic.WelvinorAndDorlalixReports GetOptionGreeksDetailsData, GetOptionGreeksPortfolioData: the F&O underlyings and their lots.
 CREATE PROCEDURE dbo.PROC_OptionGreeksDetails
 AS
 BEGIN
@@ -377,7 +377,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OptionGreeksUser') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionGreeksUser
 GO
--- clsBusLogic.15 GetGreekUserData (mdlReq_MarginData ProcessOptionGreeksUserRequest): the client groups (Tag G) and the
+-- clsBusLogic.OptionGreeksAndSpan GetGreekUserData (mdlReq_MarginData ProcessOptionGreeksUserRequest): the client groups (Tag G) and the
 -- clients (Tag C) the greeks can be shown for.
 CREATE PROCEDURE dbo.PROC_OptionGreeksUser
 AS
@@ -391,7 +391,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AddGreekPosn') IS NOT NULL DROP PROCEDURE dbo.PROC_AddGreekPosn
 GO
--- clsBusLogic.15 AddposnData (mdlReq_MarginData ProcessAddGreekPosnRequest): an option contract of the scrip master to
+-- clsBusLogic.OptionGreeksAndSpan AddposnData (mdlReq_MarginData ProcessAddGreekPosnRequest): an option contract of the scrip master to
 -- add to a greeks portfolio, with the spot (cash last rate) and the contract's last rate.
 -- @LoginId stays unread: the contract comes from the scrip master, which is the same for every login.
 CREATE PROCEDURE dbo.PROC_AddGreekPosn
@@ -409,7 +409,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GreekStockFutureData') IS NOT NULL DROP PROCEDURE dbo.PROC_GreekStockFutureData
 GO
--- clsBusLogic.15 GetGreekStockFutureData (mdlReq_MarginData ProcessStockFutureRequest): for one stock, its cash, futures,
+-- clsBusLogic.OptionGreeksAndSpan GetGreekStockFutureData (mdlReq_MarginData ProcessStockFutureRequest): for one stock, its cash, futures,
 -- call and put positions: carried in (Prevbalance), the day's net (Todays), the net and the day's turnover (Trade).
 -- @SymbolSeries stays unread: beside @NSESymbol the caller's value has no meaning the code states (the other greeks
 -- requests carry the underlying in their SymbolSeries).
@@ -427,7 +427,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OpenInterestAnalysis') IS NOT NULL DROP PROCEDURE dbo.PROC_OpenInterestAnalysis
 GO
--- clsBusLogic.20 GetOpenInterestAnalysisData (mdlReq_MarginData ProcessOpenInterestAnalysisRequest): per strike of an
+-- clsBusLogic.OpenInterestAndCircuits GetOpenInterestAnalysisData (mdlReq_MarginData ProcessOpenInterestAnalysisRequest): per strike of an
 -- underlying, the open interest of the login's clients in calls and puts (NetOI), its change today (ChangeInOI), the
 -- volume, the last rates and the number of clients holding it; the interpretation reads a rising OI with a rising
 -- price as long build-up.
@@ -456,7 +456,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_SavePledgeQty') IS NOT NULL DROP PROCEDURE dbo.Proc_SavePledgeQty
 GO
--- clsBusLogic.46, .48 GetPledgeQty (mdlReq_MarginData ProcessSavePledgeQty): the quantities of a scrip pledged with each
+-- clsBusLogic.PledgeAndOnlineMonitor, .MastersAlertsAndApprovals GetPledgeQty (mdlReq_MarginData ProcessSavePledgeQty): the quantities of a scrip pledged with each
 -- lender; the lenders a caller does not send keep their quantity.
 CREATE PROCEDURE dbo.Proc_SavePledgeQty
     @ScripName varchar(50), @Bajaj bigint = NULL, @Axis bigint = NULL, @ICICI bigint = NULL, @Aditya bigint = NULL,
@@ -473,7 +473,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_SaveReconcileQty') IS NOT NULL DROP PROCEDURE dbo.Proc_SaveReconcileQty
 GO
--- clsBusLogic.46 GetReconcileQty (mdlReq_MarginData ProcessSaveReconcileQty): the pledged quantity of a client's scrip.
+-- clsBusLogic.PledgeAndOnlineMonitor GetReconcileQty (mdlReq_MarginData ProcessSaveReconcileQty): the pledged quantity of a client's scrip.
 CREATE PROCEDURE dbo.Proc_SaveReconcileQty
     @ClientCode varchar(20), @ScripName varchar(50), @Qty varchar(20)
 AS
@@ -485,7 +485,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeLowerGrid') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeLowerGrid
 GO
--- clsBusLogic.46 GetPledgeReportNew (mdlReq_MarginData ProcessPledgeNewReport): per scrip the collateral shares of the
+-- clsBusLogic.PledgeAndOnlineMonitor GetPledgeReportNew (mdlReq_MarginData ProcessPledgeNewReport): per scrip the collateral shares of the
 -- login's clients, their value and the quantities pledged with each lender and still free.
 CREATE PROCEDURE dbo.Proc_PledgeLowerGrid
     @LoginId varchar(20)
@@ -504,7 +504,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetPledgeScrip') IS NOT NULL DROP PROCEDURE dbo.Proc_GetPledgeScrip
 GO
--- clsBusLogic.46 GetPledgeReportNewDetails (mdlReq_MarginData ProcessPledgeNewDetailsReport): the login's clients holding a
+-- clsBusLogic.PledgeAndOnlineMonitor GetPledgeReportNewDetails (mdlReq_MarginData ProcessPledgeNewDetailsReport): the login's clients holding a
 -- scrip as collateral, with the quantity found pledged at reconciliation.
 CREATE PROCEDURE dbo.Proc_GetPledgeScrip
     @LoginId varchar(20), @ScripName varchar(50)
@@ -521,7 +521,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeAllocation') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeAllocation
 GO
--- clsBusLogic.48 GetPledgeAllocation (mdlReq_MarginData ProcessPledgeAllocation): the debits of the login's clients that
+-- clsBusLogic.MastersAlertsAndApprovals GetPledgeAllocation (mdlReq_MarginData ProcessPledgeAllocation): the debits of the login's clients that
 -- the server's pledge process covered from each pledge company (PledgeAllocation), with the client's ledger.
 CREATE PROCEDURE dbo.Proc_PledgeAllocation
     @LoginID varchar(20)
@@ -537,10 +537,10 @@ BEGIN
 END
 GO
 
--- ===== The margin history and the MTM F&O summary (clsBusLogic.14, .15, .31) =====
+-- ===== The margin history and the MTM F&O summary (clsBusLogic.FNOM2MSummaryAndScripMargin, .OptionGreeksAndSpan, .ArbitrageAndUtilityRequests) =====
 IF OBJECT_ID('dbo.SpanExposureMgnHistory') IS NOT NULL DROP TABLE dbo.SpanExposureMgnHistory
 GO
--- Each client's highest SPAN and exposure margin per underlying and day (clsBusLogic.15 GetClMgnHistoryDetails,
+-- Each client's highest SPAN and exposure margin per underlying and day (clsBusLogic.OptionGreeksAndSpan GetClMgnHistoryDetails,
 -- MgnHistoryDetails, sums them per day).
 CREATE TABLE dbo.SpanExposureMgnHistory (
     ClientCode varchar(20) NOT NULL,
@@ -552,7 +552,7 @@ CREATE TABLE dbo.SpanExposureMgnHistory (
 GO
 IF OBJECT_ID('dbo.Margin') IS NOT NULL DROP TABLE dbo.Margin
 GO
--- The day-end margin of each client (the text of clsBusLogic.31 GetDEMReport joins it to the client master).
+-- The day-end margin of each client (the text of clsBusLogic.ArbitrageAndUtilityRequests GetDEMReport joins it to the client master).
 CREATE TABLE dbo.Margin (
     ClientCode varchar(20) NOT NULL,
     SpanMargin float NULL DEFAULT 0,
@@ -562,7 +562,7 @@ CREATE TABLE dbo.Margin (
 GO
 IF OBJECT_ID('dbo.Proc_MTMFNOSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMFNOSummary
 GO
--- clsBusLogic.14 GetMTMFNOSummary (mdlReq_MarginData ProcessMTMFNOSUMMARY, MTMFNOSUMMARY 684): per client of the login its
+-- clsBusLogic.FNOM2MSummaryAndScripMargin GetMTMFNOSummary (mdlReq_MarginData ProcessMTMFNOSUMMARY, MTMFNOSUMMARY 684): per client of the login its
 -- F&O M2M and premiums against its ledger, the margin at the start of the day (BOD) and now (CURRENT), the SPAN margin
 -- that ledger and M2M leave uncovered (SpanSf) and the whole margin that ledger, M2M and collateral leave uncovered.
 CREATE PROCEDURE dbo.Proc_MTMFNOSummary

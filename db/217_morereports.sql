@@ -1,5 +1,5 @@
 -- The "more reports" over the day's positions and trades (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition(s),
--- mdlReq_xHawkEye.46; xHawkEyeDataLayer clsBusLogic.17 - .21, .30, .31, .43, .45): arbitrage and dealer reports, ban-period and
+-- mdlReq_xHawkEye.46; xHawkEyeDataLayer clsBusLogic.MarketPositionAndCrossTrades, .BanAndIlliquidScrips, .ArbitrageAndBalanceHistory, .OpenInterestAndCircuits, .MarketStatistics, .BranchSummariesAndArbitrage, .ArbitrageAndUtilityRequests, .WelvinorAndDorlalixReports, .TradeApprovalsAndOIV): arbitrage and dealer reports, ban-period and
 -- illiquid scrips, circuit observation, cross trades, the broker's share of the market, stakes, long/short, naked short
 -- and open interest. Positions and trades come from the views of db/213 and db/214; a dealer is the client's dealer
 -- (CUSTOMERMASTER.DealerCode); the exchange's own figures of a scrip from ExchScripStats below.
@@ -51,7 +51,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_ArbitrageAllSegmentPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageAllSegmentPosition
 GO
--- clsBusLogic.30 GetArbitrageAllSegmentPosn (mdlReq_ClientPosition.4): per client and underlying the BOD and the net
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageAllSegmentPosn (mdlReq_ClientPosition.4): per client and underlying the BOD and the net
 -- quantity and average rate in BSE cash, NSE cash and NSE F&O.
 CREATE PROCEDURE dbo.Proc_ArbitrageAllSegmentPosition
 AS
@@ -72,7 +72,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageCashFNOPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageCashFNOPosition
 GO
--- clsBusLogic.30 GetArbitrageCashFNOPosn (mdlReq_ClientPosition.4): a client's bought and sold quantity and average
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageCashFNOPosn (mdlReq_ClientPosition.4): a client's bought and sold quantity and average
 -- rate per underlying across cash and futures.
 CREATE PROCEDURE dbo.Proc_ArbitrageCashFNOPosition
     @ClientCode varchar(20)
@@ -87,7 +87,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportI
 GO
--- clsBusLogic.30 GetArbitrageReport1 (mdlReq_ClientPosition.4): per dealer and client of a segment its quantities,
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageReport1 (mdlReq_ClientPosition.4): per dealer and client of a segment its quantities,
 -- values, booked and open M2M, turnover and the change of its margin; @Perc drops clients whose M2M is smaller than
 -- that percent of their turnover.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportI
@@ -115,7 +115,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportIDetails
 GO
--- clsBusLogic.30 GetArbitrageReport1DetailsData (mdlReq_ClientPosition.4): the client's contracts of Proc_ArbitrageReportI.
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageReport1DetailsData (mdlReq_ClientPosition.4): the client's contracts of Proc_ArbitrageReportI.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportIDetails
     @ClientCode varchar(20), @DealerID varchar(20) = '', @Seg varchar(10) = ''
 AS
@@ -131,7 +131,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportISecWise') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportISecWise
 GO
--- clsBusLogic.30 GetArbitrageReportISecWise (mdlReq_ClientPosition.4): per client its position totals in one sector.
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageReportISecWise (mdlReq_ClientPosition.4): per client its position totals in one sector.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportISecWise
     @Sector smallint
 AS
@@ -148,7 +148,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportISecWiseDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportISecWiseDetails
 GO
--- clsBusLogic.30 GetArbitrageReportISecWiseDetailsData (mdlReq_ClientPositions): the client's contracts in the sector.
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageReportISecWiseDetailsData (mdlReq_ClientPositions): the client's contracts in the sector.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportISecWiseDetails
     @ClientCode varchar(20), @Sector varchar(50)
 AS
@@ -163,7 +163,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Globe_Basic') IS NOT NULL DROP PROCEDURE dbo.Proc_Globe_Basic
 GO
--- clsBusLogic.30 GetArbitrageRep3Data (mdlReq_ClientPositions ProcessArbitReport3Request): per client its BOD, NSE cash
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageRep3Data (mdlReq_ClientPositions ProcessArbitReport3Request): per client its BOD, NSE cash
 -- (CMQty), current, near and far month futures and BSE cash quantities, the funds its cash and F&O positions use and
 -- its P&L; @iView 1 only clients with an open quantity.
 CREATE PROCEDURE dbo.Proc_Globe_Basic
@@ -186,7 +186,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Globe_Summary') IS NOT NULL DROP PROCEDURE dbo.Proc_Globe_Summary
 GO
--- clsBusLogic.31 GetArbitrageRep3Details (mdlReq_ClientPosition.5 ProcessArbitReport3DetailRequest, ...Report5Request):
+-- clsBusLogic.ArbitrageAndUtilityRequests GetArbitrageRep3Details (mdlReq_ClientPosition.5 ProcessArbitReport3DetailRequest, ...Report5Request):
 -- a dealer's clients per underlying with the quantities of Proc_Globe_Basic and their booked and open M2M.
 CREATE PROCEDURE dbo.Proc_Globe_Summary
     @DealerID varchar(20) = '', @iView varchar(10) = ''
@@ -209,7 +209,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GRPWise_Globe_Basic') IS NOT NULL DROP PROCEDURE dbo.Proc_GRPWise_Globe_Basic
 GO
--- clsBusLogic.31 GetGrpWiseArbitrageRep3Data (mdlReq_ClientPositions): Proc_Globe_Basic per client group.
+-- clsBusLogic.ArbitrageAndUtilityRequests GetGrpWiseArbitrageRep3Data (mdlReq_ClientPositions): Proc_Globe_Basic per client group.
 CREATE PROCEDURE dbo.Proc_GRPWise_Globe_Basic
     @iView varchar(10) = ''
 AS
@@ -227,7 +227,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GRPWise_Globe_Summary') IS NOT NULL DROP PROCEDURE dbo.Proc_GRPWise_Globe_Summary
 GO
--- clsBusLogic.31 GetGrpWiseArbitrageRep3Details (mdlReq_ClientPosition.5): a client group's underlyings (@DealerID the
+-- clsBusLogic.ArbitrageAndUtilityRequests GetGrpWiseArbitrageRep3Details (mdlReq_ClientPosition.5): a client group's underlyings (@DealerID the
 -- group) with the quantities of Proc_GRPWise_Globe_Basic, the cash turnover per exchange and the booked and open M2M.
 CREATE PROCEDURE dbo.Proc_GRPWise_Globe_Summary
     @DealerID varchar(20) = '', @iView varchar(10) = ''
@@ -248,7 +248,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageCurr3') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageCurr3
 GO
--- clsBusLogic.31 GetArbitrageCurr3Data (mdlReq_ClientPositions ProcessArbitCurr3Request): Proc_Globe_Basic for the
+-- clsBusLogic.ArbitrageAndUtilityRequests GetArbitrageCurr3Data (mdlReq_ClientPositions ProcessArbitCurr3Request): Proc_Globe_Basic for the
 -- currency futures: per client its BOD and current, near and far month quantities, margin and P&L.
 CREATE PROCEDURE dbo.Proc_ArbitrageCurr3
     @iView varchar(10) = ''
@@ -265,7 +265,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageCurr3Details') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageCurr3Details
 GO
--- clsBusLogic.31 GetArbitrageCurr3Details (mdlReq_ClientPosition.5): a dealer's (or client's) currency futures per
+-- clsBusLogic.ArbitrageAndUtilityRequests GetArbitrageCurr3Details (mdlReq_ClientPosition.5): a dealer's (or client's) currency futures per
 -- underlying with the quantities of Proc_ArbitrageCurr3 and their booked and open M2M.
 CREATE PROCEDURE dbo.Proc_ArbitrageCurr3Details
     @DealerID varchar(20) = '', @iView varchar(10) = ''
@@ -283,7 +283,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ArbitrageReport2') IS NOT NULL DROP PROCEDURE dbo.PROC_ArbitrageReport2
 GO
--- clsBusLogic.30 GetArbitrageReport2 (mdlReq_ClientPositions ProcessArbitReport2Request): per client the funds its
+-- clsBusLogic.BranchSummariesAndArbitrage GetArbitrageReport2 (mdlReq_ClientPositions ProcessArbitReport2Request): per client the funds its
 -- positions use (cash value, F&O margin) and its net P&L.
 CREATE PROCEDURE dbo.PROC_ArbitrageReport2
 AS
@@ -296,7 +296,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseTurnOver
 GO
--- clsBusLogic.31 GetDealerWiseTurnover (mdlReq_ClientPosition.6): each dealer's turnover in BSE cash, NSE cash, NSE F&O.
+-- clsBusLogic.ArbitrageAndUtilityRequests GetDealerWiseTurnover (mdlReq_ClientPosition.6): each dealer's turnover in BSE cash, NSE cash, NSE F&O.
 CREATE PROCEDURE dbo.PROC_DealerWiseTurnOver
 AS
 BEGIN
@@ -309,7 +309,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseNetPositionReport') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseNetPositionReport
 GO
--- clsBusLogic.31 GetNetPosnReport (mdlReq_ClientPosition.6): each dealer's exposure (open value), net profit, turnover
+-- clsBusLogic.ArbitrageAndUtilityRequests GetNetPosnReport (mdlReq_ClientPosition.6): each dealer's exposure (open value), net profit, turnover
 -- and the funds its positions use.
 CREATE PROCEDURE dbo.PROC_DealerWiseNetPositionReport
 AS
@@ -322,7 +322,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseTradeDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseTradeDetails
 GO
--- clsBusLogic.31 GetArbitrageReport6Data (mdlReq_ClientPosition.6 ProcessArbitReport6Request): a dealer's trades in an
+-- clsBusLogic.ArbitrageAndUtilityRequests GetArbitrageReport6Data (mdlReq_ClientPosition.6 ProcessArbitReport6Request): a dealer's trades in an
 -- underlying, each with the bought and sold totals and average rates of its client in that contract.
 CREATE PROCEDURE dbo.PROC_DealerWiseTradeDetails
     @DealerID varchar(20), @SymbolSeries varchar(50)
@@ -344,7 +344,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseAvgTradeDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseAvgTradeDetails
 GO
--- clsBusLogic.31 GetArbitrageReport6Data with averages: the same rows as PROC_DealerWiseTradeDetails.
+-- clsBusLogic.ArbitrageAndUtilityRequests GetArbitrageReport6Data with averages: the same rows as PROC_DealerWiseTradeDetails.
 CREATE PROCEDURE dbo.PROC_DealerWiseAvgTradeDetails
     @DealerID varchar(20), @SymbolSeries varchar(50)
 AS
@@ -352,7 +352,7 @@ EXEC dbo.PROC_DealerWiseTradeDetails @DealerID, @SymbolSeries
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportVI') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportVI
 GO
--- clsBusLogic.19 ArbitrageReportVI (mdlReq_MoreReports.7): per dealer and underlying the BSE and NSE cash quantities
+-- clsBusLogic.ArbitrageAndBalanceHistory ArbitrageReportVI (mdlReq_MoreReports.7): per dealer and underlying the BSE and NSE cash quantities
 -- and rates against the current, next and far month futures, the basis (futures less cash, in rupees and basis
 -- points), the roll from current to next month, and the P&L; BanSecurity 1 for a scrip in the F&O ban.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportVI
@@ -383,7 +383,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportIX') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportIX
 GO
--- clsBusLogic.19 ArbitrageReportIX (mdlReq_MoreReports.7): Proc_ArbitrageReportVI with the BOD cash and futures, the
+-- clsBusLogic.ArbitrageAndBalanceHistory ArbitrageReportIX (mdlReq_MoreReports.7): Proc_ArbitrageReportVI with the BOD cash and futures, the
 -- exposure of cash and F&O, the share of the market-wide limit and the short cash paid for.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportIX
 AS
@@ -418,7 +418,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportVII') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportVII
 GO
--- clsBusLogic.19 ArbitrageReportVII (mdlReq_MoreReports.8): each dealer's net and gross quantity and value, turnover
+-- clsBusLogic.ArbitrageAndBalanceHistory ArbitrageReportVII (mdlReq_MoreReports.8): each dealer's net and gross quantity and value, turnover
 -- and P&L against what its clients' limits allow (CUSTOMERMASTER exposure limit).
 CREATE PROCEDURE dbo.Proc_ArbitrageReportVII
     @LoginID varchar(20)
@@ -435,7 +435,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportVIII') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportVIII
 GO
--- clsBusLogic.19 ArbitrageReportVIII (mdlReq_MoreReports.8): per client of the login its bought and sold quantity and
+-- clsBusLogic.ArbitrageAndBalanceHistory ArbitrageReportVIII (mdlReq_MoreReports.8): per client of the login its bought and sold quantity and
 -- value, ledger, net quantity and value, M2M and margins.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportVIII
     @LoginID varchar(20)
@@ -454,7 +454,7 @@ BEGIN
 END
 GO
 
--- ===== The first-trade and trade-difference tables (clsBusLogic.17 GetFirstTradeData, .18 GetTradesDifference) =====
+-- ===== The first-trade and trade-difference tables (clsBusLogic.MarketPositionAndCrossTrades GetFirstTradeData, .BanAndIlliquidScrips GetTradesDifference) =====
 IF OBJECT_ID('dbo.FirstTrade') IS NOT NULL DROP TABLE dbo.FirstTrade
 GO
 -- Each client's first trade of a day (ReqFirstTradeDetails): Exchange NSE/BSE/..., DataDt the trade's time.

@@ -1,5 +1,5 @@
 -- More reports over holdings, collateral, pledges, ledgers and their history (xHawkEyeServer mdlReq_MoreReports*,
--- mdlReq_ClientPosition.6/.7, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.19, .28, .40 - .45, .49): collateral and holding
+-- mdlReq_ClientPosition.6/.7, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.ArbitrageAndBalanceHistory, .CurrencyPositionsAndCollateral, .JobbersAndSalesMIS, .SalesPerformance, .PledgeReports, .WelvinorAndDorlalixReports, .ConcentrationAndGlobalSurveillance, .TradeApprovalsAndOIV, .PledgeHistoryAndPMLA): collateral and holding
 -- details, pledge reports, physical delivery, debit clients, risk reports, and the day-end history of positions and
 -- ledger balances. Holdings from ClientHolding (db/215), ledgers from LedgerBalance (db/212), positions from db/213.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
@@ -63,7 +63,7 @@ GO
 
 IF OBJECT_ID('dbo.PROC_CashCollateralReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CashCollateralReport
 GO
--- clsBusLogic.28 getCollateralData (mdlReq_ClientPosition.6/.7): a client's (or, with '', every client's of the login)
+-- clsBusLogic.CurrencyPositionsAndCollateral getCollateralData (mdlReq_ClientPosition.6/.7): a client's (or, with '', every client's of the login)
 -- shares held, their last rate, haircut and value before and after it; @Filter COLL only the collateral shares.
 CREATE PROCEDURE dbo.PROC_CashCollateralReport
     @ClientCode varchar(20), @LoginID varchar(20), @Filter varchar(10) = ''
@@ -80,7 +80,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_FNOCollateralReport') IS NOT NULL DROP PROCEDURE dbo.PROC_FNOCollateralReport
 GO
--- clsBusLogic.28 getCollateralData (F&O): the same request as PROC_CashCollateralReport, the same rows; @Filter (the
+-- clsBusLogic.CurrencyPositionsAndCollateral getCollateralData (F&O): the same request as PROC_CashCollateralReport, the same rows; @Filter (the
 -- request's series) COLL only the collateral shares, as there.
 CREATE PROCEDURE dbo.PROC_FNOCollateralReport
     @ClientCode varchar(20), @LoginID varchar(20), @Filter varchar(10) = ''
@@ -89,7 +89,7 @@ EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, @Filter
 GO
 IF OBJECT_ID('dbo.PROC_CashCollateralDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CashCollateralDetails
 GO
--- clsBusLogic.28 getCollateralDetails (mdlReq_ClientPosition.7): a client's holdings with the day's cash net quantity,
+-- clsBusLogic.CurrencyPositionsAndCollateral getCollateralDetails (mdlReq_ClientPosition.7): a client's holdings with the day's cash net quantity,
 -- each part (beneficiary, collateral, DP, funded) valued before and after haircut.
 CREATE PROCEDURE dbo.PROC_CashCollateralDetails
     @ClientCode varchar(20), @LoginID varchar(20)
@@ -111,7 +111,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CASHHOLDINGDETAIL') IS NOT NULL DROP PROCEDURE dbo.PROC_CASHHOLDINGDETAIL
 GO
--- clsBusLogic.28 getCashHoldingDetails (mdlReq_ClientPosition.7): a client's holdings per part (beneficiary, collateral,
+-- clsBusLogic.CurrencyPositionsAndCollateral getCashHoldingDetails (mdlReq_ClientPosition.7): a client's holdings per part (beneficiary, collateral,
 -- DP, unreceived OBN, funded NBFC) with the day's cash net quantity, before and after haircut.
 CREATE PROCEDURE dbo.PROC_CASHHOLDINGDETAIL
     @ClientCode varchar(20), @LoginID varchar(20)
@@ -138,7 +138,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DisplayPledgeData') IS NOT NULL DROP PROCEDURE dbo.PROC_DisplayPledgeData
 GO
--- clsBusLogic.42 GetPledge1 (mdlReq_MoreReports.12): the shares of the login's debit clients that can be pledged, with
+-- clsBusLogic.PledgeReports GetPledge1 (mdlReq_MoreReports.12): the shares of the login's debit clients that can be pledged, with
 -- their value after haircut against the debit.
 CREATE PROCEDURE dbo.PROC_DisplayPledgeData
     @LoginID varchar(20)
@@ -154,7 +154,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_ClientStockType') IS NOT NULL DROP PROCEDURE dbo.proc_ClientStockType
 GO
--- clsBusLogic.42 GetPledgeReportDetails (mdlReq_MoreReports.12 ProcessPledge1Details): per client of the login its
+-- clsBusLogic.PledgeReports GetPledgeReportDetails (mdlReq_MoreReports.12 ProcessPledge1Details): per client of the login its
 -- holdings by kind (beneficiary, DP, collateral) in quantity and value.
 CREATE PROCEDURE dbo.proc_ClientStockType
     @LoginID varchar(20)
@@ -168,7 +168,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DisplayPledgedClients') IS NOT NULL DROP PROCEDURE dbo.Proc_DisplayPledgedClients
 GO
--- clsBusLogic.42 GetPledge2 (mdlReq_MoreReports.12): the login's clients with a debit, the value of their collateral
+-- clsBusLogic.PledgeReports GetPledge2 (mdlReq_MoreReports.12): the login's clients with a debit, the value of their collateral
 -- already pledged and the debit left after it.
 CREATE PROCEDURE dbo.Proc_DisplayPledgedClients
     @LoginID varchar(20)
@@ -184,7 +184,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DisplayPledgeDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_DisplayPledgeDetails
 GO
--- clsBusLogic.42 GetPledgeReport2Details (mdlReq_MoreReports.12): the collateral shares of the login's debit clients.
+-- clsBusLogic.PledgeReports GetPledgeReport2Details (mdlReq_MoreReports.12): the collateral shares of the login's debit clients.
 CREATE PROCEDURE dbo.Proc_DisplayPledgeDetails
     @LoginID varchar(20)
 AS
@@ -197,7 +197,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportI
 GO
--- clsBusLogic.41 GetPledgeReportI (mdlReq_MoreReports.11): per scrip (@scripname one, '' all) the shares of the login's
+-- clsBusLogic.SalesPerformance GetPledgeReportI (mdlReq_MoreReports.11): per scrip (@scripname one, '' all) the shares of the login's
 -- clients with a debit above @MaxAMt that can be pledged: their net quantity (holdings and the day's cash net), value
 -- and the quantity to pledge to cover @Perc percent of the debit; @Filter 1 (show all, as Proc_PledgeReportII) every
 -- client in debit, whatever @MaxAMt.
@@ -217,7 +217,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIDetails
 GO
--- clsBusLogic.41 GetPledgeReportIDetails (mdlReq_MoreReports.11): the clients of Proc_PledgeReportI for one scrip (@Filter
+-- clsBusLogic.SalesPerformance GetPledgeReportIDetails (mdlReq_MoreReports.11): the clients of Proc_PledgeReportI for one scrip (@Filter
 -- as there).
 CREATE PROCEDURE dbo.Proc_PledgeReportIDetails
     @LoginID varchar(20), @SymbolSeries varchar(50), @MaxAMt int = 0, @Perc int = 100, @Filter int = 0
@@ -238,7 +238,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportII') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportII
 GO
--- clsBusLogic.42 GetPledgeReportII (mdlReq_MoreReports.11): per client of the login with a debit above @MaxAMt the amount
+-- clsBusLogic.PledgeReports GetPledgeReportII (mdlReq_MoreReports.11): per client of the login with a debit above @MaxAMt the amount
 -- to pledge (@Perc percent of the debit), the day's net cash sale and the value of its shares that can be pledged;
 -- @Filter (the caller's showall) 1 every client in debit, whatever @MaxAMt.
 CREATE PROCEDURE dbo.Proc_PledgeReportII
@@ -252,7 +252,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIIDetails
 GO
--- clsBusLogic.42 GetPledgeReportIIDetails (mdlReq_MoreReports.12): the shares of a client (@SymbolSeries the client
+-- clsBusLogic.PledgeReports GetPledgeReportIIDetails (mdlReq_MoreReports.12): the shares of a client (@SymbolSeries the client
 -- code) of Proc_PledgeReportII with the quantity to pledge, for a client in debit by more than @maxdebit (@filter 1: any
 -- debit). @filter1 stays unread: neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.Proc_PledgeReportIIDetails
@@ -271,7 +271,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIII') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIII
 GO
--- clsBusLogic.42 GetPledgeReport (mdlReq_MoreReports.13): per client of the login its ledger, holdings, collateral and
+-- clsBusLogic.PledgeReports GetPledgeReport (mdlReq_MoreReports.13): per client of the login its ledger, holdings, collateral and
 -- the debit its collateral does not cover.
 CREATE PROCEDURE dbo.Proc_PledgeReportIII
     @LoginID varchar(20)
@@ -285,7 +285,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIIIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIIIDetails
 GO
--- clsBusLogic.42 GetPledgeReportIIIDetails (mdlReq_MoreReports.13): a client's holdings; @filter COLL only collateral.
+-- clsBusLogic.PledgeReports GetPledgeReportIIIDetails (mdlReq_MoreReports.13): a client's holdings; @filter COLL only collateral.
 CREATE PROCEDURE dbo.Proc_PledgeReportIIIDetails
     @LoginID varchar(20), @ClientCode varchar(20), @filter varchar(10) = ''
 AS
@@ -293,7 +293,7 @@ EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, @filter
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIV') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIV
 GO
--- clsBusLogic.43 GetPledgeReportIV (mdlReq_MoreReports.13): per client of the login with a debit, how far its approved
+-- clsBusLogic.WelvinorAndDorlalixReports GetPledgeReportIV (mdlReq_MoreReports.13): per client of the login with a debit, how far its approved
 -- (collateral) and liquid (beneficiary and DP) shares cover it, its illiquid shares and the shortfall in shares and
 -- in uncleared cheques.
 CREATE PROCEDURE dbo.Proc_PledgeReportIV
@@ -314,7 +314,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DispPhysicalDelivery') IS NOT NULL DROP PROCEDURE dbo.Proc_DispPhysicalDelivery
 GO
--- clsBusLogic.49 GetPhysicalDelivery (mdlReq_MoreReports.15): the login's clients' open stock F&O contracts of the
+-- clsBusLogic.PledgeHistoryAndPMLA GetPhysicalDelivery (mdlReq_MoreReports.15): the login's clients' open stock F&O contracts of the
 -- nearest expiry that settle by delivery, with their delivery quantity and value per client and per underlying, the
 -- margin it needs and the client's ledger against it (Risk); @Filter 1 only contracts in the money (options) or all
 -- futures.
@@ -343,7 +343,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PhysicalDeliveryDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PhysicalDeliveryDetails
 GO
--- clsBusLogic.49 PhysicalDeliveryDetails (mdlReq_MoreReports.15): a client's F&O contracts of the nearest expiry, as
+-- clsBusLogic.PledgeHistoryAndPMLA PhysicalDeliveryDetails (mdlReq_MoreReports.15): a client's F&O contracts of the nearest expiry, as
 -- the position replies carry them.
 CREATE PROCEDURE dbo.Proc_PhysicalDeliveryDetails
     @ClientCode varchar(20), @LoginID varchar(20)
@@ -358,7 +358,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_T7DebitClient') IS NOT NULL DROP PROCEDURE dbo.Proc_T7DebitClient
 GO
--- clsBusLogic.45 GetProcessDebitClientTrading (mdlReq_MoreReports.15): the login's clients with a debit older than 7
+-- clsBusLogic.TradeApprovalsAndOIV GetProcessDebitClientTrading (mdlReq_MoreReports.15): the login's clients with a debit older than 7
 -- days (@Filter 15, 30 older than that many days) who traded today, with the debit and the day's values.
 CREATE PROCEDURE dbo.Proc_T7DebitClient
     @LoginID varchar(20), @Filter int = 7
@@ -375,7 +375,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DrClientTrading') IS NOT NULL DROP PROCEDURE dbo.Proc_DrClientTrading
 GO
--- clsBusLogic.45 GetProcessDebitClientTradingDetails (mdlReq_MoreReports.15): the day's trades of one debit client, whose
+-- clsBusLogic.TradeApprovalsAndOIV GetProcessDebitClientTradingDetails (mdlReq_MoreReports.15): the day's trades of one debit client, whose
 -- debit is older than @Filter days (7, 15, 30 as Proc_T7DebitClient).
 CREATE PROCEDURE dbo.Proc_DrClientTrading
     @LoginID varchar(20), @Filter int = 7, @ClientCode varchar(20) = ''
@@ -389,7 +389,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispJMReport') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispJMReport
 GO
--- clsBusLogic.43 GetJMRiskReport (mdlReq_MoreReports.14): per client of the login its ledger, margins, M2M, holdings and
+-- clsBusLogic.WelvinorAndDorlalixReports GetJMRiskReport (mdlReq_MoreReports.14): per client of the login its ledger, margins, M2M, holdings and
 -- what is left of its ledger and holdings (gross, after VaR haircut) after the margin and losses, with percentages and a
 -- colour (Red short, Green covered).
 CREATE PROCEDURE dbo.Proc_CDispJMReport
@@ -420,7 +420,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PELVODOR_EQRMSReport') IS NOT NULL DROP PROCEDURE dbo.Proc_PELVODOR_EQRMSReport
 GO
--- clsbuslogic.40 EquityRMSGalroria (mdlReq_mYReports ProcessEquityRMSReport): per client of the login its ledger,
+-- clsBusLogic.JobbersAndSalesMIS EquityRMSGalroria (mdlReq_mYReports ProcessEquityRMSReport): per client of the login its ledger,
 -- holdings (approved: collateral, unapproved: the rest), the day's equity buying, selling and short selling, margins and
 -- M2M per segment, its debit by age, and the risk: debit as a percent of its approved holdings and the shortfall;
 -- FO 1 for a client with F&O margin or M2M (the reply's colour flag); @Filter 1 only clients with a shortfall, @Percent
@@ -450,7 +450,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MeltelorRMSReport') IS NOT NULL DROP PROCEDURE dbo.Proc_MeltelorRMSReport
 GO
--- clsBusLogic.44 GetMeltelorRMSData (mdlReq_MoreReports.14): per client of the login what is left of its ledger and
+-- clsBusLogic.ConcentrationAndGlobalSurveillance GetMeltelorRMSData (mdlReq_MoreReports.14): per client of the login what is left of its ledger and
 -- holdings after haircut, margin and M2M (Value).
 CREATE PROCEDURE dbo.Proc_MeltelorRMSReport
     @LoginID varchar(20)
@@ -464,7 +464,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MeltelorRMSDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_MeltelorRMSDetails
 GO
--- clsBusLogic.44 GetMeltelorRMSDetails (mdlReq_MoreReports.14): the parts of a client's Proc_MeltelorRMSReport value.
+-- clsBusLogic.ConcentrationAndGlobalSurveillance GetMeltelorRMSDetails (mdlReq_MoreReports.14): the parts of a client's Proc_MeltelorRMSReport value.
 CREATE PROCEDURE dbo.Proc_MeltelorRMSDetails
     @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -477,7 +477,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispPortfolio') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispPortfolio
 GO
--- clsBusLogic.44 GetGlobalSurvData (mdlReq_MoreReports.14): per scrip held by the login's clients the number of
+-- clsBusLogic.ConcentrationAndGlobalSurveillance GetGlobalSurvData (mdlReq_MoreReports.14): per scrip held by the login's clients the number of
 -- clients, quantity (lakhs) and value (crores), its share of all holdings and of the top five holders, and per branch
 -- its clients and those with a debit over one lakh.
 CREATE PROCEDURE dbo.Proc_CDispPortfolio
@@ -498,7 +498,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispPortfolioDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispPortfolioDetails
 GO
--- clsBusLogic.44 GetGlobalSurvDetails (mdlReq_MoreReports.14): the login's clients' holdings; @Filter 1 only of clients
+-- clsBusLogic.ConcentrationAndGlobalSurveillance GetGlobalSurvDetails (mdlReq_MoreReports.14): the login's clients' holdings; @Filter 1 only of clients
 -- with a debit.
 CREATE PROCEDURE dbo.Proc_CDispPortfolioDetails
     @LoginID varchar(20), @Filter smallint = 0
@@ -514,7 +514,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispStandardMgn') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispStandardMgn
 GO
--- clsBusLogic.45 GetSecurityMargin (mdlReq_MoreReports.15): the exposure and additional margin rates of the NSE F&O
+-- clsBusLogic.TradeApprovalsAndOIV GetSecurityMargin (mdlReq_MoreReports.15): the exposure and additional margin rates of the NSE F&O
 -- underlyings (ExposureMargin) with their lot and last rate.
 CREATE PROCEDURE dbo.Proc_CDispStandardMgn
 AS
@@ -528,7 +528,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_sp3') IS NOT NULL DROP PROCEDURE dbo.proc_sp3
 GO
--- clsBusLogic.42 Getsp3 (mdlReq_MoreReports.13 Processreport3): per client of the login with a debit, its debit against
+-- clsBusLogic.PledgeReports Getsp3 (mdlReq_MoreReports.13 Processreport3): per client of the login with a debit, its debit against
 -- its holdings after haircut and the day's cash sale.
 CREATE PROCEDURE dbo.proc_sp3
     @LoginID varchar(20)
@@ -542,7 +542,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_sp3details') IS NOT NULL DROP PROCEDURE dbo.proc_sp3details
 GO
--- clsBusLogic.42 Getsp3details (mdlReq_MoreReports.13 ProcessReport3Details): a client's holdings.
+-- clsBusLogic.PledgeReports Getsp3details (mdlReq_MoreReports.13 ProcessReport3Details): a client's holdings.
 CREATE PROCEDURE dbo.proc_sp3details
     @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -550,7 +550,7 @@ EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, ''
 GO
 IF OBJECT_ID('dbo.proc_sp4') IS NOT NULL DROP PROCEDURE dbo.proc_sp4
 GO
--- clsBusLogic.42 Getsp4 (mdlReq_MoreReports.13 Processreport4): per client of the login its margins and M2M against its
+-- clsBusLogic.PledgeReports Getsp4 (mdlReq_MoreReports.13 Processreport4): per client of the login its margins and M2M against its
 -- ledger and collateral; @filter 1 only clients short of margin.
 CREATE PROCEDURE dbo.proc_sp4
     @LoginID varchar(20), @filter int = 0
@@ -566,7 +566,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_sp4Details1') IS NOT NULL DROP PROCEDURE dbo.proc_sp4Details1
 GO
--- clsBusLogic.42 Getsp4Details1 (mdlReq_MoreReports.13): a client's F&O contracts with their margins.
+-- clsBusLogic.PledgeReports Getsp4Details1 (mdlReq_MoreReports.13): a client's F&O contracts with their margins.
 CREATE PROCEDURE dbo.proc_sp4Details1
     @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -578,7 +578,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_SquareOfReport') IS NOT NULL DROP PROCEDURE dbo.PROC_SquareOfReport
 GO
--- clsBusLogic.42 GetSquareOfReport (mdlReq_MoreReports.13): per client of the login whose ledger, holdings after haircut
+-- clsBusLogic.PledgeReports GetSquareOfReport (mdlReq_MoreReports.13): per client of the login whose ledger, holdings after haircut
 -- and M2M no longer cover its margin, the amount to square off.
 CREATE PROCEDURE dbo.PROC_SquareOfReport
     @LoginID varchar(20)
@@ -593,7 +593,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_SquareOfReportDetail') IS NOT NULL DROP PROCEDURE dbo.proc_SquareOfReportDetail
 GO
--- clsBusLogic.42 GetSquareOfReportDetails (mdlReq_MoreReports.13): the open contracts of the clients of PROC_SquareOfReport.
+-- clsBusLogic.PledgeReports GetSquareOfReportDetails (mdlReq_MoreReports.13): the open contracts of the clients of PROC_SquareOfReport.
 CREATE PROCEDURE dbo.proc_SquareOfReportDetail
     @LoginID varchar(20)
 AS
@@ -607,7 +607,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TotalSecurities') IS NOT NULL DROP PROCEDURE dbo.Proc_TotalSecurities
 GO
--- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract (expiry as D2N)
+-- clsBusLogic.ArbitrageAndBalanceHistory TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract (expiry as D2N)
 -- the day's bought and sold values, net quantity and M2M (absolute too), and the open values.
 CREATE PROCEDURE dbo.Proc_TotalSecurities
 AS
@@ -632,7 +632,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CorpusData') IS NOT NULL DROP PROCEDURE dbo.Proc_CorpusData
 GO
--- clsBusLogic.19 CorpusData (mdlReq_MoreReports.8 SendCorpusDisplay): the corpus, with the day's deployment being the
+-- clsBusLogic.ArbitrageAndBalanceHistory CorpusData (mdlReq_MoreReports.8 SendCorpusDisplay): the corpus, with the day's deployment being the
 -- funds the open cash positions and F&O margins use now.
 CREATE PROCEDURE dbo.Proc_CorpusData
 AS
@@ -645,7 +645,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetClientPosnHistoryDate') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClientPosnHistoryDate
 GO
--- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.9): the days kept in the position history of a segment.
+-- clsBusLogic.ArbitrageAndBalanceHistory GetHistoryDates (mdlReq_MoreReports.9): the days kept in the position history of a segment.
 CREATE PROCEDURE dbo.Proc_GetClientPosnHistoryDate
     @Segment varchar(10) = ''
 AS
@@ -672,7 +672,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetLedgerBalHistoryDate') IS NOT NULL DROP PROCEDURE dbo.Proc_GetLedgerBalHistoryDate
 GO
--- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.9): the days kept in the ledger balance history with a balance in
+-- clsBusLogic.ArbitrageAndBalanceHistory GetHistoryDates (mdlReq_MoreReports.9): the days kept in the ledger balance history with a balance in
 -- segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_GetLedgerBalHistoryDate
     @Segment varchar(10) = ''
@@ -685,7 +685,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowClientPositionHISTORY') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowClientPositionHISTORY
 GO
--- clsBusLogic.19 GetClientPosnHistoryData (mdlReq_MoreReports.9): a client's (or '' every client's of the login) positions
+-- clsBusLogic.ArbitrageAndBalanceHistory GetClientPosnHistoryData (mdlReq_MoreReports.9): a client's (or '' every client's of the login) positions
 -- of a segment as they stood at the end of a day (@DataDt, D2N).
 CREATE PROCEDURE dbo.Proc_ShowClientPositionHISTORY
     @ClientCode varchar(20), @DataDt varchar(20), @Segment varchar(10) = '', @LoginID varchar(20) = ''
@@ -703,7 +703,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowLedgerHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowLedgerHistory
 GO
--- clsBusLogic.19 GetClientledBalHistoryData (mdlReq_MoreReports.8): a client's day-end ledger balances per segment, the
+-- clsBusLogic.ArbitrageAndBalanceHistory GetClientledBalHistoryData (mdlReq_MoreReports.8): a client's day-end ledger balances per segment, the
 -- days with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowLedgerHistory
     @ClientCode varchar(20), @Segment varchar(10) = ''
@@ -719,7 +719,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowBranchWiseLedgerHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowBranchWiseLedgerHistory
 GO
--- clsBusLogic.19 GetBranchWiseledBalHistoryData (mdlReq_MoreReports.6): per branch of the login the day-end ledger
+-- clsBusLogic.ArbitrageAndBalanceHistory GetBranchWiseledBalHistoryData (mdlReq_MoreReports.6): per branch of the login the day-end ledger
 -- balances of its clients on a day, of the clients with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowBranchWiseLedgerHistory
     @LoginID varchar(20), @Segment varchar(10) = '', @DataDt varchar(20) = ''
@@ -737,7 +737,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowLedgerBranchHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowLedgerBranchHistory
 GO
--- clsBusLogic.19 GetBranchWiseledBalHistoryDetails (mdlReq_MoreReports.9): the day-end ledger balances of a branch's clients
+-- clsBusLogic.ArbitrageAndBalanceHistory GetBranchWiseledBalHistoryDetails (mdlReq_MoreReports.9): the day-end ledger balances of a branch's clients
 -- with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowLedgerBranchHistory
     @BranchCode varchar(20), @DataDt varchar(20), @LoginID varchar(20) = '', @Segment varchar(10) = ''
@@ -754,10 +754,10 @@ BEGIN
 END
 GO
 
--- ===== The cash details of report 4 and the bhav/holding files' list (clsBusLogic.42, .33) =====
+-- ===== The cash details of report 4 and the bhav/holding files' list (clsBusLogic.PledgeReports, .VouchersAndCTCL) =====
 IF OBJECT_ID('dbo.PROC_sp4details2') IS NOT NULL DROP PROCEDURE dbo.PROC_sp4details2
 GO
--- clsBusLogic.42 Getsp4Details2 (mdlReq_MoreReports.13 Processreport4Details2, ReqHighDeliviriesDet2): a client's cash
+-- clsBusLogic.PledgeReports Getsp4Details2 (mdlReq_MoreReports.13 Processreport4Details2, ReqHighDeliviriesDet2): a client's cash
 -- positions (proc_sp4Details1 gives its F&O ones): BOD, the day's buys and sells, the last rate and the net value.
 CREATE PROCEDURE dbo.PROC_sp4details2
     @ClientCode varchar(20), @LoginID varchar(20)
@@ -770,7 +770,7 @@ END
 GO
 IF OBJECT_ID('dbo.Holding') IS NOT NULL DROP TABLE dbo.Holding
 GO
--- The day's files to upload (clsBusLogic.33 GetLastRateStatus reads the BSE and NSE bhav copies, GetDataForUpload the
+-- The day's files to upload (clsBusLogic.VouchersAndCTCL GetLastRateStatus reads the BSE and NSE bhav copies, GetDataForUpload the
 -- others): Status 1 once uploaded.
 CREATE TABLE dbo.Holding (
     TableName varchar(50) NOT NULL,

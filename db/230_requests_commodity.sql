@@ -369,7 +369,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_MCXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXClientPosnBod
 GO
--- MCX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, GetNewCommodityClPosnBod (mdlReq_MCXNCDEX.2/.14, mdlReq_AllCommodity, mdlReq_CSS, mdlReq_DGCX, mdlReq_UCX).
+-- MCX positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod, GetNewCommodityClPosnBod (mdlReq_MCXNCDEX.2/.14, mdlReq_AllCommodity, mdlReq_CSS, mdlReq_DGCX, mdlReq_UCX).
 CREATE PROCEDURE dbo.Proc_MCXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -378,7 +378,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXClientPosnBod
 GO
--- NCDEX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_MCXNCDEX.14, .3).
+-- NCDEX positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod (mdlReq_MCXNCDEX.14, .3).
 CREATE PROCEDURE dbo.Proc_NCDEXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -387,7 +387,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyClientPosnBod
 GO
--- MCX currency (MXU) positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, clsBusLogic.3 getClientPositionMCXCUrr (mdlReq_MCXNCDEX.2, mdlReq_Currency.8).
+-- MCX currency (MXU) positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod, clsBusLogic.DownloadFilesAndSegmentPositions getClientPositionMCXCUrr (mdlReq_MCXNCDEX.2, mdlReq_Currency.8).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -396,7 +396,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSS_CUClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_CUClientPosnBod
 GO
--- NSE-SX currency positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_CSS).
+-- NSE-SX currency positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod (mdlReq_CSS).
 CREATE PROCEDURE dbo.Proc_CSS_CUClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -405,7 +405,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSS_MCXCurrencyClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_MCXCurrencyClientPosnBod
 GO
--- MCX-SX currency positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_CSS).
+-- MCX-SX currency positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod (mdlReq_CSS).
 CREATE PROCEDURE dbo.Proc_CSS_MCXCurrencyClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -414,7 +414,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_UCXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClientPosnBod
 GO
--- UCX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_UCX).
+-- UCX positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod (mdlReq_UCX).
 CREATE PROCEDURE dbo.Proc_UCXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -423,7 +423,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXBRClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXBRClientPosnBod
 GO
--- MCX positions of a branch (or a client): clsBusLogic.34 GetCommodityClPosnBod, segment MCXBR (mdlReq_MCXNCDEX.2).
+-- MCX positions of a branch (or a client): clsBusLogic.CommodityPositions GetCommodityClPosnBod, segment MCXBR (mdlReq_MCXNCDEX.2).
 CREATE PROCEDURE dbo.Proc_MCXBRClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -432,7 +432,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_IpstaClientPositionData') IS NOT NULL DROP PROCEDURE dbo.Proc_IpstaClientPositionData
 GO
--- IPSTA positions: clsBusLogic.34 GetCommodityClPosnBod, segment Ipsta (mdlReq_AllCommodity).
+-- IPSTA positions: clsBusLogic.CommodityPositions GetCommodityClPosnBod, segment Ipsta (mdlReq_AllCommodity).
 CREATE PROCEDURE dbo.Proc_IpstaClientPositionData
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -441,7 +441,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXClientPosnBod
 GO
--- DGCX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_DGCX). @Exch ('' all) keeps one underlying;
+-- DGCX positions with BOD: clsBusLogic.CommodityPositions GetCommodityClPosnBod (mdlReq_DGCX). @Exch ('' all) keeps one underlying;
 -- @GroupBy 1 orders the rows by underlying instead of by client.
 CREATE PROCEDURE dbo.Proc_DGCXClientPosnBod
     @GroupBy int = 0,
@@ -460,7 +460,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ACEClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_ACEClientPosnBod
 GO
--- ACE positions with BOD: clsBusLogic.37 GetACEClientPositionwithBOD (mdlReq_ACE).
+-- ACE positions with BOD: clsBusLogic.OtherExchangesAndPhodo GetACEClientPositionwithBOD (mdlReq_ACE).
 CREATE PROCEDURE dbo.Proc_ACEClientPosnBod
     @LoginID varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -469,7 +469,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ICEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_ICEXClientPosnBod
 GO
--- ICEX positions with BOD: clsBusLogic.37 GetICEXClientPositionwithBOD (mdlReq_ICEX).
+-- ICEX positions with BOD: clsBusLogic.OtherExchangesAndPhodo GetICEXClientPositionwithBOD (mdlReq_ICEX).
 CREATE PROCEDURE dbo.Proc_ICEXClientPosnBod
     @LoginID varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -478,7 +478,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_SPOTClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_SPOTClientPosnBod
 GO
--- NSEL spot positions with BOD: clsBusLogic.37 GetSPOTClientPositionwithBOD (mdlReq_SPOT).
+-- NSEL spot positions with BOD: clsBusLogic.OtherExchangesAndPhodo GetSPOTClientPositionwithBOD (mdlReq_SPOT).
 CREATE PROCEDURE dbo.Proc_SPOTClientPosnBod
     @LoginID varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -487,7 +487,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCMBClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_NCMBClientPosnBod
 GO
--- NCMB (NCME) positions with BOD: clsBusLogic.37 GetNCMBClientPositionwithBOD (mdlReq_SPOT, mdlReq_NCMB).
+-- NCMB (NCME) positions with BOD: clsBusLogic.OtherExchangesAndPhodo GetNCMBClientPositionwithBOD (mdlReq_SPOT, mdlReq_NCMB).
 CREATE PROCEDURE dbo.Proc_NCMBClientPosnBod
     @LoginID varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -496,7 +496,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_CUClientPosnBod
 GO
--- NSE currency positions with BOD: clsBusLogic.28 GetCurrencyClPosnBod, clsBusLogic.3 getClientPositionNSECUrr (mdlReq_Currency, .2, .8).
+-- NSE currency positions with BOD: clsBusLogic.CurrencyPositionsAndCollateral GetCurrencyClPosnBod, clsBusLogic.DownloadFilesAndSegmentPositions getClientPositionNSECUrr (mdlReq_Currency, .2, .8).
 CREATE PROCEDURE dbo.Proc_CUClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -505,7 +505,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_BSESXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_BSESXClientPosnBod
 GO
--- BSE currency positions with BOD: clsBusLogic.28 GetBSECurrencyClPosnBod (mdlReq_Currency.2).
+-- BSE currency positions with BOD: clsBusLogic.CurrencyPositionsAndCollateral GetBSECurrencyClPosnBod (mdlReq_Currency.2).
 CREATE PROCEDURE dbo.Proc_BSESXClientPosnBod
     @LoginID varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -514,7 +514,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUBSECurrClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_CUBSECurrClientPosnBod
 GO
--- BSE currency positions of the M2M summary's details: clsBusLogic.3 getClientPositionBSECUrr (mdlReq_Currency.9).
+-- BSE currency positions of the M2M summary's details: clsBusLogic.DownloadFilesAndSegmentPositions getClientPositionBSECUrr (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.Proc_CUBSECurrClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -523,7 +523,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyMCXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyMCXClientPosnBod
 GO
--- MCX positions of a family (@ClientCode the family code): clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
+-- MCX positions of a family (@ClientCode the family code): clsBusLogic.CommodityPositions GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_FamilyMCXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -532,7 +532,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyNCDEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyNCDEXClientPosnBod
 GO
--- NCDEX positions of a family: clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
+-- NCDEX positions of a family: clsBusLogic.CommodityPositions GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_FamilyNCDEXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -541,7 +541,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyMCXCurrencyClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyMCXCurrencyClientPosnBod
 GO
--- MCX currency positions of a family: clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
+-- MCX currency positions of a family: clsBusLogic.CommodityPositions GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_FamilyMCXCurrencyClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -550,7 +550,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyCUClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyCUClientPosnBod
 GO
--- NSE currency positions of a family: clsBusLogic.28 GetFamCurrencyClPosnBod (mdlReq_Currency.2).
+-- NSE currency positions of a family: clsBusLogic.CurrencyPositionsAndCollateral GetFamCurrencyClPosnBod (mdlReq_Currency.2).
 CREATE PROCEDURE dbo.Proc_FamilyCUClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -559,7 +559,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXNCDEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXNCDEXClientPosnBod
 GO
--- MCX and NCDEX positions together: clsBusLogic.36 GetCombineClientPositionData (mdlReq_MCXNCDEX.11, mdlReq_AllCommodity).
+-- MCX and NCDEX positions together: clsBusLogic.CommoditySummaries GetCombineClientPositionData (mdlReq_MCXNCDEX.11, mdlReq_AllCommodity).
 CREATE PROCEDURE dbo.Proc_MCXNCDEXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -568,7 +568,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NseBseClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseClientPosnBod
 GO
--- NSE and BSE commodity positions of the summary's details: clsBusLogic.36 GetNseBseCommSummaryDetails (mdlReq_MCXNCDEX.12).
+-- NSE and BSE commodity positions of the summary's details: clsBusLogic.CommoditySummaries GetNseBseCommSummaryDetails (mdlReq_MCXNCDEX.12).
 CREATE PROCEDURE dbo.Proc_NseBseClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -577,7 +577,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CurrCombinedClPosn') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrCombinedClPosn
 GO
--- NSE, MCX-SX and BSE currency positions together: clsBusLogic.30 GetCurrCombinedClPositionData (mdlReq_Currency.7, .8).
+-- NSE, MCX-SX and BSE currency positions together: clsBusLogic.BranchSummariesAndArbitrage GetCurrCombinedClPositionData (mdlReq_Currency.7, .8).
 CREATE PROCEDURE dbo.Proc_CurrCombinedClPosn
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -586,7 +586,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXClientPosnBodoffline
 GO
--- Offline MCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_MCXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -595,7 +595,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXClientPosnBodoffline
 GO
--- Offline NCDEX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline NCDEX positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_NCDEXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -604,7 +604,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyClientPosnBodoffline
 GO
--- Offline MCX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX currency positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -613,7 +613,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSS_CUClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_CUClientPosnBodoffline
 GO
--- Offline NSE-SX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline NSE-SX currency positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_CSS_CUClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -622,7 +622,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSS_MCXCurrencyClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_MCXCurrencyClientPosnBodoffline
 GO
--- Offline MCX-SX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX-SX currency positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_CSS_MCXCurrencyClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -631,7 +631,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXClientPosnBodoffline
 GO
--- Offline DGCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline DGCX positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_DGCXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -640,7 +640,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_UCXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClientPosnBodoffline
 GO
--- Offline UCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline UCX positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_UCXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -649,7 +649,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXBRClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXBRClientPosnBodoffline
 GO
--- Offline MCX branch positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX branch positions: clsBusLogic.CommodityPositions GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_MCXBRClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -658,7 +658,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXClWiseTrades
 GO
--- MCX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.3, .4, .17).
+-- MCX trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_MCXNCDEX.3, .4, .17).
 CREATE PROCEDURE dbo.Proc_MCXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -667,7 +667,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXClWiseTrades
 GO
--- NCDEX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.3, .4).
+-- NCDEX trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_MCXNCDEX.3, .4).
 CREATE PROCEDURE dbo.Proc_NCDEXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -676,7 +676,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyTrades
 GO
--- MCX currency trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.3, .4).
+-- MCX currency trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_MCXNCDEX.3, .4).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -685,7 +685,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ICEXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_ICEXClWiseTrades
 GO
--- ICEX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_ICEX).
+-- ICEX trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_ICEX).
 CREATE PROCEDURE dbo.Proc_ICEXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -694,7 +694,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_SPOTClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_SPOTClWiseTrades
 GO
--- NSEL spot trades: clsBusLogic.34 GetCommodityTrades (mdlReq_SPOT).
+-- NSEL spot trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_SPOT).
 CREATE PROCEDURE dbo.Proc_SPOTClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -703,7 +703,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ACEClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_ACEClWiseTrades
 GO
--- ACE trades: clsBusLogic.34 GetCommodityTrades (mdlReq_ACE).
+-- ACE trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_ACE).
 CREATE PROCEDURE dbo.Proc_ACEClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -712,7 +712,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_IpstaClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_IpstaClWiseTrades
 GO
--- IPSTA trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.17).
+-- IPSTA trades: clsBusLogic.CommodityPositions GetCommodityTrades (mdlReq_MCXNCDEX.17).
 CREATE PROCEDURE dbo.Proc_IpstaClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -721,7 +721,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_UCXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClWiseTrades
 GO
--- UCX trades: clsBusLogic.34 GetUCXClwiseTrades (mdlReq_UCX).
+-- UCX trades: clsBusLogic.CommodityPositions GetUCXClwiseTrades (mdlReq_UCX).
 CREATE PROCEDURE dbo.Proc_UCXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -730,7 +730,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUClWiseCurrTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_CUClWiseCurrTrades
 GO
--- NSE currency trades: clsBusLogic.28 GetCurrencyTrades (mdlReq_Currency.2, .3).
+-- NSE currency trades: clsBusLogic.CurrencyPositionsAndCollateral GetCurrencyTrades (mdlReq_Currency.2, .3).
 CREATE PROCEDURE dbo.Proc_CUClWiseCurrTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -739,7 +739,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_BSESXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_BSESXClWiseTrades
 GO
--- BSE currency trades: clsBusLogic.28 GetBSECurrencyTrades (mdlReq_Currency.2, .3).
+-- BSE currency trades: clsBusLogic.CurrencyPositionsAndCollateral GetBSECurrencyTrades (mdlReq_Currency.2, .3).
 CREATE PROCEDURE dbo.Proc_BSESXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -748,7 +748,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXTerminalWiseSummary
 GO
--- MCX terminal summary (@TerminalID '') and one terminal's clients: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
+-- MCX terminal summary (@TerminalID '') and one terminal's clients: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
 CREATE PROCEDURE dbo.Proc_MCXTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -757,7 +757,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXTerminalWiseSummary
 GO
--- NCDEX terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
+-- NCDEX terminal summary: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
 CREATE PROCEDURE dbo.PROC_NCDEXTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -766,7 +766,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXCurrencyTerminalSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXCurrencyTerminalSummary
 GO
--- MCX currency terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
+-- MCX currency terminal summary: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
 CREATE PROCEDURE dbo.PROC_MCXCurrencyTerminalSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -775,7 +775,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ICEXTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ICEXTerminalWiseSummary
 GO
--- ICEX terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_ICEX).
+-- ICEX terminal summary: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_ICEX).
 CREATE PROCEDURE dbo.PROC_ICEXTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -784,7 +784,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_SPOTTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_SPOTTerminalWiseSummary
 GO
--- NSEL spot terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_SPOT).
+-- NSEL spot terminal summary: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_SPOT).
 CREATE PROCEDURE dbo.PROC_SPOTTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -793,7 +793,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ACETerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ACETerminalWiseSummary
 GO
--- ACE terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_ACE).
+-- ACE terminal summary: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_ACE).
 CREATE PROCEDURE dbo.PROC_ACETerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -802,7 +802,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_UCXTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_UCXTerminalWiseSummary
 GO
--- UCX terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_UCX).
+-- UCX terminal summary: clsBusLogic.CommodityPositions GetCommodityTerminalSummary (mdlReq_UCX).
 CREATE PROCEDURE dbo.PROC_UCXTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -811,7 +811,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUTerminalWiseSummary
 GO
--- NSE currency terminal summary: clsBusLogic.29 GetCurrencyTerminalSummary (mdlReq_Currency.3).
+-- NSE currency terminal summary: clsBusLogic.CurrencySummaryAndArbitrage GetCurrencyTerminalSummary (mdlReq_Currency.3).
 CREATE PROCEDURE dbo.Proc_CUTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -820,7 +820,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_BSESXTerminalSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_BSESXTerminalSummary
 GO
--- BSE currency terminal summary: clsBusLogic.29 GetBSESXTerminalSummary (mdlReq_Currency.3).
+-- BSE currency terminal summary: clsBusLogic.CurrencySummaryAndArbitrage GetBSESXTerminalSummary (mdlReq_Currency.3).
 CREATE PROCEDURE dbo.Proc_BSESXTerminalSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -829,7 +829,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXSummary
 GO
--- MCX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.5).
+-- MCX client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_MCXNCDEX.5).
 CREATE PROCEDURE dbo.Proc_MCXSummary
     @LoginID varchar(20) = ''
 AS
@@ -837,7 +837,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXSummary
 GO
--- NCDEX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.5).
+-- NCDEX client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_MCXNCDEX.5).
 CREATE PROCEDURE dbo.Proc_NCDEXSummary
     @LoginID varchar(20) = ''
 AS
@@ -845,7 +845,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencySummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencySummary
 GO
--- MCX currency client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.5).
+-- MCX currency client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_MCXNCDEX.5).
 CREATE PROCEDURE dbo.Proc_MCXCurrencySummary
     @LoginID varchar(20) = ''
 AS
@@ -853,7 +853,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ICEXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_ICEXSummary
 GO
--- ICEX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_ICEX).
+-- ICEX client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_ICEX).
 CREATE PROCEDURE dbo.Proc_ICEXSummary
     @LoginID varchar(20) = ''
 AS
@@ -861,7 +861,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_SPOTSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_SPOTSummary
 GO
--- NSEL spot client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_SPOT).
+-- NSEL spot client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_SPOT).
 CREATE PROCEDURE dbo.PROC_SPOTSummary
     @LoginID varchar(20) = ''
 AS
@@ -869,7 +869,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ACESummary') IS NOT NULL DROP PROCEDURE dbo.Proc_ACESummary
 GO
--- ACE client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_ACE).
+-- ACE client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_ACE).
 CREATE PROCEDURE dbo.Proc_ACESummary
     @LoginID varchar(20) = ''
 AS
@@ -877,7 +877,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_UCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXSummary
 GO
--- UCX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_UCX).
+-- UCX client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_UCX).
 CREATE PROCEDURE dbo.Proc_UCXSummary
     @LoginID varchar(20) = ''
 AS
@@ -885,7 +885,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_IpstaSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_IpstaSummary
 GO
--- IPSTA client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_AllCommodity).
+-- IPSTA client summary: clsBusLogic.CommodityMarginsAndSpan GetCommoditySummary (mdlReq_AllCommodity).
 CREATE PROCEDURE dbo.Proc_IpstaSummary
     @LoginID varchar(20) = ''
 AS
@@ -893,7 +893,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXSummary
 GO
--- DGCX client summary: clsBusLogic.35 GetDGCXCommoditySummary (mdlReq_MCXNCDEX.5); @GroupBy is the request's grouping, one row per client.
+-- DGCX client summary: clsBusLogic.CommodityMarginsAndSpan GetDGCXCommoditySummary (mdlReq_MCXNCDEX.5); @GroupBy is the request's grouping, one row per client.
 CREATE PROCEDURE dbo.Proc_DGCXSummary
     @LoginID varchar(20) = '',
     @GroupBy int = 0
@@ -903,7 +903,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUNSECurrSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUNSECurrSummary
 GO
--- NSE currency client summary: clsBusLogic.29 GetCurrencySummary (mdlReq_Currency.4).
+-- NSE currency client summary: clsBusLogic.CurrencySummaryAndArbitrage GetCurrencySummary (mdlReq_Currency.4).
 CREATE PROCEDURE dbo.Proc_CUNSECurrSummary
     @LoginID varchar(20) = ''
 AS
@@ -911,7 +911,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXLatestSPAN
 GO
--- MCX latest SPAN: clsBusLogic.35 GetMCXLATESTSPAN (mdlReq_MCXNCDEX.5).
+-- MCX latest SPAN: clsBusLogic.CommodityMarginsAndSpan GetMCXLATESTSPAN (mdlReq_MCXNCDEX.5).
 CREATE PROCEDURE dbo.PROC_MCXLatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -920,7 +920,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXLatestSPAN
 GO
--- NCDEX latest SPAN: clsBusLogic.35 GetNCDEXLATESTSPAN (mdlReq_MCXNCDEX.15); @seg the request's segment (ExchSegment),
+-- NCDEX latest SPAN: clsBusLogic.CommodityMarginsAndSpan GetNCDEXLATESTSPAN (mdlReq_MCXNCDEX.15); @seg the request's segment (ExchSegment),
 -- 0 NCDEX (6).
 CREATE PROCEDURE dbo.PROC_NCDEXLatestSPAN
     @ExpiryDt bigint = 0,
@@ -934,7 +934,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_UCXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_UCXLatestSPAN
 GO
--- UCX latest SPAN: clsBusLogic.35 GetUCXLATESTSPAN (mdlReq_UCX).
+-- UCX latest SPAN: clsBusLogic.CommodityMarginsAndSpan GetUCXLATESTSPAN (mdlReq_UCX).
 CREATE PROCEDURE dbo.PROC_UCXLatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -943,7 +943,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ICEXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_ICEXLatestSPAN
 GO
--- ICEX latest SPAN: clsBusLogic.37 GetICEXLATESTSPAN (mdlReq_ICEX).
+-- ICEX latest SPAN: clsBusLogic.OtherExchangesAndPhodo GetICEXLATESTSPAN (mdlReq_ICEX).
 CREATE PROCEDURE dbo.PROC_ICEXLatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -952,7 +952,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ACELatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_ACELatestSPAN
 GO
--- ACE latest SPAN: clsBusLogic.37 GetACELATESTSPAN (mdlReq_ACE).
+-- ACE latest SPAN: clsBusLogic.OtherExchangesAndPhodo GetACELATESTSPAN (mdlReq_ACE).
 CREATE PROCEDURE dbo.PROC_ACELatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -961,7 +961,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_SPOTLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_SPOTLatestSPAN
 GO
--- NSEL spot latest SPAN: clsBusLogic.37 GetSPOTLATESTSPAN (mdlReq_SPOT).
+-- NSEL spot latest SPAN: clsBusLogic.OtherExchangesAndPhodo GetSPOTLATESTSPAN (mdlReq_SPOT).
 CREATE PROCEDURE dbo.PROC_SPOTLatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -970,7 +970,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NSECurrencyLatestSpan') IS NOT NULL DROP PROCEDURE dbo.PROC_NSECurrencyLatestSpan
 GO
--- NSE currency latest SPAN: clsBusLogic.35 GetNSECurrencyLatestSpan (mdlReq_Currency.6).
+-- NSE currency latest SPAN: clsBusLogic.CommodityMarginsAndSpan GetNSECurrencyLatestSpan (mdlReq_Currency.6).
 CREATE PROCEDURE dbo.PROC_NSECurrencyLatestSpan
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -979,7 +979,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_BSECurrencyLatestSpan') IS NOT NULL DROP PROCEDURE dbo.PROC_BSECurrencyLatestSpan
 GO
--- BSE currency latest SPAN: clsBusLogic.35 GetBSECurrencyLatestSpan (mdlReq_Currency.7).
+-- BSE currency latest SPAN: clsBusLogic.CommodityMarginsAndSpan GetBSECurrencyLatestSpan (mdlReq_Currency.7).
 CREATE PROCEDURE dbo.PROC_BSECurrencyLatestSpan
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -988,7 +988,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyLatestSpan') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyLatestSpan
 GO
--- MCX currency latest SPAN: clsbuslogic.16 GetMCXCURRENCYLATESTSPAN (mdlReq_Currency.7).
+-- MCX currency latest SPAN: clsBusLogic.MarginCalcAndShortfall GetMCXCURRENCYLATESTSPAN (mdlReq_Currency.7).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyLatestSpan
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -997,7 +997,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_LatestSPANMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_LatestSPANMCXSX
 GO
--- MCX-SX F&O latest SPAN: clsBusLogic.15 GetMCXSXLatestSPAN (mdlReq_MCXSX).
+-- MCX-SX F&O latest SPAN: clsBusLogic.OptionGreeksAndSpan GetMCXSXLatestSPAN (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_LatestSPANMCXSX
     @Expirydt int = 0,
     @Option int = 0
@@ -1006,7 +1006,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyLatestSPAN
 GO
--- Currency latest SPAN of the segment asked for (3 NSE, 5 MCX-SX, 16 BSE; others NSE): clsBusLogic.35 GetCURRENCYLATESTSPAN (mdlReq_Currency.6).
+-- Currency latest SPAN of the segment asked for (3 NSE, 5 MCX-SX, 16 BSE; others NSE): clsBusLogic.CommodityMarginsAndSpan GetCURRENCYLATESTSPAN (mdlReq_Currency.6).
 CREATE PROCEDURE dbo.PROC_CurrencyLatestSPAN
     @Segment int = 0,
     @ExpiryDt int = 0
@@ -1345,7 +1345,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AllCommodityRiskReport') IS NOT NULL DROP PROCEDURE dbo.PROC_AllCommodityRiskReport
 GO
--- MCX, NCDEX and ACE risk per client: clsBusLogic.39 GetAllCommodityRiskReport (mdlReq_AllCommodity).
+-- MCX, NCDEX and ACE risk per client: clsBusLogic.RiskMonitoring GetAllCommodityRiskReport (mdlReq_AllCommodity).
 CREATE PROCEDURE dbo.PROC_AllCommodityRiskReport
     @LoginID varchar(20) = ''
 AS
@@ -1353,7 +1353,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_All_CommoditySummary') IS NOT NULL DROP PROCEDURE dbo.PROC_All_CommoditySummary
 GO
--- The commodity summary of every exchange per client: clsBusLogic.36 GetAllCommoditySummary (mdlReq_AllCommodity).
+-- The commodity summary of every exchange per client: clsBusLogic.CommoditySummaries GetAllCommoditySummary (mdlReq_AllCommodity).
 CREATE PROCEDURE dbo.PROC_All_CommoditySummary
     @LoginID varchar(20) = ''
 AS
@@ -1361,7 +1361,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_KNAMCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_KNAMCXSummary
 GO
--- MCX summary with the balance left after margin: clsBusLogic.36 GetKNAMCXSummary (mdlReq_MCXNCDEX.9).
+-- MCX summary with the balance left after margin: clsBusLogic.CommoditySummaries GetKNAMCXSummary (mdlReq_MCXNCDEX.9).
 CREATE PROCEDURE dbo.Proc_KNAMCXSummary
     @LoginID varchar(20) = ''
 AS
@@ -1369,7 +1369,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_CommoditySummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CommoditySummary
 GO
--- MCX and NCDEX combined summary: clsBusLogic.36 GetElmeVexCommoditySummary (mdlReq_MCXNCDEX.8); @Filter 1 short of margin, 2 in loss.
+-- MCX and NCDEX combined summary: clsBusLogic.CommoditySummaries GetElmeVexCommoditySummary (mdlReq_MCXNCDEX.8); @Filter 1 short of margin, 2 in loss.
 CREATE PROCEDURE dbo.PROC_ElmeVex_CommoditySummary
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -1378,7 +1378,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_CommoditySummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CommoditySummaryII
 GO
--- MCX and NCDEX combined summary II: clsBusLogic.36 GetElmeVexCommoditySummaryII (mdlReq_MCXNCDEX.9).
+-- MCX and NCDEX combined summary II: clsBusLogic.CommoditySummaries GetElmeVexCommoditySummaryII (mdlReq_MCXNCDEX.9).
 CREATE PROCEDURE dbo.PROC_ElmeVex_CommoditySummaryII
     @LoginID varchar(20) = ''
 AS
@@ -1386,7 +1386,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NseBseCommSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseCommSummary
 GO
--- NSE and BSE commodity combined summary: clsBusLogic.36 GetNseBseCommSummary (mdlReq_MCXNCDEX.9).
+-- NSE and BSE commodity combined summary: clsBusLogic.CommoditySummaries GetNseBseCommSummary (mdlReq_MCXNCDEX.9).
 CREATE PROCEDURE dbo.Proc_NseBseCommSummary
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -1395,7 +1395,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CON_CommodityMarginSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CON_CommodityMarginSummary
 GO
--- Commodity margin summary: clsBusLogic.36 GetCONCommodityMarginSummaryData (mdlReq_MCXNCDEX.10).
+-- Commodity margin summary: clsBusLogic.CommoditySummaries GetCONCommodityMarginSummaryData (mdlReq_MCXNCDEX.10).
 CREATE PROCEDURE dbo.PROC_CON_CommodityMarginSummary
     @LoginID varchar(20) = ''
 AS
@@ -1403,7 +1403,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CON_CurrencyMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CON_CurrencyMarginReport
 GO
--- Currency margin report: clsBusLogic.35 GetCONCurrencyMarginReportData (mdlReq_Currency.7).
+-- Currency margin report: clsBusLogic.CommodityMarginsAndSpan GetCONCurrencyMarginReportData (mdlReq_Currency.7).
 CREATE PROCEDURE dbo.PROC_CON_CurrencyMarginReport
     @LoginID varchar(20) = ''
 AS
@@ -1411,7 +1411,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_CommodityMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_CommodityMarginReport
 GO
--- Commodity margin report: clsBusLogic.36 GetMINEZOCommodityMarginReportData (mdlReq_MCXNCDEX.10).
+-- Commodity margin report: clsBusLogic.CommoditySummaries GetMINEZOCommodityMarginReportData (mdlReq_MCXNCDEX.10).
 CREATE PROCEDURE dbo.PROC_MINEZO_CommodityMarginReport
     @LoginID varchar(20) = ''
 AS
@@ -1419,7 +1419,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityM2MReport
 GO
--- Commodity M2M report: clsBusLogic.36 GetGlobeCommodityM2MReportData (mdlReq_MCXNCDEX.12); @FilterType 1 short of margin, 2 in loss.
+-- Commodity M2M report: clsBusLogic.CommoditySummaries GetGlobeCommodityM2MReportData (mdlReq_MCXNCDEX.12); @FilterType 1 short of margin, 2 in loss.
 CREATE PROCEDURE dbo.PROC_Globe_CommodityM2MReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1428,7 +1428,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport
 GO
--- Commodity turnover-margin report: clsBusLogic.36 GetCommodityTMReportData (mdlReq_MCXNCDEX.16).
+-- Commodity turnover-margin report: clsBusLogic.CommoditySummaries GetCommodityTMReportData (mdlReq_MCXNCDEX.16).
 CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1437,7 +1437,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport1
 GO
--- Commodity turnover-margin report (new): clsBusLogic.36 GetCommodityTMReportDataNew, clsBusLogic.45 GetCombinedTMLimit (mdlReq_MCXNCDEX.17, mdlReq_xHawkEye.46).
+-- Commodity turnover-margin report (new): clsBusLogic.CommoditySummaries GetCommodityTMReportDataNew, clsBusLogic.TradeApprovalsAndOIV GetCombinedTMLimit (mdlReq_MCXNCDEX.17, mdlReq_xHawkEye.46).
 CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport1
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1446,7 +1446,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CurrencyTMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CurrencyTMReport
 GO
--- Currency turnover-margin report: clsBusLogic.29 GetCurrencyTMReportData (mdlReq_Currency.8).
+-- Currency turnover-margin report: clsBusLogic.CurrencySummaryAndArbitrage GetCurrencyTMReportData (mdlReq_Currency.8).
 CREATE PROCEDURE dbo.PROC_Globe_CurrencyTMReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1455,7 +1455,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyM2MReport
 GO
--- Currency M2M report: clsBusLogic.29 GetCurrencyM2MReportData (mdlReq_Currency.5).
+-- Currency M2M report: clsBusLogic.CurrencySummaryAndArbitrage GetCurrencyM2MReportData (mdlReq_Currency.5).
 CREATE PROCEDURE dbo.PROC_CurrencyM2MReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1464,7 +1464,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXMarginShortFall
 GO
--- MCX clients short of margin: clsBusLogic.35 GetMCXMarginShortfallData (mdlReq_MCXNCDEX.7).
+-- MCX clients short of margin: clsBusLogic.CommodityMarginsAndSpan GetMCXMarginShortfallData (mdlReq_MCXNCDEX.7).
 CREATE PROCEDURE dbo.PROC_MCXMarginShortFall
     @LoginID varchar(20) = ''
 AS
@@ -1472,7 +1472,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXMarginShortFall
 GO
--- NCDEX clients short of margin: clsBusLogic.35 GetNCDEXMarginShortfallData (mdlReq_MCXNCDEX.15).
+-- NCDEX clients short of margin: clsBusLogic.CommodityMarginsAndSpan GetNCDEXMarginShortfallData (mdlReq_MCXNCDEX.15).
 CREATE PROCEDURE dbo.PROC_NCDEXMarginShortFall
     @LoginID varchar(20) = ''
 AS
@@ -1480,7 +1480,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_COMMODITYMARGINSHORTREPORT') IS NOT NULL DROP PROCEDURE dbo.PROC_COMMODITYMARGINSHORTREPORT
 GO
--- MCX and NCDEX clients short of margin: clsBusLogic.22 GetMgnShortFallData (mdlReq_MCXNCDEX.13).
+-- MCX and NCDEX clients short of margin: clsBusLogic.NakedShortAndLanviraReports GetMgnShortFallData (mdlReq_MCXNCDEX.13).
 CREATE PROCEDURE dbo.PROC_COMMODITYMARGINSHORTREPORT
     @LoginID varchar(20) = ''
 AS
@@ -1488,7 +1488,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUNSECurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUNSECurrM2MSummary
 GO
--- NSE currency M2M summary: clsBusLogic.29 GetCurrM2MSummary (mdlReq_Currency.4).
+-- NSE currency M2M summary: clsBusLogic.CurrencySummaryAndArbitrage GetCurrM2MSummary (mdlReq_Currency.4).
 CREATE PROCEDURE dbo.Proc_CUNSECurrM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1496,7 +1496,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUMCXCurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUMCXCurrM2MSummary
 GO
--- MCX currency M2M summary: clsBusLogic.29 GetMCXCurrM2MSummary (mdlReq_Currency.5).
+-- MCX currency M2M summary: clsBusLogic.CurrencySummaryAndArbitrage GetMCXCurrM2MSummary (mdlReq_Currency.5).
 CREATE PROCEDURE dbo.Proc_CUMCXCurrM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1504,7 +1504,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUBSECurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUBSECurrM2MSummary
 GO
--- BSE currency M2M summary: clsBusLogic.29 GetBSESXM2MSummary (mdlReq_Currency.4).
+-- BSE currency M2M summary: clsBusLogic.CurrencySummaryAndArbitrage GetBSESXM2MSummary (mdlReq_Currency.4).
 CREATE PROCEDURE dbo.Proc_CUBSECurrM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1512,7 +1512,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCOMM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCOMM2MSummary
 GO
--- MCX commodity M2M summary: clsBusLogic.39 GetCommMCXM2MSummary (mdlReq_MCXNCDEX.15).
+-- MCX commodity M2M summary: clsBusLogic.RiskMonitoring GetCommMCXM2MSummary (mdlReq_MCXNCDEX.15).
 CREATE PROCEDURE dbo.Proc_MCXCOMM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1520,7 +1520,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXCOMM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXCOMM2MSummary
 GO
--- NCDEX commodity M2M summary: clsBusLogic.39 GetCommNCDEXM2MSummary (mdlReq_MCXNCDEX.16).
+-- NCDEX commodity M2M summary: clsBusLogic.RiskMonitoring GetCommNCDEXM2MSummary (mdlReq_MCXNCDEX.16).
 CREATE PROCEDURE dbo.Proc_NCDEXCOMM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1528,7 +1528,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXM2MSummary
 GO
--- DGCX M2M summary: clsBusLogic.39 GetCommDGCXM2MSummary (mdlReq_MCXNCDEX.16).
+-- DGCX M2M summary: clsBusLogic.RiskMonitoring GetCommDGCXM2MSummary (mdlReq_MCXNCDEX.16).
 CREATE PROCEDURE dbo.Proc_DGCXM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1536,7 +1536,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_M2MFNOBSESummaryAnt') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MFNOBSESummaryAnt
 GO
--- BSE F&O M2M and SPAN statement: clsBusLogic.14 GetFNOBSEM2MSummaryIII (mdlReq_MCXSX, mdlReq_MarginData, mdlReq_mYReports).
+-- BSE F&O M2M and SPAN statement: clsBusLogic.FNOM2MSummaryAndScripMargin GetFNOBSEM2MSummaryIII (mdlReq_MCXSX, mdlReq_MarginData, mdlReq_mYReports).
 CREATE PROCEDURE dbo.Proc_M2MFNOBSESummaryAnt
     @LoginID varchar(20) = ''
 AS
@@ -1544,7 +1544,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_M2MMCXSXFNOSummaryAnt') IS NOT NULL DROP PROCEDURE dbo.Proc_M2MMCXSXFNOSummaryAnt
 GO
--- MCX-SX F&O M2M and SPAN statement: clsBusLogic.14 GetMCXSXFNOM2MSummaryIII (mdlReq_MCXSX).
+-- MCX-SX F&O M2M and SPAN statement: clsBusLogic.FNOM2MSummaryAndScripMargin GetMCXSXFNOM2MSummaryIII (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_M2MMCXSXFNOSummaryAnt
     @LoginID varchar(20) = ''
 AS
@@ -1552,7 +1552,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_AllExchSummaryReport') IS NOT NULL DROP PROCEDURE dbo.Proc_AllExchSummaryReport
 GO
--- Every commodity exchange per client: clsBusLogic.33 GetAllDGCXEXCHSegment (mdlReq_DGCX).
+-- Every commodity exchange per client: clsBusLogic.VouchersAndCTCL GetAllDGCXEXCHSegment (mdlReq_DGCX).
 CREATE PROCEDURE dbo.Proc_AllExchSummaryReport
     @LoginID varchar(20) = ''
 AS
@@ -1560,7 +1560,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_OptionMTMReport') IS NOT NULL DROP PROCEDURE dbo.Proc_OptionMTMReport
 GO
--- Option MTM per client of the currency and equity derivatives: clsBusLogic.23 GetOptionMTMReport (mdlReq_CDEq).
+-- Option MTM per client of the currency and equity derivatives: clsBusLogic.SurveillanceAndObligations GetOptionMTMReport (mdlReq_CDEq).
 CREATE PROCEDURE dbo.Proc_OptionMTMReport
     @LoginId varchar(20) = ''
 AS
@@ -1568,7 +1568,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DealMoneyReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealMoneyReport
 GO
--- MCX deal money report (ledger, M2M and margin per client): clsBusLogic.49 GetDealMoneyReport (mdlReq_MCXNCDEX.17).
+-- MCX deal money report (ledger, M2M and margin per client): clsBusLogic.PledgeHistoryAndPMLA GetDealMoneyReport (mdlReq_MCXNCDEX.17).
 CREATE PROCEDURE dbo.Proc_DealMoneyReport
     @Loginid varchar(20) = ''
 AS
@@ -1576,7 +1576,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp1') IS NOT NULL DROP PROCEDURE dbo.Proc_sp1
 GO
--- MCX and NCDEX report 1 (risk per client): clsBusLogic.49 Getsp1 (mdlReq_MCXNCDEX.17).
+-- MCX and NCDEX report 1 (risk per client): clsBusLogic.PledgeHistoryAndPMLA Getsp1 (mdlReq_MCXNCDEX.17).
 CREATE PROCEDURE dbo.Proc_sp1
     @Loginid varchar(20) = ''
 AS
@@ -1584,7 +1584,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_Quavetixreport') IS NOT NULL DROP PROCEDURE dbo.Proc_Quavetixreport
 GO
--- Commodity client report of the AFCL type: clsBusLogic.49 GetQuavetixreport (mdlReq_MCXNCDEX.18).
+-- Commodity client report of the AFCL type: clsBusLogic.PledgeHistoryAndPMLA GetQuavetixreport (mdlReq_MCXNCDEX.18).
 CREATE PROCEDURE dbo.Proc_Quavetixreport
     @Loginid varchar(20) = ''
 AS
@@ -1592,7 +1592,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp2') IS NOT NULL DROP PROCEDURE dbo.Proc_sp2
 GO
--- MCX and NCDEX report 2 (positions per contract): clsBusLogic.49 Getsp2 (mdlReq_MCXNCDEX.17).
+-- MCX and NCDEX report 2 (positions per contract): clsBusLogic.PledgeHistoryAndPMLA Getsp2 (mdlReq_MCXNCDEX.17).
 CREATE PROCEDURE dbo.Proc_sp2
     @Loginid varchar(20) = ''
 AS
@@ -1600,7 +1600,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommodityScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQty
 GO
--- Commodity quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCommodityQty (mdlReq_MCXNCDEX.7).
+-- Commodity quantities per contract of an underlying: clsBusLogic.CommodityMarginsAndSpan GetCombinedScripWiseCommodityQty (mdlReq_MCXNCDEX.7).
 CREATE PROCEDURE dbo.PROC_CommodityScripWiseQty
     @ScripName varchar(50) = '',
     @LoginID varchar(20) = ''
@@ -1609,7 +1609,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyScripWiseQty
 GO
--- Currency quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCurrQty (mdlReq_MCXNCDEX.8).
+-- Currency quantities per contract of an underlying: clsBusLogic.CommodityMarginsAndSpan GetCombinedScripWiseCurrQty (mdlReq_MCXNCDEX.8).
 CREATE PROCEDURE dbo.PROC_CurrencyScripWiseQty
     @ScripName varchar(50) = '',
     @LoginID varchar(20) = ''
@@ -1618,7 +1618,7 @@ AS
 GO
 IF OBJECT_ID('dbo.proc_ScripwiseClientPosition') IS NOT NULL DROP PROCEDURE dbo.proc_ScripwiseClientPosition
 GO
--- Commodity positions scrip by scrip: clsBusLogic.50 getScripwiseClientPosition (mdlReq_MCXNCDEX.18).
+-- Commodity positions scrip by scrip: clsBusLogic.MenusAndDynamicReports getScripwiseClientPosition (mdlReq_MCXNCDEX.18).
 CREATE PROCEDURE dbo.proc_ScripwiseClientPosition
     @Loginid varchar(20) = ''
 AS
@@ -1626,7 +1626,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp5') IS NOT NULL DROP PROCEDURE dbo.Proc_sp5
 GO
--- MCX and NCDEX report 5 (a client's positions): clsBusLogic.49 Getsp5 (mdlReq_MCXNCDEX.17).
+-- MCX and NCDEX report 5 (a client's positions): clsBusLogic.PledgeHistoryAndPMLA Getsp5 (mdlReq_MCXNCDEX.17).
 CREATE PROCEDURE dbo.Proc_sp5
     @Loginid varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -1635,7 +1635,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp6') IS NOT NULL DROP PROCEDURE dbo.Proc_sp6
 GO
--- MCX and NCDEX report 6 (a client's trades): clsBusLogic.49 Getsp6 (mdlReq_MCXNCDEX.18).
+-- MCX and NCDEX report 6 (a client's trades): clsBusLogic.PledgeHistoryAndPMLA Getsp6 (mdlReq_MCXNCDEX.18).
 CREATE PROCEDURE dbo.Proc_sp6
     @Loginid varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -1644,7 +1644,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DealerWiseIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseIntradayCombined
 GO
--- MCX and NCDEX positions of a dealer's clients: clsBusLogic.29 GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.2); @Flag
+-- MCX and NCDEX positions of a dealer's clients: clsBusLogic.CurrencySummaryAndArbitrage GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.2); @Flag
 -- (the request's DataWithZero) 0 leaves out the positions squared off.
 CREATE PROCEDURE dbo.Proc_DealerWiseIntradayCombined
     @DealerID varchar(30) = '',
@@ -1655,7 +1655,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CLCommIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_CLCommIntradayCombined
 GO
--- MCX and NCDEX intraday positions of a dealer's clients (@BranchCode the login): clsBusLogic.29 GetCLCommIntradayCombined (mdlReq_MCXNCDEX.3).
+-- MCX and NCDEX intraday positions of a dealer's clients (@BranchCode the login): clsBusLogic.CurrencySummaryAndArbitrage GetCLCommIntradayCombined (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_CLCommIntradayCombined
     @DealerID varchar(30) = '',
     @BranchCode varchar(30) = ''
@@ -1679,7 +1679,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CommBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummary
 GO
--- Commodity summary per branch: clsBusLogic.30 GetCommBranchWiseSummary (mdlReq_MCXNCDEX.11).
+-- Commodity summary per branch: clsBusLogic.BranchSummariesAndArbitrage GetCommBranchWiseSummary (mdlReq_MCXNCDEX.11).
 CREATE PROCEDURE dbo.PROC_CommBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -1688,7 +1688,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
 GO
--- Commodity summary per client of a branch (@ClientCode the branch): clsBusLogic.30 GetCommBranchWiseSummaryDetails (mdlReq_MCXNCDEX.11).
+-- Commodity summary per client of a branch (@ClientCode the branch): clsBusLogic.BranchSummariesAndArbitrage GetCommBranchWiseSummaryDetails (mdlReq_MCXNCDEX.11).
 CREATE PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
     @Segment varchar(10) = '',
     @ClientCode varchar(30) = '',
@@ -1698,7 +1698,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
 GO
--- Currency summary per branch (@Filter 1 only the branches that traded): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9).
+-- Currency summary per branch (@Filter 1 only the branches that traded): clsBusLogic.BranchSummariesAndArbitrage GetCurrBranchWiseSummary (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = '',
@@ -1708,7 +1708,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
 GO
--- Currency summary per client of a branch (@Filter 1 only the clients that traded): clsBusLogic.30
+-- Currency summary per client of a branch (@Filter 1 only the clients that traded): clsBusLogic.BranchSummariesAndArbitrage
 -- GetCurrBranchWiseSummaryDetails (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
     @Segment varchar(10) = '',
@@ -1720,7 +1720,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
 GO
--- MCX-SX summary per branch (@Segment F F&O, else cash): clsBusLogic.10 GetBranchWiseMCXSXSummary (mdlReq_MCXSX).
+-- MCX-SX summary per branch (@Segment F F&O, else cash): clsBusLogic.TerminalAndReportTables GetBranchWiseMCXSXSummary (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummaryMCXSX
     @Segment varchar(10) = '',
     @Exch varchar(10) = '',
@@ -1731,7 +1731,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetailMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
 GO
--- MCX-SX summary per client of a branch: clsBusLogic.12 GetMCXSXBranchWiseSummaryDetail (mdlReq_MCXSX).
+-- MCX-SX summary per client of a branch: clsBusLogic.MaalPhodoAndExchangeSummaries GetMCXSXBranchWiseSummaryDetail (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetailMCXSX
     @Segment varchar(10) = '',
     @BranchCode varchar(30) = '',
@@ -1743,7 +1743,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverMCXSX
 GO
--- MCX-SX turnover per client: clsBusLogic.9 GetMCXSXCustWiseTOver (mdlReq_MCXSX).
+-- MCX-SX turnover per client: clsBusLogic.TurnoverAndTerminalSummaries GetMCXSXCustWiseTOver (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_CustTOverMCXSX
     @LoginID varchar(20) = '',
     @Segment varchar(10) = '',
@@ -1753,7 +1753,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_GroupWiseTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_GroupWiseTOverMCXSX
 GO
--- MCX-SX turnover per branch: clsBusLogic.9 GetGrpWiseMCXSXTOver (mdlReq_MCXSX).
+-- MCX-SX turnover per branch: clsBusLogic.TurnoverAndTerminalSummaries GetGrpWiseMCXSXTOver (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_GroupWiseTOverMCXSX
     @LoginID varchar(20) = '',
     @Segment varchar(10) = '',
@@ -1763,7 +1763,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_TMTOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_TMTOverMCXSX
 GO
--- MCX-SX turnover per terminal: clsBusLogic.9 GetTMMCXSXTOver (mdlReq_MCXSX).
+-- MCX-SX turnover per terminal: clsBusLogic.TurnoverAndTerminalSummaries GetTMMCXSXTOver (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_TMTOverMCXSX
     @LoginID varchar(20) = '',
     @Segment varchar(10) = '',
@@ -1773,7 +1773,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_UCXClwiseTO') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClwiseTO
 GO
--- UCX turnover per client: clsBusLogic.9 GetUCXClwiseTO (mdlReq_UCX).
+-- UCX turnover per client: clsBusLogic.TurnoverAndTerminalSummaries GetUCXClwiseTO (mdlReq_UCX).
 CREATE PROCEDURE dbo.Proc_UCXClwiseTO
     @LoginID varchar(20) = ''
 AS
@@ -1781,7 +1781,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrTotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrTotalTurnOver
 GO
--- Currency turnover per exchange: clsBusLogic.7 GetCurrTurnOver (mdlReq_Currency.9).
+-- Currency turnover per exchange: clsBusLogic.TradesAndTurnover GetCurrTurnOver (mdlReq_Currency.9).
 CREATE PROCEDURE dbo.PROC_CurrTotalTurnOver
     @LoginID varchar(20) = '',
     @StrikePriceOpt smallint = 0
@@ -1790,7 +1790,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_TurnOverMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TurnOverMCXSX
 GO
--- MCX-SX turnover per contract: clsBusLogic.7 GetTurnOverMCXSXData (mdlReq_MCXSX); @StrikePriceOpt (the request's
+-- MCX-SX turnover per contract: clsBusLogic.TradesAndTurnover GetTurnOverMCXSXData (mdlReq_MCXSX); @StrikePriceOpt (the request's
 -- DataWithZero) 0 leaves out the contracts with no trade today, as GetTurnOverData's.
 CREATE PROCEDURE dbo.PROC_TurnOverMCXSX
     @Segment varchar(10) = '',
@@ -1801,7 +1801,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_TerminalSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalSummaryMCXSX
 GO
--- MCX-SX terminal summary: clsBusLogic.9 GetMCXSXTerminalSummary (mdlReq_MCXSX).
+-- MCX-SX terminal summary: clsBusLogic.TurnoverAndTerminalSummaries GetMCXSXTerminalSummary (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_TerminalSummaryMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -1810,7 +1810,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_TerminalClientSummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalClientSummaryMCXSX
 GO
--- MCX-SX clients of one terminal (@BranchCode the login): clsBusLogic.10 GetMCXSXCLWiseTerminal (mdlReq_MCXSX).
+-- MCX-SX clients of one terminal (@BranchCode the login): clsBusLogic.TerminalAndReportTables GetMCXSXCLWiseTerminal (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_TerminalClientSummaryMCXSX
     @Segment varchar(10) = '',
     @TerminalID varchar(30) = '',
@@ -1820,7 +1820,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_AllTradesDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataMCXSX
 GO
--- MCX-SX trades of every client (@BranchCode the login; @Type TN cash, else F&O): clsBusLogic.7 GetMCXSXTradesData (mdlReq_MCXSX).
+-- MCX-SX trades of every client (@BranchCode the login; @Type TN cash, else F&O): clsBusLogic.TradesAndTurnover GetMCXSXTradesData (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_AllTradesDataMCXSX
     @BranchCode varchar(30) = '',
     @Type varchar(10) = ''
@@ -1829,7 +1829,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CustomerTradesMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerTradesMCXSX
 GO
--- MCX-SX trades of one client: clsBusLogic.7 GetMCXSXCustTradesData (mdlReq_MCXSX).
+-- MCX-SX trades of one client: clsBusLogic.TradesAndTurnover GetMCXSXCustTradesData (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_CustomerTradesMCXSX
     @ClientCode varchar(30) = '',
     @BranchCode varchar(30) = '',
@@ -1839,7 +1839,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CombinedCommShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCommShort
 GO
--- MCX and NCDEX open positions (@Exchange 0 both, else the ExchSegment): clsBusLogic.22 GetNakedShortMCXData (mdlReq_MCXNCDEX.13).
+-- MCX and NCDEX open positions (@Exchange 0 both, else the ExchSegment): clsBusLogic.NakedShortAndLanviraReports GetNakedShortMCXData (mdlReq_MCXNCDEX.13).
 CREATE PROCEDURE dbo.PROC_CombinedCommShort
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -1857,7 +1857,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CombinedCurrShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCurrShort
 GO
--- Currency open positions (@Exchange 0 every currency segment): clsBusLogic.22 GetCombinedCurrenyShort (mdlReq_Currency.5).
+-- Currency open positions (@Exchange 0 every currency segment): clsBusLogic.NakedShortAndLanviraReports GetCombinedCurrenyShort (mdlReq_Currency.5).
 CREATE PROCEDURE dbo.PROC_CombinedCurrShort
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -1875,7 +1875,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortMCXSXFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortMCXSXFNO
 GO
--- MCX-SX F&O open positions: clsBusLogic.21 GetNakedShortMCXSXFNOData (mdlReq_MCXSX), filled as GetNakedShortFNOData and read
+-- MCX-SX F&O open positions: clsBusLogic.MarketStatistics GetNakedShortMCXSXFNOData (mdlReq_MCXSX), filled as GetNakedShortFNOData and read
 -- as PROC_NakedshortFNO: the short positions (@LongShort 1 the long ones instead), @ExpiryOption 1 one expiry (@Expiry).
 CREATE PROCEDURE dbo.PROC_NakedshortMCXSXFNO
     @LoginID varchar(20) = '',
@@ -1893,7 +1893,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
 GO
--- Commodity positions against the client limits: clsBusLogic.24 GetClientWisePositionLimit (mdlReq_MCXNCDEX.13).
+-- Commodity positions against the client limits: clsBusLogic.RmsSnapshotsAndMarginReports GetClientWisePositionLimit (mdlReq_MCXNCDEX.13).
 CREATE PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
     @LoginID varchar(20) = ''
 AS
@@ -1901,7 +1901,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommodityContractWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityContractWisePosnLimit
 GO
--- Commodity positions against the limits per contract (@ClientMember 1 per client, else the member): clsBusLogic.24 GetContractWisePositionLimit (mdlReq_MCXNCDEX.13).
+-- Commodity positions against the limits per contract (@ClientMember 1 per client, else the member): clsBusLogic.RmsSnapshotsAndMarginReports GetContractWisePositionLimit (mdlReq_MCXNCDEX.13).
 CREATE PROCEDURE dbo.Proc_CommodityContractWisePosnLimit
     @LoginID varchar(20) = '',
     @ClientMember smallint = 0
@@ -1915,7 +1915,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityMemberWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityMemberWisePosnLimit
 GO
--- Commodity positions against the member limits: clsBusLogic.25 GetTMemberWisePositionLimit (mdlReq_MCXNCDEX.14).
+-- Commodity positions against the member limits: clsBusLogic.PositionLimitsAndSummaries GetTMemberWisePositionLimit (mdlReq_MCXNCDEX.14).
 CREATE PROCEDURE dbo.Proc_CommodityMemberWisePosnLimit
     @LoginID varchar(20) = ''
 AS
@@ -1923,7 +1923,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CurrencyContractWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrencyContractWisePosnLimit
 GO
--- Currency positions against the limits per contract: clsBusLogic.25 CurrGetContractWisePositionLimit (mdlReq_MCXNCDEX.14).
+-- Currency positions against the limits per contract: clsBusLogic.PositionLimitsAndSummaries CurrGetContractWisePositionLimit (mdlReq_MCXNCDEX.14).
 CREATE PROCEDURE dbo.Proc_CurrencyContractWisePosnLimit
     @LoginID varchar(20) = '',
     @ClientMember smallint = 0
@@ -1937,7 +1937,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_OurMktPositionMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_OurMktPositionMCXSX
 GO
--- Our MCX-SX position in the market (@sType C currency, else F&O; @BranchCode the login): clsBusLogic.17 GetOurMktPositionMCXSX (mdlReq_MCXSX).
+-- Our MCX-SX position in the market (@sType C currency, else F&O; @BranchCode the login): clsBusLogic.MarketPositionAndCrossTrades GetOurMktPositionMCXSX (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_OurMktPositionMCXSX
     @sType varchar(10) = '',
     @BranchCode varchar(30) = ''
@@ -1951,7 +1951,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OurMktPositionUCX') IS NOT NULL DROP PROCEDURE dbo.PROC_OurMktPositionUCX
 GO
--- Our UCX position in the market: clsBusLogic.17 GetOurMktPositionUCX (mdlReq_UCX).
+-- Our UCX position in the market: clsBusLogic.MarketPositionAndCrossTrades GetOurMktPositionUCX (mdlReq_UCX).
 CREATE PROCEDURE dbo.PROC_OurMktPositionUCX
     @Loginid varchar(20) = ''
 AS
@@ -1959,7 +1959,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbritageI
 GO
--- Commodity positions per dealer: clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11). @MyClients is left unread:
+-- Commodity positions per dealer: clsBusLogic.CurrencySummaryAndArbitrage GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11). @MyClients is left unread:
 -- the caller passes no login whose clients it could keep.
 CREATE PROCEDURE dbo.Proc_CommArbritageI
     @Segment varchar(10) = '',
@@ -1974,7 +1974,7 @@ END
 GO
 IF OBJECT_ID('dbo.PRoc_CommArbritageIDetails') IS NOT NULL DROP PROCEDURE dbo.PRoc_CommArbritageIDetails
 GO
--- A dealer's commodity positions per contract: clsBusLogic.29 GetCommArbitrageRepIDetData (mdlReq_MCXNCDEX.11).
+-- A dealer's commodity positions per contract: clsBusLogic.CurrencySummaryAndArbitrage GetCommArbitrageRepIDetData (mdlReq_MCXNCDEX.11).
 CREATE PROCEDURE dbo.PRoc_CommArbritageIDetails
     @Segment varchar(10) = '',
     @DealerID varchar(30) = ''
@@ -1988,7 +1988,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CurrArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrArbritageI
 GO
--- Currency positions per dealer: clsBusLogic.29 GetCurrArbitrageRepIData (mdlReq_Currency). @MyClients is left unread: the
+-- Currency positions per dealer: clsBusLogic.CurrencySummaryAndArbitrage GetCurrArbitrageRepIData (mdlReq_Currency). @MyClients is left unread: the
 -- caller passes no login whose clients it could keep.
 CREATE PROCEDURE dbo.Proc_CurrArbritageI
     @Segment varchar(10) = '',
@@ -2003,7 +2003,7 @@ END
 GO
 IF OBJECT_ID('dbo.PRoc_CurrArbritageIDetails') IS NOT NULL DROP PROCEDURE dbo.PRoc_CurrArbritageIDetails
 GO
--- A dealer's currency positions per contract: clsBusLogic.29 GetCurrArbitrageRepIDetData (mdlReq_Currency).
+-- A dealer's currency positions per contract: clsBusLogic.CurrencySummaryAndArbitrage GetCurrArbitrageRepIDetData (mdlReq_Currency).
 CREATE PROCEDURE dbo.PRoc_CurrArbritageIDetails
     @Segment varchar(10) = '',
     @DealerID varchar(30) = ''
@@ -2017,7 +2017,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MCXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXRCMTradesData
 GO
--- MCX trades for the RCM check: clsbuslogic.40 GetMCXRCMTrds (mdlReq_MCXNCDEX.16).
+-- MCX trades for the RCM check: clsBusLogic.JobbersAndSalesMIS GetMCXRCMTrds (mdlReq_MCXNCDEX.16).
 CREATE PROCEDURE dbo.PROC_MCXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2026,7 +2026,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXRCMTradesData
 GO
--- NCDEX trades for the RCM check: clsbuslogic.40 GetNCDEXRCMTrds (mdlReq_MCXNCDEX.16).
+-- NCDEX trades for the RCM check: clsBusLogic.JobbersAndSalesMIS GetNCDEXRCMTrds (mdlReq_MCXNCDEX.16).
 CREATE PROCEDURE dbo.PROC_NCDEXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2035,7 +2035,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXSXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXSXRCMTradesData
 GO
--- MCX-SX currency trades for the RCM check: clsBusLogic.39 GetMCXSXRCMTrds (mdlReq_Currency.8).
+-- MCX-SX currency trades for the RCM check: clsBusLogic.RiskMonitoring GetMCXSXRCMTrds (mdlReq_Currency.8).
 CREATE PROCEDURE dbo.PROC_MCXSXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2044,7 +2044,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NSESXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_NSESXRCMTradesData
 GO
--- NSE currency trades for the RCM check: clsBusLogic.39 GetNSESXRCMTrds (mdlReq_Currency.8).
+-- NSE currency trades for the RCM check: clsBusLogic.RiskMonitoring GetNSESXRCMTrds (mdlReq_Currency.8).
 CREATE PROCEDURE dbo.PROC_NSESXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2053,7 +2053,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
 GO
--- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
+-- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.CommoditySummaries GetCommRCMTrds, clsBusLogic.TradesAndTurnover GetRCMData
 -- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History (the request's Filter and DataWithZero) are left unread:
 -- the caller's values have no meaning the code states (which value picks today's or earlier trades).
 CREATE PROCEDURE dbo.PROC_RCMTradesData
@@ -2068,7 +2068,7 @@ IF OBJECT_ID('dbo.Proc_AllClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE 
 GO
 -- MCX-SX positions of the clients the login sees (@LoginID, or @USERCODE from the universal request; both blank every
 -- client): @Segment C cash, F F&O; one client or ''; the universal request also names the underlying, option type, strike
--- and expiry (D2N, 0 all); @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.4 getAllClientPositionMCXSXCF,
+-- and expiry (D2N, 0 all); @IsBOD 0 (end of day) keeps the positions still open. clsBusLogic.AllClientPositions getAllClientPositionMCXSXCF,
 -- getAllClientPositionCFMCXSXUni (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodMCXSXCF
     @Segment varchar(10) = '',
@@ -2097,7 +2097,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionIntCFQTYMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionIntCFQTYMCXSX
 GO
--- MCX-SX cash positions of every client in one scrip (@ScripName; @Segment F F&O): clsBusLogic.5 GetAllClScripWiseMCXSXQtyData (mdlReq_MCXSX).
+-- MCX-SX cash positions of every client in one scrip (@ScripName; @Segment F F&O): clsBusLogic.ScripWiseQtyAndBranchMargin GetAllClScripWiseMCXSXQtyData (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_AllClientPositionIntCFQTYMCXSX
     @Segment varchar(10) = '',
     @ScripName varchar(50) = '',
@@ -2107,7 +2107,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_IntScripWiseQtyMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_IntScripWiseQtyMCXSX
 GO
--- MCX-SX quantities per contract of one scrip (@ScripCode; @Segment C cash, F F&O): clsBusLogic.27 GetMCXSXCashScripQty,
+-- MCX-SX quantities per contract of one scrip (@ScripCode; @Segment C cash, F F&O): clsBusLogic.ScripQtyAndAnalysis GetMCXSXCashScripQty,
 -- getMCXSXFNOScripQty (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_IntScripWiseQtyMCXSX
     @Segment varchar(10) = '',
@@ -2119,7 +2119,7 @@ GO
 IF OBJECT_ID('dbo.PROC_CommodityScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
 GO
 -- The clients' commodity positions in one contract (@ScripName, @Expiry a D2N time; @Segment the exchange, '' MCX and
--- NCDEX): clsBusLogic.35 GetCombinedScripWiseCommodityQtyDetails (mdlReq_MCXNCDEX.8).
+-- NCDEX): clsBusLogic.CommodityMarginsAndSpan GetCombinedScripWiseCommodityQtyDetails (mdlReq_MCXNCDEX.8).
 CREATE PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
     @ScripName varchar(50) = '',
     @Expiry varchar(20) = '0',
@@ -2137,7 +2137,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyScripWiseQtyDetails
 GO
--- The clients' currency positions in one contract (@Segment '' every currency segment): clsBusLogic.35
+-- The clients' currency positions in one contract (@Segment '' every currency segment): clsBusLogic.CommodityMarginsAndSpan
 -- GetCombinedScripWiseCurrQtyDetails (mdlReq_MCXNCDEX.8).
 CREATE PROCEDURE dbo.PROC_CurrencyScripWiseQtyDetails
     @ScripName varchar(50) = '',
@@ -2157,7 +2157,7 @@ GO
 IF OBJECT_ID('dbo.Proc_ScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripDetails
 GO
 -- The clients' positions in one scrip (@SymbolSeries) of the cash (@Segment C) or F&O (F) segments, of one option type
--- (@OptType, blank all): clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26).
+-- (@OptType, blank all): clsBusLogic.ScripQtyAndAnalysis GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26).
 CREATE PROCEDURE dbo.Proc_ScripDetails
     @OptType varchar(5) = '',
     @SymbolSeries varchar(60) = '',
@@ -2179,7 +2179,7 @@ GO
 IF OBJECT_ID('dbo.Proc_ScripDetailsNSEBSE') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripDetailsNSEBSE
 GO
 -- The clients' positions in one scrip (@SymbolSeries) of the segment @Segment names, of one series (@Series, blank all):
--- clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail, GetScripAnalysisDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26, .27).
+-- clsBusLogic.ScripQtyAndAnalysis GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail, GetScripAnalysisDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26, .27).
 CREATE PROCEDURE dbo.Proc_ScripDetailsNSEBSE
     @Series varchar(5) = '',
     @SymbolSeries varchar(60) = '',
@@ -2202,7 +2202,7 @@ IF OBJECT_ID('dbo.Proc_ScripWiseFNOQtyMCXSX') IS NOT NULL DROP PROCEDURE dbo.Pro
 GO
 -- MCX-SX F&O positions of one underlying (@SN) per client, filtered by the caller's SQL: @JOINSQL a join of EntityMaster
 -- and the WHERE that opens the filter ('... AND ' or ' WHERE '), @whrClause the series, strike and expiry test on C.
--- clsBusLogic.5 getScripWiseMCXSXFNOQty (mdlReq_MCXSX).
+-- clsBusLogic.ScripWiseQtyAndBranchMargin getScripWiseMCXSXFNOQty (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_ScripWiseFNOQtyMCXSX
     @SN varchar(50) = '',
     @whrClause varchar(1000) = '',
@@ -2220,7 +2220,7 @@ GO
 IF OBJECT_ID('dbo.PROC_ScripWiseMarginMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseMarginMCXSX
 GO
 -- MCX-SX F&O margins per underlying: the total SPAN and exposure margin of its positions and the highest and lowest of one
--- client. clsBusLogic.14 GetScripMarginMCXSX (mdlReq_MCXSX).
+-- client. clsBusLogic.FNOM2MSummaryAndScripMargin GetScripMarginMCXSX (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_ScripWiseMarginMCXSX
     @sLoginID varchar(20) = ''
 AS
@@ -2238,7 +2238,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ScripWiseClientMgnMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseClientMgnMCXSX
 GO
--- MCX-SX F&O margins of one underlying (@sScripName) per client, its highest and lowest contract's: clsBusLogic.14
+-- MCX-SX F&O margins of one underlying (@sScripName) per client, its highest and lowest contract's: clsBusLogic.FNOM2MSummaryAndScripMargin
 -- GetScripClientMarginMCXSX (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_ScripWiseClientMgnMCXSX
     @sScripName varchar(50) = '',
@@ -2257,7 +2257,7 @@ GO
 IF OBJECT_ID('dbo.Proc_BanscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsMCXSX
 GO
 -- F&O scrips in the ban period (FOBanScrips): @Segment All every one, Trd those the login's clients traded today on
--- MCX-SX F&O. clsBusLogic.18 GetBanScripsMCXSX (mdlReq_MCXSX).
+-- MCX-SX F&O. clsBusLogic.BanAndIlliquidScrips GetBanScripsMCXSX (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_BanscripsMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -2274,7 +2274,7 @@ GO
 IF OBJECT_ID('dbo.Proc_IlliquidscripsMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_IlliquidscripsMCXSX
 GO
 -- MCX-SX scrips the exchange lists as illiquid (CommIlliquidScrips) of the cash (@Segment TN) or F&O segment that the
--- login's clients hold or traded: clsBusLogic.18 GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
+-- login's clients hold or traded: clsBusLogic.BanAndIlliquidScrips GetIlliquidScripsMCXSX (mdlReq_MCXSX, mdlReq_MoreReports).
 CREATE PROCEDURE dbo.Proc_IlliquidscripsMCXSX
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -2291,7 +2291,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BanscripsTradesMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsTradesMCXSX
 GO
--- Today's MCX-SX F&O trades in scrips in the ban period: clsBusLogic.18 GetMCXSXBanScripsTrades (mdlReq_MCXSX).
+-- Today's MCX-SX F&O trades in scrips in the ban period: clsBusLogic.BanAndIlliquidScrips GetMCXSXBanScripsTrades (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_BanscripsTradesMCXSX
     @LoginID varchar(20) = ''
 AS
@@ -2306,7 +2306,7 @@ GO
 IF OBJECT_ID('dbo.PROC_BanscripsummaryMCXSX') IS NOT NULL DROP PROCEDURE dbo.PROC_BanscripsummaryMCXSX
 GO
 -- The clients' MCX-SX F&O positions in scrips in the ban period with the market's open interest (ExchQty) and their share
--- of it; @Holding 1 keeps the open ones. clsBusLogic.18 MCXSXBanScripsummary (mdlReq_MCXSX).
+-- of it; @Holding 1 keeps the open ones. clsBusLogic.BanAndIlliquidScrips MCXSXBanScripsummary (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.PROC_BanscripsummaryMCXSX
     @LoginID varchar(20) = '',
     @Holding int = 0
@@ -2327,7 +2327,7 @@ IF OBJECT_ID('dbo.Proc_LongShortMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_Long
 GO
 -- MCX-SX F&O open positions per client (@BranchCode the login) split into long and short futures, calls and puts, in
 -- quantity and value; @Expiry a D2N time or 0; @ContractType FUT or OPT (blank both), with @ContractWise 1 one underlying.
--- clsBusLogic.17 GetMCXSXLongShortReport (mdlReq_MCXSX).
+-- clsBusLogic.MarketPositionAndCrossTrades GetMCXSXLongShortReport (mdlReq_MCXSX).
 CREATE PROCEDURE dbo.Proc_LongShortMCXSX
     @BranchCode varchar(20) = '',
     @Expiry bigint = 0,
@@ -2360,7 +2360,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_LongShortScripMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_LongShortScripMCXSX
 GO
--- MCX-SX F&O open positions per underlying split into long and short futures, calls and puts: clsBusLogic.17
+-- MCX-SX F&O open positions per underlying split into long and short futures, calls and puts: clsBusLogic.MarketPositionAndCrossTrades
 -- GetLongShortScripMCXSXReport (mdlReq_MCXSX); @ContractType as Proc_LongShortMCXSX's.
 CREATE PROCEDURE dbo.Proc_LongShortScripMCXSX
     @LoginID varchar(20) = '',
@@ -2389,7 +2389,7 @@ GO
 IF OBJECT_ID('dbo.PROC_MarketWidePositionCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketWidePositionCurr
 GO
 -- Currency open positions per underlying against the market-wide position limit (CommPositionLimits MWPL) and the
--- market's open interest: clsBusLogic.22 GetCurrMktWidePosnLimit (mdlReq_Currency.6).
+-- market's open interest: clsBusLogic.NakedShortAndLanviraReports GetCurrMktWidePosnLimit (mdlReq_Currency.6).
 CREATE PROCEDURE dbo.PROC_MarketWidePositionCurr
     @LoginID varchar(20) = ''
 AS
@@ -2406,7 +2406,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClWiseMarketWidePositionCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_ClWiseMarketWidePositionCurr
 GO
--- Each client's currency open positions per underlying against the market-wide position limit: clsBusLogic.22
+-- Each client's currency open positions per underlying against the market-wide position limit: clsBusLogic.NakedShortAndLanviraReports
 -- GetClWiseCurrMktWidePosnLimit (mdlReq_Currency.6).
 CREATE PROCEDURE dbo.PROC_ClWiseMarketWidePositionCurr
     @LoginID varchar(20) = ''
@@ -2425,7 +2425,7 @@ GO
 IF OBJECT_ID('dbo.Proc_CommArbriTage3') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbriTage3
 GO
 -- Each client's commodity positions of an underlying on both exchanges (MCX near and far expiries, NCDEX) with the margins
--- and booked M2M of each (@iView 1 the clients holding both sides): clsBusLogic.29 GetCommArbitrageRep3Data (mdlReq_MCXNCDEX.10).
+-- and booked M2M of each (@iView 1 the clients holding both sides): clsBusLogic.CurrencySummaryAndArbitrage GetCommArbitrageRep3Data (mdlReq_MCXNCDEX.10).
 CREATE PROCEDURE dbo.Proc_CommArbriTage3
     @iView varchar(10) = '0'
 AS
@@ -2447,7 +2447,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommArbitage3Details') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbitage3Details
 GO
--- The arbitrage report 3 of the clients of one dealer (@DealerID): clsBusLogic.29 GetCommArbitrageRep3Details (mdlReq_MCXNCDEX.10).
+-- The arbitrage report 3 of the clients of one dealer (@DealerID): clsBusLogic.CurrencySummaryAndArbitrage GetCommArbitrageRep3Details (mdlReq_MCXNCDEX.10).
 CREATE PROCEDURE dbo.Proc_CommArbitage3Details
     @DealerID varchar(30) = '',
     @iView varchar(10) = '0'
@@ -2465,7 +2465,7 @@ IF OBJECT_ID('dbo.PROC_CommodityITMOTM') IS NOT NULL DROP PROCEDURE dbo.PROC_Com
 GO
 -- Commodity option positions with the underlying's price (its future's close in the SPAN file), in or out of the money and
 -- by how many ticks (@TickValue the tick, 0 one rupee); @Option 1 in the money only, 2 out only; @ExpiryOption 1 one expiry
--- (@Expiry D2N); @Exchange the exchange ('' all). clsBusLogic.49 GetCommITMOTM (mdlReq_MCXNCDEX.14).
+-- (@Expiry D2N); @Exchange the exchange ('' all). clsBusLogic.PledgeHistoryAndPMLA GetCommITMOTM (mdlReq_MCXNCDEX.14).
 CREATE PROCEDURE dbo.PROC_CommodityITMOTM
     @LoginID varchar(20) = '',
     @TickValue int = 0,
@@ -2493,7 +2493,7 @@ IF OBJECT_ID('dbo.Proc_AllSegmentCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_
 GO
 -- Each client's day over every segment (one client or ''): ledger per exchange (BO*), M2M and SPAN, exposure and total
 -- margin now and at the start of the day per segment (NSE cash 0, F&O 2, currency 3, MCX 4, MCX currency 5, NCDEX 6).
--- clsBusLogic.34 GetAllSegmentCombined (mdlReq_MCXNCDEX.3).
+-- clsBusLogic.CommodityPositions GetAllSegmentCombined (mdlReq_MCXNCDEX.3).
 CREATE PROCEDURE dbo.Proc_AllSegmentCombined
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -2553,7 +2553,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientBackOFFICEDetails
 GO
--- A client's equity ledger: clsBusLogic.12 GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+-- A client's equity ledger: clsBusLogic.MaalPhodoAndExchangeSummaries GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
 CREATE PROCEDURE dbo.PROC_ClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2563,7 +2563,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommodityClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
 GO
--- A client's commodity ledger: clsBusLogic.12 GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+-- A client's commodity ledger: clsBusLogic.MaalPhodoAndExchangeSummaries GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
 CREATE PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2573,7 +2573,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NDFCClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
 GO
--- A client's ledger of every segment (NDFC): clsBusLogic.12 GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+-- A client's ledger of every segment (NDFC): clsBusLogic.MaalPhodoAndExchangeSummaries GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
 CREATE PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2584,7 +2584,7 @@ GO
 IF OBJECT_ID('dbo.PROC_NCDEXDELIVERYLIST') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXDELIVERYLIST
 GO
 -- The NCDEX contracts in their delivery intention period (the five days up to expiry) from the NCDEX scrip master, Expiry
--- and the intention dates as D2N times: clsBusLogic.36 GetNCDEXDeliveryList (mdlReq_MCXNCDEX.12).
+-- and the intention dates as D2N times: clsBusLogic.CommoditySummaries GetNCDEXDeliveryList (mdlReq_MCXNCDEX.12).
 CREATE PROCEDURE dbo.PROC_NCDEXDELIVERYLIST
 AS
 BEGIN
@@ -2600,7 +2600,7 @@ GO
 IF OBJECT_ID('dbo.Proc_getLatestSpan') IS NOT NULL DROP PROCEDURE dbo.Proc_getLatestSpan
 GO
 -- The last SPAN file uploaded of a segment (UploadFileName; @Seg 6 NCDEX, 4 MCX, 5 MCX currency, 3 NSE currency, else the
--- NCDEX one): FName and DataDt. clsbuslogic.16 GetNCDEXSPANFileName (mdlReq_MCXNCDEX.15).
+-- NCDEX one): FName and DataDt. clsBusLogic.MarginCalcAndShortfall GetNCDEXSPANFileName (mdlReq_MCXNCDEX.15).
 CREATE PROCEDURE dbo.Proc_getLatestSpan
     @Seg int = 6
 AS
@@ -2614,7 +2614,7 @@ GO
 IF OBJECT_ID('dbo.PROC_PERCENTAGE') IS NOT NULL DROP PROCEDURE dbo.PROC_PERCENTAGE
 GO
 -- The last NSE F&O percentage file uploaded (UploadFileName FType PERCENTAGE); its name is read as FType.
--- clsbuslogic.16 GetPercentage (mdlReq_MCXNCDEX.15).
+-- clsBusLogic.MarginCalcAndShortfall GetPercentage (mdlReq_MCXNCDEX.15).
 CREATE PROCEDURE dbo.PROC_PERCENTAGE
 AS
 BEGIN

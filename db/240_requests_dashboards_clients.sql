@@ -1,5 +1,5 @@
 -- The dashboards the client program asks the server for (xHawkEyeServer mdlReq_DashBoard, mdlReq_DashBoardNew, mdlReqRMDashBoard,
--- mdlRMDashBoardNew; xHawkEyeDataLayer clsDashBoard, clsBusLogic.40/.41): turnover, active traders, margins, top scrips and clients,
+-- mdlRMDashBoardNew; xHawkEyeDataLayer clsDashBoard, clsBusLogic.JobbersAndSalesMIS/.SalesPerformance): turnover, active traders, margins, top scrips and clients,
 -- M2M, position in lots, client details and holdings, and the RM / sales MIS grids.
 -- They read the day's trades and positions through the views DashTrades and DashPosition below (over the imports'
 -- trade, BOD position, client master and scrip master tables), the client margins of SPANExposureMgn, the ledger
@@ -924,7 +924,7 @@ BEGIN
 END
 GO
 
--- ===== RM / sales MIS dashboard (mdlRMDashBoardNew; clsbuslogic.40, clsBusLogic.41). @From/@TO are D2N times
+-- ===== RM / sales MIS dashboard (mdlRMDashBoardNew; clsBusLogic.JobbersAndSalesMIS, clsBusLogic.SalesPerformance). @From/@TO are D2N times
 -- (0: no bound) =====
 
 IF OBJECT_ID('dbo.Proc_DashPerf') IS NOT NULL DROP PROCEDURE dbo.Proc_DashPerf
@@ -965,7 +965,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_RMPERF') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_RMPERF
 GO
--- clsBusLogic.41.GetRMPerform (GetIntradaySnapShot, GETRMPERF): the RMs' brokerage and client targets.
+-- clsBusLogic.SalesPerformance.GetRMPerform (GetIntradaySnapShot, GETRMPERF): the RMs' brokerage and client targets.
 CREATE PROCEDURE dbo.Proc_CDB_RMPERF
     @Loginid varchar(20),
     @UserRight int,
@@ -980,7 +980,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_RMBMPER') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_RMBMPER
 GO
--- clsBusLogic.41.GetRMBMPerform (GETRMBMPERF): one RM's (@RMCode; empty: every RM's) brokerage against its target.
+-- clsBusLogic.SalesPerformance.GetRMBMPerform (GETRMBMPERF): one RM's (@RMCode; empty: every RM's) brokerage against its target.
 CREATE PROCEDURE dbo.Proc_CDB_RMBMPER
     @Loginid varchar(20),
     @RMCode varchar(20),
@@ -994,7 +994,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_BMPER') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_BMPER
 GO
--- clsBusLogic.41.GetBMPerform (GETRMBMPERF, second stream): the branch managers' trading clients against the target (of
+-- clsBusLogic.SalesPerformance.GetBMPerform (GETRMBMPERF, second stream): the branch managers' trading clients against the target (of
 -- RM @RMCode's clients when given, as the first stream's RM).
 CREATE PROCEDURE dbo.Proc_CDB_BMPER
     @Loginid varchar(20),
@@ -1009,7 +1009,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_DEALERPER') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_DEALERPER
 GO
--- clsBusLogic.41.GetDealerPerform: the dealers' brokerage against the target, over the day's trades.
+-- clsBusLogic.SalesPerformance.GetDealerPerform: the dealers' brokerage against the target, over the day's trades.
 CREATE PROCEDURE dbo.Proc_CDB_DEALERPER
     @Loginid varchar(20)
 AS
@@ -1020,7 +1020,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_spersperf') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_spersperf
 GO
--- clsBusLogic.41.GetSalesPersPerf: the sales persons' trading clients against the target and their clients' average
+-- clsBusLogic.SalesPerformance.GetSalesPersPerf: the sales persons' trading clients against the target and their clients' average
 -- assets.
 CREATE PROCEDURE dbo.Proc_CDB_spersperf
     @loginid varchar(20)
@@ -1075,7 +1075,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_MIS') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_MIS
 GO
--- clsBusLogic.41.GetMIS (GetIntradaySnapShot, GETMISBPT): the MIS grid of the login's branches.
+-- clsBusLogic.SalesPerformance.GetMIS (GetIntradaySnapShot, GETMISBPT): the MIS grid of the login's branches.
 CREATE PROCEDURE dbo.Proc_CDB_MIS
     @Loginid varchar(20),
     @From bigint,
@@ -1088,7 +1088,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_RangeMIS') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_RangeMIS
 GO
--- clsbuslogic.40.GetMISTurnoverReq (GetMISTurnoverReq): the MIS grid over a range of days.
+-- clsBusLogic.JobbersAndSalesMIS.GetMISTurnoverReq (GetMISTurnoverReq): the MIS grid over a range of days.
 CREATE PROCEDURE dbo.Proc_CDB_RangeMIS
     @Loginid varchar(20),
     @From varchar(20),
@@ -1104,7 +1104,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_MISData') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_MISData
 GO
--- clsBusLogic.41.GetMISData (GetBrokGridData): the MIS grid of the user's branches for one segment (@Segment; not
+-- clsBusLogic.SalesPerformance.GetMISData (GetBrokGridData): the MIS grid of the user's branches for one segment (@Segment; not
 -- passed for all exchanges) under entity path @Lineage ('' all); Level names the branch's share of the turnover in words.
 -- @ETH (the request's Eth) names no column or client set of the grid; left unread.
 CREATE PROCEDURE dbo.Proc_CDB_MISData
@@ -1128,7 +1128,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_Turnover') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_Turnover
 GO
--- clsBusLogic.41.GetTurnover (GetIntradaySnapShot, GETTURNOVERBPT): the login's clients and their turnover squared off
+-- clsBusLogic.SalesPerformance.GetTurnover (GetIntradaySnapShot, GETTURNOVERBPT): the login's clients and their turnover squared off
 -- the same day (Intraday) and the rest (Delivery).
 CREATE PROCEDURE dbo.Proc_CDB_Turnover
     @Loginid varchar(20),
@@ -1148,7 +1148,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_RangeTurnover') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_RangeTurnover
 GO
--- clsbuslogic.40.GetTurnoverReq (GetMISTurnoverReq, GetTurnover): as Proc_CDB_Turnover.
+-- clsBusLogic.JobbersAndSalesMIS.GetTurnoverReq (GetMISTurnoverReq, GetTurnover): as Proc_CDB_Turnover.
 CREATE PROCEDURE dbo.Proc_CDB_RangeTurnover
     @Loginid varchar(20),
     @From varchar(20),
@@ -1161,7 +1161,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_Intraday') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_Intraday
 GO
--- clsbuslogic.40.GetIntradaySnapShot (GetIntradaySnapShot): per segment the login's clients, those that traded today, the
+-- clsBusLogic.JobbersAndSalesMIS.GetIntradaySnapShot (GetIntradaySnapShot): per segment the login's clients, those that traded today, the
 -- activation (traded / clients), the turnover squared off today and the rest, the ledger of the traded clients
 -- (Funds) and their margin.
 CREATE PROCEDURE dbo.Proc_CDB_Intraday
@@ -1185,7 +1185,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_segwiseper') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_segwiseper
 GO
--- clsBusLogic.41.GetSegwisePerf (GETSEGWISEPERF): per segment the login's clients that traded today, their average
+-- clsBusLogic.SalesPerformance.GetSegwisePerf (GETSEGWISEPERF): per segment the login's clients that traded today, their average
 -- ledger plus holdings (AUMPERCl), the activation (traded / all clients) and the average brokerage per client (ARPC,
 -- at the head office's BrokPerc of DashTargets).
 CREATE PROCEDURE dbo.Proc_CDB_segwiseper
@@ -1205,7 +1205,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_Commentary') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_Commentary
 GO
--- clsBusLogic.41.GetCommentary (GETCOMMENTARY): the commentary of the day, newest first.
+-- clsBusLogic.SalesPerformance.GetCommentary (GETCOMMENTARY): the commentary of the day, newest first.
 CREATE PROCEDURE dbo.Proc_CDB_Commentary
     @Loginid varchar(20)
 AS
@@ -1218,7 +1218,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_WebLink') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_WebLink
 GO
--- clsBusLogic.41.GetWebLink (GETWEBLINK): the dashboard's web links.
+-- clsBusLogic.SalesPerformance.GetWebLink (GETWEBLINK): the dashboard's web links.
 CREATE PROCEDURE dbo.Proc_CDB_WebLink
     @Loginid varchar(20)
 AS
@@ -1230,7 +1230,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_ScripMovmentReq') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_ScripMovmentReq
 GO
--- clsbuslogic.40.GetScripMovementReq (GetScripMovement): the scrips the login's clients hold an open position in whose
+-- clsBusLogic.JobbersAndSalesMIS.GetScripMovementReq (GetScripMovement): the scrips the login's clients hold an open position in whose
 -- last rate has moved by at least @ScripPerc % from the previous close, with the clients' net quantity and its value.
 CREATE PROCEDURE dbo.Proc_CDB_ScripMovmentReq
     @Loginid varchar(20),
@@ -1247,7 +1247,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_ScripMovmentReqSeg') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_ScripMovmentReqSeg
 GO
--- clsbuslogic.40.GetScripMovementReqSeg (GETSCRIPMOVEMENTREQSEG): one scrip's (its name) open position of the login's
+-- clsBusLogic.JobbersAndSalesMIS.GetScripMovementReqSeg (GETSCRIPMOVEMENTREQSEG): one scrip's (its name) open position of the login's
 -- clients in each segment.
 CREATE PROCEDURE dbo.Proc_CDB_ScripMovmentReqSeg
     @Loginid varchar(20),
@@ -1264,7 +1264,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDB_ClientPart') IS NOT NULL DROP PROCEDURE dbo.Proc_CDB_ClientPart
 GO
--- clsBusLogic.41.GetClientParticipation (GETCLIPARTICIPATION): the research calls (@Today 1: of today only; @Filter 1:
+-- clsBusLogic.SalesPerformance.GetClientParticipation (GETCLIPARTICIPATION): the research calls (@Today 1: of today only; @Filter 1:
 -- open calls only) with the number of the login's clients that traded the scrip the call's way, their quantity and
 -- value, and the scrip's last rate.
 CREATE PROCEDURE dbo.Proc_CDB_ClientPart
@@ -1289,7 +1289,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_GetSalesMisExch') IS NOT NULL DROP PROCEDURE dbo.proc_GetSalesMisExch
 GO
--- clsbuslogic.40.GetSalesMisExch (GetSalesMisExchange): the exchanges the login's clients traded on today.
+-- clsBusLogic.JobbersAndSalesMIS.GetSalesMisExch (GetSalesMisExchange): the exchanges the login's clients traded on today.
 CREATE PROCEDURE dbo.proc_GetSalesMisExch
     @Loginid varchar(20)
 AS
@@ -1302,7 +1302,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_GetSalesMisseg') IS NOT NULL DROP PROCEDURE dbo.proc_GetSalesMisseg
 GO
--- clsbuslogic.40.GetSalesMissEG (GetSalesMisSegment): the segments of one exchange (All: every exchange) the login's
+-- clsBusLogic.JobbersAndSalesMIS.GetSalesMissEG (GetSalesMisSegment): the segments of one exchange (All: every exchange) the login's
 -- clients traded on today.
 CREATE PROCEDURE dbo.proc_GetSalesMisseg
     @Loginid varchar(20),

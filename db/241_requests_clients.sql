@@ -132,7 +132,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_AgriNonAgriRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_AgriNonAgriRiskReport
 GO
--- clsBusLogic.23.GetAgriNonAgriRiskReportData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.SurveillanceAndObligations.GetAgriNonAgriRiskReportData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_AgriNonAgriRiskReport
     @LoginId varchar(50)
 AS
@@ -153,7 +153,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ALLSegmentSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ALLSegmentSummaryReport
 GO
--- clsBusLogic.13.GetJMAllSegmentSummary (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetJMAllSegmentSummary (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ALLSegmentSummaryReport
     @LoginID varchar(50),
     @Type int
@@ -179,7 +179,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ALM_BODMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_BODMargin
 GO
--- clsBusLogic.22.GetLanviraBODMArginReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetLanviraBODMArginReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ALM_BODMargin
 AS
 BEGIN
@@ -195,7 +195,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ALM_CASHFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_CASHFNO
 GO
--- clsBusLogic.22.GetLanviraCashFNNOReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetLanviraCashFNNOReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ALM_CASHFNO
 AS
 BEGIN
@@ -212,7 +212,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ALM_Consolidate') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_Consolidate
 GO
--- clsBusLogic.22.GetLanviraConsolidateReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetLanviraConsolidateReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ALM_Consolidate
 AS
 BEGIN
@@ -227,7 +227,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ALM_FNOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_ALM_FNOReport
 GO
--- clsBusLogic.22.GetLanviraFNOReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetLanviraFNOReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_ALM_FNOReport
     @BranchCode varchar(50)
 AS
@@ -250,7 +250,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ALM_FNOShortage') IS NOT NULL DROP PROCEDURE dbo.PROC_ALM_FNOShortage
 GO
--- clsBusLogic.22.GetFNOShortageData (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetFNOShortageData (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ALM_FNOShortage
 AS
 BEGIN
@@ -267,7 +267,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ALM_M2M') IS NOT NULL DROP PROCEDURE dbo.Proc_ALM_M2M
 GO
--- clsBusLogic.22.GetLanviraM2MReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetLanviraM2MReport (mdlReq_Lanvira): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_ALM_M2M
 AS
 BEGIN
@@ -290,7 +290,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AlvomexCombinedM2Mreport') IS NOT NULL DROP PROCEDURE dbo.Proc_AlvomexCombinedM2Mreport
 GO
--- clsBusLogic.13.GetAlvomexCombinedM2MReportData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetAlvomexCombinedM2MReportData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_AlvomexCombinedM2Mreport
     @LoginID varchar(50)
 AS
@@ -307,7 +307,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AlvomexM2MReportIII') IS NOT NULL DROP PROCEDURE dbo.PROC_AlvomexM2MReportIII
 GO
--- clsBusLogic.13.GetAlvomexM2MReportIIIData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk; @BranchID one
+-- clsBusLogic.M2MAndPortfolioReports.GetAlvomexM2MReportIIIData (mdlReq_Alvomex): one row per client of the login, from DashClientRisk; @BranchID one
 -- branch ('' all).
 CREATE PROCEDURE dbo.PROC_AlvomexM2MReportIII
     @LoginID varchar(50),
@@ -335,7 +335,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ApprovedUnapprovedReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ApprovedUnapprovedReport
 GO
--- clsBusLogic.26.GetApprovedUnapproved (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GetApprovedUnapproved (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ApprovedUnapprovedReport
     @Loginid varchar(50)
 AS
@@ -353,7 +353,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BPTRMSReport') IS NOT NULL DROP PROCEDURE dbo.Proc_BPTRMSReport
 GO
--- clsBusLogic.23.GetBPTRMsReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType 1
+-- clsBusLogic.SurveillanceAndObligations.GetBPTRMsReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType 1
 -- only the clients short of margin, 2 those in loss (as the commodity M2M reports).
 CREATE PROCEDURE dbo.Proc_BPTRMSReport
     @LoginId varchar(50),
@@ -385,7 +385,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CombinedConsolidate') IS NOT NULL DROP PROCEDURE dbo.Proc_CombinedConsolidate
 GO
--- clsBusLogic.24.GetMINEZOCombinedConsolidateReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetMINEZOCombinedConsolidateReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_CombinedConsolidate
     @BranchCode varchar(50)
 AS
@@ -403,7 +403,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CommRMSSnapshot') IS NOT NULL DROP PROCEDURE dbo.PROC_CommRMSSnapshot
 GO
--- clsBusLogic.24.GetCommRMSSnapShotData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetCommRMSSnapShotData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_CommRMSSnapshot
     @LoginID varchar(50),
     @ClientCode varchar(50)
@@ -423,7 +423,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Consortium_CashSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Consortium_CashSummary
 GO
--- clsBusLogic.26.GetCONOverAllCashSummary (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GetCONOverAllCashSummary (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Consortium_CashSummary
     @BranchCode varchar(50)
 AS
@@ -442,7 +442,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Consortium_Consolidate') IS NOT NULL DROP PROCEDURE dbo.PROC_Consortium_Consolidate
 GO
--- clsBusLogic.22.GetConsortiumConsolidateReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.NakedShortAndLanviraReports.GetConsortiumConsolidateReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Consortium_Consolidate
     @TradedToday int,
     @iRad int,
@@ -473,7 +473,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Consortium_DetailReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Consortium_DetailReport
 GO
--- clsBusLogic.26.GetConsortiumDetailReportData (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GetConsortiumDetailReportData (mdlReq_Consortium): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Consortium_DetailReport
     @rad int,
     @sM2MPerc varchar(50),
@@ -503,7 +503,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Consortium_MarginReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Consortium_MarginReport
 GO
--- clsBusLogic.22.GetConsortiumMarginReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk; @sMgnSeg the
+-- clsBusLogic.NakedShortAndLanviraReports.GetConsortiumMarginReport (mdlReq_Consortium): one row per client of the login, from DashClientRisk; @sMgnSeg the
 -- clients with a margin in that segment (dbo.DashSegIn's codes; '' all).
 CREATE PROCEDURE dbo.Proc_Consortium_MarginReport
     @iRad int,
@@ -535,7 +535,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CURRENCYCOMBINEDREP') IS NOT NULL DROP PROCEDURE dbo.PROC_CURRENCYCOMBINEDREP
 GO
--- clsBusLogic.24.GetCurrencyCombinedReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterOption
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetCurrencyCombinedReport (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterOption
 -- one client ('' all).
 CREATE PROCEDURE dbo.PROC_CURRENCYCOMBINEDREP
     @TRDTODAY int,
@@ -560,7 +560,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReport
 GO
--- clsBusLogic.25.GetDorlalixCombinedReportData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk; @Filter 1
+-- clsBusLogic.PositionLimitsAndSummaries.GetDorlalixCombinedReportData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk; @Filter 1
 -- only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReport
     @LoginID varchar(50),
@@ -588,7 +588,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIInew') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
 GO
--- clsBusLogic.26.GetDorlalixCombinedReportIINewData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk; @Sh 1
+-- clsBusLogic.DorlalixAndGlobeReports.GetDorlalixCombinedReportIINewData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk; @Sh 1
 -- (the field the other combined report sends as @TradeToday) only the clients that traded today.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIInew
     @LoginID varchar(50),
@@ -618,7 +618,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
 GO
--- clsBusLogic.26.GetDorlalixCombinedReportIIData;clsBusLogic.45.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
+-- clsBusLogic.DorlalixAndGlobeReports.GetDorlalixCombinedReportIIData;clsBusLogic.TradeApprovalsAndOIV.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
     @LoginID varchar(50) = '',
     @ClientCode varchar(50) = '',
@@ -666,7 +666,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CommodityCombinedM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CommodityCombinedM2M
 GO
--- clsBusLogic.37.CommodityCombinedM2MData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.OtherExchangesAndPhodo.CommodityCombinedM2MData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CommodityCombinedM2M
     @LoginId varchar(50)
 AS
@@ -687,7 +687,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_FNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_FNOM2MSummary
 GO
--- clsBusLogic.25.GetDorlalixFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.GetDorlalixFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Dorlalix_FNOM2MSummary
     @LoginID varchar(50)
 AS
@@ -709,7 +709,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Dorlalix_Summary') IS NOT NULL DROP PROCEDURE dbo.Proc_Dorlalix_Summary
 GO
--- clsBusLogic.25.DorlalixSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.DorlalixSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_Dorlalix_Summary
     @sLoginID varchar(50)
 AS
@@ -733,7 +733,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVexRiskDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVexRiskDetails
 GO
--- clsBusLogic.17.GetElmeVexDebitDetailsDtData (mdlReq_EvlaLia): the clients of family @FamilyCode, which the caller fills
+-- clsBusLogic.MarketPositionAndCrossTrades.GetElmeVexDebitDetailsDtData (mdlReq_EvlaLia): the clients of family @FamilyCode, which the caller fills
 -- with a client code (that client), from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ElmeVexRiskDetails
     @FamilyCode varchar(50),
@@ -758,7 +758,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_CashFNOMarginCoverReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CashFNOMarginCoverReport
 GO
--- clsBusLogic.17.GetElmeVexCashFNOMgnCoverData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.MarketPositionAndCrossTrades.GetElmeVexCashFNOMgnCoverData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ElmeVex_CashFNOMarginCoverReport
     @LoginID varchar(50)
 AS
@@ -776,7 +776,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_MarginData') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_MarginData
 GO
--- clsBusLogic.26.ElmeVexMarginData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk; @FilterType /
+-- clsBusLogic.DorlalixAndGlobeReports.ElmeVexMarginData (mdlReq_EvlaLia): one row per client of the login, from DashClientRisk; @FilterType /
 -- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.PROC_ElmeVex_MarginData
     @LoginId varchar(50),
@@ -808,7 +808,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EnrichM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EnrichM2MReport
 GO
--- clsBusLogic.13.GetEnrichM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk; @Segment and
+-- clsBusLogic.M2MAndPortfolioReports.GetEnrichM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk; @Segment and
 -- @Series keep the clients with a position of that segment (dbo.DashSegIn) and series ('' all).
 CREATE PROCEDURE dbo.PROC_EnrichM2MReport
     @LoginID varchar(50),
@@ -841,7 +841,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ENRICH_DayEndM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ENRICH_DayEndM2MReport
 GO
--- clsBusLogic.13.GetEnrichDayEndM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetEnrichDayEndM2MReportData (mdlReq_Enrich): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_ENRICH_DayEndM2MReport
     @LoginID varchar(50)
 AS
@@ -865,7 +865,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_evnobex_CashReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_CashReport
 GO
--- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- clsBusLogic.NakedShortAndLanviraReports.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
 -- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.Proc_evnobex_CashReport
     @FilterType int,
@@ -890,7 +890,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_evnobex_CombinedReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_CombinedReport
 GO
--- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- clsBusLogic.NakedShortAndLanviraReports.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
 -- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.Proc_evnobex_CombinedReport
     @FilterType int,
@@ -922,7 +922,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_evnobex_FnoReport') IS NOT NULL DROP PROCEDURE dbo.Proc_evnobex_FnoReport
 GO
--- clsBusLogic.22.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- clsBusLogic.NakedShortAndLanviraReports.GetEVNOBEXReportData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
 -- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.Proc_evnobex_FnoReport
     @FilterType int,
@@ -949,7 +949,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EVNOBEX_MCXReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_MCXReport
 GO
--- clsBusLogic.24.GetBPTMCXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetBPTMCXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
 -- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.PROC_EVNOBEX_MCXReport
     @TradedToday int,
@@ -973,7 +973,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EVNOBEX_NCDEXReport') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_NCDEXReport
 GO
--- clsBusLogic.24.GetBPTNCDEXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetBPTNCDEXData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk; @FilterType /
 -- @FilterOption a family or branch (dbo.DashFilterFits).
 CREATE PROCEDURE dbo.PROC_EVNOBEX_NCDEXReport
     @TradedToday int,
@@ -997,7 +997,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_FinancialObligation') IS NOT NULL DROP PROCEDURE dbo.Proc_FinancialObligation
 GO
--- clsBusLogic.23.GetFinancialObligation (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.SurveillanceAndObligations.GetFinancialObligation (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_FinancialObligation
     @LoginId varchar(50)
 AS
@@ -1015,7 +1015,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GalvetroReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroReport
 GO
--- clsBusLogic.23.GetGalvetroReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.SurveillanceAndObligations.GetGalvetroReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_GalvetroReport
     @LoginId varchar(50)
 AS
@@ -1045,7 +1045,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_ClLedgerSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ClLedgerSummary
 GO
--- clsBusLogic.26.GlobeClLedgerSummary (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GlobeClLedgerSummary (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_ClLedgerSummary
     @BranchCode varchar(50)
 AS
@@ -1062,7 +1062,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_ClWiseObligation') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ClWiseObligation
 GO
--- clsBusLogic.26.GlobeClWiseOblDetails (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GlobeClWiseOblDetails (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_ClWiseObligation
     @BranchCode varchar(50)
 AS
@@ -1081,7 +1081,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CombinedSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CombinedSummary
 GO
--- clsBusLogic.25.GlobeCombinedSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.GlobeCombinedSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_CombinedSummary
     @BranchCode varchar(50)
 AS
@@ -1098,7 +1098,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CurrencyM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CurrencyM2MSummary
 GO
--- clsBusLogic.26.GlobeCurrencyM2MSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk; @sSegType
+-- clsBusLogic.DorlalixAndGlobeReports.GlobeCurrencyM2MSummaryData (mdlReq_Globe): one row per client of the login, from DashClientRisk; @sSegType
 -- the clients with a position of that segment (dbo.DashSegIn; '' all).
 CREATE PROCEDURE dbo.PROC_Globe_CurrencyM2MSummary
     @sSegType varchar(50),
@@ -1116,7 +1116,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_DebitCheck') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_DebitCheck
 GO
--- clsBusLogic.26.GlobeExchDebtChkData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GlobeExchDebtChkData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_DebitCheck
     @BranchCode varchar(50)
 AS
@@ -1133,7 +1133,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_ExchangeWiseMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ExchangeWiseMargin
 GO
--- clsBusLogic.25.GlobeExchangeWiseMarginData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.GlobeExchangeWiseMarginData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_ExchangeWiseMargin
     @LoginID varchar(50)
 AS
@@ -1155,7 +1155,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_M2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_M2MReport
 GO
--- clsBusLogic.25.GlobeM2MReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.GlobeM2MReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_M2MReport
     @BranchCode varchar(50),
     @TrdToday varchar(50)
@@ -1176,7 +1176,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_StockPayoutReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_StockPayoutReport
 GO
--- clsBusLogic.26.GlobeStockPayoutReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GlobeStockPayoutReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_StockPayoutReport
     @BranchCode varchar(50)
 AS
@@ -1193,7 +1193,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_TMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_TMReport
 GO
--- clsBusLogic.25.TMReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.TMReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Globe_TMReport
     @BranchCode varchar(50),
     @TrdToday varchar(50)
@@ -1213,7 +1213,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_JMCashReport') IS NOT NULL DROP PROCEDURE dbo.PROC_JMCashReport
 GO
--- clsBusLogic.13.GetJMCashReportData (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetJMCashReportData (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_JMCashReport
     @LoginID varchar(50)
 AS
@@ -1236,7 +1236,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_JMMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_JMMarginReport
 GO
--- clsBusLogic.12.GetJMMarginReportIData (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.MaalPhodoAndExchangeSummaries.GetJMMarginReportIData (mdlReq_EvdeRia): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_JMMarginReport
     @LoginID varchar(50)
 AS
@@ -1265,7 +1265,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_JobDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_JobDetails
 GO
--- clsbuslogic.40.GetJobbersDetails (mdlReq_Synergy): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.JobbersAndSalesMIS.GetJobbersDetails (mdlReq_Synergy): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_JobDetails
     @Loginid varchar(50)
 AS
@@ -1282,7 +1282,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_KYN_FNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_KYN_FNOM2MSummary
 GO
--- clsBusLogic.25.GetFNOM2MSummaryNewData;clsBusLogic.25.GetKNAFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.PositionLimitsAndSummaries.GetFNOM2MSummaryNewData;clsBusLogic.PositionLimitsAndSummaries.GetKNAFNOM2MSummaryData (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_KYN_FNOM2MSummary
     @LoginID varchar(50) = ''
 AS
@@ -1303,7 +1303,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_LKPRISKREPORT') IS NOT NULL DROP PROCEDURE dbo.PROC_LKPRISKREPORT
 GO
--- clsBusLogic.39.GetRiskMonitoring (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @FilterType 1
+-- clsBusLogic.RiskMonitoring.GetRiskMonitoring (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @FilterType 1
 -- only the clients short of funds, 2 those in loss.
 CREATE PROCEDURE dbo.PROC_LKPRISKREPORT
     @LoginID varchar(50),
@@ -1339,7 +1339,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFall
 GO
--- clsbuslogic.16.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.MarginCalcAndShortfall.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_MarginShortFall
     @LoginID varchar(50)
 AS
@@ -1364,7 +1364,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MarginShortfallNew') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginShortfallNew
 GO
--- clsBusLogic.24.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): the same report as PROC_MarginShortFall.
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): the same report as PROC_MarginShortFall.
 CREATE PROCEDURE dbo.Proc_MarginShortfallNew
     @LoginID varchar(50)
 AS
@@ -1375,7 +1375,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_M2MSummaryReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
 GO
--- clsBusLogic.24.GetKNAM2MSummaryReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk; @UpdatedMgnAvail
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetKNAM2MSummaryReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk; @UpdatedMgnAvail
 -- a figure: only the clients whose margin available is at most that ('' all).
 CREATE PROCEDURE dbo.PROC_MINEZO_M2MSummaryReport
     @LoginID varchar(50),
@@ -1402,7 +1402,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_RMSSnapshot') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
 GO
--- clsBusLogic.24.GetKNARMSSnapShotData (mdlReq_MINEZO): one row per client of the login, from DashClientRisk; @LiqValFilter a
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetKNARMSSnapShotData (mdlReq_MINEZO): one row per client of the login, from DashClientRisk; @LiqValFilter a
 -- percent: only the clients whose LiqValPerc is at least that ('' or not passed: all).
 CREATE PROCEDURE dbo.PROC_MINEZO_RMSSnapshot
     @LoginID varchar(50),
@@ -1425,7 +1425,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MINEZO_ShortMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_MINEZO_ShortMargin
 GO
--- clsBusLogic.24.GetMINEZOShortMarginReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetMINEZOShortMarginReport (mdlReq_MINEZO): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_MINEZO_ShortMargin
     @LoginID varchar(50)
 AS
@@ -1445,7 +1445,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_NBFCRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCRiskReport
 GO
--- clsBusLogic.23.GetNBFCRiskReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.SurveillanceAndObligations.GetNBFCRiskReport (mdlReq_Dorlalix): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_NBFCRiskReport
     @LoginId varchar(50)
 AS
@@ -1469,7 +1469,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2M
 GO
--- clsBusLogic.13.GetRaldavelOptionFNOM2MData (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetRaldavelOptionFNOM2MData (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2M
     @loginID varchar(50)
 AS
@@ -1485,7 +1485,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2MNew') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew
 GO
--- clsBusLogic.13.GetRaldavelOptionFNOM2MNewData (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetRaldavelOptionFNOM2MNewData (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew
     @loginID varchar(50)
 AS
@@ -1508,7 +1508,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RaldavelOptionFNOM2MNew1') IS NOT NULL DROP PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew1
 GO
--- clsBusLogic.13.GetRaldavelOptionFNOM2MNew1Data (mdlReq_Raldavel): the same report as PROC_RaldavelOptionFNOM2MNew.
+-- clsBusLogic.M2MAndPortfolioReports.GetRaldavelOptionFNOM2MNew1Data (mdlReq_Raldavel): the same report as PROC_RaldavelOptionFNOM2MNew.
 CREATE PROCEDURE dbo.PROC_RaldavelOptionFNOM2MNew1
     @loginID varchar(50)
 AS
@@ -1519,7 +1519,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_RealTimeRiskReport') IS NOT NULL DROP PROCEDURE dbo.Proc_RealTimeRiskReport
 GO
--- clsBusLogic.26.GetRealTimeRiskReport (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.DorlalixAndGlobeReports.GetRealTimeRiskReport (mdlReq_Raldavel): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.Proc_RealTimeRiskReport
     @LoginID varchar(50)
 AS
@@ -1539,7 +1539,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RiskMonitoringSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskMonitoringSummary
 GO
--- clsBusLogic.39.GetRiskMonitoringSummary (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.RiskMonitoring.GetRiskMonitoringSummary (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_RiskMonitoringSummary
     @LoginID varchar(50)
 AS
@@ -1563,7 +1563,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RiskReportCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskReportCommodity
 GO
--- clsBusLogic.39.GetRiskMonitoringCommodity (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @Filter 1
+-- clsBusLogic.RiskMonitoring.GetRiskMonitoringCommodity (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @Filter 1
 -- only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_RiskReportCommodity
     @LoginID varchar(50),
@@ -1593,7 +1593,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_RiskReportComparison') IS NOT NULL DROP PROCEDURE dbo.PROC_RiskReportComparison
 GO
--- clsBusLogic.39.GetRiskMonitoringComparison (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @Filter 1
+-- clsBusLogic.RiskMonitoring.GetRiskMonitoringComparison (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk; @Filter 1
 -- only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_RiskReportComparison
     @LoginID varchar(50),
@@ -1625,7 +1625,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Shi_SummaryReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Shi_SummaryReport
 GO
--- clsBusLogic.25.GetGalroriaSummaryReportData (mdlReq_Galroria): one row per client from DashClientRisk (X), narrowed by the
+-- clsBusLogic.PositionLimitsAndSummaries.GetGalroriaSummaryReportData (mdlReq_Galroria): one row per client from DashClientRisk (X), narrowed by the
 -- caller's SQL fragments: @SearchByBranch a WHERE on the client master (C), @SearchByMTMPerc a condition on X.MTMPerc,
 -- @SearchByLogin a JOIN and WHERE that keep the clients (T1) under the login's entities (EntityMaster).
 CREATE PROCEDURE dbo.Proc_Shi_SummaryReport
@@ -1648,7 +1648,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_SRE_CommodityMarginSummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryII
 GO
--- clsBusLogic.36.GetSRECommodityMarginSummaryIIData (mdlReq_SRE): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.CommoditySummaries.GetSRECommodityMarginSummaryIIData (mdlReq_SRE): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryII
     @LoginID varchar(50)
 AS
@@ -1668,7 +1668,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_StressPoint') IS NOT NULL DROP PROCEDURE dbo.PROC_StressPoint
 GO
--- clsBusLogic.13.GetStressPointReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.M2MAndPortfolioReports.GetStressPointReportData (mdlReq_Globe): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_StressPoint
     @LoginID varchar(50)
 AS
@@ -1686,7 +1686,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_SurveillanceData') IS NOT NULL DROP PROCEDURE dbo.Proc_SurveillanceData
 GO
--- clsBusLogic.23.GetSurveillanceData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk, that traded
+-- clsBusLogic.SurveillanceAndObligations.GetSurveillanceData (mdlReq_DALNELIX): one row per client of the login, from DashClientRisk, that traded
 -- between @FromDate and @ToDate (D2N; 0 open).
 CREATE PROCEDURE dbo.Proc_SurveillanceData
     @FromDate int,
@@ -1710,7 +1710,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Ven_MarginShortfall') IS NOT NULL DROP PROCEDURE dbo.PROC_Ven_MarginShortfall
 GO
--- clsBusLogic.24.GetVenMarginData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetVenMarginData (mdlReq_EVNOBEX): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_Ven_MarginShortfall
     @LoginID varchar(50)
 AS

@@ -57,7 +57,7 @@ GO
 IF OBJECT_ID('dbo.DisplayDataSMS') IS NOT NULL DROP TABLE dbo.DisplayDataSMS
 GO
 -- The reports the SMS / e-mail screen offers (EvdeRia DISPLAY_DATA_Sms lists the active ones; GET_Sms_Email_Data runs the
--- DisplayProcName of the chosen SrNo, clsBusLogic.10 GetDt). Set by the broker; no job writes it.
+-- DisplayProcName of the chosen SrNo, clsBusLogic.TerminalAndReportTables GetDt). Set by the broker; no job writes it.
 CREATE TABLE dbo.DisplayDataSMS (
     SrNo int NOT NULL PRIMARY KEY,
     Displayname varchar(100) NOT NULL,
@@ -72,7 +72,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_AllSegBranchWiseTO') IS NOT NULL DROP PROCEDURE dbo.Proc_AllSegBranchWiseTO
 GO
--- clsBusLogic.23.GetAllSegBranchWiseTO (mdlReq_Dorlalix): per branch of the login its trading clients and the day's
+-- clsBusLogic.SurveillanceAndObligations.GetAllSegBranchWiseTO (mdlReq_Dorlalix): per branch of the login its trading clients and the day's
 -- turnover by segment group; @Filter 1 lists only branches that traded.
 CREATE PROCEDURE dbo.Proc_AllSegBranchWiseTO
     @LoginId varchar(20),
@@ -123,7 +123,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOver
 GO
--- clsBusLogic.9.GetTMTOver (mdlReq_Globe Req_TMTurnOver_*, REQ_TMTURNOVER_COMM*): the terminals' turnover of the login's
+-- clsBusLogic.TurnoverAndTerminalSummaries.GetTMTOver (mdlReq_Globe Req_TMTurnOver_*, REQ_TMTURNOVER_COMM*): the terminals' turnover of the login's
 -- clients (@BranchCode narrows to a branch when given) in the segment the request names: @Segment N NSE cash, B BSE
 -- cash, F NSE F&O, C / CF commodity; another value takes the equity segments.
 CREATE PROCEDURE dbo.PROC_TMTOver
@@ -143,7 +143,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCommodity
 GO
--- clsBusLogic.9.GetCustTMCommTOver (mdlReq_Globe REQ_TMCOMMTURNOVER_*): the commodity terminals' turnover, @Segment M
+-- clsBusLogic.TurnoverAndTerminalSummaries.GetCustTMCommTOver (mdlReq_Globe REQ_TMCOMMTURNOVER_*): the commodity terminals' turnover, @Segment M
 -- MCX and NCDEX, N the NSE commodity segment (17).
 CREATE PROCEDURE dbo.PROC_TMTOverCommodity
     @LoginID varchar(20),
@@ -158,7 +158,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TMTOverCurrency') IS NOT NULL DROP PROCEDURE dbo.PROC_TMTOverCurrency
 GO
--- clsBusLogic.9.GetTMNSECurrTO (mdlReq_Globe REQ_TMTURNOVER_CURR*): the currency terminals' turnover, @Segment N NSE
+-- clsBusLogic.TurnoverAndTerminalSummaries.GetTMNSECurrTO (mdlReq_Globe REQ_TMTURNOVER_CURR*): the currency terminals' turnover, @Segment N NSE
 -- currency, M MCX-SX currency (5).
 CREATE PROCEDURE dbo.PROC_TMTOverCurrency
     @LoginID varchar(20),
@@ -174,7 +174,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GalvetroDealerwiseReport') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroDealerwiseReport
 GO
--- clsBusLogic.23.GetGalvetroDealerwiseReport (mdlReq_Dorlalix): per dealer of the login's clients the day's turnover,
+-- clsBusLogic.SurveillanceAndObligations.GetGalvetroDealerwiseReport (mdlReq_Dorlalix): per dealer of the login's clients the day's turnover,
 -- its share (%) of its branch's (DWBW), the branch's turnover and share of all (BWSW, StateTO, SWTot) and the total.
 CREATE PROCEDURE dbo.Proc_GalvetroDealerwiseReport
     @LoginId varchar(20)
@@ -200,7 +200,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GalvetroDealerWiseTONew') IS NOT NULL DROP PROCEDURE dbo.Proc_GalvetroDealerWiseTONew
 GO
--- clsBusLogic.41.GetClientsTO (mdlReq_Galvetro OMS_GET_CLIENTTO): the day's turnover of each client of the login.
+-- clsBusLogic.SalesPerformance.GetClientsTO (mdlReq_Galvetro OMS_GET_CLIENTTO): the day's turnover of each client of the login.
 CREATE PROCEDURE dbo.Proc_GalvetroDealerWiseTONew
     @LOGINID varchar(20)
 AS
@@ -214,7 +214,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DayEndMgnReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DayEndMgnReport
 GO
--- clsBusLogic.41.GetClientsTO (mdlReq_Galvetro): the day's turnover of each branch.
+-- clsBusLogic.SalesPerformance.GetClientsTO (mdlReq_Galvetro): the day's turnover of each branch.
 CREATE PROCEDURE dbo.Proc_DayEndMgnReport
 AS
 BEGIN
@@ -226,7 +226,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GlobeUserIdwiseTO') IS NOT NULL DROP PROCEDURE dbo.PROC_GlobeUserIdwiseTO
 GO
--- clsBusLogic.13.GetGlobeUserIdwiseTOData (mdlReq_Globe): per segment and exchange user id the day's purchases and
+-- clsBusLogic.M2MAndPortfolioReports.GetGlobeUserIdwiseTOData (mdlReq_Globe): per segment and exchange user id the day's purchases and
 -- sales against the exposure limits of the clients it traded for, and their use (%).
 CREATE PROCEDURE dbo.PROC_GlobeUserIdwiseTO
     @LoginID varchar(20)
@@ -249,7 +249,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GlobeMaxMgnUtilization') IS NOT NULL DROP PROCEDURE dbo.PROC_GlobeMaxMgnUtilization
 GO
--- clsBusLogic.13.GetGlobeMaxMgnUtilizationData (mdlReq_Globe): per segment the margin limit of the login's clients
+-- clsBusLogic.M2MAndPortfolioReports.GetGlobeMaxMgnUtilizationData (mdlReq_Globe): per segment the margin limit of the login's clients
 -- (CUSTOMERMASTER.MarginLimit), their SPAN and exposure margin now and its use (%), and the highest SPAN, exposure and
 -- total margin of a single client.
 CREATE PROCEDURE dbo.PROC_GlobeMaxMgnUtilization
@@ -272,7 +272,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVexRisk') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVexRisk
 GO
--- clsBusLogic.17.GetElmeVexDebitDetailsData (mdlReq_EvlaLia): per branch and family of the login's clients the ledger,
+-- clsBusLogic.MarketPositionAndCrossTrades.GetElmeVexDebitDetailsData (mdlReq_EvlaLia): per branch and family of the login's clients the ledger,
 -- SPAN margin, debit, holdings in their DP and the broker's account (POA), total stock, who handles them, and the debit
 -- of the clients whose ledger has entries older than 4, 7, 15 and 30 days (T4 ... T30); @Type 0 lists only families in
 -- debit.
@@ -301,7 +301,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_GrossMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_GrossMargin
 GO
--- clsBusLogic.13.GetGrossMarginData (mdlReq_Alvomex SENDGROSSMARGINREQUEST): per segment of BaseCapital the broker's
+-- clsBusLogic.M2MAndPortfolioReports.GetGrossMarginData (mdlReq_Alvomex SENDGROSSMARGINREQUEST): per segment of BaseCapital the broker's
 -- capital, the margin of the login's clients there (TD: all segments) and the margin as a share (%) of the capital.
 CREATE PROCEDURE dbo.Proc_GrossMargin
     @LoginID varchar(20)
@@ -319,7 +319,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_NakedShortSell') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_NakedShortSell
 GO
--- clsBusLogic.22.GetNakedShortSellData (mdlReq_Dorlalix NAKED_SHORTSELL_REQ): the login's clients' cash positions sold
+-- clsBusLogic.NakedShortAndLanviraReports.GetNakedShortSellData (mdlReq_Dorlalix NAKED_SHORTSELL_REQ): the login's clients' cash positions sold
 -- beyond their BOD position and holdings (@IsBOD 1: also counting the BOD position as cover), with the net quantity on
 -- each exchange.
 CREATE PROCEDURE dbo.PROC_Dorlalix_NakedShortSell
@@ -343,7 +343,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ApprovedUnapprovedposn') IS NOT NULL DROP PROCEDURE dbo.PROC_ApprovedUnapprovedposn
 GO
--- clsBusLogic.26.GetClientApprovedNonapprovedPosn (mdlReq_Consortium): a client's cash positions (@Clientcode empty:
+-- clsBusLogic.DorlalixAndGlobeReports.GetClientApprovedNonapprovedPosn (mdlReq_Consortium): a client's cash positions (@Clientcode empty:
 -- all the login's clients) with their values and margins; @Filter 1 lists the approved (A category) scrips, 2 the
 -- others, 0 all.
 CREATE PROCEDURE dbo.PROC_ApprovedUnapprovedposn
@@ -370,7 +370,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_SRE_CommodityMarginSummaryIIDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryIIDetails
 GO
--- clsBusLogic.36.GetSRECommodityMarginSummaryIIDetailsData (mdlReq_SRE): a client's MCX and NCDEX positions with their
+-- clsBusLogic.CommoditySummaries.GetSRECommodityMarginSummaryIIDetailsData (mdlReq_SRE): a client's MCX and NCDEX positions with their
 -- SPAN margin and the contracts' lot and price quotation.
 CREATE PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryIIDetails
     @ClientCode varchar(20),
@@ -392,7 +392,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_JMCLScripWiseEquityReport') IS NOT NULL DROP PROCEDURE dbo.PROC_JMCLScripWiseEquityReport
 GO
--- clsBusLogic.12.GetJMClScripWiseEqtReData (mdlReq_EvdeRia): the login's clients' cash positions per scrip: BOD
+-- clsBusLogic.MaalPhodoAndExchangeSummaries.GetJMClScripWiseEqtReData (mdlReq_EvdeRia): the login's clients' cash positions per scrip: BOD
 -- quantity and value, the day's net quantity and value, the net position at the last rate, the day's and total M2M.
 CREATE PROCEDURE dbo.PROC_JMCLScripWiseEquityReport
     @LoginID varchar(20)
@@ -413,7 +413,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientWiseScripWisePortFolio') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseScripWisePortFolio
 GO
--- clsBusLogic.13.GetClWiseScripWisePortfolioData (mdlReq_Globe, one scrip by @Scrip or all) and clsBusLogic.44
+-- clsBusLogic.M2MAndPortfolioReports.GetClWiseScripWisePortfolioData (mdlReq_Globe, one scrip by @Scrip or all) and clsBusLogic.ConcentrationAndGlobalSurveillance
 -- GetScripConcentrationReport (@Amt, @percent): each holding of the login's clients with the client's net ledger, the
 -- holding's value before and after haircut, its share (%) of the net ledger and of the client's holdings, the cover the
 -- other holdings give (ConcCover, OthScripsVal) and the overall cover (%), the scrip's move (%) and the day's cash
@@ -451,7 +451,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_ClientWiseScripWisePortFolio') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_ClientWiseScripWisePortFolio
 GO
--- clsBusLogic.13.GetGlClWiseScripWisePortfolioData (mdlReq_Globe): each holding of the login's clients (@Scrip one
+-- clsBusLogic.M2MAndPortfolioReports.GetGlClWiseScripWisePortfolioData (mdlReq_Globe): each holding of the login's clients (@Scrip one
 -- scrip, empty all; @Filter 1 only clients in debit) with the ledger, its value after haircut, the client's holdings,
 -- its share (%) of them and the debit it covers (%).
 CREATE PROCEDURE dbo.PROC_Globe_ClientWiseScripWisePortFolio
@@ -474,7 +474,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ScripwiseMgnJobDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripwiseMgnJobDetails
 GO
--- clsbuslogic.40.GetScripwiseMgnJobbersDetails (mdlReq_Synergy): per underlying the margins of the login's clients by
+-- clsBusLogic.JobbersAndSalesMIS.GetScripwiseMgnJobbersDetails (mdlReq_Synergy): per underlying the margins of the login's clients by
 -- kind, the total, its share (%) of all their margin and the underlying's M2M.
 CREATE PROCEDURE dbo.Proc_ScripwiseMgnJobDetails
     @Loginid varchar(20)
@@ -495,7 +495,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXPosnDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXPosnDetails
 GO
--- clsBusLogic.23.GetEVNOBEXPosnDetails (mdlReq_EVNOBEX): the login's clients holding an open position in one scrip
+-- clsBusLogic.SurveillanceAndObligations.GetEVNOBEXPosnDetails (mdlReq_EVNOBEX): the login's clients holding an open position in one scrip
 -- (its name), with the position and their mobile; @Flag 1 long positions only, 2 short only; @Mode 1 F&O, else cash.
 CREATE PROCEDURE dbo.Proc_EVNOBEXPosnDetails
     @LoginId varchar(20),
@@ -516,7 +516,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_SecurityObligation') IS NOT NULL DROP PROCEDURE dbo.Proc_SecurityObligation
 GO
--- clsBusLogic.23.GetSecurityObligation (mdlReq_Dorlalix): per cash scrip of the login's clients the holdings (in the
+-- clsBusLogic.SurveillanceAndObligations.GetSecurityObligation (mdlReq_Dorlalix): per cash scrip of the login's clients the holdings (in the
 -- beneficiary account VB, settled, pool SR, collateral blocked), the day's gross and net sales on each exchange and the
 -- quantity to pull from the holdings to deliver them.
 CREATE PROCEDURE dbo.Proc_SecurityObligation
@@ -546,7 +546,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_StockFutureData') IS NOT NULL DROP PROCEDURE dbo.PROC_StockFutureData
 GO
--- clsBusLogic.15.GetStockFutureData (mdlReq_DALNELIX, mdlReq_MarginData): the clients' cash (stock) and futures
+-- clsBusLogic.OptionGreeksAndSpan.GetStockFutureData (mdlReq_DALNELIX, mdlReq_MarginData): the clients' cash (stock) and futures
 -- positions: value carried from the previous day, the day's purchases and sales, net, and number of trades, and
 -- the averages per trading client.
 CREATE PROCEDURE dbo.PROC_StockFutureData
@@ -574,7 +574,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_BillDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_BillDetails
 GO
--- clsBusLogic.31.GetBillDetails (mdlReq_xHawkEye.31 GetBillDetails): the day's bill of one client (@BillNo is the client
+-- clsBusLogic.ArbitrageAndUtilityRequests.GetBillDetails (mdlReq_xHawkEye.31 GetBillDetails): the day's bill of one client (@BillNo is the client
 -- code): per cash scrip the sales (credit side) beside the purchases (debit side), and the bill's totals; the charges
 -- are not kept here and stay 0, so the bill value is sales less purchases.
 CREATE PROCEDURE dbo.Proc_BillDetails
@@ -599,7 +599,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_VenBillDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_VenBillDetails
 GO
--- clsBusLogic.23.GetBillDetails (mdlReq_Dorlalix): the contracts of a day (@Date yyyymmdd) of the login's clients (one
+-- clsBusLogic.SurveillanceAndObligations.GetBillDetails (mdlReq_Dorlalix): the contracts of a day (@Date yyyymmdd) of the login's clients (one
 -- client by @ClientCode, empty all) in a segment (@Segment an ExchSegment, -1 all): purchases, sales and the bill value
 -- (sales less purchases; the charges are not kept here and stay 0). ContractNo is the client code and the day.
 CREATE PROCEDURE dbo.Proc_VenBillDetails
@@ -624,7 +624,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXDealerMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXDealerMaster
 GO
--- clsBusLogic.23.GetDealerMasterDetails (mdlReq_EVNOBEX): the dealers of the login's clients.
+-- clsBusLogic.SurveillanceAndObligations.GetDealerMasterDetails (mdlReq_EVNOBEX): the dealers of the login's clients.
 CREATE PROCEDURE dbo.Proc_EVNOBEXDealerMaster
     @LoginId varchar(20)
 AS
@@ -637,7 +637,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXSalesPersonMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXSalesPersonMaster
 GO
--- clsBusLogic.23.GetSalesPersonMasterDetails (mdlReq_EVNOBEX): the sales persons (MA) of the login's clients.
+-- clsBusLogic.SurveillanceAndObligations.GetSalesPersonMasterDetails (mdlReq_EVNOBEX): the sales persons (MA) of the login's clients.
 CREATE PROCEDURE dbo.Proc_EVNOBEXSalesPersonMaster
     @LoginId varchar(20)
 AS
@@ -650,7 +650,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXTradedClientDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXTradedClientDetails
 GO
--- clsBusLogic.23.GetEVNOBEXTradedClientDetails (mdlReq_EVNOBEX): the login's clients and whether each traded today in a
+-- clsBusLogic.SurveillanceAndObligations.GetEVNOBEXTradedClientDetails (mdlReq_EVNOBEX): the login's clients and whether each traded today in a
 -- segment (empty: any), Traded Y/N.
 CREATE PROCEDURE dbo.Proc_EVNOBEXTradedClientDetails
     @LoginId varchar(20),
@@ -667,7 +667,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MappedEntityID') IS NOT NULL DROP PROCEDURE dbo.Proc_MappedEntityID
 GO
--- clsBusLogic.24.GetMappedClientsData and clsBusLogic.28.MappedEntityID (mdlReq_EVNOBEX): the clients a login sees
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetMappedClientsData and clsBusLogic.CurrencyPositionsAndCollateral.MappedEntityID (mdlReq_EVNOBEX): the clients a login sees
 -- (no login: every client of the master).
 CREATE PROCEDURE dbo.Proc_MappedEntityID
     @LoginID varchar(20) = ''
@@ -681,7 +681,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetZoneRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_GetZoneRemarks
 GO
--- clsBusLogic.19.ZoneRemarks (mdlReq_DALNELIX, mdlReq_MoreReports.8 zone remarks): the remarks the zones entered for a
+-- clsBusLogic.ArbitrageAndBalanceHistory.ZoneRemarks (mdlReq_DALNELIX, mdlReq_MoreReports.8 zone remarks): the remarks the zones entered for a
 -- client, newest first.
 CREATE PROCEDURE dbo.Proc_GetZoneRemarks
     @ClientCode varchar(20)
@@ -694,7 +694,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Globe_SmsReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_SmsReport
 GO
--- clsBusLogic.25.GlobeSmsReportData (mdlReq_Globe): per client of the login and segment with an open position the side
+-- clsBusLogic.PositionLimitsAndSummaries.GlobeSmsReportData (mdlReq_Globe): per client of the login and segment with an open position the side
 -- of its net position (1 long, 2 short), the margin added since the start of the day and the loss (negative M2M).
 CREATE PROCEDURE dbo.PROC_Globe_SmsReport
     @LoginID varchar(20)
@@ -711,7 +711,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_NakedSellSMSReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_NakedSellSMSReport
 GO
--- clsBusLogic.26.GetVenSMSSummaryData (mdlReq_Dorlalix): the SMS text for each client that sold cash scrips it does not
+-- clsBusLogic.DorlalixAndGlobeReports.GetVenSMSSummaryData (mdlReq_Dorlalix): the SMS text for each client that sold cash scrips it does not
 -- hold (one segment by @Segment NC/BC, empty both); @ClientType 1 only clients with a mobile number.
 CREATE PROCEDURE dbo.PROC_Dorlalix_NakedSellSMSReport
     @ClientType smallint,
@@ -730,7 +730,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DorlalixDualReportuppergrid') IS NOT NULL DROP PROCEDURE dbo.PROC_DorlalixDualReportuppergrid
 GO
--- clsBusLogic.43.GetDorlalixDualReqUpper (mdlReq_Dorlalix DORLALIX_DUAL_REQ, sent as a compressed table): the login's
+-- clsBusLogic.WelvinorAndDorlalixReports.GetDorlalixDualReqUpper (mdlReq_Dorlalix DORLALIX_DUAL_REQ, sent as a compressed table): the login's
 -- clients whose cover (%) is below @Percentage or whose debit exceeds @amount (0: no bound); @onofffilter 1 only clients
 -- that traded today.
 CREATE PROCEDURE dbo.PROC_DorlalixDualReportuppergrid
@@ -753,7 +753,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DorlalixDualReportLowergrid') IS NOT NULL DROP PROCEDURE dbo.PROC_DorlalixDualReportLowergrid
 GO
--- clsBusLogic.43.GetDorlalixDualReq / GetDorlalixDualReqthread (mdlReq_Dorlalix): the open positions of the clients the
+-- clsBusLogic.WelvinorAndDorlalixReports.GetDorlalixDualReq / GetDorlalixDualReqthread (mdlReq_Dorlalix): the open positions of the clients the
 -- upper grid lists for the same filters.
 CREATE PROCEDURE dbo.PROC_DorlalixDualReportLowergrid
     @LoginID varchar(20) = '',
@@ -774,7 +774,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DorlalixDualReportSMS') IS NOT NULL DROP PROCEDURE dbo.PROC_DorlalixDualReportSMS
 GO
--- clsBusLogic.43.setDorlalixDualReqsms (mdlReq_Dorlalix): marks a client of the dual report for an SMS.
+-- clsBusLogic.WelvinorAndDorlalixReports.setDorlalixDualReqsms (mdlReq_Dorlalix): marks a client of the dual report for an SMS.
 CREATE PROCEDURE dbo.PROC_DorlalixDualReportSMS
     @LoginID varchar(20),
     @ClientCode varchar(20),
@@ -788,7 +788,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_SaveChequeDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_SaveChequeDetails
 GO
--- clsBusLogic.13.SaveChequedetails (mdlReq_Alvomex): records a cheque of a client.
+-- clsBusLogic.M2MAndPortfolioReports.SaveChequedetails (mdlReq_Alvomex): records a cheque of a client.
 CREATE PROCEDURE dbo.PROC_SaveChequeDetails
     @ClientCode varchar(20),
     @chqamount int,
@@ -805,7 +805,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ChequeDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ChequeDetails
 GO
--- clsBusLogic.13.GetCheque (mdlReq_Alvomex GETCHEQUEREQUEST): the cheques recorded for the login's clients, newest first.
+-- clsBusLogic.M2MAndPortfolioReports.GetCheque (mdlReq_Alvomex GETCHEQUEREQUEST): the cheques recorded for the login's clients, newest first.
 CREATE PROCEDURE dbo.PROC_ChequeDetails
     @LoginID varchar(20)
 AS
@@ -819,7 +819,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_StartStopSMS') IS NOT NULL DROP PROCEDURE dbo.Proc_StartStopSMS
 GO
--- clsBusLogic.31.StartStopSms (mdlReq_EvdeRia): starts (@Flag 1) or stops (0) the SMS / e-mail job of an exchange.
+-- clsBusLogic.ArbitrageAndUtilityRequests.StartStopSms (mdlReq_EvdeRia): starts (@Flag 1) or stops (0) the SMS / e-mail job of an exchange.
 CREATE PROCEDURE dbo.Proc_StartStopSMS
     @Exchange varchar(20),
     @Flag varchar(5)
@@ -832,7 +832,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CheckJobStatus') IS NOT NULL DROP PROCEDURE dbo.Proc_CheckJobStatus
 GO
--- clsBusLogic.31.getJobStatus (mdlReq_EvdeRia GET_JOBSTATUS): whether the SMS / e-mail job of an exchange runs (a job
+-- clsBusLogic.ArbitrageAndUtilityRequests.getJobStatus (mdlReq_EvdeRia GET_JOBSTATUS): whether the SMS / e-mail job of an exchange runs (a job
 -- never switched runs).
 CREATE PROCEDURE dbo.Proc_CheckJobStatus
     @Exchange varchar(20)
@@ -866,7 +866,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_VelveFenPhodoBrCl_T30_Details') IS NOT NULL DROP PROCEDURE dbo.PROC_VelveFenPhodoBrCl_T30_Details
 GO
--- clsBusLogic.37.VelveFenPhodoBrCl_T30_Details (mdlReq_EvlaLia): the clients in debit whose ledger has entries older
+-- clsBusLogic.OtherExchangesAndPhodo.VelveFenPhodoBrCl_T30_Details (mdlReq_EvlaLia): the clients in debit whose ledger has entries older
 -- than 30 days, with their branch.
 CREATE PROCEDURE dbo.PROC_VelveFenPhodoBrCl_T30_Details
 AS
@@ -879,7 +879,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_VelveFenPhodoBrCl_T7_Details') IS NOT NULL DROP PROCEDURE dbo.PROC_VelveFenPhodoBrCl_T7_Details
 GO
--- clsBusLogic.37.VelveFenPhodoBrCl_T7_Details (mdlReq_EvlaLia): the same for entries older than 7 days.
+-- clsBusLogic.OtherExchangesAndPhodo.VelveFenPhodoBrCl_T7_Details (mdlReq_EvlaLia): the same for entries older than 7 days.
 CREATE PROCEDURE dbo.PROC_VelveFenPhodoBrCl_T7_Details
 AS
 BEGIN
@@ -891,7 +891,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_dspPMLA') IS NOT NULL DROP PROCEDURE dbo.Proc_dspPMLA
 GO
--- The default display procedure of the PMLA and dynamic reports (clsBusLogic.49 GetPMLA, .50 GetDynamicReport, .10
+-- The default display procedure of the PMLA and dynamic reports (clsBusLogic.PledgeHistoryAndPMLA GetPMLA, .MenusAndDynamicReports GetDynamicReport, .TerminalAndReportTables
 -- GetDtReportData, clsxAlert/clsxNotifier), which pass only the parameters it declares: the login's clients (one by
 -- @ReportCode when it names a client) with the day's turnover against their ledger and holdings, largest first.
 CREATE PROCEDURE dbo.Proc_dspPMLA
@@ -912,7 +912,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PMLA1') IS NOT NULL DROP PROCEDURE dbo.Proc_PMLA1
 GO
--- clsBusLogic.49.GetPMLALower (mdlReq_Raldavel, RALDAVEL_POSITIONS_LOWER_REPORT): a client's day: its trades
+-- clsBusLogic.PledgeHistoryAndPMLA.GetPMLALower (mdlReq_Raldavel, RALDAVEL_POSITIONS_LOWER_REPORT): a client's day: its trades
 -- (@ReportNo 1) or its positions (other numbers).
 CREATE PROCEDURE dbo.Proc_PMLA1
     @clientcode varchar(20),
@@ -930,7 +930,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_RaldavelNBFCReport') IS NOT NULL DROP PROCEDURE dbo.Proc_RaldavelNBFCReport
 GO
--- clsBusLogic.49.GetRaldavelNBFCReportUpper (mdlReq_Raldavel RALDAVEL_NBFC_REPORT): the login's clients funded against
+-- clsBusLogic.PledgeHistoryAndPMLA.GetRaldavelNBFCReportUpper (mdlReq_Raldavel RALDAVEL_NBFC_REPORT): the login's clients funded against
 -- their holdings (in debit): the debit, holdings before and after haircut, the cover (%) and the shortfall.
 CREATE PROCEDURE dbo.Proc_RaldavelNBFCReport
     @Loginid varchar(20)
@@ -946,7 +946,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_RaldavelNBFCReport1') IS NOT NULL DROP PROCEDURE dbo.Proc_RaldavelNBFCReport1
 GO
--- clsBusLogic.49.GetRaldavelNBFCReportLower (mdlReq_Raldavel RALDAVEL_NBFC_REPORT_LOWER): the holdings of those clients.
+-- clsBusLogic.PledgeHistoryAndPMLA.GetRaldavelNBFCReportLower (mdlReq_Raldavel RALDAVEL_NBFC_REPORT_LOWER): the holdings of those clients.
 CREATE PROCEDURE dbo.Proc_RaldavelNBFCReport1
     @LoginId varchar(20)
 AS
@@ -962,7 +962,7 @@ GO
 
 IF OBJECT_ID('dbo.dorlalixdualreportclients') IS NOT NULL DROP TABLE dbo.dorlalixdualreportclients
 GO
--- The clients the Dorlalix dual report follows (clsBusLogic.43 ResetDB empties it).
+-- The clients the Dorlalix dual report follows (clsBusLogic.WelvinorAndDorlalixReports ResetDB empties it).
 CREATE TABLE dbo.dorlalixdualreportclients (
     ClientCode varchar(20) NOT NULL,
     LoginID varchar(20) NULL

@@ -1,4 +1,4 @@
--- The limit, withdrawal (payout) and cheque calls of the data layer (xHawkEyeDataLayer clsLimit*, ClsLimit.7, clsUser; public calls that
+-- The limit, withdrawal (payout) and cheque calls of the data layer (xHawkEyeDataLayer clsLimit*, clsUser; public calls that
 -- clsBusLogic inherits): a client's limit request paid by cheque, DD or net transfer, its approvals by the branch (status 2),
 -- RMS (5, 6) and accounts (7, 8, 9, 17), the LD files, the limit release requests, and the withdrawal (payout) requests with
 -- their processing. The tables keep the names and columns of the code's own SQL text; dates are D2N numbers (seconds from
@@ -68,7 +68,7 @@ GO
 -- The status codes the code writes to LimitRequestTransaction: 1 request (SaveLimitRequest), 2 branch approval
 -- (LimitApproval), 5 RMS approval (LimitUpdateRMS), 6 RMS rejection (RMSUnCheck), 7/8/9 accounts' updated, bounced and
 -- rejected (LimitUpdateAcc, BUStatus), 10 and 14 put in an LD / extra LD file (getLDFileData, getEXLDFileData), 11 deleted
--- (DELREJBOUNREQ), 17 verified by accounts (LimitUpdateAcc; clsLimit.5 shows it as IN PROCESS).
+-- (DELREJBOUNREQ), 17 verified by accounts (LimitUpdateAcc; clsLimit.AccountsLimitRequestsOld shows it as IN PROCESS).
 CREATE TABLE dbo.LimitStatusMaster (
     StatusCode int NOT NULL PRIMARY KEY,
     StatusDesc varchar(50) NOT NULL
@@ -257,7 +257,7 @@ GO
 
 IF OBJECT_ID('dbo.GETMAX') IS NOT NULL DROP FUNCTION dbo.GETMAX
 GO
--- The largest of three amounts (clsLimit.3-.6's limit searches: DBO.GETMAX(ACCUPD,ACCBOU,ACCREJ)).
+-- The largest of three amounts (the limit searches of clsLimit.BMLimitRequests, .RMLimitRequests, .AccountsLimitRequestsOld and .AccountsLimitRequests: DBO.GETMAX(ACCUPD,ACCBOU,ACCREJ)).
 CREATE FUNCTION dbo.GETMAX (@a float, @b float, @c float)
 RETURNS float
 AS
@@ -519,7 +519,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetBranchOfEntityNew') IS NOT NULL DROP PROCEDURE dbo.Proc_GetBranchOfEntityNew
 GO
--- ClsLimit.7 FetchBranchListNew, clsLimit.8 FetcBrIDs: the branches a login sees (all for a head-office login, else its own
+-- clsLimit.LimitRequestsAndReleases FetchBranchListNew, clsLimit.PayoutsAndWithdrawals FetcBrIDs: the branches a login sees (all for a head-office login, else its own
 -- or those under it in the entity tree).
 CREATE PROCEDURE dbo.Proc_GetBranchOfEntityNew
     @LoginCode varchar(20), @Type varchar(10)
@@ -535,7 +535,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetBranchOfEntity') IS NOT NULL DROP PROCEDURE dbo.Proc_GetBranchOfEntity
 GO
--- ClsLimit.7 FetchBranchList: as Proc_GetBranchOfEntityNew, of the branches with clients of the business (@BStype E, C).
+-- clsLimit.LimitRequestsAndReleases FetchBranchList: as Proc_GetBranchOfEntityNew, of the branches with clients of the business (@BStype E, C).
 CREATE PROCEDURE dbo.Proc_GetBranchOfEntity
     @LoginCode varchar(20), @Type varchar(10), @BStype varchar(10)
 AS
@@ -550,7 +550,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetClients4Branch') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClients4Branch
 GO
--- ClsLimit.7 FetchClients4Branch: the branch's clients of the business, or the one client asked for.
+-- clsLimit.LimitRequestsAndReleases FetchClients4Branch: the branch's clients of the business, or the one client asked for.
 CREATE PROCEDURE dbo.Proc_GetClients4Branch
     @BranchCode varchar(20), @ClientCode varchar(20), @BSType varchar(10)
 AS
@@ -564,7 +564,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetCompBanks') IS NOT NULL DROP PROCEDURE dbo.Proc_GetCompBanks
 GO
--- ClsLimit.7 FetchCompanyBankList: the broker's accounts of the business that clients pay into.
+-- clsLimit.LimitRequestsAndReleases FetchCompanyBankList: the broker's accounts of the business that clients pay into.
 CREATE PROCEDURE dbo.Proc_GetCompBanks
     @Type varchar(10)
 AS
