@@ -222,7 +222,7 @@ Partial Public Class clsBusLogic
     Public Function getDGCXDETAILS(ByVal pClientCode As String, ByVal pLoginID As String) As FuncResponse
         ' Declared outside Try so the catch block can also build its message from it. For example,
         ' the empty case reads "No DGCX Client Summary found".
-        Dim lnStk As String = "DGCX"
+        Dim sExchange As String = "DGCX"
         Try
             Dim fnResp As New FuncResponse
             Dim objADO As New clsADO
@@ -244,17 +244,17 @@ Partial Public Class clsBusLogic
                     fnResp.Msg = ""
                     fnResp.oRetObject = dtClientData
                 Else
-                    fnResp.Msg = "No " & lnStk.Trim() & " Client Summary found"
+                    fnResp.Msg = "No " & sExchange.Trim() & " Client Summary found"
                 End If
             Else
-                fnResp.Msg = "Unable to get " & lnStk.Trim() & " Client Summary"
+                fnResp.Msg = "Unable to get " & sExchange.Trim() & " Client Summary"
             End If
             Return fnResp
         Catch ex As System.Exception
             ErrorLog(ex)
             Dim objResp As New FuncResponse
             objResp.bStatus = False
-            objResp.Msg = "Failed to Process " & lnStk.Trim() & " Client Summary"
+            objResp.Msg = "Failed to Process " & sExchange.Trim() & " Client Summary"
             Return objResp
         End Try
     End Function

@@ -745,18 +745,18 @@ Public Class clsUser
 
             Dim dtDuplicateCheq As DataTable
             Dim oADO As clsADO
-            Dim str0 As String
+            Dim sDupChqQry As String
             Dim output As FuncResponse
 
             SaveLimitRequest.bStatus = False
 
             oADO = New clsADO
-            str0 = ""
+            sDupChqQry = ""
             Dim oDupParams As Object() = New Object() {}
 
             If stLimitRequest.PaymentOption.Trim.ToUpper = "CHEQUE" Or stLimitRequest.PaymentOption.Trim.ToUpper = "NET TRANSFER" Then
                 oDupParams = New Object() {stLimitRequest.BankAccNo.Trim, stLimitRequest.ChqRefNo.Trim}
-                str0 = "SELECT ChqRefNo,MicrNo FROM LimitRequest LR INNER JOIN  LimitRequestPaymentDetails LP " & vbCrLf & _
+                sDupChqQry = "SELECT ChqRefNo,MicrNo FROM LimitRequest LR INNER JOIN  LimitRequestPaymentDetails LP " & vbCrLf & _
                         " ON LR.ReqID = LP.ReqID  INNER JOIN LimitRequestTransaction LRTOUT ON LRTOUT.REQID=LR.REQID " & vbCrLf & _
                         " WHERE ClientBankAccNo=@p0 " & vbCrLf & _
                         " AND  ChqRefNo=@p1 AND ChqRefNo<>'0'" & vbCrLf & _
@@ -766,7 +766,7 @@ Public Class clsUser
                         " AND STATUS NOT IN (11,9,17) " & vbCrLf
             ElseIf stLimitRequest.PaymentOption.Trim.ToUpper = "DD" Then
                 oDupParams = New Object() {stLimitRequest.BankName.Trim, stLimitRequest.CustId.Trim, stLimitRequest.ChqRefNo.Trim}
-                str0 = "SELECT ChqRefNo FROM LimitRequest LR INNER JOIN LimitRequestPaymentDetails LP ON LR.reqId=LP.reqId " & vbCrLf & _
+                sDupChqQry = "SELECT ChqRefNo FROM LimitRequest LR INNER JOIN LimitRequestPaymentDetails LP ON LR.reqId=LP.reqId " & vbCrLf & _
                         " INNER JOIN LimitRequestTransaction LRTOUT ON LRTOUT.REQID=LR.REQID " & vbCrLf & _
                         " WHERE Client_Bank_Name=@p0 " & vbCrLf & _
                         " AND CustomerID=@p1 AND  " & vbCrLf & _
@@ -778,7 +778,7 @@ Public Class clsUser
             End If
 
             dtDuplicateCheq = New DataTable
-            dtDuplicateCheq = QuerySql(str0, oDupParams)
+            dtDuplicateCheq = QuerySql(sDupChqQry, oDupParams)
 
             If dtDuplicateCheq.Rows.Count > 0 Then
                 SaveLimitRequest.bStatus = False
