@@ -758,9 +758,9 @@ namespace xHawkeyeClientUtil
             {
                 DataTable table = (DataTable) this.grdCtrlRMSReport.DataSource;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -860,9 +860,9 @@ namespace xHawkeyeClientUtil
                         break;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
             this.b_Formloading = false;
         }
@@ -882,9 +882,9 @@ namespace xHawkeyeClientUtil
                 this.btnApply.Text = this.m_bAutoRefresh ? "Stop" : "Start";
                 this.lblMsg.Text = this.m_bAutoRefresh ? "Auto Refresh is On" : "Auto Refresh is Off";
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -894,9 +894,9 @@ namespace xHawkeyeClientUtil
             {
                 this.ReqData();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -921,9 +921,9 @@ namespace xHawkeyeClientUtil
             {
                 new clsSaveAs().SaveExcelDevX(this.GridView1, "");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -934,9 +934,9 @@ namespace xHawkeyeClientUtil
                 clsSaveAs devAs = new clsSaveAs();
                 devAs.SaveCSVDevXNew(this.grdCtrlRMSReport, "");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -979,9 +979,9 @@ namespace xHawkeyeClientUtil
                 }
                 this.GridView1.GridControl.MainView.SaveLayoutToXml(this.m_regKeyClPosn, OptionsLayoutBase.FullLayout);
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -992,9 +992,9 @@ namespace xHawkeyeClientUtil
                 this.GridView1.FocusedColumn.SummaryItem.SummaryType = SummaryItemType.Sum;
                 this.GridView1.FocusedColumn.SummaryItem.DisplayFormat = "{0:n2}";
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1005,9 +1005,9 @@ namespace xHawkeyeClientUtil
                 this.Text = this.Title + " : Data Requested.... ";
                 this.Cursor = Cursors.WaitCursor;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1018,9 +1018,9 @@ namespace xHawkeyeClientUtil
                 this.Text = this.Title + " : Populating Data.... ";
                 this.Cursor = Cursors.WaitCursor;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1031,9 +1031,9 @@ namespace xHawkeyeClientUtil
                 this.Text = this.Title;
                 this.Cursor = Cursors.Default;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1075,9 +1075,9 @@ namespace xHawkeyeClientUtil
                     this.m_objTimer = null;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1098,9 +1098,9 @@ namespace xHawkeyeClientUtil
                 argumentStructure.ClientCode = sVal;
                 this.OpenForm(argumentStructure, MsgCode);
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1139,9 +1139,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1173,9 +1173,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1190,9 +1190,9 @@ namespace xHawkeyeClientUtil
                 }
                 this.GridView1.GridControl.MainView.RestoreLayoutFromXml(sLayoutName, OptionsLayoutBase.FullLayout);
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1217,9 +1217,9 @@ namespace xHawkeyeClientUtil
                     this.CreateMenus(this.cmnuDevXReport, this.m_iReportCode, this.m_menuDt);
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1242,9 +1242,9 @@ namespace xHawkeyeClientUtil
                     item1.Click += new EventHandler(this.mnuDynamicMenuClick);
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1278,9 +1278,9 @@ namespace xHawkeyeClientUtil
                 new2.ShowActivity += new DgShowActivity(this.DynamicMenusFormShowActivity);
                 new2.ShowDialog();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1293,9 +1293,9 @@ namespace xHawkeyeClientUtil
             try
             {
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1312,9 +1312,9 @@ namespace xHawkeyeClientUtil
                 this.ReportReq(argumentStructure, this.m_MsgCode);
                 this.ShowActivity(DateTime.Now.TimeOfDay.ToString() + ":  Report Request");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1405,9 +1405,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1496,9 +1496,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1517,9 +1517,9 @@ namespace xHawkeyeClientUtil
                     str = rowArray1[0]["ProcName"].ToString();
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
             return str;
         }
@@ -1544,9 +1544,9 @@ namespace xHawkeyeClientUtil
                     this.Cursor = Cursors.Default;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1563,9 +1563,9 @@ namespace xHawkeyeClientUtil
                     base.Invoke(method, new object[] { iCounter });
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1589,9 +1589,9 @@ namespace xHawkeyeClientUtil
                     this.lblLastSpan.Text = "Last SPAN :- " + details1.FileName.Trim() + "     Date :- " + str.Trim();
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
