@@ -223,8 +223,8 @@ namespace xHawkeyeClientUtil
 			//Here you need to display the data on the appropriate Widgets.
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateData d = new dg_PopulateData(PopulateData);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateData dgPopulate = new dg_PopulateData(PopulateData);
+					this.Invoke(dgPopulate, new object[] { dt });
 				} else {
                     if (dt != null)
                     {
@@ -417,8 +417,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataSPAN d = new dg_PopulateDataSPAN(PopulateDataSPAN);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataSPAN dgPopulateSPAN = new dg_PopulateDataSPAN(PopulateDataSPAN);
+					this.Invoke(dgPopulateSPAN, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtSPAN = dt;
@@ -435,8 +435,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataExposure d = new dg_PopulateDataExposure(PopulateDataExposure);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataExposure dgPopulateExposure = new dg_PopulateDataExposure(PopulateDataExposure);
+					this.Invoke(dgPopulateExposure, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtExposure = dt;
@@ -453,8 +453,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataMTM d = new dg_PopulateDataMTM(PopulateDataMTM);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataMTM dgPopulateMTM = new dg_PopulateDataMTM(PopulateDataMTM);
+					this.Invoke(dgPopulateMTM, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtMTM = dt;
@@ -471,8 +471,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataPositionLimit d = new dg_PopulateDataPositionLimit(PopulateDataPositionLimit);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataPositionLimit dgPopulatePositionLimit = new dg_PopulateDataPositionLimit(PopulateDataPositionLimit);
+					this.Invoke(dgPopulatePositionLimit, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtPositionLimit = dt;
@@ -489,8 +489,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataCMTMLink d = new dg_PopulateDataCMTMLink(PopulateDataCMTMLink);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataCMTMLink dgPopulateCMTMLink = new dg_PopulateDataCMTMLink(PopulateDataCMTMLink);
+					this.Invoke(dgPopulateCMTMLink, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtCMTMLink = dt;
@@ -508,8 +508,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_ShowErrMsg d = new dg_ShowErrMsg(ShowErrMsg);
-					this.Invoke(d, new object[] { sErrMsg });
+					dg_ShowErrMsg dgShowErrMsg = new dg_ShowErrMsg(ShowErrMsg);
+					this.Invoke(dgShowErrMsg, new object[] { sErrMsg });
 				} else {
 					System.Windows.Forms.MessageBox.Show(sErrMsg);
 				}

@@ -1338,8 +1338,8 @@ namespace xHawkeyeClientUtil
                 // arguments.
                 if (base.InvokeRequired)
                 {
-                    dg_PopulateData method = new dg_PopulateData(this.PopulateData);
-                    base.Invoke(method, new object[] { dt, iReportCode });
+                    dg_PopulateData dgPopulate = new dg_PopulateData(this.PopulateData);
+                    base.Invoke(dgPopulate, new object[] { dt, iReportCode });
                 }
                 else if (this.m_iReportCode == iReportCode)
                 {
@@ -1422,8 +1422,8 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_ReqData method = new dg_ReqData(this.ReqData);
-                    base.Invoke(method, null);
+                    dg_ReqData dgReqData = new dg_ReqData(this.ReqData);
+                    base.Invoke(dgReqData, null);
                 }
                 else
                 {
@@ -1534,8 +1534,8 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_ShowErrMsg method = new dg_ShowErrMsg(this.ShowErrMsg);
-                    base.Invoke(method, new object[] { sMsg });
+                    dg_ShowErrMsg dgShowErrMsg = new dg_ShowErrMsg(this.ShowErrMsg);
+                    base.Invoke(dgShowErrMsg, new object[] { sMsg });
                 }
                 else
                 {
@@ -1559,8 +1559,8 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_DisplayCounter method = new dg_DisplayCounter(this.DisplayCounter);
-                    base.Invoke(method, new object[] { iCounter });
+                    dg_DisplayCounter dgDisplayCounter = new dg_DisplayCounter(this.DisplayCounter);
+                    base.Invoke(dgDisplayCounter, new object[] { iCounter });
                 }
             }
             catch (Exception ex)
@@ -1579,8 +1579,8 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_NCDEXPopulateFiledetail method = new dg_NCDEXPopulateFiledetail(this.NCDEXPopulateFiledetail);
-                    base.Invoke(method, new object[] { alTradesResp });
+                    dg_NCDEXPopulateFiledetail dgPopulateFiledetail = new dg_NCDEXPopulateFiledetail(this.NCDEXPopulateFiledetail);
+                    base.Invoke(dgPopulateFiledetail, new object[] { alTradesResp });
                 }
                 else
                 {
