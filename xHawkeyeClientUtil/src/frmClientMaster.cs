@@ -163,9 +163,9 @@ namespace xHawkeyeClientUtil
 		{
             cmbExchName.Properties.Items.AddRange(xHawkEyeStructures.Custom.GetAllSegmentsAllowed(gblvar));
 
-            foreach (object Linevariable in Enum.GetValues(typeof(xHawkEyeStructures.mdlStructures.eClientStatus)))
+            foreach (object eStatus in Enum.GetValues(typeof(xHawkEyeStructures.mdlStructures.eClientStatus)))
             {
-                cmbStatus.Properties.Items.Add(new ClassLibrary.clsValDescPair(Linevariable, Linevariable.ToString()));
+                cmbStatus.Properties.Items.Add(new ClassLibrary.clsValDescPair(eStatus, eStatus.ToString()));
             }		
 		}
 
@@ -203,12 +203,12 @@ namespace xHawkeyeClientUtil
 
 			m_ofrmBrowse.Visible = false;
 			txtClientCd.Text = sClientCode;
-			xHawkEyeStructures.mdlStructures.ClientMasterRequest com = new xHawkEyeStructures.mdlStructures.ClientMasterRequest();
-            com.AMDFlag = xHawkEyeStructures.mdlStructures.eAMDFlag.FillPart;
-			com.ClientCode = txtClientCd.Text;
-			com.ExchName = sExchName;
+			xHawkEyeStructures.mdlStructures.ClientMasterRequest stReq = new xHawkEyeStructures.mdlStructures.ClientMasterRequest();
+            stReq.AMDFlag = xHawkEyeStructures.mdlStructures.eAMDFlag.FillPart;
+			stReq.ClientCode = txtClientCd.Text;
+			stReq.ExchName = sExchName;
 
-			m_DataReq.Invoke(com);            
+			m_DataReq.Invoke(stReq);            
 		}
 
         /// <summary>
@@ -259,10 +259,10 @@ namespace xHawkeyeClientUtil
 							// text, with spaces removed, contains the enum name. When more than
 							// one item matches, the loop leaves the last one selected.
 							if (dt.Columns.IndexOf("seg") != -1) {
-								xHawkEyeStructures.Custom.ExchSegment Character = (xHawkEyeStructures.Custom.ExchSegment)(short)ClassLibrary.mdlCommon.Conv2Int(dt.Rows[0]["seG"].ToString());
-								cmbExchName.SelectedItem = Character.ToString();
+								xHawkEyeStructures.Custom.ExchSegment eSeg = (xHawkEyeStructures.Custom.ExchSegment)(short)ClassLibrary.mdlCommon.Conv2Int(dt.Rows[0]["seG"].ToString());
+								cmbExchName.SelectedItem = eSeg.ToString();
 								for (int i = 0; i <= cmbExchName.Properties.Items.Count - 1; i++) {
-									if (cmbExchName.Properties.Items[i].ToString().Replace(" ", "").Contains(Character.ToString()))
+									if (cmbExchName.Properties.Items[i].ToString().Replace(" ", "").Contains(eSeg.ToString()))
 										cmbExchName.SelectedIndex = i;
 								}
 							}
