@@ -1261,22 +1261,22 @@ namespace xHawkeyeClientUtil
                 // The segment is the second Tag field, converted through short to the enum.
                 ExchSegment segment1 = (ExchSegment) ((short) mdlCommon.Conv2Int(strArray2[1]));
                 int iReportCode = mdlCommon.Conv2Int(strArray2[0]);
-                frmDevxReportsNew new2 = new frmDevxReportsNew(this.m_sLoginID, eReportViewType.VWDYNAMICMENUS, MessageCodes.MSGCUSTOMREPORTSREQ, segment1, iReportCode);
-                base.AddOwnedForm(new2);
-                new2.ParentMenu = owner;
-                new2.menuDt = this.m_menuDt;
+                frmDevxReportsNew frmSubReport = new frmDevxReportsNew(this.m_sLoginID, eReportViewType.VWDYNAMICMENUS, MessageCodes.MSGCUSTOMREPORTSREQ, segment1, iReportCode);
+                base.AddOwnedForm(frmSubReport);
+                frmSubReport.ParentMenu = owner;
+                frmSubReport.menuDt = this.m_menuDt;
                 // The entry stays disabled until the child's FormClosing re-enables it through
                 // ParentMenu.
                 owner.Enabled = false;
-                new2.ReqOnLoad = true;
-                new2.Title = owner.Text;
+                frmSubReport.ReqOnLoad = true;
+                frmSubReport.Title = owner.Text;
                 // The focused row is handed to the child, which can use it to pre-fill its
                 // parameter controls.
-                new2.CurrentRow = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle);
-                new2.FormClosed += new FormClosedEventHandler(this.DynamicMenusFormClosed);
-                new2.ReportReq += new DgReportReq(this.DynamicMenusFormReportReq);
-                new2.ShowActivity += new DgShowActivity(this.DynamicMenusFormShowActivity);
-                new2.ShowDialog();
+                frmSubReport.CurrentRow = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle);
+                frmSubReport.FormClosed += new FormClosedEventHandler(this.DynamicMenusFormClosed);
+                frmSubReport.ReportReq += new DgReportReq(this.DynamicMenusFormReportReq);
+                frmSubReport.ShowActivity += new DgShowActivity(this.DynamicMenusFormShowActivity);
+                frmSubReport.ShowDialog();
             }
             catch (Exception ex)
             {
@@ -1375,14 +1375,14 @@ namespace xHawkeyeClientUtil
                     this.UpdateTitlePopulateDone();
                     if (this.GridView1.Columns.Count > 0)
                     {
-                        int num2 = 0;
-                        while (num2 < (this.GridView1.Columns.Count - 1))
+                        int iColumn = 0;
+                        while (iColumn < (this.GridView1.Columns.Count - 1))
                         {
-                            if (this.GridView1.Columns[num2].FieldName.ToUpper() != "CLIENTCODE")
+                            if (this.GridView1.Columns[iColumn].FieldName.ToUpper() != "CLIENTCODE")
                             {
-                                this.GridView1.Columns[num2].OptionsColumn.AllowEdit = false;
+                                this.GridView1.Columns[iColumn].OptionsColumn.AllowEdit = false;
                             }
-                            num2++;
+                            iColumn++;
                         }
                     }
                     this.ShowActivity(DateTime.Now.TimeOfDay.ToString() + ": Data Complete --> " + this.m_ReportView.ToString());
@@ -1395,12 +1395,12 @@ namespace xHawkeyeClientUtil
                 {
                     // Forwarding is by type name, so every owned report window receives the table.
                     // Each one then applies the same report-code check to itself.
-                    foreach (Form form1 in base.OwnedForms)
+                    foreach (Form frm in base.OwnedForms)
                     {
-                        if (form1.GetType().Name.ToUpper() == "FRMDEVXREPORTSNEW")
+                        if (frm.GetType().Name.ToUpper() == "FRMDEVXREPORTSNEW")
                         {
-                            frmDevxReportsNew new2 = (frmDevxReportsNew) form1;
-                            new2.PopulateData(dt, iReportCode);
+                            frmDevxReportsNew frmReport = (frmDevxReportsNew) frm;
+                            frmReport.PopulateData(dt, iReportCode);
                         }
                     }
                 }
@@ -1599,13 +1599,13 @@ namespace xHawkeyeClientUtil
         {
             string sColumName = string.Empty;
             string sDataType = string.Empty;
-            frmColumn column1 = new frmColumn();
-            if (column1.ShowDialog() == DialogResult.OK)
+            frmColumn ofrmColumn = new frmColumn();
+            if (ofrmColumn.ShowDialog() == DialogResult.OK)
             {
-                sColumName = column1.ColName;
-                sDataType = column1.DataType;
+                sColumName = ofrmColumn.ColName;
+                sDataType = ofrmColumn.DataType;
             }
-            column1 = null;
+            ofrmColumn = null;
             if (sColumName == "")
             {
                 MessageBox.Show(" Please enter proper Column name");
