@@ -587,10 +587,10 @@ namespace xHawkeyeClientUtil
         public frmDevxReportsNew(string sLoginID, eReportViewType oReportView, MessageCodes MsgCode, ExchSegment Seg)
         {
             this.InitializeComponent();
-            clsFormSettings settings1 = new clsFormSettings();
-            settings1.ParentForm = this;
-            settings1.FormName = base.Name;
-            settings1.UserId = sLoginID;
+            clsFormSettings oFormSettings = new clsFormSettings();
+            oFormSettings.ParentForm = this;
+            oFormSettings.FormName = base.Name;
+            oFormSettings.UserId = sLoginID;
             this.m_sLoginID = sLoginID;
             this.m_ReportView = oReportView;
             this.m_Seg = Seg;
@@ -606,10 +606,10 @@ namespace xHawkeyeClientUtil
         public frmDevxReportsNew(string sLoginID, eReportViewType oReportView, MessageCodes MsgCode, ExchSegment Seg, int iReportNo)
         {
             this.InitializeComponent();
-            clsFormSettings settings1 = new clsFormSettings();
-            settings1.ParentForm = this;
-            settings1.FormName = base.Name;
-            settings1.UserId = sLoginID;
+            clsFormSettings oFormSettings = new clsFormSettings();
+            oFormSettings.ParentForm = this;
+            oFormSettings.FormName = base.Name;
+            oFormSettings.UserId = sLoginID;
             this.m_sLoginID = sLoginID;
             this.m_ReportView = oReportView;
             this.m_iReportCode = iReportNo;
@@ -931,8 +931,8 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                clsSaveAs devAs = new clsSaveAs();
-                devAs.SaveCSVDevXNew(this.grdCtrlRMSReport, "");
+                clsSaveAs oSaveAs = new clsSaveAs();
+                oSaveAs.SaveCSVDevXNew(this.grdCtrlRMSReport, "");
             }
             catch (Exception ex)
             {
@@ -1110,15 +1110,15 @@ namespace xHawkeyeClientUtil
         /// </summary>
         private void FormatDevXCol(GridColumn Col, string sFormat)
         {
-            string str;
+            string sFormatType;
             try
             {
                 if (Col != null)
                 {
-                    str = sFormat.ToUpper();
-                    if (str != null)
+                    sFormatType = sFormat.ToUpper();
+                    if (sFormatType != null)
                     {
-                        if (str == "SYSTEM.DECIMAL")
+                        if (sFormatType == "SYSTEM.DECIMAL")
                         {
                             Col.DisplayFormat.FormatType = FormatType.Numeric;
                             // In these format strings the part before ';' applies to positives and
@@ -1126,12 +1126,12 @@ namespace xHawkeyeClientUtil
                             // (1,234.50) and 1234.5 as 1,234.50.
                             Col.DisplayFormat.FormatString = this.g_AMTFORMAT;
                         }
-                        else if (str == "SYSTEM.INT32")
+                        else if (sFormatType == "SYSTEM.INT32")
                         {
                             Col.DisplayFormat.FormatType = FormatType.Numeric;
                             Col.DisplayFormat.FormatString = this.g_NUMFORMAT;
                         }
-                        else if (str == "PERCENTAGE")
+                        else if (sFormatType == "PERCENTAGE")
                         {
                             Col.DisplayFormat.FormatType = FormatType.Numeric;
                             Col.DisplayFormat.FormatString = this.g_PERFORMAT;
@@ -1183,8 +1183,8 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                GridView view1 = new GridView();
-                if (view1.Columns.Count > 0)
+                GridView oView = new GridView();
+                if (oView.Columns.Count > 0)
                 {
                     this.GridView1.GridControl.MainView.RestoreLayoutFromXml(sLayoutName, OptionsLayoutBase.FullLayout);
                 }
@@ -1205,11 +1205,11 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                DataRow[] rowArray1 = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
-                if (rowArray1 != null)
+                DataRow[] drRows = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
+                if (drRows != null)
                 {
-                    string sReportDesc = rowArray1[0]["ReportDesc"].ToString();
-                    string sReportParam = rowArray1[0]["Reportparam"].ToString();
+                    string sReportDesc = drRows[0]["ReportDesc"].ToString();
+                    string sReportParam = drRows[0]["Reportparam"].ToString();
                     this.pnlSpan.Controls.Clear();
                     this.xtbClientCode.Visible = false;
                     this.lblClientCode.Visible = false;
@@ -1231,15 +1231,15 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                DataRow[] rowArray1 = dt.Select("parentid=" + iReportCode);
-                foreach (DataRow row1 in rowArray1)
+                DataRow[] drRows = dt.Select("parentid=" + iReportCode);
+                foreach (DataRow dr in drRows)
                 {
-                    ToolStripItem item1 = cmnu.Items.Add(row1["displayTitle"].ToString());
-                    item1.Name = row1["displayName"].ToString();
-                    item1.Text = row1["displayTitle"].ToString();
+                    ToolStripItem oItem = cmnu.Items.Add(dr["displayTitle"].ToString());
+                    oItem.Name = dr["displayName"].ToString();
+                    oItem.Text = dr["displayTitle"].ToString();
                     // For example, report 105 in segment 3 gives the Tag "105~3".
-                    item1.Tag = row1["ReportCode"].ToString() + "~" + row1["Seg"].ToString();
-                    item1.Click += new EventHandler(this.mnuDynamicMenuClick);
+                    oItem.Tag = dr["ReportCode"].ToString() + "~" + dr["Seg"].ToString();
+                    oItem.Click += new EventHandler(this.mnuDynamicMenuClick);
                 }
             }
             catch (Exception ex)
@@ -1257,11 +1257,11 @@ namespace xHawkeyeClientUtil
             try
             {
                 ToolStripMenuItem owner = (ToolStripMenuItem) sender;
-                string[] strArray2 = owner.Tag.ToString().Split(new char[] { '~' });
+                string[] sTagParts = owner.Tag.ToString().Split(new char[] { '~' });
                 // The segment is the second Tag field, converted through short to the enum.
-                ExchSegment segment1 = (ExchSegment) ((short) mdlCommon.Conv2Int(strArray2[1]));
-                int iReportCode = mdlCommon.Conv2Int(strArray2[0]);
-                frmDevxReportsNew frmSubReport = new frmDevxReportsNew(this.m_sLoginID, eReportViewType.VWDYNAMICMENUS, MessageCodes.MSGCUSTOMREPORTSREQ, segment1, iReportCode);
+                ExchSegment eSeg = (ExchSegment) ((short) mdlCommon.Conv2Int(sTagParts[1]));
+                int iReportCode = mdlCommon.Conv2Int(sTagParts[0]);
+                frmDevxReportsNew frmSubReport = new frmDevxReportsNew(this.m_sLoginID, eReportViewType.VWDYNAMICMENUS, MessageCodes.MSGCUSTOMREPORTSREQ, eSeg, iReportCode);
                 base.AddOwnedForm(frmSubReport);
                 frmSubReport.ParentMenu = owner;
                 frmSubReport.menuDt = this.m_menuDt;
@@ -1478,8 +1478,8 @@ namespace xHawkeyeClientUtil
                             // name from the menu table.
                             if (this.m_iReportCode != 0)
                             {
-                                clsUtil util1 = new clsUtil();
-                                argumentStructure.QryStr = util1.getQry(this.pnlSpan);
+                                clsUtil oUtil = new clsUtil();
+                                argumentStructure.QryStr = oUtil.getQry(this.pnlSpan);
                                 argumentStructure.ProcName = this.getProcName();
                             }
                             if (this.xtbClientCode.Visible)
@@ -1508,20 +1508,20 @@ namespace xHawkeyeClientUtil
         /// </summary>
         private string getProcName()
         {
-            string str = "";
+            string sProcName = "";
             try
             {
-                DataRow[] rowArray1 = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
-                if ((rowArray1 != null) && (rowArray1.Length > 0))
+                DataRow[] drRows = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
+                if ((drRows != null) && (drRows.Length > 0))
                 {
-                    str = rowArray1[0]["ProcName"].ToString();
+                    sProcName = drRows[0]["ProcName"].ToString();
                 }
             }
             catch (Exception ex)
             {
                 mdlCommon.ErrorLog(ex);
             }
-            return str;
+            return sProcName;
         }
 
         /// <summary>
@@ -1584,9 +1584,9 @@ namespace xHawkeyeClientUtil
                 }
                 else
                 {
-                    stUploadFileDetails details1 = (stUploadFileDetails) alTradesResp[0];
-                    string str = mdlCommon.N2D(mdlCommon.Conv2UInt(details1.Expiry.ToString())).ToString("dd-MMM-yyyy hh:mm:ss tt").Trim();
-                    this.lblLastSpan.Text = "Last SPAN :- " + details1.FileName.Trim() + "     Date :- " + str.Trim();
+                    stUploadFileDetails stDetails = (stUploadFileDetails) alTradesResp[0];
+                    string sDate = mdlCommon.N2D(mdlCommon.Conv2UInt(stDetails.Expiry.ToString())).ToString("dd-MMM-yyyy hh:mm:ss tt").Trim();
+                    this.lblLastSpan.Text = "Last SPAN :- " + stDetails.FileName.Trim() + "     Date :- " + sDate.Trim();
                 }
             }
             catch (Exception ex)
