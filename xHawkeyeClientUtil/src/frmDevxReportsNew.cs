@@ -1053,7 +1053,7 @@ namespace xHawkeyeClientUtil
                     }
                     // The spinner is in minutes, with a minimum of 1. For example, 2 gives 2 * 60
                     // * 1000 = 120000 ms between requests.
-                    this.m_objTimer.Interval = (double) mdlCommon.Conv2Int((decimal) ((this.NumUPDN_Interval.Value * new decimal(60)) * new decimal(1000)));
+                    this.m_objTimer.Interval = (double) mdlCommon.Conv2Int((this.NumUPDN_Interval.Value * new decimal(60)) * new decimal(1000));
                     this.m_objTimer.Enabled = true;
                     this.m_objTimer.AutoReset = true;
                     // The handler is attached once per new timer. Stopping discards the timer, so
