@@ -259,7 +259,7 @@ namespace xHawkeyeClientUtil
 							// text, with spaces removed, contains the enum name. When more than
 							// one item matches, the loop leaves the last one selected.
 							if (dt.Columns.IndexOf("seg") != -1) {
-								xHawkEyeStructures.Custom.ExchSegment eSeg = (xHawkEyeStructures.Custom.ExchSegment)(short)ClassLibrary.mdlCommon.Conv2Int(dt.Rows[0]["seG"].ToString());
+								xHawkEyeStructures.Custom.ExchSegment eSeg = (xHawkEyeStructures.Custom.ExchSegment)ClassLibrary.mdlCommon.Conv2Int(dt.Rows[0]["seG"].ToString());
 								cmbExchName.SelectedItem = eSeg.ToString();
 								for (int i = 0; i <= cmbExchName.Properties.Items.Count - 1; i++) {
 									if (cmbExchName.Properties.Items[i].ToString().Replace(" ", "").Contains(eSeg.ToString()))
