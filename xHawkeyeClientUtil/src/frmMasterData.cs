@@ -88,68 +88,68 @@ namespace xHawkeyeClientUtil
 			try
 			{
 				string clientstkcd;
-				string text;
+				string sExchName;
 				if (this.MasterData == xHawkEyeStructures.mdlStructures.eMasterData.ContractMaster)
 				{
 					clientstkcd = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["Clientcode"].ToString();
-					text = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["ExchName"].ToString();
+					sExchName = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["ExchName"].ToString();
 					// The callback runs before Close, so the caller receives the values while the
 					// form still exists.
-					this.m_dgDataReq(clientstkcd, text);
+					this.m_dgDataReq(clientstkcd, sExchName);
 					base.Close();
 				}
 				else if (this.MasterData == xHawkEyeStructures.mdlStructures.eMasterData.TerminalMaster)
 				{
 					clientstkcd = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["Tmcode"].ToString();
-					text = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["segment"].ToString();
+					sExchName = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["segment"].ToString();
 					// Turns the segment name into the enum's integer as text. A name with no match
 					// is passed on unchanged.
-					foreach (xHawkEyeStructures.Custom.ExchSegment exchSegment in System.Enum.GetValues(typeof(xHawkEyeStructures.Custom.ExchSegment)))
+					foreach (xHawkEyeStructures.Custom.ExchSegment eSeg in System.Enum.GetValues(typeof(xHawkEyeStructures.Custom.ExchSegment)))
 					{
-						if (exchSegment.ToString() == text)
+						if (eSeg.ToString() == sExchName)
 						{
-							int num = (int)exchSegment;
-							text = num.ToString();
+							int num = (int)eSeg;
+							sExchName = num.ToString();
 						}
 					}
-					this.m_dgDataReq(clientstkcd, text);
+					this.m_dgDataReq(clientstkcd, sExchName);
 					base.Close();
 				}
 				else if (this.MasterData == xHawkEyeStructures.mdlStructures.eMasterData.BlackList)
 				{
-					string text2 = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["Srno"].ToString();
+					string sSrno = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["Srno"].ToString();
 					// Blacklist rows carry no segment, so an empty string goes in its place.
-					this.m_dgDataReq(text2, "");
+					this.m_dgDataReq(sSrno, "");
 					base.Close();
 				}
 				else if (this.MasterData == xHawkEyeStructures.mdlStructures.eMasterData.Brokerage)
 				{
 					clientstkcd = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["Symbol"].ToString();
-					text = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["segment"].ToString();
-					foreach (xHawkEyeStructures.Custom.ExchSegment exchSegment2 in System.Enum.GetValues(typeof(xHawkEyeStructures.Custom.ExchSegment)))
+					sExchName = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["segment"].ToString();
+					foreach (xHawkEyeStructures.Custom.ExchSegment eSeg in System.Enum.GetValues(typeof(xHawkEyeStructures.Custom.ExchSegment)))
 					{
-						if (exchSegment2.ToString() == text)
+						if (eSeg.ToString() == sExchName)
 						{
-							int num = (int)exchSegment2;
-							text = num.ToString();
+							int num = (int)eSeg;
+							sExchName = num.ToString();
 						}
 					}
-					this.m_dgDataReq(clientstkcd, text);
+					this.m_dgDataReq(clientstkcd, sExchName);
 					base.Close();
 				}
 				else if (this.MasterData == xHawkEyeStructures.mdlStructures.eMasterData.HoldayMaster)
 				{
 					clientstkcd = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["Date"].ToString();
-					text = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["segment"].ToString();
-					foreach (xHawkEyeStructures.Custom.ExchSegment exchSegment3 in System.Enum.GetValues(typeof(xHawkEyeStructures.Custom.ExchSegment)))
+					sExchName = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle)["segment"].ToString();
+					foreach (xHawkEyeStructures.Custom.ExchSegment eSeg in System.Enum.GetValues(typeof(xHawkEyeStructures.Custom.ExchSegment)))
 					{
-						if (exchSegment3.ToString() == text)
+						if (eSeg.ToString() == sExchName)
 						{
-							int num = (int)exchSegment3;
-							text = num.ToString();
+							int num = (int)eSeg;
+							sExchName = num.ToString();
 						}
 					}
-					this.m_dgDataReq(clientstkcd, text);
+					this.m_dgDataReq(clientstkcd, sExchName);
 					base.Close();
 				}
 			}
