@@ -108,8 +108,7 @@ namespace xHawkeyeClientUtil
 					{
 						if (eSeg.ToString() == sExchName)
 						{
-							int num = (int)eSeg;
-							sExchName = num.ToString();
+							sExchName = ((int)eSeg).ToString();
 						}
 					}
 					this.m_dgDataReq(clientstkcd, sExchName);
@@ -130,8 +129,7 @@ namespace xHawkeyeClientUtil
 					{
 						if (eSeg.ToString() == sExchName)
 						{
-							int num = (int)eSeg;
-							sExchName = num.ToString();
+							sExchName = ((int)eSeg).ToString();
 						}
 					}
 					this.m_dgDataReq(clientstkcd, sExchName);
@@ -145,8 +143,7 @@ namespace xHawkeyeClientUtil
 					{
 						if (eSeg.ToString() == sExchName)
 						{
-							int num = (int)eSeg;
-							sExchName = num.ToString();
+							sExchName = ((int)eSeg).ToString();
 						}
 					}
 					this.m_dgDataReq(clientstkcd, sExchName);
