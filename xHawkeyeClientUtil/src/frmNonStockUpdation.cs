@@ -130,7 +130,7 @@ namespace xHawkeyeClientUtil
 			}
 		}
 
-		private void frmCMTMLink_Load(object sender, System.EventArgs e)
+		private void frmNonStockUpdation_Load(object sender, System.EventArgs e)
 		{
 		}
 
@@ -233,7 +233,7 @@ namespace xHawkeyeClientUtil
             this.Controls.Add(this.GridControl1);
             this.Name = "frmNonStockUpdation";
             this.Text = "Master";
-            this.Load += new System.EventHandler(this.frmCMTMLink_Load);
+            this.Load += new System.EventHandler(this.frmNonStockUpdation_Load);
             ((System.ComponentModel.ISupportInitialize)(this.GridControl1)).EndInit();
             ((System.ComponentModel.ISupportInitialize)(this.GridView1)).EndInit();
             this.ResumeLayout(false);
