@@ -23,27 +23,27 @@ namespace xHawkeyeClientUtil
 				// Lock-free subscribe. The combined delegate is stored only if the field still
 				// holds the value just read; otherwise the loop retries with the newer value, so
 				// concurrent add and remove calls never drop a handler.
-				DgDataReq1 dgDataReq = this.m_dgDataReq;
-				DgDataReq1 dgDataReq2;
+				DgDataReq1 dgSeen = this.m_dgDataReq;
+				DgDataReq1 dgExpected;
 				do
 				{
-					dgDataReq2 = dgDataReq;
-					DgDataReq1 value2 = (DgDataReq1)System.Delegate.Combine(dgDataReq2, value);
-					dgDataReq = System.Threading.Interlocked.CompareExchange<DgDataReq1>(ref this.m_dgDataReq, value2, dgDataReq2);
+					dgExpected = dgSeen;
+					DgDataReq1 dgNew = (DgDataReq1)System.Delegate.Combine(dgExpected, value);
+					dgSeen = System.Threading.Interlocked.CompareExchange<DgDataReq1>(ref this.m_dgDataReq, dgNew, dgExpected);
 				}
-				while (dgDataReq != dgDataReq2);
+				while (dgSeen != dgExpected);
 			}
 			remove
 			{
-				DgDataReq1 dgDataReq = this.m_dgDataReq;
-				DgDataReq1 dgDataReq2;
+				DgDataReq1 dgSeen = this.m_dgDataReq;
+				DgDataReq1 dgExpected;
 				do
 				{
-					dgDataReq2 = dgDataReq;
-					DgDataReq1 value2 = (DgDataReq1)System.Delegate.Remove(dgDataReq2, value);
-					dgDataReq = System.Threading.Interlocked.CompareExchange<DgDataReq1>(ref this.m_dgDataReq, value2, dgDataReq2);
+					dgExpected = dgSeen;
+					DgDataReq1 dgNew = (DgDataReq1)System.Delegate.Remove(dgExpected, value);
+					dgSeen = System.Threading.Interlocked.CompareExchange<DgDataReq1>(ref this.m_dgDataReq, dgNew, dgExpected);
 				}
-				while (dgDataReq != dgDataReq2);
+				while (dgSeen != dgExpected);
 			}
 		}
 		

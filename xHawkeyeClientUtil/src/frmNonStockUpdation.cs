@@ -23,27 +23,27 @@ namespace xHawkeyeClientUtil
 			{
 				// Same retry loop as the other event. The swap only lands if no other thread
 				// changed the field in between.
-				DgDataNonCashReq dgDataNonCashReq = this.m_dgDataNonCashReq;
-				DgDataNonCashReq dgDataNonCashReq2;
+				DgDataNonCashReq dgSeen = this.m_dgDataNonCashReq;
+				DgDataNonCashReq dgExpected;
 				do
 				{
-					dgDataNonCashReq2 = dgDataNonCashReq;
-					DgDataNonCashReq value2 = (DgDataNonCashReq)System.Delegate.Combine(dgDataNonCashReq2, value);
-					dgDataNonCashReq = System.Threading.Interlocked.CompareExchange<DgDataNonCashReq>(ref this.m_dgDataNonCashReq, value2, dgDataNonCashReq2);
+					dgExpected = dgSeen;
+					DgDataNonCashReq dgNew = (DgDataNonCashReq)System.Delegate.Combine(dgExpected, value);
+					dgSeen = System.Threading.Interlocked.CompareExchange<DgDataNonCashReq>(ref this.m_dgDataNonCashReq, dgNew, dgExpected);
 				}
-				while (dgDataNonCashReq != dgDataNonCashReq2);
+				while (dgSeen != dgExpected);
 			}
 			remove
 			{
-				DgDataNonCashReq dgDataNonCashReq = this.m_dgDataNonCashReq;
-				DgDataNonCashReq dgDataNonCashReq2;
+				DgDataNonCashReq dgSeen = this.m_dgDataNonCashReq;
+				DgDataNonCashReq dgExpected;
 				do
 				{
-					dgDataNonCashReq2 = dgDataNonCashReq;
-					DgDataNonCashReq value2 = (DgDataNonCashReq)System.Delegate.Remove(dgDataNonCashReq2, value);
-					dgDataNonCashReq = System.Threading.Interlocked.CompareExchange<DgDataNonCashReq>(ref this.m_dgDataNonCashReq, value2, dgDataNonCashReq2);
+					dgExpected = dgSeen;
+					DgDataNonCashReq dgNew = (DgDataNonCashReq)System.Delegate.Remove(dgExpected, value);
+					dgSeen = System.Threading.Interlocked.CompareExchange<DgDataNonCashReq>(ref this.m_dgDataNonCashReq, dgNew, dgExpected);
 				}
-				while (dgDataNonCashReq != dgDataNonCashReq2);
+				while (dgSeen != dgExpected);
 			}
 		}
 
@@ -51,27 +51,27 @@ namespace xHawkeyeClientUtil
 		{
 			add
 			{
-				DgDataNonCashUpdate dgDataNonCashUpdate = this.m_dgDataNonCashUpdate;
-				DgDataNonCashUpdate dgDataNonCashUpdate2;
+				DgDataNonCashUpdate dgSeen = this.m_dgDataNonCashUpdate;
+				DgDataNonCashUpdate dgExpected;
 				do
 				{
-					dgDataNonCashUpdate2 = dgDataNonCashUpdate;
-					DgDataNonCashUpdate value2 = (DgDataNonCashUpdate)System.Delegate.Combine(dgDataNonCashUpdate2, value);
-					dgDataNonCashUpdate = System.Threading.Interlocked.CompareExchange<DgDataNonCashUpdate>(ref this.m_dgDataNonCashUpdate, value2, dgDataNonCashUpdate2);
+					dgExpected = dgSeen;
+					DgDataNonCashUpdate dgNew = (DgDataNonCashUpdate)System.Delegate.Combine(dgExpected, value);
+					dgSeen = System.Threading.Interlocked.CompareExchange<DgDataNonCashUpdate>(ref this.m_dgDataNonCashUpdate, dgNew, dgExpected);
 				}
-				while (dgDataNonCashUpdate != dgDataNonCashUpdate2);
+				while (dgSeen != dgExpected);
 			}
 			remove
 			{
-				DgDataNonCashUpdate dgDataNonCashUpdate = this.m_dgDataNonCashUpdate;
-				DgDataNonCashUpdate dgDataNonCashUpdate2;
+				DgDataNonCashUpdate dgSeen = this.m_dgDataNonCashUpdate;
+				DgDataNonCashUpdate dgExpected;
 				do
 				{
-					dgDataNonCashUpdate2 = dgDataNonCashUpdate;
-					DgDataNonCashUpdate value2 = (DgDataNonCashUpdate)System.Delegate.Remove(dgDataNonCashUpdate2, value);
-					dgDataNonCashUpdate = System.Threading.Interlocked.CompareExchange<DgDataNonCashUpdate>(ref this.m_dgDataNonCashUpdate, value2, dgDataNonCashUpdate2);
+					dgExpected = dgSeen;
+					DgDataNonCashUpdate dgNew = (DgDataNonCashUpdate)System.Delegate.Remove(dgExpected, value);
+					dgSeen = System.Threading.Interlocked.CompareExchange<DgDataNonCashUpdate>(ref this.m_dgDataNonCashUpdate, dgNew, dgExpected);
 				}
-				while (dgDataNonCashUpdate != dgDataNonCashUpdate2);
+				while (dgSeen != dgExpected);
 			}
 		}
 
