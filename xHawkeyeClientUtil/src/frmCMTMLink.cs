@@ -140,8 +140,8 @@ namespace xHawkeyeClientUtil
                 if (this.InvokeRequired)
                 {
 
-                    dg_PopulateData _PopulateData = new dg_PopulateData(PopulateData);
-                    this.Invoke(_PopulateData, dt);
+                    dg_PopulateData dgPopulate = new dg_PopulateData(PopulateData);
+                    this.Invoke(dgPopulate, dt);
 
                 }
                 else
