@@ -151,28 +151,28 @@ namespace xHawkeyeClientUtil
                             {
                                 File.Delete(saveAsFile.FileName);
                                 int i = 0;
-                                for (int j = 0; j <= dtab.Rows.Count - 1; j++)
+                                for (int iRow = 0; iRow <= dtab.Rows.Count - 1; iRow++)
                                 {
                                     // Buffer 
                                     System.Text.StringBuilder datatext = new System.Text.StringBuilder();
                                     int NumCol = dtab.Columns.Count;
                                     string DL = ",";
-                                    int dl = NumCol - 1;
+                                    int iLastCol = NumCol - 1;
                                     // Creating first line is from Column of the dataset.
                                     if (i == 0)
                                     {
-                                        for (int Col = 0; Col <= dl; Col++)
+                                        for (int iCol = 0; iCol <= iLastCol; iCol++)
                                         {
-                                            datatext.Append(dtab.Columns[Col].ColumnName);
-                                            if (Col != dl)
+                                            datatext.Append(dtab.Columns[iCol].ColumnName);
+                                            if (iCol != iLastCol)
                                                 datatext.Append(DL);
                                         }
                                         datatext.AppendLine();
                                     }
-                                    for (int Col = 0; Col <= dl; Col++)
+                                    for (int iCol = 0; iCol <= iLastCol; iCol++)
                                     {
-                                        datatext.Append(CsvField(dtab.Rows[j][Col].ToString()));
-                                        if (Col != dl)
+                                        datatext.Append(CsvField(dtab.Rows[iRow][iCol].ToString()));
+                                        if (iCol != iLastCol)
                                             datatext.Append(DL);
                                     }
                                     objWLog.Add(datatext.ToString());
