@@ -54,24 +54,24 @@ namespace xHawkeyeClientUtil
                             {
                                 // Replace strips every "<<" and ">>", not only the outer
                                 // delimiters.
-                                string sParam = OnlyParam.ToString().Replace("<<", "").Replace(">>", "");
+                                string sParam = OnlyParam.Replace("<<", "").Replace(">>", "");
                                 string[] sParamProp = sParam.Split('|');
                                 if (sParamProp != null && sParamProp.Length > 0)
                                 {
-                                    if (sParamProp[0].ToString().ToUpper() == "TEXTBOX")
+                                    if (sParamProp[0].ToUpper() == "TEXTBOX")
                                     {
                                         TextBox txt = new TextBox();
                                         // A token with no '|' throws IndexOutOfRange here, which
                                         // ends the rest of the template through the catch.
-                                        txt.Name = "txt" + sParamProp[1].ToString();
+                                        txt.Name = "txt" + sParamProp[1];
                                         string sValue = "";
                                         bool bEnable = true;
                                         if (sParamProp.Length >= 4)
-                                            sValue = sParamProp[3].ToString();
+                                            sValue = sParamProp[3];
                                         txt.Text = sValue;
 
                                         if (sParamProp.Length >= 5)
-                                            bEnable = (sParamProp[4].ToString() == "1" ? false : true);
+                                            bEnable = (sParamProp[4] == "1" ? false : true);
 
                                         txt.Visible = true;
                                         txt.Text = sValue;
@@ -81,15 +81,15 @@ namespace xHawkeyeClientUtil
                                         txt.Top = iTop;
                                         ileft = ileft + txt.Width + 2;
                                     }
-                                    else if (sParamProp[0].ToString().ToUpper() == "COMBOBOX")
+                                    else if (sParamProp[0].ToUpper() == "COMBOBOX")
                                     {
                                         ComboBox cmbBox = new ComboBox();
-                                        cmbBox.Name = "cmb" + sParamProp[1].ToString();
+                                        cmbBox.Name = "cmb" + sParamProp[1];
                                         cmbBox.Text = "";
                                         // COMBOBOX requires the items field, since index 2 is read
                                         // unguarded. An empty items field adds a single blank
                                         // item.
-                                        string[] str = sParamProp[2].ToString().Split(',');
+                                        string[] str = sParamProp[2].Split(',');
                                         foreach (string s in str)
                                         {
                                             cmbBox.Items.Add(s);
@@ -98,7 +98,7 @@ namespace xHawkeyeClientUtil
                                         cmbBox.Visible = true;
                                         bool bEnable = true;
                                         if (sParamProp.Length >= 4)
-                                            sValue = sParamProp[3].ToString();
+                                            sValue = sParamProp[3];
 
                                         // The preset is selected only if it matches an item
                                         // exactly and case-sensitively; otherwise nothing is
@@ -116,7 +116,7 @@ namespace xHawkeyeClientUtil
                                         }
 
                                         if (sParamProp.Length >= 5)
-                                            bEnable = (sParamProp[4].ToString() == "1" ? false : true);
+                                            bEnable = (sParamProp[4] == "1" ? false : true);
 
 
                                         cmbBox.Enabled = bEnable;
@@ -198,11 +198,11 @@ namespace xHawkeyeClientUtil
 
                     // The plain type name is compared, so TextBox subclasses and XtraEditors
                     // controls are ignored.
-                    if (ctrl.Visible == true && ctrl.GetType().Name.ToString().ToUpper() == "TEXTBOX")
+                    if (ctrl.Visible == true && ctrl.GetType().Name.ToUpper() == "TEXTBOX")
                     {
                         sQury = sQury + ctrl.Name.Substring(3) + "|" + ctrl.Text + "~";
                     }
-                    else if (ctrl.Visible == true && ctrl.GetType().Name.ToString().ToUpper() == "COMBOBOX")
+                    else if (ctrl.Visible == true && ctrl.GetType().Name.ToUpper() == "COMBOBOX")
                     {
                         sQury = sQury + ctrl.Name.Substring(3) + "|" + ctrl.Text + "~";
                     }
