@@ -163,9 +163,9 @@ namespace xHawkeyeClientUtil
 		{
             cmbExchName.Properties.Items.AddRange(xHawkEyeStructures.Custom.GetAllSegmentsAllowed(gblvar));
 
-            foreach (object Linevariable in Enum.GetValues(typeof(xHawkEyeStructures.mdlStructures.eClientStatus)))
+            foreach (object eStatus in Enum.GetValues(typeof(xHawkEyeStructures.mdlStructures.eClientStatus)))
             {
-                cmbStatus.Properties.Items.Add(new ClassLibrary.clsValDescPair(Linevariable, Linevariable.ToString()));
+                cmbStatus.Properties.Items.Add(new ClassLibrary.clsValDescPair(eStatus, eStatus.ToString()));
             }		
 		}
 
@@ -203,12 +203,12 @@ namespace xHawkeyeClientUtil
 
 			m_ofrmBrowse.Visible = false;
 			txtClientCd.Text = sClientCode;
-			xHawkEyeStructures.mdlStructures.ClientMasterRequest com = new xHawkEyeStructures.mdlStructures.ClientMasterRequest();
-            com.AMDFlag = xHawkEyeStructures.mdlStructures.eAMDFlag.FillPart;
-			com.ClientCode = txtClientCd.Text;
-			com.ExchName = sExchName;
+			xHawkEyeStructures.mdlStructures.ClientMasterRequest stReq = new xHawkEyeStructures.mdlStructures.ClientMasterRequest();
+            stReq.AMDFlag = xHawkEyeStructures.mdlStructures.eAMDFlag.FillPart;
+			stReq.ClientCode = txtClientCd.Text;
+			stReq.ExchName = sExchName;
 
-			m_DataReq.Invoke(com);            
+			m_DataReq.Invoke(stReq);            
 		}
 
         /// <summary>
@@ -223,8 +223,8 @@ namespace xHawkeyeClientUtil
 			//Here you need to display the data on the appropriate Widgets.
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateData d = new dg_PopulateData(PopulateData);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateData dgPopulate = new dg_PopulateData(PopulateData);
+					this.Invoke(dgPopulate, new object[] { dt });
 				} else {
                     if (dt != null)
                     {
@@ -259,10 +259,10 @@ namespace xHawkeyeClientUtil
 							// text, with spaces removed, contains the enum name. When more than
 							// one item matches, the loop leaves the last one selected.
 							if (dt.Columns.IndexOf("seg") != -1) {
-								xHawkEyeStructures.Custom.ExchSegment Character = (xHawkEyeStructures.Custom.ExchSegment)(short)ClassLibrary.mdlCommon.Conv2Int(dt.Rows[0]["seG"].ToString());
-								cmbExchName.SelectedItem = Character.ToString();
+								xHawkEyeStructures.Custom.ExchSegment eSeg = (xHawkEyeStructures.Custom.ExchSegment)ClassLibrary.mdlCommon.Conv2Int(dt.Rows[0]["seG"].ToString());
+								cmbExchName.SelectedItem = eSeg.ToString();
 								for (int i = 0; i <= cmbExchName.Properties.Items.Count - 1; i++) {
-									if (cmbExchName.Properties.Items[i].ToString().Replace(" ", "").Contains(Character.ToString()))
+									if (cmbExchName.Properties.Items[i].ToString().Replace(" ", "").Contains(eSeg.ToString()))
 										cmbExchName.SelectedIndex = i;
 								}
 							}
@@ -417,8 +417,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataSPAN d = new dg_PopulateDataSPAN(PopulateDataSPAN);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataSPAN dgPopulateSPAN = new dg_PopulateDataSPAN(PopulateDataSPAN);
+					this.Invoke(dgPopulateSPAN, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtSPAN = dt;
@@ -435,8 +435,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataExposure d = new dg_PopulateDataExposure(PopulateDataExposure);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataExposure dgPopulateExposure = new dg_PopulateDataExposure(PopulateDataExposure);
+					this.Invoke(dgPopulateExposure, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtExposure = dt;
@@ -453,8 +453,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataMTM d = new dg_PopulateDataMTM(PopulateDataMTM);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataMTM dgPopulateMTM = new dg_PopulateDataMTM(PopulateDataMTM);
+					this.Invoke(dgPopulateMTM, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtMTM = dt;
@@ -471,8 +471,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataPositionLimit d = new dg_PopulateDataPositionLimit(PopulateDataPositionLimit);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataPositionLimit dgPopulatePositionLimit = new dg_PopulateDataPositionLimit(PopulateDataPositionLimit);
+					this.Invoke(dgPopulatePositionLimit, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtPositionLimit = dt;
@@ -489,8 +489,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_PopulateDataCMTMLink d = new dg_PopulateDataCMTMLink(PopulateDataCMTMLink);
-					this.Invoke(d, new object[] { dt });
+					dg_PopulateDataCMTMLink dgPopulateCMTMLink = new dg_PopulateDataCMTMLink(PopulateDataCMTMLink);
+					this.Invoke(dgPopulateCMTMLink, new object[] { dt });
 				} else {
 					if (dt != null)
 					dtCMTMLink = dt;
@@ -508,8 +508,8 @@ namespace xHawkeyeClientUtil
 		{
 			try {
 				if (this.InvokeRequired) {
-					dg_ShowErrMsg d = new dg_ShowErrMsg(ShowErrMsg);
-					this.Invoke(d, new object[] { sErrMsg });
+					dg_ShowErrMsg dgShowErrMsg = new dg_ShowErrMsg(ShowErrMsg);
+					this.Invoke(dgShowErrMsg, new object[] { sErrMsg });
 				} else {
 					System.Windows.Forms.MessageBox.Show(sErrMsg);
 				}

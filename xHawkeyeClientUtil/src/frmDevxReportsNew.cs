@@ -587,10 +587,10 @@ namespace xHawkeyeClientUtil
         public frmDevxReportsNew(string sLoginID, eReportViewType oReportView, MessageCodes MsgCode, ExchSegment Seg)
         {
             this.InitializeComponent();
-            clsFormSettings settings1 = new clsFormSettings();
-            settings1.ParentForm = this;
-            settings1.FormName = base.Name;
-            settings1.UserId = sLoginID;
+            clsFormSettings oFormSettings = new clsFormSettings();
+            oFormSettings.ParentForm = this;
+            oFormSettings.FormName = base.Name;
+            oFormSettings.UserId = sLoginID;
             this.m_sLoginID = sLoginID;
             this.m_ReportView = oReportView;
             this.m_Seg = Seg;
@@ -606,10 +606,10 @@ namespace xHawkeyeClientUtil
         public frmDevxReportsNew(string sLoginID, eReportViewType oReportView, MessageCodes MsgCode, ExchSegment Seg, int iReportNo)
         {
             this.InitializeComponent();
-            clsFormSettings settings1 = new clsFormSettings();
-            settings1.ParentForm = this;
-            settings1.FormName = base.Name;
-            settings1.UserId = sLoginID;
+            clsFormSettings oFormSettings = new clsFormSettings();
+            oFormSettings.ParentForm = this;
+            oFormSettings.FormName = base.Name;
+            oFormSettings.UserId = sLoginID;
             this.m_sLoginID = sLoginID;
             this.m_ReportView = oReportView;
             this.m_iReportCode = iReportNo;
@@ -758,9 +758,9 @@ namespace xHawkeyeClientUtil
             {
                 DataTable table = (DataTable) this.grdCtrlRMSReport.DataSource;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -860,9 +860,9 @@ namespace xHawkeyeClientUtil
                         break;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
             this.b_Formloading = false;
         }
@@ -882,9 +882,9 @@ namespace xHawkeyeClientUtil
                 this.btnApply.Text = this.m_bAutoRefresh ? "Stop" : "Start";
                 this.lblMsg.Text = this.m_bAutoRefresh ? "Auto Refresh is On" : "Auto Refresh is Off";
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -894,9 +894,9 @@ namespace xHawkeyeClientUtil
             {
                 this.ReqData();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -921,9 +921,9 @@ namespace xHawkeyeClientUtil
             {
                 new clsSaveAs().SaveExcelDevX(this.GridView1, "");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -931,12 +931,12 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                clsSaveAs devAs = new clsSaveAs();
-                devAs.SaveCSVDevXNew(this.grdCtrlRMSReport, "");
+                clsSaveAs oSaveAs = new clsSaveAs();
+                oSaveAs.SaveCSVDevXNew(this.grdCtrlRMSReport, "");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -979,9 +979,9 @@ namespace xHawkeyeClientUtil
                 }
                 this.GridView1.GridControl.MainView.SaveLayoutToXml(this.m_regKeyClPosn, OptionsLayoutBase.FullLayout);
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -992,9 +992,9 @@ namespace xHawkeyeClientUtil
                 this.GridView1.FocusedColumn.SummaryItem.SummaryType = SummaryItemType.Sum;
                 this.GridView1.FocusedColumn.SummaryItem.DisplayFormat = "{0:n2}";
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1005,9 +1005,9 @@ namespace xHawkeyeClientUtil
                 this.Text = this.Title + " : Data Requested.... ";
                 this.Cursor = Cursors.WaitCursor;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1018,9 +1018,9 @@ namespace xHawkeyeClientUtil
                 this.Text = this.Title + " : Populating Data.... ";
                 this.Cursor = Cursors.WaitCursor;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1031,9 +1031,9 @@ namespace xHawkeyeClientUtil
                 this.Text = this.Title;
                 this.Cursor = Cursors.Default;
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1053,7 +1053,7 @@ namespace xHawkeyeClientUtil
                     }
                     // The spinner is in minutes, with a minimum of 1. For example, 2 gives 2 * 60
                     // * 1000 = 120000 ms between requests.
-                    this.m_objTimer.Interval = (double) mdlCommon.Conv2Int((decimal) ((this.NumUPDN_Interval.Value * new decimal(60)) * new decimal(1000)));
+                    this.m_objTimer.Interval = (double) mdlCommon.Conv2Int((this.NumUPDN_Interval.Value * new decimal(60)) * new decimal(1000));
                     this.m_objTimer.Enabled = true;
                     this.m_objTimer.AutoReset = true;
                     // The handler is attached once per new timer. Stopping discards the timer, so
@@ -1075,9 +1075,9 @@ namespace xHawkeyeClientUtil
                     this.m_objTimer = null;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1098,9 +1098,9 @@ namespace xHawkeyeClientUtil
                 argumentStructure.ClientCode = sVal;
                 this.OpenForm(argumentStructure, MsgCode);
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1110,15 +1110,15 @@ namespace xHawkeyeClientUtil
         /// </summary>
         private void FormatDevXCol(GridColumn Col, string sFormat)
         {
-            string str;
+            string sFormatType;
             try
             {
                 if (Col != null)
                 {
-                    str = sFormat.ToUpper();
-                    if (str != null)
+                    sFormatType = sFormat.ToUpper();
+                    if (sFormatType != null)
                     {
-                        if (str == "SYSTEM.DECIMAL")
+                        if (sFormatType == "SYSTEM.DECIMAL")
                         {
                             Col.DisplayFormat.FormatType = FormatType.Numeric;
                             // In these format strings the part before ';' applies to positives and
@@ -1126,12 +1126,12 @@ namespace xHawkeyeClientUtil
                             // (1,234.50) and 1234.5 as 1,234.50.
                             Col.DisplayFormat.FormatString = this.g_AMTFORMAT;
                         }
-                        else if (str == "SYSTEM.INT32")
+                        else if (sFormatType == "SYSTEM.INT32")
                         {
                             Col.DisplayFormat.FormatType = FormatType.Numeric;
                             Col.DisplayFormat.FormatString = this.g_NUMFORMAT;
                         }
-                        else if (str == "PERCENTAGE")
+                        else if (sFormatType == "PERCENTAGE")
                         {
                             Col.DisplayFormat.FormatType = FormatType.Numeric;
                             Col.DisplayFormat.FormatString = this.g_PERFORMAT;
@@ -1139,9 +1139,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1173,9 +1173,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1183,16 +1183,16 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                GridView view1 = new GridView();
-                if (view1.Columns.Count > 0)
+                GridView oView = new GridView();
+                if (oView.Columns.Count > 0)
                 {
                     this.GridView1.GridControl.MainView.RestoreLayoutFromXml(sLayoutName, OptionsLayoutBase.FullLayout);
                 }
                 this.GridView1.GridControl.MainView.RestoreLayoutFromXml(sLayoutName, OptionsLayoutBase.FullLayout);
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1205,11 +1205,11 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                DataRow[] rowArray1 = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
-                if (rowArray1 != null)
+                DataRow[] drRows = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
+                if (drRows != null)
                 {
-                    string sReportDesc = rowArray1[0]["ReportDesc"].ToString();
-                    string sReportParam = rowArray1[0]["Reportparam"].ToString();
+                    string sReportDesc = drRows[0]["ReportDesc"].ToString();
+                    string sReportParam = drRows[0]["Reportparam"].ToString();
                     this.pnlSpan.Controls.Clear();
                     this.xtbClientCode.Visible = false;
                     this.lblClientCode.Visible = false;
@@ -1217,9 +1217,9 @@ namespace xHawkeyeClientUtil
                     this.CreateMenus(this.cmnuDevXReport, this.m_iReportCode, this.m_menuDt);
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1231,20 +1231,20 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                DataRow[] rowArray1 = dt.Select("parentid=" + iReportCode);
-                foreach (DataRow row1 in rowArray1)
+                DataRow[] drRows = dt.Select("parentid=" + iReportCode);
+                foreach (DataRow dr in drRows)
                 {
-                    ToolStripItem item1 = cmnu.Items.Add(row1["displayTitle"].ToString());
-                    item1.Name = row1["displayName"].ToString();
-                    item1.Text = row1["displayTitle"].ToString();
+                    ToolStripItem oItem = cmnu.Items.Add(dr["displayTitle"].ToString());
+                    oItem.Name = dr["displayName"].ToString();
+                    oItem.Text = dr["displayTitle"].ToString();
                     // For example, report 105 in segment 3 gives the Tag "105~3".
-                    item1.Tag = row1["ReportCode"].ToString() + "~" + row1["Seg"].ToString();
-                    item1.Click += new EventHandler(this.mnuDynamicMenuClick);
+                    oItem.Tag = dr["ReportCode"].ToString() + "~" + dr["Seg"].ToString();
+                    oItem.Click += new EventHandler(this.mnuDynamicMenuClick);
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1257,30 +1257,30 @@ namespace xHawkeyeClientUtil
             try
             {
                 ToolStripMenuItem owner = (ToolStripMenuItem) sender;
-                string[] strArray2 = owner.Tag.ToString().Split(new char[] { '~' });
+                string[] sTagParts = owner.Tag.ToString().Split(new char[] { '~' });
                 // The segment is the second Tag field, converted through short to the enum.
-                ExchSegment segment1 = (ExchSegment) ((short) mdlCommon.Conv2Int(strArray2[1]));
-                int iReportCode = mdlCommon.Conv2Int(strArray2[0]);
-                frmDevxReportsNew new2 = new frmDevxReportsNew(this.m_sLoginID, eReportViewType.VWDYNAMICMENUS, MessageCodes.MSGCUSTOMREPORTSREQ, segment1, iReportCode);
-                base.AddOwnedForm(new2);
-                new2.ParentMenu = owner;
-                new2.menuDt = this.m_menuDt;
+                ExchSegment eSeg = (ExchSegment) ((short) mdlCommon.Conv2Int(sTagParts[1]));
+                int iReportCode = mdlCommon.Conv2Int(sTagParts[0]);
+                frmDevxReportsNew frmSubReport = new frmDevxReportsNew(this.m_sLoginID, eReportViewType.VWDYNAMICMENUS, MessageCodes.MSGCUSTOMREPORTSREQ, eSeg, iReportCode);
+                base.AddOwnedForm(frmSubReport);
+                frmSubReport.ParentMenu = owner;
+                frmSubReport.menuDt = this.m_menuDt;
                 // The entry stays disabled until the child's FormClosing re-enables it through
                 // ParentMenu.
                 owner.Enabled = false;
-                new2.ReqOnLoad = true;
-                new2.Title = owner.Text;
+                frmSubReport.ReqOnLoad = true;
+                frmSubReport.Title = owner.Text;
                 // The focused row is handed to the child, which can use it to pre-fill its
                 // parameter controls.
-                new2.CurrentRow = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle);
-                new2.FormClosed += new FormClosedEventHandler(this.DynamicMenusFormClosed);
-                new2.ReportReq += new DgReportReq(this.DynamicMenusFormReportReq);
-                new2.ShowActivity += new DgShowActivity(this.DynamicMenusFormShowActivity);
-                new2.ShowDialog();
+                frmSubReport.CurrentRow = this.GridView1.GetDataRow(this.GridView1.FocusedRowHandle);
+                frmSubReport.FormClosed += new FormClosedEventHandler(this.DynamicMenusFormClosed);
+                frmSubReport.ReportReq += new DgReportReq(this.DynamicMenusFormReportReq);
+                frmSubReport.ShowActivity += new DgShowActivity(this.DynamicMenusFormShowActivity);
+                frmSubReport.ShowDialog();
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1293,9 +1293,9 @@ namespace xHawkeyeClientUtil
             try
             {
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1312,9 +1312,9 @@ namespace xHawkeyeClientUtil
                 this.ReportReq(argumentStructure, this.m_MsgCode);
                 this.ShowActivity(DateTime.Now.TimeOfDay.ToString() + ":  Report Request");
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1338,8 +1338,8 @@ namespace xHawkeyeClientUtil
                 // arguments.
                 if (base.InvokeRequired)
                 {
-                    dg_PopulateData method = new dg_PopulateData(this.PopulateData);
-                    base.Invoke(method, new object[] { dt, iReportCode });
+                    dg_PopulateData dgPopulate = new dg_PopulateData(this.PopulateData);
+                    base.Invoke(dgPopulate, new object[] { dt, iReportCode });
                 }
                 else if (this.m_iReportCode == iReportCode)
                 {
@@ -1375,14 +1375,14 @@ namespace xHawkeyeClientUtil
                     this.UpdateTitlePopulateDone();
                     if (this.GridView1.Columns.Count > 0)
                     {
-                        int num2 = 0;
-                        while (num2 < (this.GridView1.Columns.Count - 1))
+                        int iColumn = 0;
+                        while (iColumn < (this.GridView1.Columns.Count - 1))
                         {
-                            if (this.GridView1.Columns[num2].FieldName.ToUpper() != "CLIENTCODE")
+                            if (this.GridView1.Columns[iColumn].FieldName.ToUpper() != "CLIENTCODE")
                             {
-                                this.GridView1.Columns[num2].OptionsColumn.AllowEdit = false;
+                                this.GridView1.Columns[iColumn].OptionsColumn.AllowEdit = false;
                             }
-                            num2++;
+                            iColumn++;
                         }
                     }
                     this.ShowActivity(DateTime.Now.TimeOfDay.ToString() + ": Data Complete --> " + this.m_ReportView.ToString());
@@ -1395,19 +1395,19 @@ namespace xHawkeyeClientUtil
                 {
                     // Forwarding is by type name, so every owned report window receives the table.
                     // Each one then applies the same report-code check to itself.
-                    foreach (Form form1 in base.OwnedForms)
+                    foreach (Form frm in base.OwnedForms)
                     {
-                        if (form1.GetType().Name.ToUpper() == "FRMDEVXREPORTSNEW")
+                        if (frm.GetType().Name.ToUpper() == "FRMDEVXREPORTSNEW")
                         {
-                            frmDevxReportsNew new2 = (frmDevxReportsNew) form1;
-                            new2.PopulateData(dt, iReportCode);
+                            frmDevxReportsNew frmReport = (frmDevxReportsNew) frm;
+                            frmReport.PopulateData(dt, iReportCode);
                         }
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1422,8 +1422,8 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_ReqData method = new dg_ReqData(this.ReqData);
-                    base.Invoke(method, null);
+                    dg_ReqData dgReqData = new dg_ReqData(this.ReqData);
+                    base.Invoke(dgReqData, null);
                 }
                 else
                 {
@@ -1478,8 +1478,8 @@ namespace xHawkeyeClientUtil
                             // name from the menu table.
                             if (this.m_iReportCode != 0)
                             {
-                                clsUtil util1 = new clsUtil();
-                                argumentStructure.QryStr = util1.getQry(this.pnlSpan);
+                                clsUtil oUtil = new clsUtil();
+                                argumentStructure.QryStr = oUtil.getQry(this.pnlSpan);
                                 argumentStructure.ProcName = this.getProcName();
                             }
                             if (this.xtbClientCode.Visible)
@@ -1496,9 +1496,9 @@ namespace xHawkeyeClientUtil
                     }
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1508,20 +1508,20 @@ namespace xHawkeyeClientUtil
         /// </summary>
         private string getProcName()
         {
-            string str = "";
+            string sProcName = "";
             try
             {
-                DataRow[] rowArray1 = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
-                if ((rowArray1 != null) && (rowArray1.Length > 0))
+                DataRow[] drRows = this.m_menuDt.Select("reportcode=" + this.m_iReportCode);
+                if ((drRows != null) && (drRows.Length > 0))
                 {
-                    str = rowArray1[0]["ProcName"].ToString();
+                    sProcName = drRows[0]["ProcName"].ToString();
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
-            return str;
+            return sProcName;
         }
 
         /// <summary>
@@ -1534,8 +1534,8 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_ShowErrMsg method = new dg_ShowErrMsg(this.ShowErrMsg);
-                    base.Invoke(method, new object[] { sMsg });
+                    dg_ShowErrMsg dgShowErrMsg = new dg_ShowErrMsg(this.ShowErrMsg);
+                    base.Invoke(dgShowErrMsg, new object[] { sMsg });
                 }
                 else
                 {
@@ -1544,9 +1544,9 @@ namespace xHawkeyeClientUtil
                     this.Cursor = Cursors.Default;
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1559,13 +1559,13 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_DisplayCounter method = new dg_DisplayCounter(this.DisplayCounter);
-                    base.Invoke(method, new object[] { iCounter });
+                    dg_DisplayCounter dgDisplayCounter = new dg_DisplayCounter(this.DisplayCounter);
+                    base.Invoke(dgDisplayCounter, new object[] { iCounter });
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1579,19 +1579,19 @@ namespace xHawkeyeClientUtil
             {
                 if (base.InvokeRequired)
                 {
-                    dg_NCDEXPopulateFiledetail method = new dg_NCDEXPopulateFiledetail(this.NCDEXPopulateFiledetail);
-                    base.Invoke(method, new object[] { alTradesResp });
+                    dg_NCDEXPopulateFiledetail dgPopulateFiledetail = new dg_NCDEXPopulateFiledetail(this.NCDEXPopulateFiledetail);
+                    base.Invoke(dgPopulateFiledetail, new object[] { alTradesResp });
                 }
                 else
                 {
-                    stUploadFileDetails details1 = (stUploadFileDetails) alTradesResp[0];
-                    string str = mdlCommon.N2D(mdlCommon.Conv2UInt(details1.Expiry.ToString())).ToString("dd-MMM-yyyy hh:mm:ss tt").Trim();
-                    this.lblLastSpan.Text = "Last SPAN :- " + details1.FileName.Trim() + "     Date :- " + str.Trim();
+                    stUploadFileDetails stDetails = (stUploadFileDetails) alTradesResp[0];
+                    string sDate = mdlCommon.N2D(mdlCommon.Conv2UInt(stDetails.Expiry.ToString())).ToString("dd-MMM-yyyy hh:mm:ss tt").Trim();
+                    this.lblLastSpan.Text = "Last SPAN :- " + stDetails.FileName.Trim() + "     Date :- " + sDate.Trim();
                 }
             }
-            catch (Exception exception1)
+            catch (Exception ex)
             {
-                mdlCommon.ErrorLog(exception1);
+                mdlCommon.ErrorLog(ex);
             }
         }
 
@@ -1599,13 +1599,13 @@ namespace xHawkeyeClientUtil
         {
             string sColumName = string.Empty;
             string sDataType = string.Empty;
-            frmColumn column1 = new frmColumn();
-            if (column1.ShowDialog() == DialogResult.OK)
+            frmColumn ofrmColumn = new frmColumn();
+            if (ofrmColumn.ShowDialog() == DialogResult.OK)
             {
-                sColumName = column1.ColName;
-                sDataType = column1.DataType;
+                sColumName = ofrmColumn.ColName;
+                sDataType = ofrmColumn.DataType;
             }
-            column1 = null;
+            ofrmColumn = null;
             if (sColumName == "")
             {
                 MessageBox.Show(" Please enter proper Column name");
