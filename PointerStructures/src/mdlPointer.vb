@@ -46,7 +46,7 @@ Public Module mdlPointer
     ''' <summary>
     ''' Client-program message codes that xHawkEyeServer mdlReqPointer.ProcessBytesResPointer dispatches
     ''' (Select Case CType(Msgcd, PointerCodes)). They are the codes the structures project names
-    ''' MessageCodes.LoginToPointer, ChgPointerPwd and VerifyOrder_Pointer (xHawkEyeStructures mdlStructures.23.vb).
+    ''' MessageCodes.LoginToPointer, ChgPointerPwd and VerifyOrder_Pointer (xHawkEyeStructures mdlStructures.MessageCodes.vb).
     ''' </summary>
     Public Enum PointerCodes As UInt16
         CPointerLoginreq = 19286
