@@ -36,19 +36,19 @@ Public Class clsBCOMasterUpdate
     Public Function ReadBCOMaster(sFilePath As String, sConnStr As String) As Boolean
         Try
             Dim cols() As String
-            Dim cols1() As String
-            Dim row1 As DataRow
+            Dim sValues() As String
+            Dim oRow As DataRow
             Dim iCtr As Long
             Dim fields As String
-            Dim str1 As StreamReader
+            Dim oSR As StreamReader
             Dim rec As String
             Dim DT As DataTable, nRecCount As Integer, sMsg As String
             Dim objADO As clsADO
             iCtr = 0
             fields = ""
             If File.Exists(sFilePath) Then
-                str1 = File.OpenText(sFilePath)
-                Using str1
+                oSR = File.OpenText(sFilePath)
+                Using oSR
                     objADO = New clsADO
                     Dim sSQL As String, sPrefix As String
                     ' The staging table is emptied first so the procedure sees only this file's
@@ -67,37 +67,37 @@ Public Class clsBCOMasterUpdate
                         End If
                     Next
                     sPrefix = "Col"
-                    rec = str1.ReadLine()
-                    RaiseEvent UpdatingMasterStarted(str1.BaseStream.Length)
+                    rec = oSR.ReadLine()
+                    RaiseEvent UpdatingMasterStarted(oSR.BaseStream.Length)
                     Dim iDivBy As Integer
                     ' Progress is measured in bytes, and the header length stands in for the
                     ' average row length. Example: a 1,000,000-byte file with a 200-character
                     ' header gives 1,000,000 \ 200 \ 500 + 1 = 11. The + 1 keeps the divisor at
                     ' least 1, so Mod never divides by zero.
-                    iDivBy = (((str1.BaseStream.Length) \ rec.Length) \ 500) + 1
+                    iDivBy = (((oSR.BaseStream.Length) \ rec.Length) \ 500) + 1
                     iCtr = iCtr + 1
-                    If iCtr Mod iDivBy = 0 Then RaiseEvent IncrementCounter(str1.BaseStream.Position)
+                    If iCtr Mod iDivBy = 0 Then RaiseEvent IncrementCounter(oSR.BaseStream.Position)
 
                     ' The first line is the header and is never loaded.
-                    rec = str1.ReadLine()
+                    rec = oSR.ReadLine()
                     Do Until rec Is Nothing
                         If Not rec = "" Then
-                            cols1 = Split(rec, ",")
+                            sValues = Split(rec, ",")
                             cols = Split(fields, ",")
-                            row1 = DT.NewRow
-                            For n As Integer = 0 To cols1.Length - 1
+                            oRow = DT.NewRow
+                            For n As Integer = 0 To sValues.Length - 1
 
                                 ' Values are matched to columns by position, so the file's field
                                 ' order must match the staging table's column order. A row with
                                 ' more fields than the table has columns throws, and the error
                                 ' handler below catches it.
-                                row1.Item(cols(n)) = cols1(n)
+                                oRow.Item(cols(n)) = sValues(n)
                             Next
-                            DT.Rows.Add(row1)
+                            DT.Rows.Add(oRow)
                         End If
-                        rec = str1.ReadLine()
+                        rec = oSR.ReadLine()
                     Loop
-                    RaiseEvent IncrementCounter(str1.BaseStream.Position)
+                    RaiseEvent IncrementCounter(oSR.BaseStream.Position)
                     ' If the file has no data rows, the procedure is not run.
                     If DT.Rows.Count > 0 Then
                         RaiseEvent EchoMsg("Updating Scripmaster to database")
@@ -111,7 +111,7 @@ Public Class clsBCOMasterUpdate
                         RaiseEvent EchoMsg("Updated to database")
                     End If
 
-                    str1.Close()
+                    oSR.Close()
                 End Using
                 RaiseEvent UpdatingMasterComplete()
                 MsgBox("Scrip Master Updated Sucessfully")
