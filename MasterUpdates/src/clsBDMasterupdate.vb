@@ -49,11 +49,11 @@ Public Class clsBDMasterUpdate
                     drdt("ticksize") = BseSM.TickSize_l
                     dtBse.Rows.Add(drdt)
                     i += 1
-                    If CInt(i Mod 100) = 0 Then
+                    If i Mod 100 = 0 Then
                         ' Progress here is in bytes, to match the file length passed to
                         ' UpdatingMasterStarted. For example, 300 records of a 200-byte structure
                         ' report 60000.
-                        RaiseEvent IncrementCounter(CInt(i * Marshal.SizeOf(BseSM)))
+                        RaiseEvent IncrementCounter(i * Marshal.SizeOf(BseSM))
                     End If
                 Loop
                 ' Reports the full length so the counter always reaches the total, even when the

@@ -261,7 +261,7 @@ Public Class clsBSE_CUMasterUpdate
                 ' completion is still raised and True returned.
                 If tblCurrMaster.Rows.Count > 0 Then
                     RaiseEvent EchoMsg("Updating Scripmaster to database")
-                    adoBase.BulkCopy(CType(tblCurrMaster, DataTable), "ScripMasterBSESX", sConnectionString, 300, 500)
+                    adoBase.BulkCopy(tblCurrMaster, "ScripMasterBSESX", sConnectionString, 300, 500)
 
                     ' Runs after the bulk copy so the staging table holds this file's rows when
                     ' the instrument master is refreshed.

@@ -112,7 +112,7 @@ Public Class clsBseCommMasterUpdate
                     RaiseEvent EchoMsg("Updating Scripmaster to database")
                     Dim npcount As Integer = tblBseXMaster.Rows.Count
                     Dim npcount1 As String = npcount.ToString
-                    adoBase.BulkCopy(CType(tblBseXMaster, DataTable), "ScripMasterTempBseComm", sConnStr, 300, 500)
+                    adoBase.BulkCopy(tblBseXMaster, "ScripMasterTempBseComm", sConnStr, 300, 500)
                     RaiseEvent EchoMsg("Executing SP ")
                     adoBase.BuildNewSQLCommand("Proc_scripMasterUploadBseComm")
                     adoBase.ExecuteStoredProcedure(sConnStr, Nothing)
