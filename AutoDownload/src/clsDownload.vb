@@ -215,10 +215,10 @@ Public Class clsDownload
             m_waitObject = New Threading.ManualResetEvent(False)
             ' Both threads raise events, so handlers run off the UI thread and must marshal to
             ' touch controls.
-            Dim td1 As New Threading.Thread(AddressOf GetRightURL)
-            td1.Start()
-            Dim td2 As New Threading.Thread(AddressOf PerformDownload)
-            td2.Start()
+            Dim thGetURL As New Threading.Thread(AddressOf GetRightURL)
+            thGetURL.Start()
+            Dim thDownload As New Threading.Thread(AddressOf PerformDownload)
+            thDownload.Start()
 
         Catch ex As Exception
             m_bDwnldStarted = False

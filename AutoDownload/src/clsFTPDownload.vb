@@ -278,10 +278,10 @@ Public Class clsFTPDownload
       m_state = New FtpState()
       m_waitObject = New ManualResetEvent(False)
       'get Right URL & Save To Location as per the DtString & Key defined
-      Dim thread1 As New Thread(New ThreadStart(AddressOf GetRightURL))
-      thread1.Start()
-      Dim thread2 As New Thread(New ThreadStart(AddressOf PerformDownload))
-      thread2.Start()
+      Dim thGetURL As New Thread(New ThreadStart(AddressOf GetRightURL))
+      thGetURL.Start()
+      Dim thDownload As New Thread(New ThreadStart(AddressOf PerformDownload))
+      thDownload.Start()
     Catch ex As Exception
       ErrorLog(ex)
       RaiseEvent EchoError(ex, m_sKey)

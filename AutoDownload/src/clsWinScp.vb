@@ -174,12 +174,12 @@ Public Class clsWinScp
             m_iPrevBytes = 0
             ' Created before either thread starts so both threads see the same event.
             m_waitObject = New System.Threading.ManualResetEvent(False)
-            Dim thread As System.Threading.Thread = New System.Threading.Thread(AddressOf GetRightURL)
-            thread.Start()
+            Dim thGetURL As System.Threading.Thread = New System.Threading.Thread(AddressOf GetRightURL)
+            thGetURL.Start()
             ' PerformDownload blocks on m_waitObject until GetRightURL has chosen the URL and set
             ' m_bFileExists.
-            Dim thread2 As System.Threading.Thread = New System.Threading.Thread(AddressOf PerformDownload)
-            thread2.Start()
+            Dim thDownload As System.Threading.Thread = New System.Threading.Thread(AddressOf PerformDownload)
+            thDownload.Start()
 
         Catch ex As Exception
             m_bDwnldStarted = False
