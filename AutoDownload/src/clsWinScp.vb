@@ -417,11 +417,11 @@ Public Class clsWinScp
                 Dim sFileSearchString As String = ""
                 ' Get list of files in the directory
                 If sTemp.IndexOf("*") > 0 Then
-                    Dim sTemp2 As String = sTemp.Substring(0, sTemp.LastIndexOf("/"))
-                    Dim dirInfo2 As WinSCP.RemoteDirectoryInfo = m_session.ListDirectory(sTemp2)
-                    For i As Integer = 0 To dirInfo2.Files.Count - 1
-                        If dirInfo2.Files(i).IsDirectory AndAlso m_Date.ToString("MMMM").ToUpper.Contains(dirInfo2.Files(i).Name.ToUpper) Then
-                            sDirectoryName = dirInfo2.Files(i).FullName
+                    Dim sParentDir As String = sTemp.Substring(0, sTemp.LastIndexOf("/"))
+                    Dim dirParentInfo As WinSCP.RemoteDirectoryInfo = m_session.ListDirectory(sParentDir)
+                    For i As Integer = 0 To dirParentInfo.Files.Count - 1
+                        If dirParentInfo.Files(i).IsDirectory AndAlso m_Date.ToString("MMMM").ToUpper.Contains(dirParentInfo.Files(i).Name.ToUpper) Then
+                            sDirectoryName = dirParentInfo.Files(i).FullName
                             sFileSearchString = sFilePath.Substring(sFilePath.LastIndexOf("/") + 1)
                             Exit For
                         End If
@@ -439,9 +439,9 @@ Public Class clsWinScp
                     If fileInfo.Name Like sFileSearchString Then
                         ' The local file keeps the template's folder but takes the remote file's
                         ' name.
-                        Dim sDirectoryName2 As String = getPath(m_sRawSaveTo)
+                        Dim sSaveDir As String = getPath(m_sRawSaveTo)
                         m_sFileName = dirInfo.Files(i).Name
-                        m_sSaveTo = sDirectoryName2 + dirInfo.Files(i).Name
+                        m_sSaveTo = sSaveDir + dirInfo.Files(i).Name
                         m_sProperPath = sDirectoryName & "/" & m_sFileName
                         Return True
                     End If

@@ -527,7 +527,7 @@ Public Class frmAutoDownload
         con = Nothing
         Try
             Dim dtSchema As DataTable
-            Dim dt1 As DataTable
+            Dim dtSheet As DataTable
             Dim sqlConString As String = "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & sFileName & ";Extended Properties=""Excel 12.0;HDR=NO"";"
             Dim sFName As String = sFileName.Substring(sFileName.LastIndexOf("\") + 1)
             Dim sExt As String = sFName.Substring(sFName.LastIndexOf("."))
@@ -574,9 +574,9 @@ Public Class frmAutoDownload
                 cmd = New OleDbCommand("SELECT * FROM [" & sTableName & "$]", con)
                 cmd.CommandType = CommandType.Text
                 da = New OleDbDataAdapter(cmd)
-                dt1 = New DataTable
+                dtSheet = New DataTable
                 Try
-                    da.Fill(dt1)
+                    da.Fill(dtSheet)
 
                     Exit Do
                 Catch ex As Exception
@@ -593,7 +593,7 @@ Public Class frmAutoDownload
                 End Try
             Loop
             Dim sData As String
-            sData = GenerateCSV(dt1)
+            sData = GenerateCSV(dtSheet)
             Dim clsFile As New clsFileIO
             clsFile.WriteToFile(sCsvFileName, sData, True)
             Return sCsvFileName
