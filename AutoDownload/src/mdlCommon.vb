@@ -287,8 +287,7 @@ Public Module mdlCommon
             ' cut to 20. If the random text is shorter than six characters, Substring throws and
             ' an empty id is returned.
             Dim strid As String = Now.ToString("yyyy-MM-dd HH:mm:ss").Replace("-", "").Replace(":", "").Replace(" ", "") & CType(Rnd() * 10000000, String)
-            Dim strid20 As String = strid.Substring(0, 20)
-            Return strid20
+            Return strid.Substring(0, 20)
         Catch ex As Exception
             ErrorLog(ex)
             Return ""
