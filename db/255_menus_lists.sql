@@ -1,5 +1,5 @@
 -- The tables of the server's menus that 004's own SQL names (frmDisplayData, frmMappedEntityID, frmSearch, frmAllTrades'
--- TradeMasterImport in db/001, MDIRiskPert.7, frmFundTrfDayUpdate, frmCustBankImport, frmProcess, mdlMaalPhodo,
+-- TradeMasterImport in db/001, MDIRiskPert.HelpMenuAndMenuRights, frmFundTrfDayUpdate, frmCustBankImport, frmProcess, mdlMaalPhodo,
 -- frmBulkPortfolioFile, frmFileImport/frmFileImport1, mdlCommon ValidateFilename), the reports' procedures their lists
 -- name, and the rows of the lists that nothing writes.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
@@ -197,7 +197,7 @@ VALUES ('Trades', 'NSE', '', 'TradeNSEUpload', 'NSE cash trades', 0, '*.txt|*.cs
 GO
 IF OBJECT_ID('dbo.formmaster') IS NOT NULL DROP TABLE dbo.formmaster
 GO
--- The server's menus as Help > Server Menus writes them (MDIRiskPert.7 WriteMenuDetails, FormMaster.csv: inserts without a
+-- The server's menus as Help > Server Menus writes them (MDIRiskPert.HelpMenuAndMenuRights WriteMenuDetails, FormMaster.csv: inserts without a
 -- column list, in this order): the menu's tag, name and caption, its parent's tag, module, module group (-1 tagged),
 -- form group and application (2 the server).
 CREATE TABLE dbo.formmaster (

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The SPAN tables under the names the xHawkEyeServer SPANNEW reader uses. They are the tables of
 ''' xSPAN.mdlCommon, not copies: both readers fill one set and both calculations read it (004
-''' MDIRiskPert.7 enumerates xSPAN.mdlCommon.g_htRiskArrays and reads its entries as this module's
+''' MDIRiskPert.HelpMenuAndMenuRights enumerates xSPAN.mdlCommon.g_htRiskArrays and reads its entries as this module's
 ''' RAD). The structures themselves are xSPAN.mdlCommon.RAD, ContractDetails and StrikePrices.
 ''' </summary>
 Public Module mdlFNORMS

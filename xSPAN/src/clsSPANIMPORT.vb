@@ -1,6 +1,6 @@
 Imports ClassLibrary.mdlCommon
 ''' <summary>
-''' "Span Imports" (xHawkEyeServer Masters menu, MDIRiskPert.9). Opens a chooser of the host's own per-exchange
+''' "Span Imports" (xHawkEyeServer Masters menu, MDIRiskPert.AutoDownloadAndSpanUpload). Opens a chooser of the host's own per-exchange
 ''' SPAN import menu items (Text "... SPAN Import" in the menu strip that holds CallerMenu) and clicks
 ''' the chosen one, so the host's SPAN file import and reader do the import; this library keeps no
 ''' reader of its own. CallerMenu stays disabled while the chooser is open; the host re-enables it on

@@ -4,7 +4,7 @@ Imports ClassLibrary.mdlCommon
 ''' The in-memory SPAN tables. The server's SPAN readers fill them (xHawkEyeServer SPAN.vb, SPANNEW.vb,
 ''' SpanFile.vb) and the margin calculation in mdlSPAN reads them. RMS.mdlFNORMS hands out the same
 ''' tables under its own names (htRiskArrays, htContractDetails, htStrikePrices), so both readers
-''' fill one set and both calculations read it; xHawkEyeServer MDIRiskPert.7 reads the entries of these tables
+''' fill one set and both calculations read it; xHawkEyeServer MDIRiskPert.HelpMenuAndMenuRights reads the entries of these tables
 ''' as RMS.mdlFNORMS types, which shows the two names are one set.
 ''' </summary>
 Public Module mdlCommon
@@ -85,7 +85,7 @@ Public Module mdlCommon
     Public g_htNMTokens As New Hashtable
     ''' <summary>Underlying → RBIRefRate, loaded by LoadRBIRefRate2Memory.</summary>
     Public g_htRBIRefRate As New Hashtable
-    ''' <summary>Set by the server at start (xHawkEyeServer MDIRiskPert.3/.6) before any calculation reads or writes the database.</summary>
+    ''' <summary>Set by the server at start (xHawkEyeServer MDIRiskPert.FileMenu/.ToolsMenu) before any calculation reads or writes the database.</summary>
     Public g_sSpanConnStr As String = ""
 
     ''' <summary>

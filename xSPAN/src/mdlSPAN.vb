@@ -41,7 +41,7 @@ Imports xHawkEyeStructures.Custom
 ''' </summary>
 Public Module mdlSPAN
 
-    ''' <summary>MCX scrip name (upper case) → underlying, loaded by Underlying2Memory and merged by xHawkEyeServer MDIRiskPert.10.</summary>
+    ''' <summary>MCX scrip name (upper case) → underlying, loaded by Underlying2Memory and merged by xHawkEyeServer MDIRiskPert.DelegatesAndMoreMenus.</summary>
     Public g_htScripMaster As New Hashtable
 
     ''' <summary>The reader's suffix types (xHawkEyeServer SPAN.vb): the key of a contract carries the type of the file it came from.</summary>
@@ -103,7 +103,7 @@ Public Module mdlSPAN
         End Try
     End Sub
 
-    ''' <summary>Recalculates every segment code of a segment (ExchSegment.All: all of them), e.g. the morning SPAN run (xHawkEyeServer MDIRiskPert.3).</summary>
+    ''' <summary>Recalculates every segment code of a segment (ExchSegment.All: all of them), e.g. the morning SPAN run (xHawkEyeServer MDIRiskPert.FileMenu).</summary>
     Public Sub CalcSpanExp(ByVal bUpdateDB As Boolean, ByVal bLastRate As Boolean, ByVal Seg As ExchSegment)
         Try
             For Each sCode As String In SegCodes(Seg)
@@ -195,7 +195,7 @@ Public Module mdlSPAN
 
     ''' <summary>
     ''' Loads the MCX scrip names and their underlyings into g_htScripMaster (ScripMasterMCX, the
-    ''' query xHawkEyeServer MDIRiskPert.10 uses to refresh the same table). Runs on a pool thread at start.
+    ''' query xHawkEyeServer MDIRiskPert.DelegatesAndMoreMenus uses to refresh the same table). Runs on a pool thread at start.
     ''' </summary>
     Public Sub Underlying2Memory(ByVal state As Object)
         Try
@@ -457,7 +457,7 @@ Public Module mdlSPAN
         Dim oPosn As New clsPosn
         Dim dt As DataTable = dr.Table
         oPosn.Underlying = dr("Contract").ToString.Trim.ToUpper
-        ' A commodity scrip name is priced under its underlying (xHawkEyeServer MDIRiskPert.10 g_htScripMaster).
+        ' A commodity scrip name is priced under its underlying (xHawkEyeServer MDIRiskPert.DelegatesAndMoreMenus g_htScripMaster).
         If Not g_htContractDetails.ContainsKey(oPosn.Underlying) Then
             If dt.Columns.Contains("Underlying") AndAlso dr("Underlying").ToString.Trim <> "" Then
                 oPosn.Underlying = dr("Underlying").ToString.Trim.ToUpper
