@@ -80,7 +80,7 @@ LEFT JOIN dbo.SPANExposureMgn M ON M.ClientCode = P.ClientCode AND M.ScripName =
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionData') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionData
 GO
--- clsBusLogic.2 GetClientPositionData, clsBusLogic.30 getClientFNOQTYPosition (mdlReq_ClientPosition.2/.3,
+-- clsBusLogic.2 GetClientPositionData, clsBusLogic.30 getClientFNOQTYPosition (mdlReq_ClientPosition.ClientPositionAndCRT/.ScripWiseQty,
 -- mdlReq_xHawkEye.22/.29): a client's positions in a segment; @IsBOD 1 every open or traded contract, 0 the contracts
 -- traded today; @Scripname one underlying.
 CREATE PROCEDURE dbo.Proc_ClientPositionData
@@ -98,7 +98,7 @@ GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataMCXSX') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataMCXSX
 GO
 -- clsBusLogic.2 GetClientPositionMCXSXFNOData, clsBusLogic.30 getClientMCXSXFNOQTYPosition (mdlReq_MCXSX,
--- mdlReq_ClientPosition.3): as Proc_ClientPositionData, for MCX-SX (Exch M, ExchType C cash, D F&O): @Segment C cash,
+-- mdlReq_ClientPosition.ScripWiseQty): as Proc_ClientPositionData, for MCX-SX (Exch M, ExchType C cash, D F&O): @Segment C cash,
 -- F/FQ F&O, CF and '' both.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataMCXSX
     @ClientCode varchar(20) = '', @IsBOD smallint = 1, @Segment varchar(10) = '', @LoginID varchar(20) = ''
@@ -114,7 +114,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFNew') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFNew
 GO
--- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.2/.3, mdlReq_MCXSX, mdlReq_xHawkEye.30):
+-- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.ClientPositionAndCRT/.ScripWiseQty, mdlReq_MCXSX, mdlReq_xHawkEye.30):
 -- every client's BOD positions of a segment (@IsBOD 0, getAllClientPositionCF's intraday call: the positions traded
 -- today), filtered by client, underlying, option type, strike and expiry where given.
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodCFNew
@@ -160,7 +160,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionIntCFQTY') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionIntCFQTY
 GO
--- clsBusLogic.5 GetAllClScripWiseQtyData (mdlReq_ClientPosition.3 ProcessAllClScripWiseQtyRequest): every client's
+-- clsBusLogic.5 GetAllClScripWiseQtyData (mdlReq_ClientPosition.ScripWiseQty ProcessAllClScripWiseQtyRequest): every client's
 -- position in one underlying (@ScripName) of a segment.
 CREATE PROCEDURE dbo.Proc_AllClientPositionIntCFQTY
     @Segment varchar(10), @ScripName varchar(50), @LoginID varchar(20)

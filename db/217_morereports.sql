@@ -51,7 +51,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_ArbitrageAllSegmentPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageAllSegmentPosition
 GO
--- clsBusLogic.30 GetArbitrageAllSegmentPosn (mdlReq_ClientPosition.4): per client and underlying the BOD and the net
+-- clsBusLogic.30 GetArbitrageAllSegmentPosn (mdlReq_ClientPosition.ArbitragePosnAndReportI): per client and underlying the BOD and the net
 -- quantity and average rate in BSE cash, NSE cash and NSE F&O.
 CREATE PROCEDURE dbo.Proc_ArbitrageAllSegmentPosition
 AS
@@ -72,7 +72,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageCashFNOPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageCashFNOPosition
 GO
--- clsBusLogic.30 GetArbitrageCashFNOPosn (mdlReq_ClientPosition.4): a client's bought and sold quantity and average
+-- clsBusLogic.30 GetArbitrageCashFNOPosn (mdlReq_ClientPosition.ArbitragePosnAndReportI): a client's bought and sold quantity and average
 -- rate per underlying across cash and futures.
 CREATE PROCEDURE dbo.Proc_ArbitrageCashFNOPosition
     @ClientCode varchar(20)
@@ -87,7 +87,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportI
 GO
--- clsBusLogic.30 GetArbitrageReport1 (mdlReq_ClientPosition.4): per dealer and client of a segment its quantities,
+-- clsBusLogic.30 GetArbitrageReport1 (mdlReq_ClientPosition.ArbitragePosnAndReportI): per dealer and client of a segment its quantities,
 -- values, booked and open M2M, turnover and the change of its margin; @Perc drops clients whose M2M is smaller than
 -- that percent of their turnover.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportI
@@ -115,7 +115,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportIDetails
 GO
--- clsBusLogic.30 GetArbitrageReport1DetailsData (mdlReq_ClientPosition.4): the client's contracts of Proc_ArbitrageReportI.
+-- clsBusLogic.30 GetArbitrageReport1DetailsData (mdlReq_ClientPosition.ArbitragePosnAndReportI): the client's contracts of Proc_ArbitrageReportI.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportIDetails
     @ClientCode varchar(20), @DealerID varchar(20) = '', @Seg varchar(10) = ''
 AS
@@ -131,7 +131,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportISecWise') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportISecWise
 GO
--- clsBusLogic.30 GetArbitrageReportISecWise (mdlReq_ClientPosition.4): per client its position totals in one sector.
+-- clsBusLogic.30 GetArbitrageReportISecWise (mdlReq_ClientPosition.ArbitragePosnAndReportI): per client its position totals in one sector.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportISecWise
     @Sector smallint
 AS
@@ -186,7 +186,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Globe_Summary') IS NOT NULL DROP PROCEDURE dbo.Proc_Globe_Summary
 GO
--- clsBusLogic.31 GetArbitrageRep3Details (mdlReq_ClientPosition.5 ProcessArbitReport3DetailRequest, ...Report5Request):
+-- clsBusLogic.31 GetArbitrageRep3Details (mdlReq_ClientPosition.ArbitrageReports3And5 ProcessArbitReport3DetailRequest, ...Report5Request):
 -- a dealer's clients per underlying with the quantities of Proc_Globe_Basic and their booked and open M2M.
 CREATE PROCEDURE dbo.Proc_Globe_Summary
     @DealerID varchar(20) = '', @iView varchar(10) = ''
@@ -227,7 +227,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GRPWise_Globe_Summary') IS NOT NULL DROP PROCEDURE dbo.Proc_GRPWise_Globe_Summary
 GO
--- clsBusLogic.31 GetGrpWiseArbitrageRep3Details (mdlReq_ClientPosition.5): a client group's underlyings (@DealerID the
+-- clsBusLogic.31 GetGrpWiseArbitrageRep3Details (mdlReq_ClientPosition.ArbitrageReports3And5): a client group's underlyings (@DealerID the
 -- group) with the quantities of Proc_GRPWise_Globe_Basic, the cash turnover per exchange and the booked and open M2M.
 CREATE PROCEDURE dbo.Proc_GRPWise_Globe_Summary
     @DealerID varchar(20) = '', @iView varchar(10) = ''
@@ -265,7 +265,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageCurr3Details') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageCurr3Details
 GO
--- clsBusLogic.31 GetArbitrageCurr3Details (mdlReq_ClientPosition.5): a dealer's (or client's) currency futures per
+-- clsBusLogic.31 GetArbitrageCurr3Details (mdlReq_ClientPosition.ArbitrageReports3And5): a dealer's (or client's) currency futures per
 -- underlying with the quantities of Proc_ArbitrageCurr3 and their booked and open M2M.
 CREATE PROCEDURE dbo.Proc_ArbitrageCurr3Details
     @DealerID varchar(20) = '', @iView varchar(10) = ''
@@ -296,7 +296,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseTurnOver
 GO
--- clsBusLogic.31 GetDealerWiseTurnover (mdlReq_ClientPosition.6): each dealer's turnover in BSE cash, NSE cash, NSE F&O.
+-- clsBusLogic.31 GetDealerWiseTurnover (mdlReq_ClientPosition.DealerReportsAndCashCollateral): each dealer's turnover in BSE cash, NSE cash, NSE F&O.
 CREATE PROCEDURE dbo.PROC_DealerWiseTurnOver
 AS
 BEGIN
@@ -309,7 +309,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseNetPositionReport') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseNetPositionReport
 GO
--- clsBusLogic.31 GetNetPosnReport (mdlReq_ClientPosition.6): each dealer's exposure (open value), net profit, turnover
+-- clsBusLogic.31 GetNetPosnReport (mdlReq_ClientPosition.DealerReportsAndCashCollateral): each dealer's exposure (open value), net profit, turnover
 -- and the funds its positions use.
 CREATE PROCEDURE dbo.PROC_DealerWiseNetPositionReport
 AS
@@ -322,7 +322,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DealerWiseTradeDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_DealerWiseTradeDetails
 GO
--- clsBusLogic.31 GetArbitrageReport6Data (mdlReq_ClientPosition.6 ProcessArbitReport6Request): a dealer's trades in an
+-- clsBusLogic.31 GetArbitrageReport6Data (mdlReq_ClientPosition.DealerReportsAndCashCollateral ProcessArbitReport6Request): a dealer's trades in an
 -- underlying, each with the bought and sold totals and average rates of its client in that contract.
 CREATE PROCEDURE dbo.PROC_DealerWiseTradeDetails
     @DealerID varchar(20), @SymbolSeries varchar(50)

@@ -1,4 +1,4 @@
--- More reports per scrip (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition.3/.6/.7, mdlReq_xHawkEye.18, mdlReq_MCXNCDEX.10;
+-- More reports per scrip (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition.ScripWiseQty/.DealerReportsAndCashCollateral/.CollateralAndHolding, mdlReq_xHawkEye.18, mdlReq_MCXNCDEX.10;
 -- xHawkEyeDataLayer clsBusLogic.4, .5, .12, .17 - .21, .28, .42): ban-period and illiquid scrips, BSE groups, cross trades, bulk deals,
 -- circuit observation, the broker's market share and stakes, long/short, naked short, open interest, branch and family
 -- reports. Positions and trades from db/213 and db/214, the exchange's figures from ExchScripStats (db/217).
@@ -634,7 +634,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_FamilyCdWiseClientposition') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyCdWiseClientposition
 GO
--- clsBusLogic.28 getFamRepClPosnData (mdlReq_ClientPosition.6 ProcessFamRepClPositionRequest): the positions of a
+-- clsBusLogic.28 getFamRepClPosnData (mdlReq_ClientPosition.DealerReportsAndCashCollateral ProcessFamRepClPositionRequest): the positions of a
 -- family's clients (@FamilyCode, '' all) in a segment, BOD included.
 CREATE PROCEDURE dbo.Proc_FamilyCdWiseClientposition
     @LoginID varchar(20), @Segment varchar(10) = '', @FamilyCode varchar(20) = ''
@@ -662,7 +662,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_OptionPremium') IS NOT NULL DROP PROCEDURE dbo.Proc_OptionPremium
 GO
--- clsBusLogic.28 getOptionPremData (mdlReq_ClientPosition.7): a client's option contracts (of the clients the login,
+-- clsBusLogic.28 getOptionPremData (mdlReq_ClientPosition.CollateralAndHolding): a client's option contracts (of the clients the login,
 -- @BranchCode, sees) with the premium paid and received, the spot and the option M2M.
 CREATE PROCEDURE dbo.Proc_OptionPremium
     @ClientCode varchar(20), @BranchCode varchar(20) = ''
@@ -694,7 +694,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DorlalixClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_DorlalixClientPosition
 GO
--- clsBusLogic.20 GetVenClientPosnData (mdlReq_ClientPosition.3 ProcessVenClientPosn): a client's holdings (of the
+-- clsBusLogic.20 GetVenClientPosnData (mdlReq_ClientPosition.ScripWiseQty ProcessVenClientPosn): a client's holdings (of the
 -- clients the login sees) by DP, unreceived (VB), undelivered (SR), funded and collateral, with their rate and value.
 -- @Seg (the request's series) stays unread: holdings carry no segment or series.
 CREATE PROCEDURE dbo.Proc_DorlalixClientPosition
@@ -711,7 +711,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ScripWiseFNOQty') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripWiseFNOQty
 GO
--- clsBusLogic.5 getScripWiseFNOQty (mdlReq_ClientPosition.3 ProcessScripWiseFNOQtyRequest): every client's F&O position
+-- clsBusLogic.5 getScripWiseFNOQty (mdlReq_ClientPosition.ScripWiseQty ProcessScripWiseFNOQtyRequest): every client's F&O position
 -- in an underlying (@SN); the caller's filter (@whrClause, over C.Series, C.Expiry as a date and StrikePrice) and the
 -- caller's join to EntityMaster and WHERE (@JOINSQL) are applied as it wrote them. @LoginId stays unread: the caller
 -- builds the login's clients into @JOINSQL.

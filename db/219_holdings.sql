@@ -1,5 +1,5 @@
 -- More reports over holdings, collateral, pledges, ledgers and their history (xHawkEyeServer mdlReq_MoreReports*,
--- mdlReq_ClientPosition.6/.7, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.19, .28, .40 - .45, .49): collateral and holding
+-- mdlReq_ClientPosition.DealerReportsAndCashCollateral/.CollateralAndHolding, mdlReq_mYReports; xHawkEyeDataLayer clsBusLogic.19, .28, .40 - .45, .49): collateral and holding
 -- details, pledge reports, physical delivery, debit clients, risk reports, and the day-end history of positions and
 -- ledger balances. Holdings from ClientHolding (db/215), ledgers from LedgerBalance (db/212), positions from db/213.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
@@ -63,7 +63,7 @@ GO
 
 IF OBJECT_ID('dbo.PROC_CashCollateralReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CashCollateralReport
 GO
--- clsBusLogic.28 getCollateralData (mdlReq_ClientPosition.6/.7): a client's (or, with '', every client's of the login)
+-- clsBusLogic.28 getCollateralData (mdlReq_ClientPosition.DealerReportsAndCashCollateral/.CollateralAndHolding): a client's (or, with '', every client's of the login)
 -- shares held, their last rate, haircut and value before and after it; @Filter COLL only the collateral shares.
 CREATE PROCEDURE dbo.PROC_CashCollateralReport
     @ClientCode varchar(20), @LoginID varchar(20), @Filter varchar(10) = ''
@@ -89,7 +89,7 @@ EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, @Filter
 GO
 IF OBJECT_ID('dbo.PROC_CashCollateralDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CashCollateralDetails
 GO
--- clsBusLogic.28 getCollateralDetails (mdlReq_ClientPosition.7): a client's holdings with the day's cash net quantity,
+-- clsBusLogic.28 getCollateralDetails (mdlReq_ClientPosition.CollateralAndHolding): a client's holdings with the day's cash net quantity,
 -- each part (beneficiary, collateral, DP, funded) valued before and after haircut.
 CREATE PROCEDURE dbo.PROC_CashCollateralDetails
     @ClientCode varchar(20), @LoginID varchar(20)
@@ -111,7 +111,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CASHHOLDINGDETAIL') IS NOT NULL DROP PROCEDURE dbo.PROC_CASHHOLDINGDETAIL
 GO
--- clsBusLogic.28 getCashHoldingDetails (mdlReq_ClientPosition.7): a client's holdings per part (beneficiary, collateral,
+-- clsBusLogic.28 getCashHoldingDetails (mdlReq_ClientPosition.CollateralAndHolding): a client's holdings per part (beneficiary, collateral,
 -- DP, unreceived OBN, funded NBFC) with the day's cash net quantity, before and after haircut.
 CREATE PROCEDURE dbo.PROC_CASHHOLDINGDETAIL
     @ClientCode varchar(20), @LoginID varchar(20)
