@@ -387,7 +387,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyClientPosnBod
 GO
--- MCX currency (MXU) positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, clsBusLogic.3 getClientPositionMCXCUrr (mdlReq_MCXNCDEX.2, mdlReq_Currency.8).
+-- MCX currency (MXU) positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, clsBusLogic.3 getClientPositionMCXCUrr (mdlReq_MCXNCDEX.2, mdlReq_Currency.RCMAndM2MDetails).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -505,7 +505,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_BSESXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_BSESXClientPosnBod
 GO
--- BSE currency positions with BOD: clsBusLogic.28 GetBSECurrencyClPosnBod (mdlReq_Currency.2).
+-- BSE currency positions with BOD: clsBusLogic.28 GetBSECurrencyClPosnBod (mdlReq_Currency.PosnBODAndTrades).
 CREATE PROCEDURE dbo.Proc_BSESXClientPosnBod
     @LoginID varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -514,7 +514,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUBSECurrClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_CUBSECurrClientPosnBod
 GO
--- BSE currency positions of the M2M summary's details: clsBusLogic.3 getClientPositionBSECUrr (mdlReq_Currency.9).
+-- BSE currency positions of the M2M summary's details: clsBusLogic.3 getClientPositionBSECUrr (mdlReq_Currency.BranchSummaryAndTurnover).
 CREATE PROCEDURE dbo.Proc_CUBSECurrClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -550,7 +550,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyCUClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyCUClientPosnBod
 GO
--- NSE currency positions of a family: clsBusLogic.28 GetFamCurrencyClPosnBod (mdlReq_Currency.2).
+-- NSE currency positions of a family: clsBusLogic.28 GetFamCurrencyClPosnBod (mdlReq_Currency.PosnBODAndTrades).
 CREATE PROCEDURE dbo.Proc_FamilyCUClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -577,7 +577,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CurrCombinedClPosn') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrCombinedClPosn
 GO
--- NSE, MCX-SX and BSE currency positions together: clsBusLogic.30 GetCurrCombinedClPositionData (mdlReq_Currency.7, .8).
+-- NSE, MCX-SX and BSE currency positions together: clsBusLogic.30 GetCurrCombinedClPositionData (mdlReq_Currency.LatestSpanAndMarginReport, .RCMAndM2MDetails).
 CREATE PROCEDURE dbo.Proc_CurrCombinedClPosn
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -730,7 +730,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUClWiseCurrTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_CUClWiseCurrTrades
 GO
--- NSE currency trades: clsBusLogic.28 GetCurrencyTrades (mdlReq_Currency.2, .3).
+-- NSE currency trades: clsBusLogic.28 GetCurrencyTrades (mdlReq_Currency.PosnBODAndTrades, .AllTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_CUClWiseCurrTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -739,7 +739,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_BSESXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_BSESXClWiseTrades
 GO
--- BSE currency trades: clsBusLogic.28 GetBSECurrencyTrades (mdlReq_Currency.2, .3).
+-- BSE currency trades: clsBusLogic.28 GetBSECurrencyTrades (mdlReq_Currency.PosnBODAndTrades, .AllTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_BSESXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -811,7 +811,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUTerminalWiseSummary
 GO
--- NSE currency terminal summary: clsBusLogic.29 GetCurrencyTerminalSummary (mdlReq_Currency.3).
+-- NSE currency terminal summary: clsBusLogic.29 GetCurrencyTerminalSummary (mdlReq_Currency.AllTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_CUTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -820,7 +820,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_BSESXTerminalSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_BSESXTerminalSummary
 GO
--- BSE currency terminal summary: clsBusLogic.29 GetBSESXTerminalSummary (mdlReq_Currency.3).
+-- BSE currency terminal summary: clsBusLogic.29 GetBSESXTerminalSummary (mdlReq_Currency.AllTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_BSESXTerminalSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -903,7 +903,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUNSECurrSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUNSECurrSummary
 GO
--- NSE currency client summary: clsBusLogic.29 GetCurrencySummary (mdlReq_Currency.4).
+-- NSE currency client summary: clsBusLogic.29 GetCurrencySummary (mdlReq_Currency.SummaryAndM2MSummary).
 CREATE PROCEDURE dbo.Proc_CUNSECurrSummary
     @LoginID varchar(20) = ''
 AS
@@ -970,7 +970,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NSECurrencyLatestSpan') IS NOT NULL DROP PROCEDURE dbo.PROC_NSECurrencyLatestSpan
 GO
--- NSE currency latest SPAN: clsBusLogic.35 GetNSECurrencyLatestSpan (mdlReq_Currency.6).
+-- NSE currency latest SPAN: clsBusLogic.35 GetNSECurrencyLatestSpan (mdlReq_Currency.PosnLimitAndLatestSpan).
 CREATE PROCEDURE dbo.PROC_NSECurrencyLatestSpan
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -979,7 +979,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_BSECurrencyLatestSpan') IS NOT NULL DROP PROCEDURE dbo.PROC_BSECurrencyLatestSpan
 GO
--- BSE currency latest SPAN: clsBusLogic.35 GetBSECurrencyLatestSpan (mdlReq_Currency.7).
+-- BSE currency latest SPAN: clsBusLogic.35 GetBSECurrencyLatestSpan (mdlReq_Currency.LatestSpanAndMarginReport).
 CREATE PROCEDURE dbo.PROC_BSECurrencyLatestSpan
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -988,7 +988,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyLatestSpan') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyLatestSpan
 GO
--- MCX currency latest SPAN: clsbuslogic.16 GetMCXCURRENCYLATESTSPAN (mdlReq_Currency.7).
+-- MCX currency latest SPAN: clsbuslogic.16 GetMCXCURRENCYLATESTSPAN (mdlReq_Currency.LatestSpanAndMarginReport).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyLatestSpan
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -1006,7 +1006,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyLatestSPAN
 GO
--- Currency latest SPAN of the segment asked for (3 NSE, 5 MCX-SX, 16 BSE; others NSE): clsBusLogic.35 GetCURRENCYLATESTSPAN (mdlReq_Currency.6).
+-- Currency latest SPAN of the segment asked for (3 NSE, 5 MCX-SX, 16 BSE; others NSE): clsBusLogic.35 GetCURRENCYLATESTSPAN (mdlReq_Currency.PosnLimitAndLatestSpan).
 CREATE PROCEDURE dbo.PROC_CurrencyLatestSPAN
     @Segment int = 0,
     @ExpiryDt int = 0
@@ -1403,7 +1403,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CON_CurrencyMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CON_CurrencyMarginReport
 GO
--- Currency margin report: clsBusLogic.35 GetCONCurrencyMarginReportData (mdlReq_Currency.7).
+-- Currency margin report: clsBusLogic.35 GetCONCurrencyMarginReportData (mdlReq_Currency.LatestSpanAndMarginReport).
 CREATE PROCEDURE dbo.PROC_CON_CurrencyMarginReport
     @LoginID varchar(20) = ''
 AS
@@ -1446,7 +1446,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CurrencyTMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CurrencyTMReport
 GO
--- Currency turnover-margin report: clsBusLogic.29 GetCurrencyTMReportData (mdlReq_Currency.8).
+-- Currency turnover-margin report: clsBusLogic.29 GetCurrencyTMReportData (mdlReq_Currency.RCMAndM2MDetails).
 CREATE PROCEDURE dbo.PROC_Globe_CurrencyTMReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1455,7 +1455,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyM2MReport
 GO
--- Currency M2M report: clsBusLogic.29 GetCurrencyM2MReportData (mdlReq_Currency.5).
+-- Currency M2M report: clsBusLogic.29 GetCurrencyM2MReportData (mdlReq_Currency.M2MReportsAndShort).
 CREATE PROCEDURE dbo.PROC_CurrencyM2MReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1488,7 +1488,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUNSECurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUNSECurrM2MSummary
 GO
--- NSE currency M2M summary: clsBusLogic.29 GetCurrM2MSummary (mdlReq_Currency.4).
+-- NSE currency M2M summary: clsBusLogic.29 GetCurrM2MSummary (mdlReq_Currency.SummaryAndM2MSummary).
 CREATE PROCEDURE dbo.Proc_CUNSECurrM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1496,7 +1496,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUMCXCurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUMCXCurrM2MSummary
 GO
--- MCX currency M2M summary: clsBusLogic.29 GetMCXCurrM2MSummary (mdlReq_Currency.5).
+-- MCX currency M2M summary: clsBusLogic.29 GetMCXCurrM2MSummary (mdlReq_Currency.M2MReportsAndShort).
 CREATE PROCEDURE dbo.Proc_CUMCXCurrM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1504,7 +1504,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CUBSECurrM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_CUBSECurrM2MSummary
 GO
--- BSE currency M2M summary: clsBusLogic.29 GetBSESXM2MSummary (mdlReq_Currency.4).
+-- BSE currency M2M summary: clsBusLogic.29 GetBSESXM2MSummary (mdlReq_Currency.SummaryAndM2MSummary).
 CREATE PROCEDURE dbo.Proc_CUBSECurrM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1698,7 +1698,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummary
 GO
--- Currency summary per branch (@Filter 1 only the branches that traded): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.9).
+-- Currency summary per branch (@Filter 1 only the branches that traded): clsBusLogic.30 GetCurrBranchWiseSummary (mdlReq_Currency.BranchSummaryAndTurnover).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = '',
@@ -1709,7 +1709,7 @@ GO
 IF OBJECT_ID('dbo.PROC_CurrBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
 GO
 -- Currency summary per client of a branch (@Filter 1 only the clients that traded): clsBusLogic.30
--- GetCurrBranchWiseSummaryDetails (mdlReq_Currency.9).
+-- GetCurrBranchWiseSummaryDetails (mdlReq_Currency.BranchSummaryAndTurnover).
 CREATE PROCEDURE dbo.PROC_CurrBranchWiseSummaryDetail
     @Segment varchar(10) = '',
     @ClientCode varchar(30) = '',
@@ -1781,7 +1781,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrTotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrTotalTurnOver
 GO
--- Currency turnover per exchange: clsBusLogic.7 GetCurrTurnOver (mdlReq_Currency.9).
+-- Currency turnover per exchange: clsBusLogic.7 GetCurrTurnOver (mdlReq_Currency.BranchSummaryAndTurnover).
 CREATE PROCEDURE dbo.PROC_CurrTotalTurnOver
     @LoginID varchar(20) = '',
     @StrikePriceOpt smallint = 0
@@ -1857,7 +1857,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CombinedCurrShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCurrShort
 GO
--- Currency open positions (@Exchange 0 every currency segment): clsBusLogic.22 GetCombinedCurrenyShort (mdlReq_Currency.5).
+-- Currency open positions (@Exchange 0 every currency segment): clsBusLogic.22 GetCombinedCurrenyShort (mdlReq_Currency.M2MReportsAndShort).
 CREATE PROCEDURE dbo.PROC_CombinedCurrShort
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -2035,7 +2035,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXSXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXSXRCMTradesData
 GO
--- MCX-SX currency trades for the RCM check: clsBusLogic.39 GetMCXSXRCMTrds (mdlReq_Currency.8).
+-- MCX-SX currency trades for the RCM check: clsBusLogic.39 GetMCXSXRCMTrds (mdlReq_Currency.RCMAndM2MDetails).
 CREATE PROCEDURE dbo.PROC_MCXSXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2044,7 +2044,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NSESXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_NSESXRCMTradesData
 GO
--- NSE currency trades for the RCM check: clsBusLogic.39 GetNSESXRCMTrds (mdlReq_Currency.8).
+-- NSE currency trades for the RCM check: clsBusLogic.39 GetNSESXRCMTrds (mdlReq_Currency.RCMAndM2MDetails).
 CREATE PROCEDURE dbo.PROC_NSESXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2389,7 +2389,7 @@ GO
 IF OBJECT_ID('dbo.PROC_MarketWidePositionCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketWidePositionCurr
 GO
 -- Currency open positions per underlying against the market-wide position limit (CommPositionLimits MWPL) and the
--- market's open interest: clsBusLogic.22 GetCurrMktWidePosnLimit (mdlReq_Currency.6).
+-- market's open interest: clsBusLogic.22 GetCurrMktWidePosnLimit (mdlReq_Currency.PosnLimitAndLatestSpan).
 CREATE PROCEDURE dbo.PROC_MarketWidePositionCurr
     @LoginID varchar(20) = ''
 AS
@@ -2407,7 +2407,7 @@ GO
 IF OBJECT_ID('dbo.PROC_ClWiseMarketWidePositionCurr') IS NOT NULL DROP PROCEDURE dbo.PROC_ClWiseMarketWidePositionCurr
 GO
 -- Each client's currency open positions per underlying against the market-wide position limit: clsBusLogic.22
--- GetClWiseCurrMktWidePosnLimit (mdlReq_Currency.6).
+-- GetClWiseCurrMktWidePosnLimit (mdlReq_Currency.PosnLimitAndLatestSpan).
 CREATE PROCEDURE dbo.PROC_ClWiseMarketWidePositionCurr
     @LoginID varchar(20) = ''
 AS
