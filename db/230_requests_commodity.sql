@@ -369,7 +369,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_MCXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXClientPosnBod
 GO
--- MCX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, GetNewCommodityClPosnBod (mdlReq_MCXNCDEX.2/.14, mdlReq_AllCommodity, mdlReq_CSS, mdlReq_DGCX, mdlReq_UCX).
+-- MCX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, GetNewCommodityClPosnBod (mdlReq_MCXNCDEX.MCXClientPosnBOD/.NCDEXClientPosnBOD, mdlReq_AllCommodity, mdlReq_CSS, mdlReq_DGCX, mdlReq_UCX).
 CREATE PROCEDURE dbo.Proc_MCXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -378,7 +378,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXClientPosnBod
 GO
--- NCDEX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_MCXNCDEX.14, .3).
+-- NCDEX positions with BOD: clsBusLogic.34 GetCommodityClPosnBod (mdlReq_MCXNCDEX.NCDEXClientPosnBOD, .AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_NCDEXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -387,7 +387,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyClientPosnBod
 GO
--- MCX currency (MXU) positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, clsBusLogic.3 getClientPositionMCXCUrr (mdlReq_MCXNCDEX.2, mdlReq_Currency.RCMAndM2MDetails).
+-- MCX currency (MXU) positions with BOD: clsBusLogic.34 GetCommodityClPosnBod, clsBusLogic.3 getClientPositionMCXCUrr (mdlReq_MCXNCDEX.MCXClientPosnBOD, mdlReq_Currency.RCMAndM2MDetails).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -423,7 +423,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXBRClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXBRClientPosnBod
 GO
--- MCX positions of a branch (or a client): clsBusLogic.34 GetCommodityClPosnBod, segment MCXBR (mdlReq_MCXNCDEX.2).
+-- MCX positions of a branch (or a client): clsBusLogic.34 GetCommodityClPosnBod, segment MCXBR (mdlReq_MCXNCDEX.MCXClientPosnBOD).
 CREATE PROCEDURE dbo.Proc_MCXBRClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -523,7 +523,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyMCXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyMCXClientPosnBod
 GO
--- MCX positions of a family (@ClientCode the family code): clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
+-- MCX positions of a family (@ClientCode the family code): clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_FamilyMCXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -532,7 +532,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyNCDEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyNCDEXClientPosnBod
 GO
--- NCDEX positions of a family: clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
+-- NCDEX positions of a family: clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_FamilyNCDEXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -541,7 +541,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_FamilyMCXCurrencyClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_FamilyMCXCurrencyClientPosnBod
 GO
--- MCX currency positions of a family: clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.3).
+-- MCX currency positions of a family: clsBusLogic.34 GetFamCommodityClPosnBod (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_FamilyMCXCurrencyClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -559,7 +559,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXNCDEXClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXNCDEXClientPosnBod
 GO
--- MCX and NCDEX positions together: clsBusLogic.36 GetCombineClientPositionData (mdlReq_MCXNCDEX.11, mdlReq_AllCommodity).
+-- MCX and NCDEX positions together: clsBusLogic.36 GetCombineClientPositionData (mdlReq_MCXNCDEX.ArbitrageAndBranchSummary, mdlReq_AllCommodity).
 CREATE PROCEDURE dbo.Proc_MCXNCDEXClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -568,7 +568,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NseBseClientPosnBod') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseClientPosnBod
 GO
--- NSE and BSE commodity positions of the summary's details: clsBusLogic.36 GetNseBseCommSummaryDetails (mdlReq_MCXNCDEX.12).
+-- NSE and BSE commodity positions of the summary's details: clsBusLogic.36 GetNseBseCommSummaryDetails (mdlReq_MCXNCDEX.M2MReportsAndRCM).
 CREATE PROCEDURE dbo.Proc_NseBseClientPosnBod
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -586,7 +586,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXClientPosnBodoffline
 GO
--- Offline MCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_MCXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -595,7 +595,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXClientPosnBodoffline
 GO
--- Offline NCDEX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline NCDEX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_NCDEXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -604,7 +604,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyClientPosnBodoffline
 GO
--- Offline MCX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -613,7 +613,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSS_CUClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_CUClientPosnBodoffline
 GO
--- Offline NSE-SX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline NSE-SX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_CSS_CUClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -622,7 +622,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CSS_MCXCurrencyClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_CSS_MCXCurrencyClientPosnBodoffline
 GO
--- Offline MCX-SX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX-SX currency positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_CSS_MCXCurrencyClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -631,7 +631,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXClientPosnBodoffline
 GO
--- Offline DGCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline DGCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_DGCXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -640,7 +640,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_UCXClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_UCXClientPosnBodoffline
 GO
--- Offline UCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline UCX positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_UCXClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -649,7 +649,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXBRClientPosnBodoffline') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXBRClientPosnBodoffline
 GO
--- Offline MCX branch positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.3).
+-- Offline MCX branch positions: clsBusLogic.34 GetCommodityClPosnBodoffline (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_MCXBRClientPosnBodoffline
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -658,7 +658,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXClWiseTrades
 GO
--- MCX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.3, .4, .17).
+-- MCX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.AllClientPosnAndTrades, .MCXTradesAndTerminals, .IpstaDGCXAndReports).
 CREATE PROCEDURE dbo.Proc_MCXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -667,7 +667,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXClWiseTrades
 GO
--- NCDEX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.3, .4).
+-- NCDEX trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.AllClientPosnAndTrades, .MCXTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_NCDEXClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -676,7 +676,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencyTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencyTrades
 GO
--- MCX currency trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.3, .4).
+-- MCX currency trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.AllClientPosnAndTrades, .MCXTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_MCXCurrencyTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -712,7 +712,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_IpstaClWiseTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_IpstaClWiseTrades
 GO
--- IPSTA trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.17).
+-- IPSTA trades: clsBusLogic.34 GetCommodityTrades (mdlReq_MCXNCDEX.IpstaDGCXAndReports).
 CREATE PROCEDURE dbo.Proc_IpstaClWiseTrades
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -748,7 +748,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXTerminalWiseSummary
 GO
--- MCX terminal summary (@TerminalID '') and one terminal's clients: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
+-- MCX terminal summary (@TerminalID '') and one terminal's clients: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.MCXTradesAndTerminals).
 CREATE PROCEDURE dbo.Proc_MCXTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -757,7 +757,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXTerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXTerminalWiseSummary
 GO
--- NCDEX terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
+-- NCDEX terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.MCXTradesAndTerminals).
 CREATE PROCEDURE dbo.PROC_NCDEXTerminalWiseSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -766,7 +766,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXCurrencyTerminalSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXCurrencyTerminalSummary
 GO
--- MCX currency terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.4).
+-- MCX currency terminal summary: clsBusLogic.34 GetCommodityTerminalSummary (mdlReq_MCXNCDEX.MCXTradesAndTerminals).
 CREATE PROCEDURE dbo.PROC_MCXCurrencyTerminalSummary
     @TerminalID varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -829,7 +829,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXSummary
 GO
--- MCX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.5).
+-- MCX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.SummaryAndMCXSpan).
 CREATE PROCEDURE dbo.Proc_MCXSummary
     @LoginID varchar(20) = ''
 AS
@@ -837,7 +837,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXSummary
 GO
--- NCDEX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.5).
+-- NCDEX client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.SummaryAndMCXSpan).
 CREATE PROCEDURE dbo.Proc_NCDEXSummary
     @LoginID varchar(20) = ''
 AS
@@ -845,7 +845,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCurrencySummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCurrencySummary
 GO
--- MCX currency client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.5).
+-- MCX currency client summary: clsBusLogic.35 GetCommoditySummary (mdlReq_MCXNCDEX.SummaryAndMCXSpan).
 CREATE PROCEDURE dbo.Proc_MCXCurrencySummary
     @LoginID varchar(20) = ''
 AS
@@ -893,7 +893,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXSummary
 GO
--- DGCX client summary: clsBusLogic.35 GetDGCXCommoditySummary (mdlReq_MCXNCDEX.5); @GroupBy is the request's grouping, one row per client.
+-- DGCX client summary: clsBusLogic.35 GetDGCXCommoditySummary (mdlReq_MCXNCDEX.SummaryAndMCXSpan); @GroupBy is the request's grouping, one row per client.
 CREATE PROCEDURE dbo.Proc_DGCXSummary
     @LoginID varchar(20) = '',
     @GroupBy int = 0
@@ -911,7 +911,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXLatestSPAN
 GO
--- MCX latest SPAN: clsBusLogic.35 GetMCXLATESTSPAN (mdlReq_MCXNCDEX.5).
+-- MCX latest SPAN: clsBusLogic.35 GetMCXLATESTSPAN (mdlReq_MCXNCDEX.SummaryAndMCXSpan).
 CREATE PROCEDURE dbo.PROC_MCXLatestSPAN
     @ExpiryDt bigint = 0,
     @Option int = 0
@@ -920,7 +920,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXLatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXLatestSPAN
 GO
--- NCDEX latest SPAN: clsBusLogic.35 GetNCDEXLATESTSPAN (mdlReq_MCXNCDEX.15); @seg the request's segment (ExchSegment),
+-- NCDEX latest SPAN: clsBusLogic.35 GetNCDEXLATESTSPAN (mdlReq_MCXNCDEX.NCDEXSpanAndShortfall); @seg the request's segment (ExchSegment),
 -- 0 NCDEX (6).
 CREATE PROCEDURE dbo.PROC_NCDEXLatestSPAN
     @ExpiryDt bigint = 0,
@@ -1361,7 +1361,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_KNAMCXSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_KNAMCXSummary
 GO
--- MCX summary with the balance left after margin: clsBusLogic.36 GetKNAMCXSummary (mdlReq_MCXNCDEX.9).
+-- MCX summary with the balance left after margin: clsBusLogic.36 GetKNAMCXSummary (mdlReq_MCXNCDEX.CommoditySummaries).
 CREATE PROCEDURE dbo.Proc_KNAMCXSummary
     @LoginID varchar(20) = ''
 AS
@@ -1369,7 +1369,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_CommoditySummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CommoditySummary
 GO
--- MCX and NCDEX combined summary: clsBusLogic.36 GetElmeVexCommoditySummary (mdlReq_MCXNCDEX.8); @Filter 1 short of margin, 2 in loss.
+-- MCX and NCDEX combined summary: clsBusLogic.36 GetElmeVexCommoditySummary (mdlReq_MCXNCDEX.CombinedScripQty); @Filter 1 short of margin, 2 in loss.
 CREATE PROCEDURE dbo.PROC_ElmeVex_CommoditySummary
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -1378,7 +1378,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ElmeVex_CommoditySummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_ElmeVex_CommoditySummaryII
 GO
--- MCX and NCDEX combined summary II: clsBusLogic.36 GetElmeVexCommoditySummaryII (mdlReq_MCXNCDEX.9).
+-- MCX and NCDEX combined summary II: clsBusLogic.36 GetElmeVexCommoditySummaryII (mdlReq_MCXNCDEX.CommoditySummaries).
 CREATE PROCEDURE dbo.PROC_ElmeVex_CommoditySummaryII
     @LoginID varchar(20) = ''
 AS
@@ -1386,7 +1386,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NseBseCommSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseCommSummary
 GO
--- NSE and BSE commodity combined summary: clsBusLogic.36 GetNseBseCommSummary (mdlReq_MCXNCDEX.9).
+-- NSE and BSE commodity combined summary: clsBusLogic.36 GetNseBseCommSummary (mdlReq_MCXNCDEX.CommoditySummaries).
 CREATE PROCEDURE dbo.Proc_NseBseCommSummary
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -1395,7 +1395,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CON_CommodityMarginSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CON_CommodityMarginSummary
 GO
--- Commodity margin summary: clsBusLogic.36 GetCONCommodityMarginSummaryData (mdlReq_MCXNCDEX.10).
+-- Commodity margin summary: clsBusLogic.36 GetCONCommodityMarginSummaryData (mdlReq_MCXNCDEX.MarginAndBackOffice).
 CREATE PROCEDURE dbo.PROC_CON_CommodityMarginSummary
     @LoginID varchar(20) = ''
 AS
@@ -1411,7 +1411,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MINEZO_CommodityMarginReport') IS NOT NULL DROP PROCEDURE dbo.PROC_MINEZO_CommodityMarginReport
 GO
--- Commodity margin report: clsBusLogic.36 GetMINEZOCommodityMarginReportData (mdlReq_MCXNCDEX.10).
+-- Commodity margin report: clsBusLogic.36 GetMINEZOCommodityMarginReportData (mdlReq_MCXNCDEX.MarginAndBackOffice).
 CREATE PROCEDURE dbo.PROC_MINEZO_CommodityMarginReport
     @LoginID varchar(20) = ''
 AS
@@ -1419,7 +1419,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityM2MReport
 GO
--- Commodity M2M report: clsBusLogic.36 GetGlobeCommodityM2MReportData (mdlReq_MCXNCDEX.12); @FilterType 1 short of margin, 2 in loss.
+-- Commodity M2M report: clsBusLogic.36 GetGlobeCommodityM2MReportData (mdlReq_MCXNCDEX.M2MReportsAndRCM); @FilterType 1 short of margin, 2 in loss.
 CREATE PROCEDURE dbo.PROC_Globe_CommodityM2MReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1428,7 +1428,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport
 GO
--- Commodity turnover-margin report: clsBusLogic.36 GetCommodityTMReportData (mdlReq_MCXNCDEX.16).
+-- Commodity turnover-margin report: clsBusLogic.36 GetCommodityTMReportData (mdlReq_MCXNCDEX.M2MSummaryAndRCM).
 CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1437,7 +1437,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport1
 GO
--- Commodity turnover-margin report (new): clsBusLogic.36 GetCommodityTMReportDataNew, clsBusLogic.45 GetCombinedTMLimit (mdlReq_MCXNCDEX.17, mdlReq_xHawkEye.46).
+-- Commodity turnover-margin report (new): clsBusLogic.36 GetCommodityTMReportDataNew, clsBusLogic.45 GetCombinedTMLimit (mdlReq_MCXNCDEX.IpstaDGCXAndReports, mdlReq_xHawkEye.46).
 CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport1
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -1464,7 +1464,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MCXMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXMarginShortFall
 GO
--- MCX clients short of margin: clsBusLogic.35 GetMCXMarginShortfallData (mdlReq_MCXNCDEX.7).
+-- MCX clients short of margin: clsBusLogic.35 GetMCXMarginShortfallData (mdlReq_MCXNCDEX.AllSegConversionAndShortfall).
 CREATE PROCEDURE dbo.PROC_MCXMarginShortFall
     @LoginID varchar(20) = ''
 AS
@@ -1472,7 +1472,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXMarginShortFall
 GO
--- NCDEX clients short of margin: clsBusLogic.35 GetNCDEXMarginShortfallData (mdlReq_MCXNCDEX.15).
+-- NCDEX clients short of margin: clsBusLogic.35 GetNCDEXMarginShortfallData (mdlReq_MCXNCDEX.NCDEXSpanAndShortfall).
 CREATE PROCEDURE dbo.PROC_NCDEXMarginShortFall
     @LoginID varchar(20) = ''
 AS
@@ -1480,7 +1480,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_COMMODITYMARGINSHORTREPORT') IS NOT NULL DROP PROCEDURE dbo.PROC_COMMODITYMARGINSHORTREPORT
 GO
--- MCX and NCDEX clients short of margin: clsBusLogic.22 GetMgnShortFallData (mdlReq_MCXNCDEX.13).
+-- MCX and NCDEX clients short of margin: clsBusLogic.22 GetMgnShortFallData (mdlReq_MCXNCDEX.ShortfallAndPosnLimits).
 CREATE PROCEDURE dbo.PROC_COMMODITYMARGINSHORTREPORT
     @LoginID varchar(20) = ''
 AS
@@ -1512,7 +1512,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MCXCOMM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_MCXCOMM2MSummary
 GO
--- MCX commodity M2M summary: clsBusLogic.39 GetCommMCXM2MSummary (mdlReq_MCXNCDEX.15).
+-- MCX commodity M2M summary: clsBusLogic.39 GetCommMCXM2MSummary (mdlReq_MCXNCDEX.NCDEXSpanAndShortfall).
 CREATE PROCEDURE dbo.Proc_MCXCOMM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1520,7 +1520,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_NCDEXCOMM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NCDEXCOMM2MSummary
 GO
--- NCDEX commodity M2M summary: clsBusLogic.39 GetCommNCDEXM2MSummary (mdlReq_MCXNCDEX.16).
+-- NCDEX commodity M2M summary: clsBusLogic.39 GetCommNCDEXM2MSummary (mdlReq_MCXNCDEX.M2MSummaryAndRCM).
 CREATE PROCEDURE dbo.Proc_NCDEXCOMM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1528,7 +1528,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DGCXM2MSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_DGCXM2MSummary
 GO
--- DGCX M2M summary: clsBusLogic.39 GetCommDGCXM2MSummary (mdlReq_MCXNCDEX.16).
+-- DGCX M2M summary: clsBusLogic.39 GetCommDGCXM2MSummary (mdlReq_MCXNCDEX.M2MSummaryAndRCM).
 CREATE PROCEDURE dbo.Proc_DGCXM2MSummary
     @LoginID varchar(20) = ''
 AS
@@ -1568,7 +1568,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DealMoneyReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealMoneyReport
 GO
--- MCX deal money report (ledger, M2M and margin per client): clsBusLogic.49 GetDealMoneyReport (mdlReq_MCXNCDEX.17).
+-- MCX deal money report (ledger, M2M and margin per client): clsBusLogic.49 GetDealMoneyReport (mdlReq_MCXNCDEX.IpstaDGCXAndReports).
 CREATE PROCEDURE dbo.Proc_DealMoneyReport
     @Loginid varchar(20) = ''
 AS
@@ -1576,7 +1576,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp1') IS NOT NULL DROP PROCEDURE dbo.Proc_sp1
 GO
--- MCX and NCDEX report 1 (risk per client): clsBusLogic.49 Getsp1 (mdlReq_MCXNCDEX.17).
+-- MCX and NCDEX report 1 (risk per client): clsBusLogic.49 Getsp1 (mdlReq_MCXNCDEX.IpstaDGCXAndReports).
 CREATE PROCEDURE dbo.Proc_sp1
     @Loginid varchar(20) = ''
 AS
@@ -1584,7 +1584,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_Quavetixreport') IS NOT NULL DROP PROCEDURE dbo.Proc_Quavetixreport
 GO
--- Commodity client report of the AFCL type: clsBusLogic.49 GetQuavetixreport (mdlReq_MCXNCDEX.18).
+-- Commodity client report of the AFCL type: clsBusLogic.49 GetQuavetixreport (mdlReq_MCXNCDEX.Report6AndScripwisePosn).
 CREATE PROCEDURE dbo.Proc_Quavetixreport
     @Loginid varchar(20) = ''
 AS
@@ -1592,7 +1592,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp2') IS NOT NULL DROP PROCEDURE dbo.Proc_sp2
 GO
--- MCX and NCDEX report 2 (positions per contract): clsBusLogic.49 Getsp2 (mdlReq_MCXNCDEX.17).
+-- MCX and NCDEX report 2 (positions per contract): clsBusLogic.49 Getsp2 (mdlReq_MCXNCDEX.IpstaDGCXAndReports).
 CREATE PROCEDURE dbo.Proc_sp2
     @Loginid varchar(20) = ''
 AS
@@ -1600,7 +1600,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommodityScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQty
 GO
--- Commodity quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCommodityQty (mdlReq_MCXNCDEX.7).
+-- Commodity quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCommodityQty (mdlReq_MCXNCDEX.AllSegConversionAndShortfall).
 CREATE PROCEDURE dbo.PROC_CommodityScripWiseQty
     @ScripName varchar(50) = '',
     @LoginID varchar(20) = ''
@@ -1609,7 +1609,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CurrencyScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyScripWiseQty
 GO
--- Currency quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCurrQty (mdlReq_MCXNCDEX.8).
+-- Currency quantities per contract of an underlying: clsBusLogic.35 GetCombinedScripWiseCurrQty (mdlReq_MCXNCDEX.CombinedScripQty).
 CREATE PROCEDURE dbo.PROC_CurrencyScripWiseQty
     @ScripName varchar(50) = '',
     @LoginID varchar(20) = ''
@@ -1618,7 +1618,7 @@ AS
 GO
 IF OBJECT_ID('dbo.proc_ScripwiseClientPosition') IS NOT NULL DROP PROCEDURE dbo.proc_ScripwiseClientPosition
 GO
--- Commodity positions scrip by scrip: clsBusLogic.50 getScripwiseClientPosition (mdlReq_MCXNCDEX.18).
+-- Commodity positions scrip by scrip: clsBusLogic.50 getScripwiseClientPosition (mdlReq_MCXNCDEX.Report6AndScripwisePosn).
 CREATE PROCEDURE dbo.proc_ScripwiseClientPosition
     @Loginid varchar(20) = ''
 AS
@@ -1626,7 +1626,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp5') IS NOT NULL DROP PROCEDURE dbo.Proc_sp5
 GO
--- MCX and NCDEX report 5 (a client's positions): clsBusLogic.49 Getsp5 (mdlReq_MCXNCDEX.17).
+-- MCX and NCDEX report 5 (a client's positions): clsBusLogic.49 Getsp5 (mdlReq_MCXNCDEX.IpstaDGCXAndReports).
 CREATE PROCEDURE dbo.Proc_sp5
     @Loginid varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -1635,7 +1635,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_sp6') IS NOT NULL DROP PROCEDURE dbo.Proc_sp6
 GO
--- MCX and NCDEX report 6 (a client's trades): clsBusLogic.49 Getsp6 (mdlReq_MCXNCDEX.18).
+-- MCX and NCDEX report 6 (a client's trades): clsBusLogic.49 Getsp6 (mdlReq_MCXNCDEX.Report6AndScripwisePosn).
 CREATE PROCEDURE dbo.Proc_sp6
     @Loginid varchar(20) = '',
     @ClientCode varchar(30) = ''
@@ -1644,7 +1644,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DealerWiseIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseIntradayCombined
 GO
--- MCX and NCDEX positions of a dealer's clients: clsBusLogic.29 GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.2); @Flag
+-- MCX and NCDEX positions of a dealer's clients: clsBusLogic.29 GetDealerWiseIntradayCombined (mdlReq_MCXNCDEX.MCXClientPosnBOD); @Flag
 -- (the request's DataWithZero) 0 leaves out the positions squared off.
 CREATE PROCEDURE dbo.Proc_DealerWiseIntradayCombined
     @DealerID varchar(30) = '',
@@ -1655,7 +1655,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CLCommIntradayCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_CLCommIntradayCombined
 GO
--- MCX and NCDEX intraday positions of a dealer's clients (@BranchCode the login): clsBusLogic.29 GetCLCommIntradayCombined (mdlReq_MCXNCDEX.3).
+-- MCX and NCDEX intraday positions of a dealer's clients (@BranchCode the login): clsBusLogic.29 GetCLCommIntradayCombined (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_CLCommIntradayCombined
     @DealerID varchar(30) = '',
     @BranchCode varchar(30) = ''
@@ -1679,7 +1679,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CommBranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummary
 GO
--- Commodity summary per branch: clsBusLogic.30 GetCommBranchWiseSummary (mdlReq_MCXNCDEX.11).
+-- Commodity summary per branch: clsBusLogic.30 GetCommBranchWiseSummary (mdlReq_MCXNCDEX.ArbitrageAndBranchSummary).
 CREATE PROCEDURE dbo.PROC_CommBranchWiseSummary
     @Segment varchar(10) = '',
     @LoginID varchar(20) = ''
@@ -1688,7 +1688,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommBranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
 GO
--- Commodity summary per client of a branch (@ClientCode the branch): clsBusLogic.30 GetCommBranchWiseSummaryDetails (mdlReq_MCXNCDEX.11).
+-- Commodity summary per client of a branch (@ClientCode the branch): clsBusLogic.30 GetCommBranchWiseSummaryDetails (mdlReq_MCXNCDEX.ArbitrageAndBranchSummary).
 CREATE PROCEDURE dbo.PROC_CommBranchWiseSummaryDetail
     @Segment varchar(10) = '',
     @ClientCode varchar(30) = '',
@@ -1839,7 +1839,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CombinedCommShort') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedCommShort
 GO
--- MCX and NCDEX open positions (@Exchange 0 both, else the ExchSegment): clsBusLogic.22 GetNakedShortMCXData (mdlReq_MCXNCDEX.13).
+-- MCX and NCDEX open positions (@Exchange 0 both, else the ExchSegment): clsBusLogic.22 GetNakedShortMCXData (mdlReq_MCXNCDEX.ShortfallAndPosnLimits).
 CREATE PROCEDURE dbo.PROC_CombinedCommShort
     @LoginID varchar(20) = '',
     @ScripName varchar(50) = '',
@@ -1893,7 +1893,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
 GO
--- Commodity positions against the client limits: clsBusLogic.24 GetClientWisePositionLimit (mdlReq_MCXNCDEX.13).
+-- Commodity positions against the client limits: clsBusLogic.24 GetClientWisePositionLimit (mdlReq_MCXNCDEX.ShortfallAndPosnLimits).
 CREATE PROCEDURE dbo.Proc_CommodityClientWisePosnLimit
     @LoginID varchar(20) = ''
 AS
@@ -1901,7 +1901,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommodityContractWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityContractWisePosnLimit
 GO
--- Commodity positions against the limits per contract (@ClientMember 1 per client, else the member): clsBusLogic.24 GetContractWisePositionLimit (mdlReq_MCXNCDEX.13).
+-- Commodity positions against the limits per contract (@ClientMember 1 per client, else the member): clsBusLogic.24 GetContractWisePositionLimit (mdlReq_MCXNCDEX.ShortfallAndPosnLimits).
 CREATE PROCEDURE dbo.Proc_CommodityContractWisePosnLimit
     @LoginID varchar(20) = '',
     @ClientMember smallint = 0
@@ -1915,7 +1915,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityMemberWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityMemberWisePosnLimit
 GO
--- Commodity positions against the member limits: clsBusLogic.25 GetTMemberWisePositionLimit (mdlReq_MCXNCDEX.14).
+-- Commodity positions against the member limits: clsBusLogic.25 GetTMemberWisePositionLimit (mdlReq_MCXNCDEX.NCDEXClientPosnBOD).
 CREATE PROCEDURE dbo.Proc_CommodityMemberWisePosnLimit
     @LoginID varchar(20) = ''
 AS
@@ -1923,7 +1923,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CurrencyContractWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrencyContractWisePosnLimit
 GO
--- Currency positions against the limits per contract: clsBusLogic.25 CurrGetContractWisePositionLimit (mdlReq_MCXNCDEX.14).
+-- Currency positions against the limits per contract: clsBusLogic.25 CurrGetContractWisePositionLimit (mdlReq_MCXNCDEX.NCDEXClientPosnBOD).
 CREATE PROCEDURE dbo.Proc_CurrencyContractWisePosnLimit
     @LoginID varchar(20) = '',
     @ClientMember smallint = 0
@@ -1959,7 +1959,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_CommArbritageI') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbritageI
 GO
--- Commodity positions per dealer: clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.11). @MyClients is left unread:
+-- Commodity positions per dealer: clsBusLogic.29 GetCommArbitrageRepIData (mdlReq_MCXNCDEX.ArbitrageAndBranchSummary). @MyClients is left unread:
 -- the caller passes no login whose clients it could keep.
 CREATE PROCEDURE dbo.Proc_CommArbritageI
     @Segment varchar(10) = '',
@@ -1974,7 +1974,7 @@ END
 GO
 IF OBJECT_ID('dbo.PRoc_CommArbritageIDetails') IS NOT NULL DROP PROCEDURE dbo.PRoc_CommArbritageIDetails
 GO
--- A dealer's commodity positions per contract: clsBusLogic.29 GetCommArbitrageRepIDetData (mdlReq_MCXNCDEX.11).
+-- A dealer's commodity positions per contract: clsBusLogic.29 GetCommArbitrageRepIDetData (mdlReq_MCXNCDEX.ArbitrageAndBranchSummary).
 CREATE PROCEDURE dbo.PRoc_CommArbritageIDetails
     @Segment varchar(10) = '',
     @DealerID varchar(30) = ''
@@ -2017,7 +2017,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MCXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXRCMTradesData
 GO
--- MCX trades for the RCM check: clsbuslogic.40 GetMCXRCMTrds (mdlReq_MCXNCDEX.16).
+-- MCX trades for the RCM check: clsbuslogic.40 GetMCXRCMTrds (mdlReq_MCXNCDEX.M2MSummaryAndRCM).
 CREATE PROCEDURE dbo.PROC_MCXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2026,7 +2026,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NCDEXRCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXRCMTradesData
 GO
--- NCDEX trades for the RCM check: clsbuslogic.40 GetNCDEXRCMTrds (mdlReq_MCXNCDEX.16).
+-- NCDEX trades for the RCM check: clsbuslogic.40 GetNCDEXRCMTrds (mdlReq_MCXNCDEX.M2MSummaryAndRCM).
 CREATE PROCEDURE dbo.PROC_NCDEXRCMTradesData
     @LoginID varchar(20) = '',
     @Filter varchar(10) = '0'
@@ -2054,7 +2054,7 @@ GO
 IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
 GO
 -- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
--- (mdlReq_MCXNCDEX.12, mdlReq_xHawkEye.19); @Current / @History (the request's Filter and DataWithZero) are left unread:
+-- (mdlReq_MCXNCDEX.M2MReportsAndRCM, mdlReq_xHawkEye.19); @Current / @History (the request's Filter and DataWithZero) are left unread:
 -- the caller's values have no meaning the code states (which value picks today's or earlier trades).
 CREATE PROCEDURE dbo.PROC_RCMTradesData
     @LoginID varchar(20) = '',
@@ -2119,7 +2119,7 @@ GO
 IF OBJECT_ID('dbo.PROC_CommodityScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
 GO
 -- The clients' commodity positions in one contract (@ScripName, @Expiry a D2N time; @Segment the exchange, '' MCX and
--- NCDEX): clsBusLogic.35 GetCombinedScripWiseCommodityQtyDetails (mdlReq_MCXNCDEX.8).
+-- NCDEX): clsBusLogic.35 GetCombinedScripWiseCommodityQtyDetails (mdlReq_MCXNCDEX.CombinedScripQty).
 CREATE PROCEDURE dbo.PROC_CommodityScripWiseQtyDetails
     @ScripName varchar(50) = '',
     @Expiry varchar(20) = '0',
@@ -2138,7 +2138,7 @@ GO
 IF OBJECT_ID('dbo.PROC_CurrencyScripWiseQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrencyScripWiseQtyDetails
 GO
 -- The clients' currency positions in one contract (@Segment '' every currency segment): clsBusLogic.35
--- GetCombinedScripWiseCurrQtyDetails (mdlReq_MCXNCDEX.8).
+-- GetCombinedScripWiseCurrQtyDetails (mdlReq_MCXNCDEX.CombinedScripQty).
 CREATE PROCEDURE dbo.PROC_CurrencyScripWiseQtyDetails
     @ScripName varchar(50) = '',
     @Expiry varchar(20) = '0',
@@ -2425,7 +2425,7 @@ GO
 IF OBJECT_ID('dbo.Proc_CommArbriTage3') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbriTage3
 GO
 -- Each client's commodity positions of an underlying on both exchanges (MCX near and far expiries, NCDEX) with the margins
--- and booked M2M of each (@iView 1 the clients holding both sides): clsBusLogic.29 GetCommArbitrageRep3Data (mdlReq_MCXNCDEX.10).
+-- and booked M2M of each (@iView 1 the clients holding both sides): clsBusLogic.29 GetCommArbitrageRep3Data (mdlReq_MCXNCDEX.MarginAndBackOffice).
 CREATE PROCEDURE dbo.Proc_CommArbriTage3
     @iView varchar(10) = '0'
 AS
@@ -2447,7 +2447,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommArbitage3Details') IS NOT NULL DROP PROCEDURE dbo.Proc_CommArbitage3Details
 GO
--- The arbitrage report 3 of the clients of one dealer (@DealerID): clsBusLogic.29 GetCommArbitrageRep3Details (mdlReq_MCXNCDEX.10).
+-- The arbitrage report 3 of the clients of one dealer (@DealerID): clsBusLogic.29 GetCommArbitrageRep3Details (mdlReq_MCXNCDEX.MarginAndBackOffice).
 CREATE PROCEDURE dbo.Proc_CommArbitage3Details
     @DealerID varchar(30) = '',
     @iView varchar(10) = '0'
@@ -2465,7 +2465,7 @@ IF OBJECT_ID('dbo.PROC_CommodityITMOTM') IS NOT NULL DROP PROCEDURE dbo.PROC_Com
 GO
 -- Commodity option positions with the underlying's price (its future's close in the SPAN file), in or out of the money and
 -- by how many ticks (@TickValue the tick, 0 one rupee); @Option 1 in the money only, 2 out only; @ExpiryOption 1 one expiry
--- (@Expiry D2N); @Exchange the exchange ('' all). clsBusLogic.49 GetCommITMOTM (mdlReq_MCXNCDEX.14).
+-- (@Expiry D2N); @Exchange the exchange ('' all). clsBusLogic.49 GetCommITMOTM (mdlReq_MCXNCDEX.NCDEXClientPosnBOD).
 CREATE PROCEDURE dbo.PROC_CommodityITMOTM
     @LoginID varchar(20) = '',
     @TickValue int = 0,
@@ -2493,7 +2493,7 @@ IF OBJECT_ID('dbo.Proc_AllSegmentCombined') IS NOT NULL DROP PROCEDURE dbo.Proc_
 GO
 -- Each client's day over every segment (one client or ''): ledger per exchange (BO*), M2M and SPAN, exposure and total
 -- margin now and at the start of the day per segment (NSE cash 0, F&O 2, currency 3, MCX 4, MCX currency 5, NCDEX 6).
--- clsBusLogic.34 GetAllSegmentCombined (mdlReq_MCXNCDEX.3).
+-- clsBusLogic.34 GetAllSegmentCombined (mdlReq_MCXNCDEX.AllClientPosnAndTrades).
 CREATE PROCEDURE dbo.Proc_AllSegmentCombined
     @ClientCode varchar(30) = '',
     @LoginID varchar(20) = ''
@@ -2553,7 +2553,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientBackOFFICEDetails
 GO
--- A client's equity ledger: clsBusLogic.12 GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+-- A client's equity ledger: clsBusLogic.12 GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.18).
 CREATE PROCEDURE dbo.PROC_ClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2563,7 +2563,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommodityClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
 GO
--- A client's commodity ledger: clsBusLogic.12 GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+-- A client's commodity ledger: clsBusLogic.12 GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.18).
 CREATE PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2573,7 +2573,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NDFCClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
 GO
--- A client's ledger of every segment (NDFC): clsBusLogic.12 GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.10, mdlReq_xHawkEye.18).
+-- A client's ledger of every segment (NDFC): clsBusLogic.12 GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.18).
 CREATE PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2584,7 +2584,7 @@ GO
 IF OBJECT_ID('dbo.PROC_NCDEXDELIVERYLIST') IS NOT NULL DROP PROCEDURE dbo.PROC_NCDEXDELIVERYLIST
 GO
 -- The NCDEX contracts in their delivery intention period (the five days up to expiry) from the NCDEX scrip master, Expiry
--- and the intention dates as D2N times: clsBusLogic.36 GetNCDEXDeliveryList (mdlReq_MCXNCDEX.12).
+-- and the intention dates as D2N times: clsBusLogic.36 GetNCDEXDeliveryList (mdlReq_MCXNCDEX.M2MReportsAndRCM).
 CREATE PROCEDURE dbo.PROC_NCDEXDELIVERYLIST
 AS
 BEGIN
@@ -2600,7 +2600,7 @@ GO
 IF OBJECT_ID('dbo.Proc_getLatestSpan') IS NOT NULL DROP PROCEDURE dbo.Proc_getLatestSpan
 GO
 -- The last SPAN file uploaded of a segment (UploadFileName; @Seg 6 NCDEX, 4 MCX, 5 MCX currency, 3 NSE currency, else the
--- NCDEX one): FName and DataDt. clsbuslogic.16 GetNCDEXSPANFileName (mdlReq_MCXNCDEX.15).
+-- NCDEX one): FName and DataDt. clsbuslogic.16 GetNCDEXSPANFileName (mdlReq_MCXNCDEX.NCDEXSpanAndShortfall).
 CREATE PROCEDURE dbo.Proc_getLatestSpan
     @Seg int = 6
 AS
@@ -2614,7 +2614,7 @@ GO
 IF OBJECT_ID('dbo.PROC_PERCENTAGE') IS NOT NULL DROP PROCEDURE dbo.PROC_PERCENTAGE
 GO
 -- The last NSE F&O percentage file uploaded (UploadFileName FType PERCENTAGE); its name is read as FType.
--- clsbuslogic.16 GetPercentage (mdlReq_MCXNCDEX.15).
+-- clsbuslogic.16 GetPercentage (mdlReq_MCXNCDEX.NCDEXSpanAndShortfall).
 CREATE PROCEDURE dbo.PROC_PERCENTAGE
 AS
 BEGIN
