@@ -352,7 +352,7 @@ EXEC dbo.PROC_DealerWiseTradeDetails @DealerID, @SymbolSeries
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportVI') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportVI
 GO
--- clsBusLogic.19 ArbitrageReportVI (mdlReq_MoreReports.7): per dealer and underlying the BSE and NSE cash quantities
+-- clsBusLogic.19 ArbitrageReportVI (mdlReq_MoreReports.ArbitrageReportsVIAndIX): per dealer and underlying the BSE and NSE cash quantities
 -- and rates against the current, next and far month futures, the basis (futures less cash, in rupees and basis
 -- points), the roll from current to next month, and the P&L; BanSecurity 1 for a scrip in the F&O ban.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportVI
@@ -383,7 +383,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportIX') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportIX
 GO
--- clsBusLogic.19 ArbitrageReportIX (mdlReq_MoreReports.7): Proc_ArbitrageReportVI with the BOD cash and futures, the
+-- clsBusLogic.19 ArbitrageReportIX (mdlReq_MoreReports.ArbitrageReportsVIAndIX): Proc_ArbitrageReportVI with the BOD cash and futures, the
 -- exposure of cash and F&O, the share of the market-wide limit and the short cash paid for.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportIX
 AS
@@ -418,7 +418,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportVII') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportVII
 GO
--- clsBusLogic.19 ArbitrageReportVII (mdlReq_MoreReports.8): each dealer's net and gross quantity and value, turnover
+-- clsBusLogic.19 ArbitrageReportVII (mdlReq_MoreReports.ArbitrageVIIAndZoneRemarks): each dealer's net and gross quantity and value, turnover
 -- and P&L against what its clients' limits allow (CUSTOMERMASTER exposure limit).
 CREATE PROCEDURE dbo.Proc_ArbitrageReportVII
     @LoginID varchar(20)
@@ -435,7 +435,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ArbitrageReportVIII') IS NOT NULL DROP PROCEDURE dbo.Proc_ArbitrageReportVIII
 GO
--- clsBusLogic.19 ArbitrageReportVIII (mdlReq_MoreReports.8): per client of the login its bought and sold quantity and
+-- clsBusLogic.19 ArbitrageReportVIII (mdlReq_MoreReports.ArbitrageVIIAndZoneRemarks): per client of the login its bought and sold quantity and
 -- value, ledger, net quantity and value, M2M and margins.
 CREATE PROCEDURE dbo.Proc_ArbitrageReportVIII
     @LoginID varchar(20)

@@ -6,7 +6,7 @@
 
 IF OBJECT_ID('dbo.Proc_Banscrips') IS NOT NULL DROP PROCEDURE dbo.Proc_Banscrips
 GO
--- clsBusLogic.18 GetBanScrips (mdlReq_MoreReports.4): the F&O ban scrips; @Segment Trd only those traded today by the
+-- clsBusLogic.18 GetBanScrips (mdlReq_MoreReports.BanScrips): the F&O ban scrips; @Segment Trd only those traded today by the
 -- login's clients.
 CREATE PROCEDURE dbo.Proc_Banscrips
     @Segment varchar(10), @LoginID varchar(20)
@@ -20,7 +20,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BanscripsTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_BanscripsTrades
 GO
--- clsBusLogic.18 GetBanScripsTrades (mdlReq_MoreReports.4): the login's clients' trades today in ban scrips.
+-- clsBusLogic.18 GetBanScripsTrades (mdlReq_MoreReports.BanScrips): the login's clients' trades today in ban scrips.
 CREATE PROCEDURE dbo.Proc_BanscripsTrades
     @LoginID varchar(20)
 AS
@@ -32,7 +32,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Banscripsummary') IS NOT NULL DROP PROCEDURE dbo.PROC_Banscripsummary
 GO
--- clsBusLogic.18 BanScripsummary (mdlReq_MoreReports.4): per client of the login and ban scrip its F&O position, its
+-- clsBusLogic.18 BanScripsummary (mdlReq_MoreReports.BanScrips): per client of the login and ban scrip its F&O position, its
 -- share of the exchange's open interest and the change of its open quantity today; @Holding 1 only open positions.
 CREATE PROCEDURE dbo.PROC_Banscripsummary
     @LoginID varchar(20), @Holding int = 0
@@ -51,7 +51,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BanscripProsummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BanscripProsummary
 GO
--- clsBusLogic.18 BanScripProsummary (mdlReq_MoreReports.4): PROC_Banscripsummary summed per ban scrip over the clients.
+-- clsBusLogic.18 BanScripProsummary (mdlReq_MoreReports.BanScrips): PROC_Banscripsummary summed per ban scrip over the clients.
 CREATE PROCEDURE dbo.PROC_BanscripProsummary
     @LoginID varchar(20), @Holding int = 0
 AS
@@ -68,7 +68,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Illiquidscrips') IS NOT NULL DROP PROCEDURE dbo.Proc_Illiquidscrips
 GO
--- clsBusLogic.18 GetIlliquidScrips (mdlReq_MoreReports.4): the exchanges' illiquid scrips; @Segment Trd only those traded
+-- clsBusLogic.18 GetIlliquidScrips (mdlReq_MoreReports.BanScrips): the exchanges' illiquid scrips; @Segment Trd only those traded
 -- today by the login's clients.
 CREATE PROCEDURE dbo.Proc_Illiquidscrips
     @Segment varchar(10), @LoginID varchar(20)
@@ -82,7 +82,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_IlliquidscripsTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_IlliquidscripsTrades
 GO
--- clsBusLogic.18 GetIlliquidScripsTrades (mdlReq_MoreReports.5): the login's clients' trades today in illiquid scrips of
+-- clsBusLogic.18 GetIlliquidScripsTrades (mdlReq_MoreReports.IlliquidScripsAndBSEGroups): the login's clients' trades today in illiquid scrips of
 -- one exchange (@Seg TB BSE, TN NSE: its last letter).
 CREATE PROCEDURE dbo.Proc_IlliquidscripsTrades
     @Seg varchar(10), @LoginID varchar(20)
@@ -97,7 +97,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Illiquidscripsummary') IS NOT NULL DROP PROCEDURE dbo.Proc_Illiquidscripsummary
 GO
--- clsBusLogic.18 IlliquidScripsummary (mdlReq_MoreReports.5): per illiquid scrip (@ScripCode one, '' all) the login's
+-- clsBusLogic.18 IlliquidScripsummary (mdlReq_MoreReports.IlliquidScripsAndBSEGroups): per illiquid scrip (@ScripCode one, '' all) the login's
 -- clients' cash position and their share of the exchange's traded quantity, on exchange @ExchType (as ILLIQUIDSCRIPS:
 -- 0 BSE, 1 NSE).
 CREATE PROCEDURE dbo.Proc_Illiquidscripsummary
@@ -118,7 +118,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_IlliquidScripSummaryDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_IlliquidScripSummaryDetails
 GO
--- clsBusLogic.18 GetIlliquidScripsummaryDetails (mdlReq_MoreReports.5): the login's clients' cash positions in one
+-- clsBusLogic.18 GetIlliquidScripsummaryDetails (mdlReq_MoreReports.IlliquidScripsAndBSEGroups): the login's clients' cash positions in one
 -- illiquid scrip, on exchange @ExchType (0 BSE, 1 NSE).
 CREATE PROCEDURE dbo.PROC_IlliquidScripSummaryDetails
     @ScripCode varchar(20), @LoginID varchar(20), @ExchType int = 0
@@ -134,7 +134,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetBSEGroupNames') IS NOT NULL DROP PROCEDURE dbo.PROC_GetBSEGroupNames
 GO
--- clsBusLogic.18 GetBSEGroupNames (mdlReq_MoreReports.5): the BSE scrip groups (the BSE cash master's series).
+-- clsBusLogic.18 GetBSEGroupNames (mdlReq_MoreReports.IlliquidScripsAndBSEGroups): the BSE scrip groups (the BSE cash master's series).
 CREATE PROCEDURE dbo.PROC_GetBSEGroupNames
 AS
 BEGIN
@@ -144,7 +144,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BSEGroupWiseCashQty') IS NOT NULL DROP PROCEDURE dbo.PROC_BSEGroupWiseCashQty
 GO
--- clsBusLogic.19 GetBSEGroupWiseCashQty (mdlReq_MoreReports.5): per BSE scrip of a group the login's clients' position.
+-- clsBusLogic.19 GetBSEGroupWiseCashQty (mdlReq_MoreReports.IlliquidScripsAndBSEGroups): per BSE scrip of a group the login's clients' position.
 CREATE PROCEDURE dbo.PROC_BSEGroupWiseCashQty
     @GrpName varchar(10), @LoginID varchar(20)
 AS
@@ -160,7 +160,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BSEGroupWiseCashQtyDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_BSEGroupWiseCashQtyDetails
 GO
--- clsBusLogic.19 GetBSEGroupWiseCashQtyDetails (mdlReq_MoreReports.6): the login's clients' positions in a BSE scrip.
+-- clsBusLogic.19 GetBSEGroupWiseCashQtyDetails (mdlReq_MoreReports.LedBalHistoryAndPosnLimits): the login's clients' positions in a BSE scrip.
 CREATE PROCEDURE dbo.PROC_BSEGroupWiseCashQtyDetails
     @ScripCode varchar(20), @LoginID varchar(20)
 AS
@@ -191,7 +191,7 @@ WHERE B.BS = 'B' AND B.TradeNo <> '0'
 GO
 IF OBJECT_ID('dbo.PROC_CrossTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CrossTrades
 GO
--- clsBusLogic.17 GetCrossTradesData (mdlReq_MoreReports.2): the equity cross trades of the login's clients; @Type C cash,
+-- clsBusLogic.17 GetCrossTradesData (mdlReq_MoreReports.MarketPosnAndCrossTrades): the equity cross trades of the login's clients; @Type C cash,
 -- F F&O, '' both; @Filter a client code, @BranchFilter a branch ('' or 0 all).
 CREATE PROCEDURE dbo.PROC_CrossTrades
     @Type varchar(10) = '', @LoginID varchar(20) = '', @Filter varchar(20) = '', @BranchFilter varchar(20) = ''
@@ -207,7 +207,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CommCrossTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CommCrossTrades
 GO
--- clsBusLogic.17 GetCommCrossTradesData (mdlReq_MoreReports.3): the commodity cross trades (MCX, NCDEX) of the login's
+-- clsBusLogic.17 GetCommCrossTradesData (mdlReq_MoreReports.CrossTradesAndOpenInterest): the commodity cross trades (MCX, NCDEX) of the login's
 -- clients; @Type MCX or NCDEX, '' both; @Filter a client code.
 CREATE PROCEDURE dbo.PROC_CommCrossTrades
     @Type varchar(10) = '', @LoginID varchar(20) = '', @Filter varchar(20) = ''
@@ -222,7 +222,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CurrCrossTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CurrCrossTrades
 GO
--- clsBusLogic.17 GetCurrCrossTradesData (mdlReq_MoreReports.3): the currency cross trades of the login's clients (@Type
+-- clsBusLogic.17 GetCurrCrossTradesData (mdlReq_MoreReports.CrossTradesAndOpenInterest): the currency cross trades of the login's clients (@Type
 -- CurrCT: between two clients; CurrST, which the data layer calls Self: a client's own buy and sell).
 CREATE PROCEDURE dbo.PROC_CurrCrossTrades
     @Type varchar(10) = '', @LoginID varchar(20) = '', @Filter varchar(20) = ''
@@ -237,7 +237,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetBulkDeal') IS NOT NULL DROP PROCEDURE dbo.Proc_GetBulkDeal
 GO
--- clsBusLogic.17 GetBulkDeal (mdlReq_MoreReports.2): a client's day's bought or sold quantity of a cash scrip that
+-- clsBusLogic.17 GetBulkDeal (mdlReq_MoreReports.MarketPosnAndCrossTrades): a client's day's bought or sold quantity of a cash scrip that
 -- reaches half a percent of the exchange's traded quantity (a bulk deal), for the clients the login (@BranchCode) sees.
 CREATE PROCEDURE dbo.Proc_GetBulkDeal
     @BranchCode varchar(20)
@@ -256,7 +256,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CirCuit') IS NOT NULL DROP PROCEDURE dbo.PROC_CirCuit
 GO
--- clsBusLogic.20 GetCircuitObservationData (mdlReq_MoreReports.10): cash scrips whose move since the previous close
+-- clsBusLogic.20 GetCircuitObservationData (mdlReq_MoreReports.CircuitObservation): cash scrips whose move since the previous close
 -- (CurrPercentage) comes within @percent points of their circuit band (LowerCIR/UpperCIR of the scrip master);
 -- @Myscrips 1 only scrips the clients hold or traded, @BSE/@NSE the exchanges; the clients' quantities, booked and
 -- open M2M. @Filter1 stays unread: neither the server nor the data layer says which rows its number picks.
@@ -286,7 +286,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CircuitObservationDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CircuitObservationDetails
 GO
--- clsBusLogic.27 GetCircuitObservationDetails (mdlReq_MoreReports.10): the login's clients' positions in the scrip.
+-- clsBusLogic.27 GetCircuitObservationDetails (mdlReq_MoreReports.CircuitObservation): the login's clients' positions in the scrip.
 -- @Filter1 stays unread: as in PROC_CirCuit, nothing says which rows its number picks.
 CREATE PROCEDURE dbo.Proc_CircuitObservationDetails
     @SymbolSeries varchar(50), @LoginID varchar(20), @Filter1 int = 0
@@ -301,7 +301,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CirCuitObservationII') IS NOT NULL DROP PROCEDURE dbo.PROC_CirCuitObservationII
 GO
--- clsBusLogic.20 GetCircuitObservationIIData (mdlReq_MoreReports.10): the cash scrips the login's clients hold or traded
+-- clsBusLogic.20 GetCircuitObservationIIData (mdlReq_MoreReports.CircuitObservation): the cash scrips the login's clients hold or traded
 -- that moved @CirCuitPerC percent or more (@CircuitPerCBy 0 either way, 1 up, 2 down) since the previous close;
 -- @LongShort 1 long, 2 short positions; @Holding 1 only open positions.
 CREATE PROCEDURE dbo.PROC_CirCuitObservationII
@@ -325,7 +325,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CirCuitObservationIIDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CirCuitObservationIIDetails
 GO
--- clsBusLogic.20 GetCircuitObservationIIDetails (mdlReq_MoreReports.10): the login's clients' positions in the scrip with
+-- clsBusLogic.20 GetCircuitObservationIIDetails (mdlReq_MoreReports.CircuitObservation): the login's clients' positions in the scrip with
 -- their ledger, holdings, the scrip's weight in them and how far ledger and holdings cover the position; the scrip only
 -- when it moved @CirCuitPerC percent (@CircuitPerCBy as in PROC_CirCuitObservationII).
 CREATE PROCEDURE dbo.PROC_CirCuitObservationIIDetails
@@ -354,7 +354,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_OurMktPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_OurMktPosition
 GO
--- clsBusLogic.17 GetOurMktPosition (mdlReq_MoreReports.2): per equity scrip of the clients the login (@BranchCode) sees
+-- clsBusLogic.17 GetOurMktPosition (mdlReq_MoreReports.MarketPosnAndCrossTrades): per equity scrip of the clients the login (@BranchCode) sees
 -- the bought, sold and gross value, the exposure, booked and open M2M and the broker's share of the exchange's traded
 -- quantity; @sType C cash, F F&O, '' both.
 CREATE PROCEDURE dbo.Proc_OurMktPosition
@@ -374,7 +374,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OurMktPositionComm') IS NOT NULL DROP PROCEDURE dbo.PROC_OurMktPositionComm
 GO
--- clsBusLogic.17 GetOurMktPositionComm (mdlReq_MoreReports.2): Proc_OurMktPosition for the commodities (@sType MCX or
+-- clsBusLogic.17 GetOurMktPositionComm (mdlReq_MoreReports.MarketPosnAndCrossTrades): Proc_OurMktPosition for the commodities (@sType MCX or
 -- NCDEX, '' both).
 CREATE PROCEDURE dbo.PROC_OurMktPositionComm
     @sType varchar(10) = '', @BranchCode varchar(20) = ''
@@ -391,7 +391,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Stake') IS NOT NULL DROP PROCEDURE dbo.PROC_Stake
 GO
--- clsBusLogic.17 GetStakeData (mdlReq_MoreReports.3): per client of the login and cash scrip its open quantity as a share
+-- clsBusLogic.17 GetStakeData (mdlReq_MoreReports.CrossTradesAndOpenInterest): per client of the login and cash scrip its open quantity as a share
 -- of the exchange's traded quantity, its value at the last rate and the client's ledger.
 CREATE PROCEDURE dbo.PROC_Stake
     @LoginID varchar(20)
@@ -452,7 +452,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortCash') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortCash
 GO
--- clsBusLogic.21 GetNakedShortCashData (mdlReq_MoreReports.11): the login's clients' cash positions sold short beyond
+-- clsBusLogic.21 GetNakedShortCashData (mdlReq_MoreReports.NakedShortAndPledgeReports): the login's clients' cash positions sold short beyond
 -- their holdings, with their ledger, the short as a percent of the traded quantity, the scrip's circuit band and the
 -- client's F&O position in the underlying; @IsBOD 1 counts the BOD in.
 CREATE PROCEDURE dbo.PROC_NakedshortCash
@@ -476,7 +476,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NakedshortFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_NakedshortFNO
 GO
--- clsBusLogic.21 GetNakedShortFNOData (mdlReq_MoreReports.11): the login's clients' short F&O positions (@LongShort 1
+-- clsBusLogic.21 GetNakedShortFNOData (mdlReq_MoreReports.NakedShortAndPledgeReports): the login's clients' short F&O positions (@LongShort 1
 -- long instead) in an underlying (@ScripName, '' all) and, with @ExpiryOption 1, one expiry (@Expiry; as
 -- Proc_InTheMoneyOutTheMoney); @ContractType 1 futures, 2 options.
 CREATE PROCEDURE dbo.PROC_NakedshortFNO
@@ -495,7 +495,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ScripWiseopenInterest') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseopenInterest
 GO
--- clsBusLogic.20 GetScripWiseOpenInterestData (mdlReq_MoreReports.3): per F&O underlying the login's clients' open
+-- clsBusLogic.20 GetScripWiseOpenInterestData (mdlReq_MoreReports.CrossTradesAndOpenInterest): per F&O underlying the login's clients' open
 -- quantity (BrokerOI) against the exchange's open interest now and the day before, its change and share, and the price
 -- change; @ContractType 1 futures, 2 options; @ShowAll 0 only underlyings the clients hold.
 CREATE PROCEDURE dbo.PROC_ScripWiseopenInterest
@@ -516,7 +516,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ScripWiseopenInterestDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseopenInterestDetails
 GO
--- clsBusLogic.20 GetScripWiseOpenInterestDetailsData (mdlReq_MoreReports.4): the login's clients' contracts in the underlying.
+-- clsBusLogic.20 GetScripWiseOpenInterestDetailsData (mdlReq_MoreReports.BanScrips): the login's clients' contracts in the underlying.
 CREATE PROCEDURE dbo.PROC_ScripWiseopenInterestDetails
     @ScripName varchar(50), @LoginID varchar(20), @Expiry bigint = 0, @ContractType int = 0, @ShowAll bit = 0
 AS
@@ -539,7 +539,7 @@ EXEC dbo.PROC_ScripWiseopenInterest '', 0, 0, 0
 GO
 IF OBJECT_ID('dbo.Proc_OpenInterestComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OpenInterestComm
 GO
--- clsBusLogic.43 GetCommOpenInterest, clsBusLogic.45 GetCombinedTMOIV (mdlReq_MoreReports.13, mdlReq_xHawkEye.46): per
+-- clsBusLogic.43 GetCommOpenInterest, clsBusLogic.45 GetCombinedTMOIV (mdlReq_MoreReports.SquareOffAndPledgeReports, mdlReq_xHawkEye.46): per
 -- commodity the open quantity of the login's clients (of one trading member, @TMCode) against the exchange's open
 -- interest and the member's limit.
 CREATE PROCEDURE dbo.Proc_OpenInterestComm
@@ -559,7 +559,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CurrencyClientWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrencyClientWisePosnLimit
 GO
--- clsBusLogic.25 CurrGetClientWisePositionLimit (mdlReq_MoreReports.6): per client of the login and currency
+-- clsBusLogic.25 CurrGetClientWisePositionLimit (mdlReq_MoreReports.LedBalHistoryAndPosnLimits): per client of the login and currency
 -- underlying its open quantity against the client limit (MarketWidePosnLimit.LimitQty) and the exchange's open interest.
 CREATE PROCEDURE dbo.Proc_CurrencyClientWisePosnLimit
     @LoginID varchar(20)
@@ -577,7 +577,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CurrencyMemberWisePosnLimit') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrencyMemberWisePosnLimit
 GO
--- clsBusLogic.25 CurrGetTMemberWisePositionLimit (mdlReq_MoreReports.6): per trading member (sub-broker) and currency
+-- clsBusLogic.25 CurrGetTMemberWisePositionLimit (mdlReq_MoreReports.LedBalHistoryAndPosnLimits): per trading member (sub-broker) and currency
 -- underlying its clients' open quantity against the member limit (FOLimitQty) and the exchange's open interest.
 CREATE PROCEDURE dbo.Proc_CurrencyMemberWisePosnLimit
     @LoginID varchar(20)
@@ -595,7 +595,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BranchwiseTurnoverDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchwiseTurnoverDetail
 GO
--- clsBusLogic.42 GetBranchTurn (mdlReq_MoreReports.12): per branch (Zone) of the login the day's turnover per exchange and
+-- clsBusLogic.42 GetBranchTurn (mdlReq_MoreReports.PledgeAndBranchwise): per branch (Zone) of the login the day's turnover per exchange and
 -- segment, futures and options apart.
 CREATE PROCEDURE dbo.PROC_BranchwiseTurnoverDetail
     @LoginID varchar(20)
@@ -617,7 +617,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_BranchwiseClientDetail') IS NOT NULL DROP PROCEDURE dbo.proc_BranchwiseClientDetail
 GO
--- clsBusLogic.42 GetBranchClient (mdlReq_MoreReports.12): per branch of the login its number of clients, of clients
+-- clsBusLogic.42 GetBranchClient (mdlReq_MoreReports.PledgeAndBranchwise): per branch of the login its number of clients, of clients
 -- trading today, and their turnover and M2M.
 CREATE PROCEDURE dbo.proc_BranchwiseClientDetail
     @LoginID varchar(20)
@@ -730,7 +730,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EVNOBEX_CommodityCombined') IS NOT NULL DROP PROCEDURE dbo.PROC_EVNOBEX_CommodityCombined
 GO
--- clsBusLogic.19 EVNOBEXCombinedCommodity (mdlReq_MoreReports.7): per client of the login its MCX and NCDEX ledgers,
+-- clsBusLogic.19 EVNOBEXCombinedCommodity (mdlReq_MoreReports.ArbitrageReportsVIAndIX): per client of the login its MCX and NCDEX ledgers,
 -- morning and current margins, booked and open M2M; @TradedToday 1 only clients with a commodity trade today,
 -- @FilterOption a client code or ''.
 CREATE PROCEDURE dbo.PROC_EVNOBEX_CommodityCombined

@@ -138,7 +138,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DisplayPledgeData') IS NOT NULL DROP PROCEDURE dbo.PROC_DisplayPledgeData
 GO
--- clsBusLogic.42 GetPledge1 (mdlReq_MoreReports.12): the shares of the login's debit clients that can be pledged, with
+-- clsBusLogic.42 GetPledge1 (mdlReq_MoreReports.PledgeAndBranchwise): the shares of the login's debit clients that can be pledged, with
 -- their value after haircut against the debit.
 CREATE PROCEDURE dbo.PROC_DisplayPledgeData
     @LoginID varchar(20)
@@ -154,7 +154,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_ClientStockType') IS NOT NULL DROP PROCEDURE dbo.proc_ClientStockType
 GO
--- clsBusLogic.42 GetPledgeReportDetails (mdlReq_MoreReports.12 ProcessPledge1Details): per client of the login its
+-- clsBusLogic.42 GetPledgeReportDetails (mdlReq_MoreReports.PledgeAndBranchwise ProcessPledge1Details): per client of the login its
 -- holdings by kind (beneficiary, DP, collateral) in quantity and value.
 CREATE PROCEDURE dbo.proc_ClientStockType
     @LoginID varchar(20)
@@ -168,7 +168,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DisplayPledgedClients') IS NOT NULL DROP PROCEDURE dbo.Proc_DisplayPledgedClients
 GO
--- clsBusLogic.42 GetPledge2 (mdlReq_MoreReports.12): the login's clients with a debit, the value of their collateral
+-- clsBusLogic.42 GetPledge2 (mdlReq_MoreReports.PledgeAndBranchwise): the login's clients with a debit, the value of their collateral
 -- already pledged and the debit left after it.
 CREATE PROCEDURE dbo.Proc_DisplayPledgedClients
     @LoginID varchar(20)
@@ -184,7 +184,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DisplayPledgeDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_DisplayPledgeDetails
 GO
--- clsBusLogic.42 GetPledgeReport2Details (mdlReq_MoreReports.12): the collateral shares of the login's debit clients.
+-- clsBusLogic.42 GetPledgeReport2Details (mdlReq_MoreReports.PledgeAndBranchwise): the collateral shares of the login's debit clients.
 CREATE PROCEDURE dbo.Proc_DisplayPledgeDetails
     @LoginID varchar(20)
 AS
@@ -197,7 +197,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportI
 GO
--- clsBusLogic.41 GetPledgeReportI (mdlReq_MoreReports.11): per scrip (@scripname one, '' all) the shares of the login's
+-- clsBusLogic.41 GetPledgeReportI (mdlReq_MoreReports.NakedShortAndPledgeReports): per scrip (@scripname one, '' all) the shares of the login's
 -- clients with a debit above @MaxAMt that can be pledged: their net quantity (holdings and the day's cash net), value
 -- and the quantity to pledge to cover @Perc percent of the debit; @Filter 1 (show all, as Proc_PledgeReportII) every
 -- client in debit, whatever @MaxAMt.
@@ -217,7 +217,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIDetails
 GO
--- clsBusLogic.41 GetPledgeReportIDetails (mdlReq_MoreReports.11): the clients of Proc_PledgeReportI for one scrip (@Filter
+-- clsBusLogic.41 GetPledgeReportIDetails (mdlReq_MoreReports.NakedShortAndPledgeReports): the clients of Proc_PledgeReportI for one scrip (@Filter
 -- as there).
 CREATE PROCEDURE dbo.Proc_PledgeReportIDetails
     @LoginID varchar(20), @SymbolSeries varchar(50), @MaxAMt int = 0, @Perc int = 100, @Filter int = 0
@@ -238,7 +238,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportII') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportII
 GO
--- clsBusLogic.42 GetPledgeReportII (mdlReq_MoreReports.11): per client of the login with a debit above @MaxAMt the amount
+-- clsBusLogic.42 GetPledgeReportII (mdlReq_MoreReports.NakedShortAndPledgeReports): per client of the login with a debit above @MaxAMt the amount
 -- to pledge (@Perc percent of the debit), the day's net cash sale and the value of its shares that can be pledged;
 -- @Filter (the caller's showall) 1 every client in debit, whatever @MaxAMt.
 CREATE PROCEDURE dbo.Proc_PledgeReportII
@@ -252,7 +252,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIIDetails
 GO
--- clsBusLogic.42 GetPledgeReportIIDetails (mdlReq_MoreReports.12): the shares of a client (@SymbolSeries the client
+-- clsBusLogic.42 GetPledgeReportIIDetails (mdlReq_MoreReports.PledgeAndBranchwise): the shares of a client (@SymbolSeries the client
 -- code) of Proc_PledgeReportII with the quantity to pledge, for a client in debit by more than @maxdebit (@filter 1: any
 -- debit). @filter1 stays unread: neither the server nor the data layer says which rows its number picks.
 CREATE PROCEDURE dbo.Proc_PledgeReportIIDetails
@@ -271,7 +271,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIII') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIII
 GO
--- clsBusLogic.42 GetPledgeReport (mdlReq_MoreReports.13): per client of the login its ledger, holdings, collateral and
+-- clsBusLogic.42 GetPledgeReport (mdlReq_MoreReports.SquareOffAndPledgeReports): per client of the login its ledger, holdings, collateral and
 -- the debit its collateral does not cover.
 CREATE PROCEDURE dbo.Proc_PledgeReportIII
     @LoginID varchar(20)
@@ -285,7 +285,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIIIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIIIDetails
 GO
--- clsBusLogic.42 GetPledgeReportIIIDetails (mdlReq_MoreReports.13): a client's holdings; @filter COLL only collateral.
+-- clsBusLogic.42 GetPledgeReportIIIDetails (mdlReq_MoreReports.SquareOffAndPledgeReports): a client's holdings; @filter COLL only collateral.
 CREATE PROCEDURE dbo.Proc_PledgeReportIIIDetails
     @LoginID varchar(20), @ClientCode varchar(20), @filter varchar(10) = ''
 AS
@@ -293,7 +293,7 @@ EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, @filter
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportIV') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportIV
 GO
--- clsBusLogic.43 GetPledgeReportIV (mdlReq_MoreReports.13): per client of the login with a debit, how far its approved
+-- clsBusLogic.43 GetPledgeReportIV (mdlReq_MoreReports.SquareOffAndPledgeReports): per client of the login with a debit, how far its approved
 -- (collateral) and liquid (beneficiary and DP) shares cover it, its illiquid shares and the shortfall in shares and
 -- in uncleared cheques.
 CREATE PROCEDURE dbo.Proc_PledgeReportIV
@@ -314,7 +314,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DispPhysicalDelivery') IS NOT NULL DROP PROCEDURE dbo.Proc_DispPhysicalDelivery
 GO
--- clsBusLogic.49 GetPhysicalDelivery (mdlReq_MoreReports.15): the login's clients' open stock F&O contracts of the
+-- clsBusLogic.49 GetPhysicalDelivery (mdlReq_MoreReports.DebitTradingAndPhysicalDelivery): the login's clients' open stock F&O contracts of the
 -- nearest expiry that settle by delivery, with their delivery quantity and value per client and per underlying, the
 -- margin it needs and the client's ledger against it (Risk); @Filter 1 only contracts in the money (options) or all
 -- futures.
@@ -343,7 +343,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PhysicalDeliveryDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_PhysicalDeliveryDetails
 GO
--- clsBusLogic.49 PhysicalDeliveryDetails (mdlReq_MoreReports.15): a client's F&O contracts of the nearest expiry, as
+-- clsBusLogic.49 PhysicalDeliveryDetails (mdlReq_MoreReports.DebitTradingAndPhysicalDelivery): a client's F&O contracts of the nearest expiry, as
 -- the position replies carry them.
 CREATE PROCEDURE dbo.Proc_PhysicalDeliveryDetails
     @ClientCode varchar(20), @LoginID varchar(20)
@@ -358,7 +358,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_T7DebitClient') IS NOT NULL DROP PROCEDURE dbo.Proc_T7DebitClient
 GO
--- clsBusLogic.45 GetProcessDebitClientTrading (mdlReq_MoreReports.15): the login's clients with a debit older than 7
+-- clsBusLogic.45 GetProcessDebitClientTrading (mdlReq_MoreReports.DebitTradingAndPhysicalDelivery): the login's clients with a debit older than 7
 -- days (@Filter 15, 30 older than that many days) who traded today, with the debit and the day's values.
 CREATE PROCEDURE dbo.Proc_T7DebitClient
     @LoginID varchar(20), @Filter int = 7
@@ -375,7 +375,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DrClientTrading') IS NOT NULL DROP PROCEDURE dbo.Proc_DrClientTrading
 GO
--- clsBusLogic.45 GetProcessDebitClientTradingDetails (mdlReq_MoreReports.15): the day's trades of one debit client, whose
+-- clsBusLogic.45 GetProcessDebitClientTradingDetails (mdlReq_MoreReports.DebitTradingAndPhysicalDelivery): the day's trades of one debit client, whose
 -- debit is older than @Filter days (7, 15, 30 as Proc_T7DebitClient).
 CREATE PROCEDURE dbo.Proc_DrClientTrading
     @LoginID varchar(20), @Filter int = 7, @ClientCode varchar(20) = ''
@@ -389,7 +389,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispJMReport') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispJMReport
 GO
--- clsBusLogic.43 GetJMRiskReport (mdlReq_MoreReports.14): per client of the login its ledger, margins, M2M, holdings and
+-- clsBusLogic.43 GetJMRiskReport (mdlReq_MoreReports.RiskAndRMSReports): per client of the login its ledger, margins, M2M, holdings and
 -- what is left of its ledger and holdings (gross, after VaR haircut) after the margin and losses, with percentages and a
 -- colour (Red short, Green covered).
 CREATE PROCEDURE dbo.Proc_CDispJMReport
@@ -450,7 +450,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MeltelorRMSReport') IS NOT NULL DROP PROCEDURE dbo.Proc_MeltelorRMSReport
 GO
--- clsBusLogic.44 GetMeltelorRMSData (mdlReq_MoreReports.14): per client of the login what is left of its ledger and
+-- clsBusLogic.44 GetMeltelorRMSData (mdlReq_MoreReports.RiskAndRMSReports): per client of the login what is left of its ledger and
 -- holdings after haircut, margin and M2M (Value).
 CREATE PROCEDURE dbo.Proc_MeltelorRMSReport
     @LoginID varchar(20)
@@ -464,7 +464,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MeltelorRMSDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_MeltelorRMSDetails
 GO
--- clsBusLogic.44 GetMeltelorRMSDetails (mdlReq_MoreReports.14): the parts of a client's Proc_MeltelorRMSReport value.
+-- clsBusLogic.44 GetMeltelorRMSDetails (mdlReq_MoreReports.RiskAndRMSReports): the parts of a client's Proc_MeltelorRMSReport value.
 CREATE PROCEDURE dbo.Proc_MeltelorRMSDetails
     @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -477,7 +477,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispPortfolio') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispPortfolio
 GO
--- clsBusLogic.44 GetGlobalSurvData (mdlReq_MoreReports.14): per scrip held by the login's clients the number of
+-- clsBusLogic.44 GetGlobalSurvData (mdlReq_MoreReports.RiskAndRMSReports): per scrip held by the login's clients the number of
 -- clients, quantity (lakhs) and value (crores), its share of all holdings and of the top five holders, and per branch
 -- its clients and those with a debit over one lakh.
 CREATE PROCEDURE dbo.Proc_CDispPortfolio
@@ -498,7 +498,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispPortfolioDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispPortfolioDetails
 GO
--- clsBusLogic.44 GetGlobalSurvDetails (mdlReq_MoreReports.14): the login's clients' holdings; @Filter 1 only of clients
+-- clsBusLogic.44 GetGlobalSurvDetails (mdlReq_MoreReports.RiskAndRMSReports): the login's clients' holdings; @Filter 1 only of clients
 -- with a debit.
 CREATE PROCEDURE dbo.Proc_CDispPortfolioDetails
     @LoginID varchar(20), @Filter smallint = 0
@@ -514,7 +514,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CDispStandardMgn') IS NOT NULL DROP PROCEDURE dbo.Proc_CDispStandardMgn
 GO
--- clsBusLogic.45 GetSecurityMargin (mdlReq_MoreReports.15): the exposure and additional margin rates of the NSE F&O
+-- clsBusLogic.45 GetSecurityMargin (mdlReq_MoreReports.DebitTradingAndPhysicalDelivery): the exposure and additional margin rates of the NSE F&O
 -- underlyings (ExposureMargin) with their lot and last rate.
 CREATE PROCEDURE dbo.Proc_CDispStandardMgn
 AS
@@ -528,7 +528,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_sp3') IS NOT NULL DROP PROCEDURE dbo.proc_sp3
 GO
--- clsBusLogic.42 Getsp3 (mdlReq_MoreReports.13 Processreport3): per client of the login with a debit, its debit against
+-- clsBusLogic.42 Getsp3 (mdlReq_MoreReports.SquareOffAndPledgeReports Processreport3): per client of the login with a debit, its debit against
 -- its holdings after haircut and the day's cash sale.
 CREATE PROCEDURE dbo.proc_sp3
     @LoginID varchar(20)
@@ -542,7 +542,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_sp3details') IS NOT NULL DROP PROCEDURE dbo.proc_sp3details
 GO
--- clsBusLogic.42 Getsp3details (mdlReq_MoreReports.13 ProcessReport3Details): a client's holdings.
+-- clsBusLogic.42 Getsp3details (mdlReq_MoreReports.SquareOffAndPledgeReports ProcessReport3Details): a client's holdings.
 CREATE PROCEDURE dbo.proc_sp3details
     @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -550,7 +550,7 @@ EXEC dbo.PROC_CashCollateralReport @ClientCode, @LoginID, ''
 GO
 IF OBJECT_ID('dbo.proc_sp4') IS NOT NULL DROP PROCEDURE dbo.proc_sp4
 GO
--- clsBusLogic.42 Getsp4 (mdlReq_MoreReports.13 Processreport4): per client of the login its margins and M2M against its
+-- clsBusLogic.42 Getsp4 (mdlReq_MoreReports.SquareOffAndPledgeReports Processreport4): per client of the login its margins and M2M against its
 -- ledger and collateral; @filter 1 only clients short of margin.
 CREATE PROCEDURE dbo.proc_sp4
     @LoginID varchar(20), @filter int = 0
@@ -566,7 +566,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_sp4Details1') IS NOT NULL DROP PROCEDURE dbo.proc_sp4Details1
 GO
--- clsBusLogic.42 Getsp4Details1 (mdlReq_MoreReports.13): a client's F&O contracts with their margins.
+-- clsBusLogic.42 Getsp4Details1 (mdlReq_MoreReports.SquareOffAndPledgeReports): a client's F&O contracts with their margins.
 CREATE PROCEDURE dbo.proc_sp4Details1
     @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -578,7 +578,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_SquareOfReport') IS NOT NULL DROP PROCEDURE dbo.PROC_SquareOfReport
 GO
--- clsBusLogic.42 GetSquareOfReport (mdlReq_MoreReports.13): per client of the login whose ledger, holdings after haircut
+-- clsBusLogic.42 GetSquareOfReport (mdlReq_MoreReports.SquareOffAndPledgeReports): per client of the login whose ledger, holdings after haircut
 -- and M2M no longer cover its margin, the amount to square off.
 CREATE PROCEDURE dbo.PROC_SquareOfReport
     @LoginID varchar(20)
@@ -593,7 +593,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_SquareOfReportDetail') IS NOT NULL DROP PROCEDURE dbo.proc_SquareOfReportDetail
 GO
--- clsBusLogic.42 GetSquareOfReportDetails (mdlReq_MoreReports.13): the open contracts of the clients of PROC_SquareOfReport.
+-- clsBusLogic.42 GetSquareOfReportDetails (mdlReq_MoreReports.SquareOffAndPledgeReports): the open contracts of the clients of PROC_SquareOfReport.
 CREATE PROCEDURE dbo.proc_SquareOfReportDetail
     @LoginID varchar(20)
 AS
@@ -607,7 +607,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TotalSecurities') IS NOT NULL DROP PROCEDURE dbo.Proc_TotalSecurities
 GO
--- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.6): per terminal and F&O contract (expiry as D2N)
+-- clsBusLogic.19 TotalSecuritiesNewReportdetails (mdlReq_MoreReports.LedBalHistoryAndPosnLimits): per terminal and F&O contract (expiry as D2N)
 -- the day's bought and sold values, net quantity and M2M (absolute too), and the open values.
 CREATE PROCEDURE dbo.Proc_TotalSecurities
 AS
@@ -632,7 +632,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CorpusData') IS NOT NULL DROP PROCEDURE dbo.Proc_CorpusData
 GO
--- clsBusLogic.19 CorpusData (mdlReq_MoreReports.8 SendCorpusDisplay): the corpus, with the day's deployment being the
+-- clsBusLogic.19 CorpusData (mdlReq_MoreReports.ArbitrageVIIAndZoneRemarks SendCorpusDisplay): the corpus, with the day's deployment being the
 -- funds the open cash positions and F&O margins use now.
 CREATE PROCEDURE dbo.Proc_CorpusData
 AS
@@ -645,7 +645,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetClientPosnHistoryDate') IS NOT NULL DROP PROCEDURE dbo.Proc_GetClientPosnHistoryDate
 GO
--- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.9): the days kept in the position history of a segment.
+-- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.HistoryAndOpenInterest): the days kept in the position history of a segment.
 CREATE PROCEDURE dbo.Proc_GetClientPosnHistoryDate
     @Segment varchar(10) = ''
 AS
@@ -672,7 +672,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetLedgerBalHistoryDate') IS NOT NULL DROP PROCEDURE dbo.Proc_GetLedgerBalHistoryDate
 GO
--- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.9): the days kept in the ledger balance history with a balance in
+-- clsBusLogic.19 GetHistoryDates (mdlReq_MoreReports.HistoryAndOpenInterest): the days kept in the ledger balance history with a balance in
 -- segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_GetLedgerBalHistoryDate
     @Segment varchar(10) = ''
@@ -685,7 +685,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowClientPositionHISTORY') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowClientPositionHISTORY
 GO
--- clsBusLogic.19 GetClientPosnHistoryData (mdlReq_MoreReports.9): a client's (or '' every client's of the login) positions
+-- clsBusLogic.19 GetClientPosnHistoryData (mdlReq_MoreReports.HistoryAndOpenInterest): a client's (or '' every client's of the login) positions
 -- of a segment as they stood at the end of a day (@DataDt, D2N).
 CREATE PROCEDURE dbo.Proc_ShowClientPositionHISTORY
     @ClientCode varchar(20), @DataDt varchar(20), @Segment varchar(10) = '', @LoginID varchar(20) = ''
@@ -703,7 +703,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowLedgerHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowLedgerHistory
 GO
--- clsBusLogic.19 GetClientledBalHistoryData (mdlReq_MoreReports.8): a client's day-end ledger balances per segment, the
+-- clsBusLogic.19 GetClientledBalHistoryData (mdlReq_MoreReports.ArbitrageVIIAndZoneRemarks): a client's day-end ledger balances per segment, the
 -- days with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowLedgerHistory
     @ClientCode varchar(20), @Segment varchar(10) = ''
@@ -719,7 +719,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowBranchWiseLedgerHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowBranchWiseLedgerHistory
 GO
--- clsBusLogic.19 GetBranchWiseledBalHistoryData (mdlReq_MoreReports.6): per branch of the login the day-end ledger
+-- clsBusLogic.19 GetBranchWiseledBalHistoryData (mdlReq_MoreReports.LedBalHistoryAndPosnLimits): per branch of the login the day-end ledger
 -- balances of its clients on a day, of the clients with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowBranchWiseLedgerHistory
     @LoginID varchar(20), @Segment varchar(10) = '', @DataDt varchar(20) = ''
@@ -737,7 +737,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ShowLedgerBranchHistory') IS NOT NULL DROP PROCEDURE dbo.Proc_ShowLedgerBranchHistory
 GO
--- clsBusLogic.19 GetBranchWiseledBalHistoryDetails (mdlReq_MoreReports.9): the day-end ledger balances of a branch's clients
+-- clsBusLogic.19 GetBranchWiseledBalHistoryDetails (mdlReq_MoreReports.HistoryAndOpenInterest): the day-end ledger balances of a branch's clients
 -- with a balance in segment @Segment (dbo.fn_LedHistBal).
 CREATE PROCEDURE dbo.Proc_ShowLedgerBranchHistory
     @BranchCode varchar(20), @DataDt varchar(20), @LoginID varchar(20) = '', @Segment varchar(10) = ''
@@ -757,7 +757,7 @@ GO
 -- ===== The cash details of report 4 and the bhav/holding files' list (clsBusLogic.42, .33) =====
 IF OBJECT_ID('dbo.PROC_sp4details2') IS NOT NULL DROP PROCEDURE dbo.PROC_sp4details2
 GO
--- clsBusLogic.42 Getsp4Details2 (mdlReq_MoreReports.13 Processreport4Details2, ReqHighDeliviriesDet2): a client's cash
+-- clsBusLogic.42 Getsp4Details2 (mdlReq_MoreReports.SquareOffAndPledgeReports Processreport4Details2, ReqHighDeliviriesDet2): a client's cash
 -- positions (proc_sp4Details1 gives its F&O ones): BOD, the day's buys and sells, the last rate and the net value.
 CREATE PROCEDURE dbo.PROC_sp4details2
     @ClientCode varchar(20), @LoginID varchar(20)

@@ -618,7 +618,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
 GO
--- clsBusLogic.26.GetDorlalixCombinedReportIIData;clsBusLogic.45.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
+-- clsBusLogic.26.GetDorlalixCombinedReportIIData;clsBusLogic.45.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.CircuitObservation): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
     @LoginID varchar(50) = '',
     @ClientCode varchar(50) = '',

@@ -681,7 +681,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetZoneRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_GetZoneRemarks
 GO
--- clsBusLogic.19.ZoneRemarks (mdlReq_DALNELIX, mdlReq_MoreReports.8 zone remarks): the remarks the zones entered for a
+-- clsBusLogic.19.ZoneRemarks (mdlReq_DALNELIX, mdlReq_MoreReports.ArbitrageVIIAndZoneRemarks zone remarks): the remarks the zones entered for a
 -- client, newest first.
 CREATE PROCEDURE dbo.Proc_GetZoneRemarks
     @ClientCode varchar(20)
