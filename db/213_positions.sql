@@ -65,7 +65,7 @@ LEFT JOIN dbo.ScripMasterMCX M ON M.Exch = P.Exch AND M.ExchType = P.ExchType AN
 GO
 IF OBJECT_ID('dbo.vwPositionRows') IS NOT NULL DROP VIEW dbo.vwPositionRows
 GO
--- vwClientPosition under the column names the position replies read (mdlReq_xHawkEye.2 ConvertDtSttoStru and its
+-- vwClientPosition under the column names the position replies read (mdlReq_xHawkEye.SocketsAndPositionStruct ConvertDtSttoStru and its
 -- kin): ScripCodeNSE the NSE symbol, AZCat the series, Exchange the exchange's name, Inst the option type, and the
 -- client's SPAN and exposure margin on the underlying (SPANExposureMgn) for derivatives.
 CREATE VIEW dbo.vwPositionRows AS
@@ -81,7 +81,7 @@ GO
 IF OBJECT_ID('dbo.Proc_ClientPositionData') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionData
 GO
 -- clsBusLogic.2 GetClientPositionData, clsBusLogic.30 getClientFNOQTYPosition (mdlReq_ClientPosition.ClientPositionAndCRT/.ScripWiseQty,
--- mdlReq_xHawkEye.22/.29): a client's positions in a segment; @IsBOD 1 every open or traded contract, 0 the contracts
+-- mdlReq_xHawkEye.MarginMonitor/.DayEndMarginAndPositions): a client's positions in a segment; @IsBOD 1 every open or traded contract, 0 the contracts
 -- traded today; @Scripname one underlying.
 CREATE PROCEDURE dbo.Proc_ClientPositionData
     @ClientCode varchar(20) = '', @IsBOD smallint = 1, @Segment varchar(10) = '', @LoginID varchar(20) = '', @Scripname varchar(50) = ''
@@ -114,7 +114,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCFNew') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCFNew
 GO
--- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.ClientPositionAndCRT/.ScripWiseQty, mdlReq_MCXSX, mdlReq_xHawkEye.30):
+-- clsBusLogic.4 getAllClientPositionCF(...Uni, MCXSXUni) (mdlReq_ClientPosition.ClientPositionAndCRT/.ScripWiseQty, mdlReq_MCXSX, mdlReq_xHawkEye.CommPositionsAndCRTNew):
 -- every client's BOD positions of a segment (@IsBOD 0, getAllClientPositionCF's intraday call: the positions traded
 -- today), filtered by client, underlying, option type, strike and expiry where given.
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodCFNew

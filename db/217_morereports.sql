@@ -1,5 +1,5 @@
 -- The "more reports" over the day's positions and trades (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition(s),
--- mdlReq_xHawkEye.46; xHawkEyeDataLayer clsBusLogic.17 - .21, .30, .31, .43, .45): arbitrage and dealer reports, ban-period and
+-- mdlReq_xHawkEye.OnlineMonitorAndOI; xHawkEyeDataLayer clsBusLogic.17 - .21, .30, .31, .43, .45): arbitrage and dealer reports, ban-period and
 -- illiquid scrips, circuit observation, cross trades, the broker's share of the market, stakes, long/short, naked short
 -- and open interest. Positions and trades come from the views of db/213 and db/214; a dealer is the client's dealer
 -- (CUSTOMERMASTER.DealerCode); the exchange's own figures of a scrip from ExchScripStats below.

@@ -1,4 +1,4 @@
--- More reports per scrip (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition.ScripWiseQty/.DealerReportsAndCashCollateral/.CollateralAndHolding, mdlReq_xHawkEye.18, mdlReq_MCXNCDEX.MarginAndBackOffice;
+-- More reports per scrip (xHawkEyeServer mdlReq_MoreReports*, mdlReq_ClientPosition.ScripWiseQty/.DealerReportsAndCashCollateral/.CollateralAndHolding, mdlReq_xHawkEye.ExchangeSummaryAndBackOffice, mdlReq_MCXNCDEX.MarginAndBackOffice;
 -- xHawkEyeDataLayer clsBusLogic.4, .5, .12, .17 - .21, .28, .42): ban-period and illiquid scrips, BSE groups, cross trades, bulk deals,
 -- circuit observation, the broker's market share and stakes, long/short, naked short, open interest, branch and family
 -- reports. Positions and trades from db/213 and db/214, the exchange's figures from ExchScripStats (db/217).
@@ -539,7 +539,7 @@ EXEC dbo.PROC_ScripWiseopenInterest '', 0, 0, 0
 GO
 IF OBJECT_ID('dbo.Proc_OpenInterestComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OpenInterestComm
 GO
--- clsBusLogic.43 GetCommOpenInterest, clsBusLogic.45 GetCombinedTMOIV (mdlReq_MoreReports.SquareOffAndPledgeReports, mdlReq_xHawkEye.46): per
+-- clsBusLogic.43 GetCommOpenInterest, clsBusLogic.45 GetCombinedTMOIV (mdlReq_MoreReports.SquareOffAndPledgeReports, mdlReq_xHawkEye.OnlineMonitorAndOI): per
 -- commodity the open quantity of the login's clients (of one trading member, @TMCode) against the exchange's open
 -- interest and the member's limit.
 CREATE PROCEDURE dbo.Proc_OpenInterestComm
@@ -680,7 +680,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetClientBOSegment') IS NOT NULL DROP PROCEDURE dbo.PROC_GetClientBOSegment
 GO
--- clsBusLogic.12 GetClientBOSegment (mdlReq_xHawkEye.18, mdlReq_MCXNCDEX.MarginAndBackOffice): the exchanges the BOD positions of a
+-- clsBusLogic.12 GetClientBOSegment (mdlReq_xHawkEye.ExchangeSummaryAndBackOffice, mdlReq_MCXNCDEX.MarginAndBackOffice): the exchanges the BOD positions of a
 -- segment (@Segment an ExchSegment) come from.
 CREATE PROCEDURE dbo.PROC_GetClientBOSegment
     @Segment int

@@ -282,8 +282,8 @@ GO
 
 IF OBJECT_ID('dbo.vwMainMarginReport') IS NOT NULL DROP VIEW dbo.vwMainMarginReport
 GO
--- The client summary under the names of the net margin, day-end margin and risk summary reports (mdlReq_xHawkEye.5, .6,
--- .29): MA (margin account) is the client's group, RM its dealer; A-category value the cash position at the last rate;
+-- The client summary under the names of the net margin, day-end margin and risk summary reports (mdlReq_xHawkEye.NetMarginAndObligation, .SummaryReports,
+-- .DayEndMarginAndPositions): MA (margin account) is the client's group, RM its dealer; A-category value the cash position at the last rate;
 -- PerC the day's M2M loss as a part of the ledger balance (1 with no credit balance).
 CREATE VIEW dbo.vwMainMarginReport AS
 SELECT S.*, S.BranchID AS BranchCode, S.GroupCode AS MACode, S.GroupCode AS MAName, S.DealerCode AS RMName,
@@ -432,7 +432,7 @@ GO
 
 IF OBJECT_ID('dbo.PROC_GetContextMenuRights') IS NOT NULL DROP PROCEDURE dbo.PROC_GetContextMenuRights
 GO
--- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.28 ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
+-- clsBusLogic.GetContextMenuData (mdlReq_xHawkEye.DealerSummaryAndITMOTM ProcessGetContextMenuDataRequest): ReportName and Rights of each grid.
 CREATE PROCEDURE dbo.PROC_GetContextMenuRights
 AS
 BEGIN
@@ -442,7 +442,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_UpdateRemarks') IS NOT NULL DROP PROCEDURE dbo.PROC_UpdateRemarks
 GO
--- clsBusLogic.31 UpdateRemarks (mdlReq_xHawkEye.31 ProcessUpdateRemarks): adds a remark on a client.
+-- clsBusLogic.31 UpdateRemarks (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing ProcessUpdateRemarks): adds a remark on a client.
 CREATE PROCEDURE dbo.PROC_UpdateRemarks
     @ClientCode varchar(20),
     @Remarks varchar(500),
@@ -455,7 +455,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AmdAlerts') IS NOT NULL DROP PROCEDURE dbo.PROC_AmdAlerts
 GO
--- clsBusLogic.46 amdAlerts (mdlReq_xHawkEye.46 ProcessAmdAlerts): @amdflag 1 adds, 2 modifies, 3 deletes an alert and
+-- clsBusLogic.46 amdAlerts (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessAmdAlerts): @amdflag 1 adds, 2 modifies, 3 deletes an alert and
 -- answers a Msg; any other flag (10 IPO, 11 Levis) lists the alerts of segment @Seg (Msg the alert's text, which the
 -- handler shows for the flags it sends no table for).
 CREATE PROCEDURE dbo.PROC_AmdAlerts
@@ -514,35 +514,35 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionBodBseNse') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodBseNse
 GO
--- clsBusLogic.3 getClientPositionII (mdlReq_xHawkEye.41 ProcessCRTIIRequest, CRTIIReports): the client's NSE and BSE cash positions.
+-- clsBusLogic.3 getClientPositionII (mdlReq_xHawkEye.CRTIIAndLiveMargin ProcessCRTIIRequest, CRTIIReports): the client's NSE and BSE cash positions.
 CREATE PROCEDURE dbo.Proc_ClientPositionBodBseNse @ClientCode varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, 'CASH', 1
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionBodBseNseforho') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodBseNseforho
 GO
--- clsBusLogic.4 getClientPositionIIforho (mdlReq_xHawkEye.41 ProcessCRTIIRequestHo): as Proc_ClientPositionBodBseNse.
+-- clsBusLogic.4 getClientPositionIIforho (mdlReq_xHawkEye.CRTIIAndLiveMargin ProcessCRTIIRequestHo): as Proc_ClientPositionBodBseNse.
 CREATE PROCEDURE dbo.Proc_ClientPositionBodBseNseforho @ClientCode varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.Proc_ClientPositionBodBseNse @ClientCode, @LoginID
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionMCXComm') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionMCXComm
 GO
--- clsBusLogic.3 getClientPositionMCXComm (mdlReq_xHawkEye.40 ProcessCRTMCXCommRequest, code 18017): the client's MCX positions.
+-- clsBusLogic.3 getClientPositionMCXComm (mdlReq_xHawkEye.CRTReports ProcessCRTMCXCommRequest, code 18017): the client's MCX positions.
 CREATE PROCEDURE dbo.Proc_ClientPositionMCXComm @ClientCode varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, 'MCX', 1
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionNCDEXComm') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionNCDEXComm
 GO
--- clsBusLogic.3 getClientPositionNCDEXComm (mdlReq_xHawkEye.41 ProcessCRTNCDEXCommRequest, code 18021): the client's NCDEX positions.
+-- clsBusLogic.3 getClientPositionNCDEXComm (mdlReq_xHawkEye.CRTIIAndLiveMargin ProcessCRTNCDEXCommRequest, code 18021): the client's NCDEX positions.
 CREATE PROCEDURE dbo.Proc_ClientPositionNCDEXComm @ClientCode varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, 'NCDEX', 1
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionBodMCXSXCF') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodMCXSXCF
 GO
--- clsBusLogic.3 getClientPositionCFMCXSX (mdlReq_xHawkEye.40 ProcessCRTMCXSXRequest, code 18039; the intraday dashboard's
+-- clsBusLogic.3 getClientPositionCFMCXSX (mdlReq_xHawkEye.CRTReports ProcessCRTMCXSXRequest, code 18039; the intraday dashboard's
 -- real-time request): the client's positions of @Segment.
 CREATE PROCEDURE dbo.Proc_ClientPositionBodMCXSXCF @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
 AS
@@ -550,21 +550,21 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionSLBM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionSLBM
 GO
--- clsBusLogic.2 GetClientPositionSLBM (mdlReq_xHawkEye.31 ProcessClientPositionSLBMRequest): the client's positions of @Segment.
+-- clsBusLogic.2 GetClientPositionSLBM (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing ProcessClientPositionSLBMRequest): the client's positions of @Segment.
 CREATE PROCEDURE dbo.Proc_ClientPositionSLBM @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, @IsBOD
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionFenlario') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionFenlario
 GO
--- clsBusLogic.10 GetDtClientPositionData (mdlReq_xHawkEye.47 ProcessClientPositionFenlarioRequest, sent as a table).
+-- clsBusLogic.10 GetDtClientPositionData (mdlReq_xHawkEye.StatusUpdatesAndSending ProcessClientPositionFenlarioRequest, sent as a table).
 CREATE PROCEDURE dbo.Proc_ClientPositionFenlario @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, @IsBOD
 GO
 IF OBJECT_ID('dbo.Proc_NseCommClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_NseCommClientPosition
 GO
--- clsBusLogic.2 GetNseCommClientPosition (mdlReq_xHawkEye.30 ProcessNseCommClientPositionDataRequest): NSE commodity
+-- clsBusLogic.2 GetNseCommClientPosition (mdlReq_xHawkEye.CommPositionsAndCRTNew ProcessNseCommClientPositionDataRequest): NSE commodity
 -- (ExchSegment 17) positions; @Filter names one symbol ('' all). @Segment stays unread: the segment is this procedure's own.
 CREATE PROCEDURE dbo.Proc_NseCommClientPosition @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20), @Filter varchar(50) = ''
 AS
@@ -578,7 +578,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BseCommClientPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_BseCommClientPosition
 GO
--- clsBusLogic.2 GetBseCommClientPosition (mdlReq_xHawkEye.30 ProcessBseCommClientPositionDataRequest): BSE commodity
+-- clsBusLogic.2 GetBseCommClientPosition (mdlReq_xHawkEye.CommPositionsAndCRTNew ProcessBseCommClientPositionDataRequest): BSE commodity
 -- (ExchSegment 18) positions; @Filter names one symbol ('' all). @Segment stays unread: the segment is this procedure's own.
 CREATE PROCEDURE dbo.Proc_BseCommClientPosition @ClientCode varchar(20), @IsBOD smallint, @Segment varchar(20), @LoginID varchar(20), @Filter varchar(50) = ''
 AS
@@ -592,49 +592,49 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataTM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataTM
 GO
--- clsbuslogic.40 GetCLPosnTMData, GetTMClientPositionData (mdlReq_xHawkEye.37, CLPosnBODTMNew, CLPosnTMBOD): positions of @Segment.
+-- clsbuslogic.40 GetCLPosnTMData, GetTMClientPositionData (mdlReq_xHawkEye.TMClientPositions, CLPosnBODTMNew, CLPosnTMBOD): positions of @Segment.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataTM @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataCommTM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataCommTM
 GO
--- clsbuslogic.40 GetTMClientPositionData for commodity segments (mdlReq_xHawkEye.37): as Proc_ClientPositionDataTM.
+-- clsbuslogic.40 GetTMClientPositionData for commodity segments (mdlReq_xHawkEye.TMClientPositions): as Proc_ClientPositionDataTM.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataCommTM @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.Proc_ClientPositionDataTM @ClientCode, @Segment, @LoginID
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataCurrTM') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataCurrTM
 GO
--- clsbuslogic.40 GetTMClientPositionData for currency segments (mdlReq_xHawkEye.37): as Proc_ClientPositionDataTM.
+-- clsbuslogic.40 GetTMClientPositionData for currency segments (mdlReq_xHawkEye.TMClientPositions): as Proc_ClientPositionDataTM.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataCurrTM @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.Proc_ClientPositionDataTM @ClientCode, @Segment, @LoginID
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionDataAllSegments') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionDataAllSegments
 GO
--- clsBusLogic.39 GetClientPositionDataAllSegments (mdlReq_xHawkEye.31, ClientPositionWithBODAllSegments): positions of @Segment.
+-- clsBusLogic.39 GetClientPositionDataAllSegments (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing, ClientPositionWithBODAllSegments): positions of @Segment.
 CREATE PROCEDURE dbo.Proc_ClientPositionDataAllSegments @ClientCode varchar(20), @Segment varchar(20), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
 GO
 IF OBJECT_ID('dbo.PROC_AllSegmentClientPosn') IS NOT NULL DROP PROCEDURE dbo.PROC_AllSegmentClientPosn
 GO
--- clsBusLogic.28 GetAllSegClientPosnData (mdlReq_xHawkEye.28 ProcessAllSegClientPosnRequest, AllSegmentClientPosition).
+-- clsBusLogic.28 GetAllSegClientPosnData (mdlReq_xHawkEye.DealerSummaryAndITMOTM ProcessAllSegClientPosnRequest, AllSegmentClientPosition).
 CREATE PROCEDURE dbo.PROC_AllSegmentClientPosn @LoginID varchar(20), @ClientCode varchar(20), @Segment varchar(20)
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, 1
 GO
 IF OBJECT_ID('dbo.Proc_AllClientPositionBodCF1') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClientPositionBodCF1
 GO
--- clsBusLogic.4 getAllClientPositionCF1 (mdlReq_xHawkEye.30 ProcessAllClientsCRTNewRequest1): every client's positions of @Segment.
+-- clsBusLogic.4 getAllClientPositionCF1 (mdlReq_xHawkEye.CommPositionsAndCRTNew ProcessAllClientsCRTNewRequest1): every client's positions of @Segment.
 CREATE PROCEDURE dbo.Proc_AllClientPositionBodCF1 @Segment varchar(20), @IsBOD smallint, @LoginID varchar(20), @ClientCode varchar(20) = ''
 AS
     EXEC dbo.PROC_MainPosnRows @ClientCode, @LoginID, @Segment, @IsBOD
 GO
 IF OBJECT_ID('dbo.Proc_NBFCAllClientPositionBodCF') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCAllClientPositionBodCF
 GO
--- clsBusLogic.4 getNBFCAllClientPositionCF (mdlReq_xHawkEye.31 ProcessNBFCAllClientsCRTRequest): as Proc_AllClientPositionBodCF1.
+-- clsBusLogic.4 getNBFCAllClientPositionCF (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing ProcessNBFCAllClientsCRTRequest): as Proc_AllClientPositionBodCF1.
 CREATE PROCEDURE dbo.Proc_NBFCAllClientPositionBodCF @Segment varchar(20), @IsBOD smallint, @LoginID varchar(20), @ClientCode varchar(20) = ''
 AS
     EXEC dbo.Proc_AllClientPositionBodCF1 @Segment, @IsBOD, @LoginID, @ClientCode
@@ -643,8 +643,8 @@ GO
 -- ---------------------------------------------------------------- trades
 IF OBJECT_ID('dbo.PROC_AllTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesData
 GO
--- clsBusLogic.6 GetTradesData, GetTradesDataNew (mdlReq_xHawkEye.6 ProcessTradesData: mcReqTradeBoard TB, mcReqTradeNBoard
--- TN, mcReqTradeDelvBoard TD, mcReqTradeBlkDealBoard BD; mdlReq_xHawkEye.7 ProcessTradesDataNew): the trades of the
+-- clsBusLogic.6 GetTradesData, GetTradesDataNew (mdlReq_xHawkEye.SummaryReports ProcessTradesData: mcReqTradeBoard TB, mcReqTradeNBoard
+-- TN, mcReqTradeDelvBoard TD, mcReqTradeBlkDealBoard BD; mdlReq_xHawkEye.TradesData ProcessTradesDataNew): the trades of the
 -- clients login @BranchCode sees; @Type TB buys, TN sells, BD block deals (5 crore and more), else all; @scripname one
 -- symbol, @ClientCode one client.
 CREATE PROCEDURE dbo.PROC_AllTradesData
@@ -664,7 +664,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_SLBMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_SLBMTradesData
 GO
--- clsBusLogic.7 GetTradesSLBMData (mdlReq_xHawkEye.7 ProcessSLBMTradesData, mcReqSLBMTradeBoard with @Type TL): the
+-- clsBusLogic.7 GetTradesSLBMData (mdlReq_xHawkEye.TradesData ProcessSLBMTradesData, mcReqSLBMTradeBoard with @Type TL): the
 -- securities lending trades (instrument type SLB) of the clients login @BranchCode sees. @Type stays unread: its one
 -- caller sends TL, the whole list.
 CREATE PROCEDURE dbo.PROC_SLBMTradesData @BranchCode varchar(20), @Type varchar(10)
@@ -678,7 +678,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CustomerTrades') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerTrades
 GO
--- clsBusLogic.7 GetCustTradesData (mdlReq_xHawkEye.8 ProcessCustTradesRequest: ClBuyTrades TB, ClSellTrades TN,
+-- clsBusLogic.7 GetCustTradesData (mdlReq_xHawkEye.CustomerTurnover ProcessCustTradesRequest: ClBuyTrades TB, ClSellTrades TN,
 -- ClAllTrades TD, ClBSExposureReq BD): one client's trades, as PROC_AllTradesData.
 CREATE PROCEDURE dbo.PROC_CustomerTrades @ClientCode varchar(20), @BranchCode varchar(20), @Type varchar(10)
 AS
@@ -686,7 +686,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_AllDealerTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_AllDealerTradesData
 GO
--- clsBusLogic.6 GetDealerTradesData (mdlReq_xHawkEye.7 ProcessDealerTradesData, mcReqDealerTradesData): the trades that
+-- clsBusLogic.6 GetDealerTradesData (mdlReq_xHawkEye.TradesData ProcessDealerTradesData, mcReqDealerTradesData): the trades that
 -- no dealer is set on yet (@Filter 0) or all of them (@Filter 1), of the clients login @BranchCode sees.
 CREATE PROCEDURE dbo.PROC_AllDealerTradesData @BranchCode varchar(20), @Filter varchar(10)
 AS
@@ -699,7 +699,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AllTradesDataUpdate') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataUpdate
 GO
--- clsBusLogic.7 GetTradesDataUpdate (mdlReq_xHawkEye.7 ProcessDealerTradesUpdateData): sets the dealer of the trades of
+-- clsBusLogic.7 GetTradesDataUpdate (mdlReq_xHawkEye.TradesData ProcessDealerTradesUpdateData): sets the dealer of the trades of
 -- order or trade number @OrdTrdNo of segment @Segment, of the clients login @LoginId sees.
 CREATE PROCEDURE dbo.PROC_AllTradesDataUpdate @LoginId varchar(20), @OrdTrdNo varchar(30), @DealerId varchar(20), @Segment varchar(20)
 AS
@@ -712,7 +712,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AllTradesDataUpdateNew') IS NOT NULL DROP PROCEDURE dbo.PROC_AllTradesDataUpdateNew
 GO
--- clsBusLogic.7 GetTradesDataUpdateNew (mdlReq_xHawkEye.7 ProcessDealerTradesUpdateDataNew): sets the client's dealer.
+-- clsBusLogic.7 GetTradesDataUpdateNew (mdlReq_xHawkEye.TradesData ProcessDealerTradesUpdateDataNew): sets the client's dealer.
 -- @SalesPerson stays unread: the client master holds no sales person and this job reads none back.
 CREATE PROCEDURE dbo.PROC_AllTradesDataUpdateNew @ClientCode varchar(20), @DealerId varchar(20), @SalesPerson varchar(50)
 AS
@@ -724,7 +724,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientScripWiseDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientScripWiseDetails
 GO
--- clsBusLogic.5 GetClientTrades4Scrip (mdlReq_xHawkEye.4 ProcessTradeRequest): one client's trades in one contract
+-- clsBusLogic.5 GetClientTrades4Scrip (mdlReq_xHawkEye.TradesAndRiskyClients ProcessTradeRequest): one client's trades in one contract
 -- (@SymbolSeries); @PrevLedgerBal gets the client's ledger balance. @Type as in PROC_AllTradesData.
 CREATE PROCEDURE dbo.Proc_ClientScripWiseDetails
     @ClientCode varchar(20),
@@ -743,7 +743,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientScripHistoryWiseDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientScripHistoryWiseDetails
 GO
--- clsBusLogic.5 GetHistoryClientTrades4Scrip (mdlReq_xHawkEye.4 ProcessTradeRequest): as Proc_ClientScripWiseDetails,
+-- clsBusLogic.5 GetHistoryClientTrades4Scrip (mdlReq_xHawkEye.TradesAndRiskyClients ProcessTradeRequest): as Proc_ClientScripWiseDetails,
 -- the trades of day @DataDt.
 CREATE PROCEDURE dbo.Proc_ClientScripHistoryWiseDetails
     @ClientCode varchar(20),
@@ -766,7 +766,7 @@ GO
 -- ---------------------------------------------------------------- net margin, day-end margin and risk summaries
 IF OBJECT_ID('dbo.Proc_AllClients') IS NOT NULL DROP PROCEDURE dbo.Proc_AllClients
 GO
--- clsBusLogic.5 GetAllBranchNetMargin with no login (mdlReq_xHawkEye.5 ProcessNetMarginAllBrWiseRequest, code 206): the
+-- clsBusLogic.5 GetAllBranchNetMargin with no login (mdlReq_xHawkEye.NetMarginAndObligation ProcessNetMarginAllBrWiseRequest, code 206): the
 -- net margin of every client.
 CREATE PROCEDURE dbo.Proc_AllClients
 AS
@@ -790,7 +790,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_NetMarginTemp') IS NOT NULL DROP PROCEDURE dbo.Proc_NetMarginTemp
 GO
--- clsBusLogic.5 GetBranchNetMargin (mdlReq_xHawkEye.5 ProcessNetMarginBrWiseRequest, code 204): the net margin of the
+-- clsBusLogic.5 GetBranchNetMargin (mdlReq_xHawkEye.NetMarginAndObligation ProcessNetMarginBrWiseRequest, code 204): the net margin of the
 -- clients under entity @BrCode (a branch; HO or '' every branch) that login @UserCode sees.
 CREATE PROCEDURE dbo.Proc_NetMarginTemp @BrCode varchar(20), @UserCode varchar(20) = ''
 AS
@@ -811,7 +811,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_GetSummaryReportNew') IS NOT NULL DROP PROCEDURE dbo.Proc_GetSummaryReportNew
 GO
--- clsbusLogic.8 GetSummaryReport (mdlReq_xHawkEye.6 ProcessSummaryReport 191, ProcessSummaryReportPer 192): the clients
+-- clsbusLogic.8 GetSummaryReport (mdlReq_xHawkEye.SummaryReports ProcessSummaryReport 191, ProcessSummaryReportPer 192): the clients
 -- (of RM @RMCode when given) whose day's M2M loss is @RiskPer (a fraction) of their ledger balance or more.
 CREATE PROCEDURE dbo.Proc_GetSummaryReportNew @RiskPer float, @RMCode varchar(20) = ''
 AS
@@ -830,7 +830,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_DayEndReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DayEndReport
 GO
--- clsBusLogic.31 GetDEMReport (mdlReq_xHawkEye.29 ProcessDayEndMgnReportRequest, DayEndMgnReport): the day-end margin
+-- clsBusLogic.31 GetDEMReport (mdlReq_xHawkEye.DayEndMarginAndPositions ProcessDayEndMgnReportRequest, DayEndMgnReport): the day-end margin
 -- of every client login @Loginid sees.
 CREATE PROCEDURE dbo.Proc_DayEndReport @Loginid varchar(20)
 AS
@@ -888,7 +888,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CustTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOver
 GO
--- clsbusLogic.8 GetCustWiseTOver (mdlReq_xHawkEye.8 ProcessCustTOverRequest: ClBuyTOver, ClSellTOver, ClFNOTOver,
+-- clsbusLogic.8 GetCustWiseTOver (mdlReq_xHawkEye.CustomerTurnover ProcessCustTOverRequest: ClBuyTOver, ClSellTOver, ClFNOTOver,
 -- ClCashTOver): each client's turnover in @Segment, its trades and share of the whole; of branch @BranchCode ('' all);
 -- @StrikePriceOpt 0 only the clients who traded in it.
 CREATE PROCEDURE dbo.PROC_CustTOver @LoginID varchar(20), @Segment varchar(20), @StrikePriceOpt smallint = 0, @BranchCode varchar(20) = ''
@@ -897,21 +897,21 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverCommodity') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverCommodity
 GO
--- clsBusLogic.9 GetCustWiseCommTOver (mdlReq_xHawkEye.8 ProcessCustCommTOverRequest): as PROC_CustTOver.
+-- clsBusLogic.9 GetCustWiseCommTOver (mdlReq_xHawkEye.CustomerTurnover ProcessCustCommTOverRequest): as PROC_CustTOver.
 CREATE PROCEDURE dbo.PROC_CustTOverCommodity @LoginID varchar(20), @Segment varchar(20), @BranchCode varchar(20) = ''
 AS
     EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode
 GO
 IF OBJECT_ID('dbo.PROC_CustTOverCurrency') IS NOT NULL DROP PROCEDURE dbo.PROC_CustTOverCurrency
 GO
--- clsBusLogic.9 GetCustWiseCurrTOver (mdlReq_xHawkEye.8 ProcessCustCurrTOverRequest): as PROC_CustTOver (@StrikePrice its @StrikePriceOpt).
+-- clsBusLogic.9 GetCustWiseCurrTOver (mdlReq_xHawkEye.CustomerTurnover ProcessCustCurrTOverRequest): as PROC_CustTOver (@StrikePrice its @StrikePriceOpt).
 CREATE PROCEDURE dbo.PROC_CustTOverCurrency @LoginID varchar(20), @Segment varchar(20), @StrikePrice smallint = 0, @BranchCode varchar(20) = ''
 AS
     EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, @BranchCode, '', 0, @StrikePrice
 GO
 IF OBJECT_ID('dbo.PROC_GroupWiseTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_GroupWiseTOver
 GO
--- clsBusLogic.9 GetGrpWiseTOver (mdlReq_xHawkEye.9 ProcessGrpWiseTOver: GrpBuyTOver, GrpSellTOver, GrpFNOTOver,
+-- clsBusLogic.9 GetGrpWiseTOver (mdlReq_xHawkEye.GroupBranchTurnover ProcessGrpWiseTOver: GrpBuyTOver, GrpSellTOver, GrpFNOTOver,
 -- GrpCashTOver): the turnover of @Segment per branch; @StrikePriceOpt 0 counts only the clients who traded in it.
 CREATE PROCEDURE dbo.PROC_GroupWiseTOver @LoginID varchar(20), @Segment varchar(20), @StrikePriceOpt smallint = 0
 AS
@@ -919,14 +919,14 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseTOver') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseTOver
 GO
--- clsBusLogic.9 GetBranchWiseTOver (mdlReq_xHawkEye.9 ProcessBranchWiseTOver): the turnover of @Segment per branch.
+-- clsBusLogic.9 GetBranchWiseTOver (mdlReq_xHawkEye.GroupBranchTurnover ProcessBranchWiseTOver): the turnover of @Segment per branch.
 CREATE PROCEDURE dbo.PROC_BranchWiseTOver @LoginID varchar(20), @Segment varchar(20)
 AS
     EXEC dbo.PROC_MainClientSummRows @LoginID, @Segment, '', '', 1
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummary
 GO
--- clsBusLogic.10 GetBranchWiseSummary (mdlReq_xHawkEye.11 ProcessBrWiseSummaryRequest: BrWiseClSummary, BrWiseFnfSummary):
+-- clsBusLogic.10 GetBranchWiseSummary (mdlReq_xHawkEye.DTReports ProcessBrWiseSummaryRequest: BrWiseClSummary, BrWiseFnfSummary):
 -- per branch the day's buys, sells, ledger, P&L and turnover of segment @Segment (exchange @Exch narrows it: N, B, M...).
 -- @Filter 1 only the branches that traded (as PROC_CurrBranchWiseSummary, its currency twin).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummary @Segment varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
@@ -943,7 +943,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseSummaryDetail') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseSummaryDetail
 GO
--- clsBusLogic.12 GetBranchWiseSummaryDetail (mdlReq_xHawkEye.17 ProcessBrWiseSummaryDetailsRequest: BrWiseClSummaryDetails,
+-- clsBusLogic.12 GetBranchWiseSummaryDetail (mdlReq_xHawkEye.UnPledgeAndBranchM2M ProcessBrWiseSummaryDetailsRequest: BrWiseClSummaryDetails,
 -- BrWiseFNFSummaryDetails): the clients of branch @BranchCode behind one row of PROC_BranchWiseSummary (@Filter 1 only those that traded).
 CREATE PROCEDURE dbo.PROC_BranchWiseSummaryDetail @Segment varchar(20), @BranchCode varchar(20), @Exch varchar(10), @LoginID varchar(20), @Filter int = 0
 AS
@@ -959,7 +959,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_EntityWiseBranchSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_EntityWiseBranchSummary
 GO
--- clsBusLogic.38 GetEntityWiseBranchSummary (mdlReq_xHawkEye.36 ProcessBranchWiseSummaryRequest): per branch under
+-- clsBusLogic.38 GetEntityWiseBranchSummary (mdlReq_xHawkEye.BranchSummaryAndCapital ProcessBranchWiseSummaryRequest): per branch under
 -- entity path @Lineage (EntityMaster) the day's summary of segment @Segment.
 CREATE PROCEDURE dbo.PROC_EntityWiseBranchSummary @usERiD varchar(20), @Segment varchar(20), @Lineage varchar(500)
 AS
@@ -974,7 +974,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CashClientSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CashClientSummary
 GO
--- clsBusLogic.9 GetClientSummary (mdlReq_xHawkEye.9 ProcessClientSummaryRequest: ClBuyTopTenSummary, ClSellTopTenSummary,
+-- clsBusLogic.9 GetClientSummary (mdlReq_xHawkEye.GroupBranchTurnover ProcessClientSummaryRequest: ClBuyTopTenSummary, ClSellTopTenSummary,
 -- ClFNOSummary, ...; @Segment N, B, NB, F, CFN): each client's day in the segment with its net as a part of its ledger
 -- (NetSummPerc), F&O gross exposure, holding and the stock still to come (delivery bought today).
 CREATE PROCEDURE dbo.PROC_CashClientSummary @Segment varchar(20), @BranchCode varchar(20)
@@ -997,7 +997,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_DeliveryIntraday') IS NOT NULL DROP PROCEDURE dbo.PROC_DeliveryIntraday
 GO
--- clsBusLogic.12 GetDeliveryIntradayTurnoverData (mdlReq_xHawkEye.18, ClientDeliveryVsIntradayTurnover): each client's
+-- clsBusLogic.12 GetDeliveryIntradayTurnoverData (mdlReq_xHawkEye.ExchangeSummaryAndBackOffice, ClientDeliveryVsIntradayTurnover): each client's
 -- cash value squared off in the day (Intraday) and taken to delivery, on NSE and BSE.
 CREATE PROCEDURE dbo.PROC_DeliveryIntraday @LoginID varchar(20)
 AS
@@ -1007,7 +1007,7 @@ GO
 -- ---------------------------------------------------------------- margins
 IF OBJECT_ID('dbo.PROC_LatestSPAN') IS NOT NULL DROP PROCEDURE dbo.PROC_LatestSPAN
 GO
--- clsBusLogic.15 GetLatestSPAN (mdlReq_xHawkEye.20 ProcessLatestSPAN, code 182): the NSE F&O SPAN file's margins per
+-- clsBusLogic.15 GetLatestSPAN (mdlReq_xHawkEye.ScripMarginAndLatestSpan ProcessLatestSPAN, code 182): the NSE F&O SPAN file's margins per
 -- contract, per lot, per share and as a percent of the close price; Expiry a D2N time. @Expirydt (D2N, 0 all) picks one
 -- expiry; @Option 1 the options only, 2 the futures only.
 CREATE PROCEDURE dbo.PROC_LatestSPAN @Expirydt int, @Option int
@@ -1031,7 +1031,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_LatestSPANBSEFNO') IS NOT NULL DROP PROCEDURE dbo.PROC_LatestSPANBSEFNO
 GO
--- clsBusLogic.15 GetBSEFNOLatestSPAN (mdlReq_xHawkEye.21 ProcessBSEFNOLatestSPAN, code 19084): as PROC_LatestSPAN from the
+-- clsBusLogic.15 GetBSEFNOLatestSPAN (mdlReq_xHawkEye.MarginScripExpiryShortfall ProcessBSEFNOLatestSPAN, code 19084): as PROC_LatestSPAN from the
 -- BSE F&O SPAN file (SPANBSE) with the BSE exposure rate (ExposureMarginBSE, percent of the contract value).
 CREATE PROCEDURE dbo.PROC_LatestSPANBSEFNO @Expirydt int, @Option int
 AS
@@ -1053,7 +1053,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientWiseScripMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseScripMargin
 GO
--- clsBusLogic.14 GetClientWiseScripMargin (mdlReq_xHawkEye.20 ProcessClientWiseScripMarginRequest, code 198): a client's
+-- clsBusLogic.14 GetClientWiseScripMargin (mdlReq_xHawkEye.ScripMarginAndLatestSpan ProcessClientWiseScripMarginRequest, code 198): a client's
 -- margins per underlying now and at the start of the day.
 CREATE PROCEDURE dbo.PROC_ClientWiseScripMargin @ClientCode varchar(20), @LoginID varchar(20)
 AS
@@ -1068,7 +1068,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ScripWiseClientMgn') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseClientMgn
 GO
--- clsBusLogic.14 GetScripClientMargin (mdlReq_xHawkEye.20 ProcessScripClientMarginRequest, codes 183 and 176): the
+-- clsBusLogic.14 GetScripClientMargin (mdlReq_xHawkEye.ScripMarginAndLatestSpan ProcessScripClientMarginRequest, codes 183 and 176): the
 -- clients' margins on one underlying; High and Low the larger and smaller of the margin now and at the start of the day.
 CREATE PROCEDURE dbo.PROC_ScripWiseClientMgn @sScripName varchar(50), @LoginID varchar(20)
 AS
@@ -1087,7 +1087,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ScripWiseMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripWiseMargin
 GO
--- clsBusLogic.14 GetScripMargin (mdlReq_xHawkEye.19 ProcessScripMarginRequest, code 184): the margins per underlying
+-- clsBusLogic.14 GetScripMargin (mdlReq_xHawkEye.RCMAndSpanDetails ProcessScripMarginRequest, code 184): the margins per underlying
 -- summed over the clients login @sLoginID sees, with the highest and lowest of a client.
 CREATE PROCEDURE dbo.PROC_ScripWiseMargin @sLoginID varchar(20)
 AS
@@ -1102,7 +1102,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientMgnHistory') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientMgnHistory
 GO
--- clsBusLogic.14 GetClientMarginHistoryData (mdlReq_xHawkEye.20 ProcessClMgnHistoryRequest, code 193): each client's
+-- clsBusLogic.14 GetClientMarginHistoryData (mdlReq_xHawkEye.ScripMarginAndLatestSpan ProcessClMgnHistoryRequest, code 193): each client's
 -- margins at the start of the day (DataDt the day before, yyyymmdd) and now (DataDt today).
 CREATE PROCEDURE dbo.PROC_ClientMgnHistory @BranchCode varchar(20)
 AS
@@ -1121,7 +1121,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_LiveMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMargin
 GO
--- clsBusLogic.6 getLiveMargin (mdlReq_xHawkEye.41 ProcessLiveMarginRequest, LiveMargin): each client's NSE F&O ledger,
+-- clsBusLogic.6 getLiveMargin (mdlReq_xHawkEye.CRTIIAndLiveMargin ProcessLiveMarginRequest, LiveMargin): each client's NSE F&O ledger,
 -- M2M, margins, option premiums and the change of its margin since the start of the day.
 CREATE PROCEDURE dbo.PROC_LiveMargin @LoginID varchar(20)
 AS
@@ -1137,21 +1137,21 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_LiveMarginMCX') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarginMCX
 GO
--- clsBusLogic.6 getMCXLiveMargin (mdlReq_xHawkEye.41 ProcessMCXLiveMarginRequest): as PROC_LiveMargin (LedBalMCX, MCXMTM).
+-- clsBusLogic.6 getMCXLiveMargin (mdlReq_xHawkEye.CRTIIAndLiveMargin ProcessMCXLiveMarginRequest): as PROC_LiveMargin (LedBalMCX, MCXMTM).
 CREATE PROCEDURE dbo.PROC_LiveMarginMCX @LoginID varchar(20)
 AS
     EXEC dbo.PROC_LiveMargin @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_LiveMarginNCDEX') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarginNCDEX
 GO
--- clsBusLogic.6 getNCDEXLiveMargin (mdlReq_xHawkEye.42 ProcessNCDEXLiveMarginRequest): as PROC_LiveMargin (LedBalNCDEX, NCDEXMTM).
+-- clsBusLogic.6 getNCDEXLiveMargin (mdlReq_xHawkEye.OfflineOrdersAndAlerts ProcessNCDEXLiveMarginRequest): as PROC_LiveMargin (LedBalNCDEX, NCDEXMTM).
 CREATE PROCEDURE dbo.PROC_LiveMarginNCDEX @LoginID varchar(20)
 AS
     EXEC dbo.PROC_LiveMargin @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_GetSPANFileName') IS NOT NULL DROP PROCEDURE dbo.PROC_GetSPANFileName
 GO
--- clsbuslogic.16 GetSPANFileName (mdlReq_xHawkEye.19 ProcessSPANFileDisplay): the SPAN files uploaded for segment
+-- clsbuslogic.16 GetSPANFileName (mdlReq_xHawkEye.RCMAndSpanDetails ProcessSPANFileDisplay): the SPAN files uploaded for segment
 -- @Segment (UploadFileName.FType), newest first.
 CREATE PROCEDURE dbo.PROC_GetSPANFileName @Segment varchar(20)
 AS
@@ -1179,7 +1179,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BrWiseFNOM2MSummaryDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_BrWiseFNOM2MSummaryDetails
 GO
--- clsBusLogic.12 GetBrWiseFNOM2MSummaryDetails (mdlReq_xHawkEye.17, BrWiseFNOM2MSummaryDetails): the F&O M2M, margins now
+-- clsBusLogic.12 GetBrWiseFNOM2MSummaryDetails (mdlReq_xHawkEye.UnPledgeAndBranchM2M, BrWiseFNOM2MSummaryDetails): the F&O M2M, margins now
 -- and at the start of the day, premiums and obligation of each client of branch @BranchCode.
 CREATE PROCEDURE dbo.PROC_BrWiseFNOM2MSummaryDetails @BranchCode varchar(20), @LoginID varchar(20)
 AS
@@ -1187,7 +1187,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_BrWiseFNOM2MSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BrWiseFNOM2MSummary
 GO
--- clsBusLogic.12 GetBrWiseFNOM2MSummary (mdlReq_xHawkEye.17, BrWiseFNOM2MSummary): PROC_BrWiseFNOM2MSummaryDetails summed per branch.
+-- clsBusLogic.12 GetBrWiseFNOM2MSummary (mdlReq_xHawkEye.UnPledgeAndBranchM2M, BrWiseFNOM2MSummary): PROC_BrWiseFNOM2MSummaryDetails summed per branch.
 CREATE PROCEDURE dbo.PROC_BrWiseFNOM2MSummary @LoginID varchar(20)
 AS
 BEGIN
@@ -1204,14 +1204,14 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_FOSUMMARY') IS NOT NULL DROP PROCEDURE dbo.PROC_FOSUMMARY
 GO
--- clsBusLogic.38 GetFOSummary (mdlReq_xHawkEye.33 ProcessFOSummary, FOSummary): a client's (or every client's) F&O summary.
+-- clsBusLogic.38 GetFOSummary (mdlReq_xHawkEye.AllSegmentM2MAndFOSummary ProcessFOSummary, FOSummary): a client's (or every client's) F&O summary.
 CREATE PROCEDURE dbo.PROC_FOSUMMARY @LoginID varchar(20), @ClientCode varchar(20)
 AS
     EXEC dbo.PROC_MainRiskRows @LoginID, '', @ClientCode
 GO
 IF OBJECT_ID('dbo.PROC_CombinedMarginMonitor') IS NOT NULL DROP PROCEDURE dbo.PROC_CombinedMarginMonitor
 GO
--- clsbuslogic.16 GetCombinedMgnMonitorData (mdlReq_xHawkEye.22, CombMgnMonitor): each client's funds (ledger, stock),
+-- clsbuslogic.16 GetCombinedMgnMonitorData (mdlReq_xHawkEye.MarginMonitor, CombMgnMonitor): each client's funds (ledger, stock),
 -- margins, M2M and the part of its funds the margins use; @FilterType 1 the clients of family @FilterOption, 2 of branch
 -- @FilterOption; @SegType 1 only the clients traded today.
 CREATE PROCEDURE dbo.PROC_CombinedMarginMonitor @LoginID varchar(20), @FilterOption varchar(20), @FilterType int, @SegType int
@@ -1226,7 +1226,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_FamilyWiseMarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_FamilyWiseMarginShortFall
 GO
--- clsbuslogic.16 GetFamilyWiseMarginShortfallData (mdlReq_xHawkEye.22, code 912): per family the SPAN (with the option
+-- clsbuslogic.16 GetFamilyWiseMarginShortfallData (mdlReq_xHawkEye.MarginMonitor, code 912): per family the SPAN (with the option
 -- premium bought) and exposure margins, what its ledgers hold against them (SPANRecd) and the shortfall in percent.
 CREATE PROCEDURE dbo.PROC_FamilyWiseMarginShortFall @LoginID varchar(20)
 AS
@@ -1243,7 +1243,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarginShortFallCurrFO') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFallCurrFO
 GO
--- clsBusLogic.39 getMarginShortFallCurrFO (mdlReq_xHawkEye.36, MarginShortFallCurrFO): each client's F&O and currency
+-- clsBusLogic.39 getMarginShortFallCurrFO (mdlReq_xHawkEye.BranchSummaryAndCapital, MarginShortFallCurrFO): each client's F&O and currency
 -- margins, premiums and M2M losses against its ledger, and the shortage.
 CREATE PROCEDURE dbo.PROC_MarginShortFallCurrFO @Loginid varchar(20)
 AS
@@ -1262,7 +1262,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NETMARGINCOMM') IS NOT NULL DROP PROCEDURE dbo.PROC_NETMARGINCOMM
 GO
--- clsBusLogic.38 getMargin_CommRequest (mdlReq_xHawkEye.36 ProcessMargin_CommRequest, margin_comm): each client's
+-- clsBusLogic.38 getMargin_CommRequest (mdlReq_xHawkEye.BranchSummaryAndCapital ProcessMargin_CommRequest, margin_comm): each client's
 -- commodity margins and M2M against its ledger and stock.
 CREATE PROCEDURE dbo.PROC_NETMARGINCOMM @Loginid varchar(20)
 AS
@@ -1270,7 +1270,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommodityRiskReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityRiskReport
 GO
--- clsBusLogic.39 GetCommodityRiskReport (mdlReq_xHawkEye.38, CommodityRiskReport): each client's commodity margins and
+-- clsBusLogic.39 GetCommodityRiskReport (mdlReq_xHawkEye.RiskReports, CommodityRiskReport): each client's commodity margins and
 -- M2M, the ledger after them and the parts of the ledger they use; @IsBranch 1 of the login's own branch only.
 CREATE PROCEDURE dbo.PROC_CommodityRiskReport @LoginID varchar(20), @IsBranch int
 AS
@@ -1284,7 +1284,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CommRMSReport') IS NOT NULL DROP PROCEDURE dbo.PROC_CommRMSReport
 GO
--- clsBusLogic.6 GetCommRMSReportData (mdlReq_xHawkEye.7, mcReqCommRMSReportData): the clients whose commodity margin
+-- clsBusLogic.6 GetCommRMSReportData (mdlReq_xHawkEye.TradesData, mcReqCommRMSReportData): the clients whose commodity margin
 -- and M2M loss use @Percent percent of their ledger or more (RMSPerc); @Filter 1 only those with a shortfall.
 CREATE PROCEDURE dbo.PROC_CommRMSReport @LoginId varchar(20), @Filter varchar(10), @Percent varchar(10)
 AS
@@ -1300,7 +1300,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_NseBseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_NseBseSummary
 GO
--- clsBusLogic.21 GetNSEBSESummary (mdlReq_xHawkEye.25 ProcessNSEBSESummary): each client's NSE and BSE dues (sells -
+-- clsBusLogic.21 GetNSEBSESummary (mdlReq_xHawkEye.ExchangeSummaries ProcessNSEBSESummary): each client's NSE and BSE dues (sells -
 -- buys), ledger, collateral, margins, combined M2M, shortfall and the funds left.
 CREATE PROCEDURE dbo.Proc_NseBseSummary @LoginID varchar(20)
 AS
@@ -1351,7 +1351,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ExchWisePayInPayout') IS NOT NULL DROP PROCEDURE dbo.PROC_ExchWisePayInPayout
 GO
--- clsBusLogic.38 GetExchangeWisePayInPayout (mdlReq_xHawkEye.32, ExchangeWisePayInPayout): the cash segments' buys,
+-- clsBusLogic.38 GetExchangeWisePayInPayout (mdlReq_xHawkEye.PayInPayout, ExchangeWisePayInPayout): the cash segments' buys,
 -- sells and net per exchange.
 CREATE PROCEDURE dbo.PROC_ExchWisePayInPayout @LoginID varchar(20)
 AS
@@ -1359,7 +1359,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ExchangePayInPayOutDerivativeSegment') IS NOT NULL DROP PROCEDURE dbo.Proc_ExchangePayInPayOutDerivativeSegment
 GO
--- clsBusLogic.38 GetExchangeWisePayInPayoutDerivativeSegment (mdlReq_xHawkEye.32, ExchangeWisePayDerivativeSegment): the
+-- clsBusLogic.38 GetExchangeWisePayInPayoutDerivativeSegment (mdlReq_xHawkEye.PayInPayout, ExchangeWisePayDerivativeSegment): the
 -- derivative segments' margins, M2M, option premium and pay-in/pay-out.
 CREATE PROCEDURE dbo.Proc_ExchangePayInPayOutDerivativeSegment @LoginID varchar(20)
 AS
@@ -1367,14 +1367,14 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NetPositionSymbolWise') IS NOT NULL DROP PROCEDURE dbo.PROC_NetPositionSymbolWise
 GO
--- clsbuslogic.40 GetNetPositionSymbolWise (mdlReq_xHawkEye.38, NetPositionSymbolWise): quantities and values per segment.
+-- clsbuslogic.40 GetNetPositionSymbolWise (mdlReq_xHawkEye.RiskReports, NetPositionSymbolWise): quantities and values per segment.
 CREATE PROCEDURE dbo.PROC_NetPositionSymbolWise @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainSegSummRows @LoginID, ''
 GO
 IF OBJECT_ID('dbo.PROC_CommTotalTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_CommTotalTurnOver
 GO
--- clsBusLogic.7 GetCommTurnOver (mdlReq_xHawkEye.39 ProcessCommTurnOverRequest, CommTurnOver): the commodity segments'
+-- clsBusLogic.7 GetCommTurnOver (mdlReq_xHawkEye.BanCommAndQuery ProcessCommTurnOverRequest, CommTurnOver): the commodity segments'
 -- turnover, trades and last trade time.
 CREATE PROCEDURE dbo.PROC_CommTotalTurnOver @LoginID varchar(20)
 AS
@@ -1382,7 +1382,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_MgnMonitorClient') IS NOT NULL DROP PROCEDURE dbo.PROC_MgnMonitorClient
 GO
--- clsBusLogic.23 GetMgnMonitorClientDetails (mdlReq_xHawkEye.39 ProcessMgnMonitorClientRequest, MgnMonitorClient): per
+-- clsBusLogic.23 GetMgnMonitorClientDetails (mdlReq_xHawkEye.BanCommAndQuery ProcessMgnMonitorClientRequest, MgnMonitorClient): per
 -- segment the funds (ledgers), margins, M2M, the part of the funds used and an alert when the margins exceed them.
 CREATE PROCEDURE dbo.PROC_MgnMonitorClient @LoginId varchar(20)
 AS
@@ -1390,7 +1390,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ClientExchSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientExchSummary
 GO
--- clsBusLogic.12 GetClientExchangeSummary (mdlReq_xHawkEye.18, clientexchsummaryzue): each client's turnover per
+-- clsBusLogic.12 GetClientExchangeSummary (mdlReq_xHawkEye.ExchangeSummaryAndBackOffice, clientexchsummaryzue): each client's turnover per
 -- exchange segment (BSE and NSE cash and F&O, MCX, NCDEX, currency).
 CREATE PROCEDURE dbo.PROC_ClientExchSummary @LoginID varchar(20)
 AS
@@ -1408,7 +1408,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientExchSummaryDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientExchSummaryDetails
 GO
--- clsBusLogic.12 GetClientExchangeSummaryDetails (mdlReq_xHawkEye.18, ClientExchSummaryDetails): the client's positions
+-- clsBusLogic.12 GetClientExchangeSummaryDetails (mdlReq_xHawkEye.ExchangeSummaryAndBackOffice, ClientExchSummaryDetails): the client's positions
 -- in segment @Segment behind one cell of PROC_ClientExchSummary.
 CREATE PROCEDURE dbo.PROC_ClientExchSummaryDetails @ClientCode varchar(20), @Segment varchar(20)
 AS
@@ -1441,7 +1441,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_IntScripWiseQty') IS NOT NULL DROP PROCEDURE dbo.PROC_IntScripWiseQty
 GO
--- clsBusLogic.27 GetCashScripQty, GetScripAnalysis, getFNOScripQty (mdlReq_xHawkEye.26, .27: ScripAnalysis and the
+-- clsBusLogic.27 GetCashScripQty, GetScripAnalysis, getFNOScripQty (mdlReq_xHawkEye.OpeningBalAndCombinedScrip, .ScripAnalysisAndMktPosn: ScripAnalysis and the
 -- combined cash and F&O scrip requests): the clients' positions and trades in one scrip.
 CREATE PROCEDURE dbo.PROC_IntScripWiseQty @Segment varchar(20), @ScripCode varchar(50), @LoginID varchar(20)
 AS
@@ -1456,14 +1456,14 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ScripAnalysis') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripAnalysis
 GO
--- clsBusLogic.27 GetScripAnalysis (mdlReq_xHawkEye.26 ProcessScripAnalysisRequest): as PROC_IntScripWiseQty.
+-- clsBusLogic.27 GetScripAnalysis (mdlReq_xHawkEye.OpeningBalAndCombinedScrip ProcessScripAnalysisRequest): as PROC_IntScripWiseQty.
 CREATE PROCEDURE dbo.PROC_ScripAnalysis @Segment varchar(20), @ScripCode varchar(50), @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainScripRows @Segment, @ScripCode, @LoginID
 GO
 IF OBJECT_ID('dbo.PROC_ScripwiseCashSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_ScripwiseCashSummary
 GO
--- clsBusLogic.9 GetScripwiseCashSummary (mdlReq_xHawkEye.42, ClScripWiseSummary): the positions in @ScripName of the
+-- clsBusLogic.9 GetScripwiseCashSummary (mdlReq_xHawkEye.OfflineOrdersAndAlerts, ClScripWiseSummary): the positions in @ScripName of the
 -- clients login @BranchCode sees, segment @Segment.
 CREATE PROCEDURE dbo.PROC_ScripwiseCashSummary @ScripName varchar(50), @Segment varchar(20), @BranchCode varchar(20)
 AS
@@ -1471,7 +1471,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_DerivativeScripMktPosnDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativeScripMktPosnDetails
 GO
--- clsBusLogic.27 GetFNOScripMktPosnDetails (mdlReq_xHawkEye.27, FNOScripWiseMktPosnDetails): the clients' F&O positions
+-- clsBusLogic.27 GetFNOScripMktPosnDetails (mdlReq_xHawkEye.ScripAnalysisAndMktPosn, FNOScripWiseMktPosnDetails): the clients' F&O positions
 -- in underlying @ScripName, of expiry @Expiry (D2N, 0 all); @ContractType 1 futures, 2 options, else both; @ShowAll 0
 -- only the open positions.
 CREATE PROCEDURE dbo.PROC_DerivativeScripMktPosnDetails @ScripName varchar(50), @LoginID varchar(20), @Expiry bigint, @ContractType int, @ShowAll bit
@@ -1488,7 +1488,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DerivativeScripMktPosn') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativeScripMktPosn
 GO
--- clsBusLogic.27 GetFNOScripMktPosn (mdlReq_xHawkEye.27, FNOScripWiseMktPosn): per underlying the clients' open F&O
+-- clsBusLogic.27 GetFNOScripMktPosn (mdlReq_xHawkEye.ScripAnalysisAndMktPosn, FNOScripWiseMktPosn): per underlying the clients' open F&O
 -- quantity (OurQty), the open quantity of every client in the database (ExchQty), our part of it and the clients holding it.
 CREATE PROCEDURE dbo.PROC_DerivativeScripMktPosn @LoginID varchar(20), @Expiry bigint, @ContractType int, @ShowAll bit
 AS
@@ -1505,7 +1505,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CommPositionDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommPositionDetails
 GO
--- clsBusLogic.38 CommPositionDetails (mdlReq_xHawkEye.32, CommPosnDetails): the clients' positions in commodity
+-- clsBusLogic.38 CommPositionDetails (mdlReq_xHawkEye.PayInPayout, CommPosnDetails): the clients' positions in commodity
 -- @ScripName ('' all) of segment @Segment summed per contract; @ShowAll 0 only the open ones.
 CREATE PROCEDURE dbo.PROC_CommPositionDetails @LoginID varchar(20), @ScripName varchar(50), @ShowAll int, @Segment varchar(20)
 AS
@@ -1523,7 +1523,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_NetPositionAZCat') IS NOT NULL DROP PROCEDURE dbo.Proc_NetPositionAZCat
 GO
--- clsBusLogic.5 GetAZCat (mdlReq_xHawkEye.5 ProcessAZCatRequest, AZCatRequest): a client's cash positions with the
+-- clsBusLogic.5 GetAZCat (mdlReq_xHawkEye.NetMarginAndObligation ProcessAZCatRequest, AZCatRequest): a client's cash positions with the
 -- scrip's group (A..Z), the short quantity and the value at the last rate.
 CREATE PROCEDURE dbo.Proc_NetPositionAZCat @ClientCode varchar(20)
 AS
@@ -1534,7 +1534,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TradesBookData') IS NOT NULL DROP PROCEDURE dbo.Proc_TradesBookData
 GO
--- clsBusLogic.5 getTradeBookData (mdlReq_xHawkEye.4 ProcessTradeBookRequest, TradeBook): a client's net quantity per
+-- clsBusLogic.5 getTradeBookData (mdlReq_xHawkEye.TradesAndRiskyClients ProcessTradeBookRequest, TradeBook): a client's net quantity per
 -- scrip and product (the instrument type; CNC for cash).
 CREATE PROCEDURE dbo.Proc_TradesBookData @ClientCode varchar(20)
 AS
@@ -1546,7 +1546,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ProfitLoss') IS NOT NULL DROP PROCEDURE dbo.Proc_ProfitLoss
 GO
--- clsBusLogic.10 GetCLWiseProfitLoss (mdlReq_xHawkEye.10 ProcessCLWiseProfitLossRequest: ClClientWiseProfitLoss, ...):
+-- clsBusLogic.10 GetCLWiseProfitLoss (mdlReq_xHawkEye.TerminalAndClientData ProcessCLWiseProfitLossRequest: ClClientWiseProfitLoss, ...):
 -- each client's booked P&L and M2M in segment @Segment; @Holding 0 leaves out the BOD-only positions.
 CREATE PROCEDURE dbo.Proc_ProfitLoss @Segment varchar(20), @LoginID varchar(20), @Holding int
 AS
@@ -1562,7 +1562,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TerminalSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalSummary
 GO
--- clsBusLogic.9 GetTerminalSummary (mdlReq_xHawkEye.10 ProcessTerminalSummayRequest: ClTerminalBuySummary, ...): per
+-- clsBusLogic.9 GetTerminalSummary (mdlReq_xHawkEye.TerminalAndClientData ProcessTerminalSummayRequest: ClTerminalBuySummary, ...): per
 -- dealing terminal of segment @Segment the buys, sells, turnover, M2M of its trades' contracts and its clients.
 CREATE PROCEDURE dbo.PROC_TerminalSummary @Segment varchar(20), @LoginID varchar(20)
 AS
@@ -1579,7 +1579,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TerminalClientSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_TerminalClientSummary
 GO
--- clsBusLogic.10 GetCLWiseTerminal (mdlReq_xHawkEye.10 ProcessCLWiseTerminal): the clients of terminal @TerminalID with
+-- clsBusLogic.10 GetCLWiseTerminal (mdlReq_xHawkEye.TerminalAndClientData ProcessCLWiseTerminal): the clients of terminal @TerminalID with
 -- their buys, sells, turnover and M2M in segment @Segment.
 CREATE PROCEDURE dbo.PROC_TerminalClientSummary @Segment varchar(20), @TerminalID varchar(20), @BranchCode varchar(20)
 AS
@@ -1595,7 +1595,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TerminalWiseSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_TerminalWiseSummary
 GO
--- clsBusLogic.28 GetTerminalWiseDealerSummary (mdlReq_xHawkEye.28, CFTermWiseDealerSummary, ...): the contracts traded
+-- clsBusLogic.28 GetTerminalWiseDealerSummary (mdlReq_xHawkEye.DealerSummaryAndITMOTM, CFTermWiseDealerSummary, ...): the contracts traded
 -- from terminal @TerminalID ('' all) in segment @Segment, summed over the clients login @BranchCode sees.
 CREATE PROCEDURE dbo.Proc_TerminalWiseSummary @TerminalID varchar(20), @BranchCode varchar(20), @Segment varchar(20)
 AS
@@ -1612,7 +1612,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientIntradayTerminal') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientIntradayTerminal
 GO
--- clsBusLogic.27 GetClIntraTerminalPosn (mdlReq_xHawkEye.27 ProcessClIntraDealerRequest: FOClientIntraDayPosition,
+-- clsBusLogic.27 GetClIntraTerminalPosn (mdlReq_xHawkEye.ScripAnalysisAndMktPosn ProcessClIntraDealerRequest: FOClientIntraDayPosition,
 -- CFClientDealerPositionRequest): the day's positions traded from terminal @DealerID ('' all) in segment @Segment.
 CREATE PROCEDURE dbo.Proc_ClientIntradayTerminal @DealerID varchar(20), @BranchCode varchar(20), @Segment varchar(20)
 AS
@@ -1628,7 +1628,7 @@ GO
 -- ---------------------------------------------------------------- risk, M2M, exposure and control reports per client
 IF OBJECT_ID('dbo.PROC_FUTCAP_RiskReport') IS NOT NULL DROP PROCEDURE dbo.PROC_FUTCAP_RiskReport
 GO
--- clsBusLogic.39 GetRiskReport (mdlReq_xHawkEye.38 ProcessRiskReport, RiskReport): each client's M2M by kind, ledgers,
+-- clsBusLogic.39 GetRiskReport (mdlReq_xHawkEye.RiskReports ProcessRiskReport, RiskReport): each client's M2M by kind, ledgers,
 -- day's buys and sells, stock, margins and the cover they leave.
 CREATE PROCEDURE dbo.PROC_FUTCAP_RiskReport @LoginID varchar(20)
 AS
@@ -1636,7 +1636,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_XTREM_M2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_XTREM_M2MReport
 GO
--- clsBusLogic.12 GetXM2MReportData (mdlReq_xHawkEye.19 ProcessXM2MReportRequest, codes 207 and 725): each client's cash
+-- clsBusLogic.12 GetXM2MReportData (mdlReq_xHawkEye.RCMAndSpanDetails ProcessXM2MReportRequest, codes 207 and 725): each client's cash
 -- and F&O M2M, margins and cover, of client @ClientCode, branch @BranchID and family @Family ('' all); @Filter (the
 -- request's scrip name; not sent when blank) the clients with a position in it; @Filter1 1 only the clients in loss.
 CREATE PROCEDURE dbo.PROC_XTREM_M2MReport @sLoginID varchar(20), @ClientCode varchar(20), @BranchID varchar(20), @Family varchar(20), @Filter varchar(20) = '', @Filter1 int = 0
@@ -1656,7 +1656,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetControlStatementExchWise') IS NOT NULL DROP PROCEDURE dbo.PROC_GetControlStatementExchWise
 GO
--- clsBusLogic.38 GetControlStatement (mdlReq_xHawkEye.35 ProcessControlStatement): each client's dues per exchange (its
+-- clsBusLogic.38 GetControlStatement (mdlReq_xHawkEye.VaRExposureAndControl ProcessControlStatement): each client's dues per exchange (its
 -- ledger there), stock, margin and the final balance; @Exch (Equity, Comm or an exchange) picks the clients with a
 -- ledger there ('' all).
 CREATE PROCEDURE dbo.PROC_GetControlStatementExchWise @LoginID varchar(20), @Exch varchar(20)
@@ -1671,7 +1671,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientExposureReport') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientExposureReport
 GO
--- clsBusLogic.38 GetClientExposureReport (mdlReq_xHawkEye.35, ClientExposureReport): each client's ledger, stock,
+-- clsBusLogic.38 GetClientExposureReport (mdlReq_xHawkEye.VaRExposureAndControl, ClientExposureReport): each client's ledger, stock,
 -- exposure (margins) and how much of it they cover.
 CREATE PROCEDURE dbo.Proc_ClientExposureReport @LoginID varchar(20)
 AS
@@ -1679,7 +1679,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ClientWiseUncoveredReport') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseUncoveredReport
 GO
--- clsBusLogic.38 GetClientWiseUncoveredReport (mdlReq_xHawkEye.34, ClientWiseUncoveredReport): the clients whose ledger
+-- clsBusLogic.38 GetClientWiseUncoveredReport (mdlReq_xHawkEye.UncoveredAndConcentration, ClientWiseUncoveredReport): the clients whose ledger
 -- and stock do not cover their margins.
 CREATE PROCEDURE dbo.PROC_ClientWiseUncoveredReport @LoginID varchar(20)
 AS
@@ -1692,7 +1692,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BranchOrZoneWiseUncoveredReport') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchOrZoneWiseUncoveredReport
 GO
--- clsBusLogic.38 GetBranchOrZoneWiseUncoveredReport (mdlReq_xHawkEye.34): PROC_ClientWiseUncoveredReport summed per
+-- clsBusLogic.38 GetBranchOrZoneWiseUncoveredReport (mdlReq_xHawkEye.UncoveredAndConcentration): PROC_ClientWiseUncoveredReport summed per
 -- branch (@BranchOrZone 1) or per zone (the branch's parent entity, else).
 CREATE PROCEDURE dbo.PROC_BranchOrZoneWiseUncoveredReport @LoginID varchar(20), @BranchOrZone int
 AS
@@ -1711,7 +1711,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_XtremOnlineReport') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnlineReport
 GO
--- clsBusLogic.44 GetCombineMargin (mdlReq_xHawkEye.14, .15: CombineMarginReport, CombineMargin2): each client's margin
+-- clsBusLogic.44 GetCombineMargin (mdlReq_xHawkEye.CombineMarginReport, .AgeingAndMaalRequests: CombineMarginReport, CombineMargin2): each client's margin
 -- required, funds and the net margin left (AvlNetMargin); @Filter 1 only the clients short of margin.
 CREATE PROCEDURE dbo.Proc_XtremOnlineReport @LoginID varchar(20), @Filter int
 AS
@@ -1725,7 +1725,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AllSegmentM2MReport') IS NOT NULL DROP PROCEDURE dbo.PROC_AllSegmentM2MReport
 GO
--- clsBusLogic.38 GetAllsegmentM2M (mdlReq_xHawkEye.33 ProcessAllsegmentM2MReport, AllSegmentM2MReport): a client's (or
+-- clsBusLogic.38 GetAllsegmentM2M (mdlReq_xHawkEye.AllSegmentM2MAndFOSummary ProcessAllsegmentM2MReport, AllSegmentM2MReport): a client's (or
 -- every client's) M2M in each segment with its ledger and margins.
 CREATE PROCEDURE dbo.PROC_AllSegmentM2MReport @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -1733,7 +1733,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_ALTADOR_M2MReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_ALTADOR_M2MReport1
 GO
--- clsBusLogic.45 GetNewM2MReport (mdlReq_xHawkEye.45 ProcessNewMTMReport, NewMTMReport): every client's ledger, margins
+-- clsBusLogic.45 GetNewM2MReport (mdlReq_xHawkEye.MTMAndTradeApproval ProcessNewMTMReport, NewMTMReport): every client's ledger, margins
 -- now and at the start of the day, M2M by kind, premiums, holdings and turnover.
 CREATE PROCEDURE dbo.PROC_ALTADOR_M2MReport1
 AS
@@ -1744,7 +1744,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientSummaryNew') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientSummaryNew
 GO
--- clsBusLogic.44 GetClientSummaryNew (mdlReq_xHawkEye.44: CMAllClientFutures, CMAllClientCash): each client's ledger,
+-- clsBusLogic.44 GetClientSummaryNew (mdlReq_xHawkEye.CustomerLastTrade: CMAllClientFutures, CMAllClientCash): each client's ledger,
 -- holding, day's buys, sells and M2M; @filter F the clients with F&O positions, C with cash ones ('' all).
 CREATE PROCEDURE dbo.PROC_ClientSummaryNew @LoginID varchar(20), @filter varchar(20)
 AS
@@ -1760,7 +1760,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CapitalManagement') IS NOT NULL DROP PROCEDURE dbo.Proc_CapitalManagement
 GO
--- clsBusLogic.39 GetCapitalManagement (mdlReq_xHawkEye.36, CapitalManagement): the clients' capital in one row: the
+-- clsBusLogic.39 GetCapitalManagement (mdlReq_xHawkEye.BranchSummaryAndCapital, CapitalManagement): the clients' capital in one row: the
 -- ledgers and stock (effective capital), net option premium bought, what is left for margin, turnover, the SPAN and
 -- exposure margins against the clients' limits (CUSTOMERMASTER) and their parts of the capital.
 CREATE PROCEDURE dbo.Proc_CapitalManagement @LoginID varchar(20)
@@ -1783,7 +1783,7 @@ GO
 -- ---------------------------------------------------------------- client lists, entities, remarks
 IF OBJECT_ID('dbo.PROC_ClientsData') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientsData
 GO
--- clsBusLogic.10 GetClientData (mdlReq_xHawkEye.10 ProcessClientDataRequest, clientdata): the active clients login
+-- clsBusLogic.10 GetClientData (mdlReq_xHawkEye.TerminalAndClientData ProcessClientDataRequest, clientdata): the active clients login
 -- @sLoginID sees.
 CREATE PROCEDURE dbo.PROC_ClientsData @sLoginID varchar(20)
 AS
@@ -1796,7 +1796,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetMappedClientsDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_GetMappedClientsDetails
 GO
--- clsBusLogic.10 GetMappedData (mdlReq_xHawkEye.10 ProcessMappedDataRequest, MappedData): every client mapped to login
+-- clsBusLogic.10 GetMappedData (mdlReq_xHawkEye.TerminalAndClientData ProcessMappedDataRequest, MappedData): every client mapped to login
 -- @LoginID (its branch's, all for a head-office login).
 CREATE PROCEDURE dbo.PROC_GetMappedClientsDetails @LoginID varchar(20)
 AS
@@ -1807,7 +1807,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_NewClients') IS NOT NULL DROP PROCEDURE dbo.PROC_NewClients
 GO
--- clsbusLogic.8 GetNewClient (mdlReq_xHawkEye.10 ProcessNewClientRequest): the clients login @sLoginID sees that traded
+-- clsbusLogic.8 GetNewClient (mdlReq_xHawkEye.TerminalAndClientData ProcessNewClientRequest): the clients login @sLoginID sees that traded
 -- today with nothing carried forward and no ledger yet, with the dealer of their first trade.
 CREATE PROCEDURE dbo.PROC_NewClients @sLoginID varchar(20)
 AS
@@ -1822,7 +1822,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetEntityMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_GetEntityMaster
 GO
--- clsBusLogic.38 GetBranchIds, GetEntityIds (mdlReq_xHawkEye.35 ProcessGetBranchIds, GetBranchID; MDIRiskPert ReloadEntityID):
+-- clsBusLogic.38 GetBranchIds, GetEntityIds (mdlReq_xHawkEye.VaRExposureAndControl ProcessGetBranchIds, GetBranchID; MDIRiskPert ReloadEntityID):
 -- the entity tree, top down.
 CREATE PROCEDURE dbo.Proc_GetEntityMaster
 AS
@@ -1835,7 +1835,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DispClientRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_DispClientRemarks
 GO
--- clsBusLogic.11 GetClientRemark, GetClientRemarks (mdlReq_xHawkEye.13 ProcessClientRemark): the remarks on client
+-- clsBusLogic.11 GetClientRemark, GetClientRemarks (mdlReq_xHawkEye.RemarksStatusAndWelvinor ProcessClientRemark): the remarks on client
 -- @ClientCode ('' every client login @LoginID sees), newest first.
 CREATE PROCEDURE dbo.Proc_DispClientRemarks @LoginID varchar(20), @ClientCode varchar(20)
 AS
@@ -1851,7 +1851,7 @@ GO
 -- ---------------------------------------------------------------- commodity margin and position requests, online monitors
 IF OBJECT_ID('dbo.Proc_DispCommMargin') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommMargin
 GO
--- clsBusLogic.48 GetCommMarginReq (mdlReq_xHawkEye.47 ProcessCommodityMarginReq, sent as a table): a client's margins per
+-- clsBusLogic.48 GetCommMarginReq (mdlReq_xHawkEye.StatusUpdatesAndSending ProcessCommodityMarginReq, sent as a table): a client's margins per
 -- underlying in segment @seg (ExchSegment) now and at the start of the day.
 CREATE PROCEDURE dbo.Proc_DispCommMargin @ClientCode varchar(20), @seg int
 AS
@@ -1864,7 +1864,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DispCommMarginApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommMarginApproval
 GO
--- clsBusLogic.48 GetCommMarginApprovalReq (mdlReq_xHawkEye.47 ProcessCommodityMarginApprovalReq): a client's margin in each
+-- clsBusLogic.48 GetCommMarginApprovalReq (mdlReq_xHawkEye.StatusUpdatesAndSending ProcessCommodityMarginApprovalReq): a client's margin in each
 -- segment against its margin limit (CUSTOMERMASTER) and the ledger, and whether it needs approval (over either).
 CREATE PROCEDURE dbo.Proc_DispCommMarginApproval @ClientCode varchar(20)
 AS
@@ -1878,7 +1878,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DispCommPosn') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommPosn
 GO
--- clsBusLogic.48 GetCommPosnReq (mdlReq_xHawkEye.46 ProcessCommodityPosnReq, sent as a table): a client's positions in
+-- clsBusLogic.48 GetCommPosnReq (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessCommodityPosnReq, sent as a table): a client's positions in
 -- segment @seg (ExchSegment).
 CREATE PROCEDURE dbo.Proc_DispCommPosn @ClientCode varchar(20), @seg int
 AS
@@ -1891,7 +1891,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DispCommPosnApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_DispCommPosnApproval
 GO
--- clsBusLogic.48 GetCommPosnApprovalReq (mdlReq_xHawkEye.47 ProcessCommodityPosnApprovalReq): a client's open value in
+-- clsBusLogic.48 GetCommPosnApprovalReq (mdlReq_xHawkEye.StatusUpdatesAndSending ProcessCommodityPosnApprovalReq): a client's open value in
 -- each segment against its exposure limit (CUSTOMERMASTER), and whether it needs approval.
 CREATE PROCEDURE dbo.Proc_DispCommPosnApproval @ClientCode varchar(20)
 AS
@@ -1922,28 +1922,28 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_OnlineMonitorNEW') IS NOT NULL DROP PROCEDURE dbo.Proc_OnlineMonitorNEW
 GO
--- clsBusLogic.46 GetOnlineMonitor (mdlReq_xHawkEye.46 ProcessOnlineMonitor: REQ_ONLINEMONITOR_MCXCUR, _MCXSX, _MCXSX_COMM).
+-- clsBusLogic.46 GetOnlineMonitor (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessOnlineMonitor: REQ_ONLINEMONITOR_MCXCUR, _MCXSX, _MCXSX_COMM).
 CREATE PROCEDURE dbo.Proc_OnlineMonitorNEW @LoginId varchar(20), @Seg int
 AS
     EXEC dbo.PROC_MainSegClientRows @LoginId, @Seg
 GO
 IF OBJECT_ID('dbo.Proc_OnlineMonitorNEW_BSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OnlineMonitorNEW_BSEComm
 GO
--- clsBusLogic.46 GetOnlineMonitor_BSEComm (mdlReq_xHawkEye.46 ProcessOnlineMonitor_BSEComm, OnlineMonitor_BSEComm).
+-- clsBusLogic.46 GetOnlineMonitor_BSEComm (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessOnlineMonitor_BSEComm, OnlineMonitor_BSEComm).
 CREATE PROCEDURE dbo.Proc_OnlineMonitorNEW_BSEComm @LoginId varchar(20), @Seg int
 AS
     EXEC dbo.PROC_MainSegClientRows @LoginId, @Seg
 GO
 IF OBJECT_ID('dbo.Proc_OnlineMonitorNEW_NSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OnlineMonitorNEW_NSEComm
 GO
--- clsBusLogic.46 GetOnlineMonitor_NSEComm (mdlReq_xHawkEye.46 ProcessOnlineMonitor_NSEComm, OnlineMonitor_NSEComm).
+-- clsBusLogic.46 GetOnlineMonitor_NSEComm (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessOnlineMonitor_NSEComm, OnlineMonitor_NSEComm).
 CREATE PROCEDURE dbo.Proc_OnlineMonitorNEW_NSEComm @LoginId varchar(20), @Seg int
 AS
     EXEC dbo.PROC_MainSegClientRows @LoginId, @Seg
 GO
 IF OBJECT_ID('dbo.Proc_OMMOIClientWise') IS NOT NULL DROP PROCEDURE dbo.Proc_OMMOIClientWise
 GO
--- clsBusLogic.47 GetOmmOIClientWise (mdlReq_xHawkEye.46 ProcessOmmOIClientWise: REQ_OMM_OI_CLIENTWISE_MCXCOMM, ...): each
+-- clsBusLogic.47 GetOmmOIClientWise (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessOmmOIClientWise: REQ_OMM_OI_CLIENTWISE_MCXCOMM, ...): each
 -- client's open interest in segment @seg.
 CREATE PROCEDURE dbo.Proc_OMMOIClientWise @LoginId varchar(20), @seg int
 AS
@@ -1951,21 +1951,21 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_OMMOIClientWise_BSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OMMOIClientWise_BSEComm
 GO
--- clsBusLogic.47 GetOmmOIClientWise_BSEComm (mdlReq_xHawkEye.46, OmmOIClientWise_BSEComm): BSE commodity (ExchSegment 18).
+-- clsBusLogic.47 GetOmmOIClientWise_BSEComm (mdlReq_xHawkEye.OnlineMonitorAndOI, OmmOIClientWise_BSEComm): BSE commodity (ExchSegment 18).
 CREATE PROCEDURE dbo.Proc_OMMOIClientWise_BSEComm @LoginId varchar(20)
 AS
     EXEC dbo.PROC_MainSegClientRows @LoginId, 18
 GO
 IF OBJECT_ID('dbo.Proc_OMMOIClientWise_NSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OMMOIClientWise_NSEComm
 GO
--- clsBusLogic.47 GetOmmOIClientWise_NSEComm (mdlReq_xHawkEye.46, OmmOIClientWise_NSEComm): NSE commodity (ExchSegment 17).
+-- clsBusLogic.47 GetOmmOIClientWise_NSEComm (mdlReq_xHawkEye.OnlineMonitorAndOI, OmmOIClientWise_NSEComm): NSE commodity (ExchSegment 17).
 CREATE PROCEDURE dbo.Proc_OMMOIClientWise_NSEComm @LoginId varchar(20)
 AS
     EXEC dbo.PROC_MainSegClientRows @LoginId, 17
 GO
 IF OBJECT_ID('dbo.Proc_OmmOITMOIV') IS NOT NULL DROP PROCEDURE dbo.Proc_OmmOITMOIV
 GO
--- clsBusLogic.46 GetOmmOITMOIV (mdlReq_xHawkEye.46 ProcessOmmOITMOIV: REQ_OMM_OITM_OIV_MCXCOMM, ...): per contract of
+-- clsBusLogic.46 GetOmmOITMOIV (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessOmmOITMOIV: REQ_OMM_OITM_OIV_MCXCOMM, ...): per contract of
 -- segment @seg the open interest and its value over the clients login @LoginId sees.
 CREATE PROCEDURE dbo.Proc_OmmOITMOIV @LoginId varchar(20), @seg int
 AS
@@ -1979,21 +1979,21 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_OmmOITMOIV_BSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OmmOITMOIV_BSEComm
 GO
--- clsBusLogic.46 GetOmmOITMOIV_BSEComm (mdlReq_xHawkEye.46, OmmOITMOIV_BSEComm): as Proc_OmmOITMOIV.
+-- clsBusLogic.46 GetOmmOITMOIV_BSEComm (mdlReq_xHawkEye.OnlineMonitorAndOI, OmmOITMOIV_BSEComm): as Proc_OmmOITMOIV.
 CREATE PROCEDURE dbo.Proc_OmmOITMOIV_BSEComm @LoginId varchar(20), @seg int
 AS
     EXEC dbo.Proc_OmmOITMOIV @LoginId, @seg
 GO
 IF OBJECT_ID('dbo.Proc_OmmOITMOIV_NSEComm') IS NOT NULL DROP PROCEDURE dbo.Proc_OmmOITMOIV_NSEComm
 GO
--- clsBusLogic.46 GetOmmOITMOIV_NSEComm (mdlReq_xHawkEye.46, OmmOITMOIV_NSEComm): as Proc_OmmOITMOIV.
+-- clsBusLogic.46 GetOmmOITMOIV_NSEComm (mdlReq_xHawkEye.OnlineMonitorAndOI, OmmOITMOIV_NSEComm): as Proc_OmmOITMOIV.
 CREATE PROCEDURE dbo.Proc_OmmOITMOIV_NSEComm @LoginId varchar(20), @seg int
 AS
     EXEC dbo.Proc_OmmOITMOIV @LoginId, @seg
 GO
 IF OBJECT_ID('dbo.PROC_OnlineRiskMonitor') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineRiskMonitor
 GO
--- clsBusLogic.48 GetOnlineRiskMonitor (mdlReq_xHawkEye.47, REQ_ONLINERISKMONITOR, sent as a table): the risk row of each
+-- clsBusLogic.48 GetOnlineRiskMonitor (mdlReq_xHawkEye.StatusUpdatesAndSending, REQ_ONLINERISKMONITOR, sent as a table): the risk row of each
 -- client of family @Family ('' all) login @LoginID sees.
 CREATE PROCEDURE dbo.PROC_OnlineRiskMonitor @LoginID varchar(20), @Family varchar(20)
 AS
@@ -2008,7 +2008,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OnlineRiskMonitorFamily') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineRiskMonitorFamily
 GO
--- clsBusLogic.48 GetOnlineRiskMonitorFamily (mdlReq_xHawkEye.47, REQ_ONLINERISKMONITOR_FAMILY): PROC_OnlineRiskMonitor
+-- clsBusLogic.48 GetOnlineRiskMonitorFamily (mdlReq_xHawkEye.StatusUpdatesAndSending, REQ_ONLINERISKMONITOR_FAMILY): PROC_OnlineRiskMonitor
 -- summed per family.
 CREATE PROCEDURE dbo.PROC_OnlineRiskMonitorFamily @LoginID varchar(20)
 AS
@@ -2023,7 +2023,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OnlineRiskMonitorDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_OnlineRiskMonitorDetails
 GO
--- clsBusLogic.49 GetOnlineRiskMonitorDetails (mdlReq_xHawkEye.48, REQ_ONLINERISKMONITOR_DETAILSREQUEST): the positions of
+-- clsBusLogic.49 GetOnlineRiskMonitorDetails (mdlReq_xHawkEye.PledgeHistoryAndRiskMonitor, REQ_ONLINERISKMONITOR_DETAILSREQUEST): the positions of
 -- the clients of family @Family.
 CREATE PROCEDURE dbo.PROC_OnlineRiskMonitorDetails @LoginID varchar(20), @Family varchar(20)
 AS
@@ -2038,7 +2038,7 @@ GO
 -- ---------------------------------------------------------------- market statistics from the scrip master and the trades
 IF OBJECT_ID('dbo.PROC_MarketGainersLosers') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketGainersLosers
 GO
--- clsBusLogic.21 GetMarketGainersLosers (mdlReq_xHawkEye.23, MarketGainersLosers): the @NoOfRecords scrips of exchange
+-- clsBusLogic.21 GetMarketGainersLosers (mdlReq_xHawkEye.MarketTrends, MarketGainersLosers): the @NoOfRecords scrips of exchange
 -- @Exchange (NSE/BSE, '' both) and series @Series ('' all) that rose most since the previous close.
 CREATE PROCEDURE dbo.PROC_MarketGainersLosers @Exchange varchar(10), @Series varchar(10), @NoOfRecords int
 AS
@@ -2052,7 +2052,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_StocksHighLow') IS NOT NULL DROP PROCEDURE dbo.PROC_StocksHighLow
 GO
--- clsBusLogic.21 GetStocksHighLowData (mdlReq_xHawkEye.23, StockHighLow): the day's open, high, low, trades, volume and
+-- clsBusLogic.21 GetStocksHighLowData (mdlReq_xHawkEye.MarketTrends, StockHighLow): the day's open, high, low, trades, volume and
 -- value (lakh) of the @NoOfRecords most traded scrips of @Exchange and series @GrpSeries.
 CREATE PROCEDURE dbo.PROC_StocksHighLow @Exchange varchar(10), @GrpSeries varchar(10), @NoOfRecords int
 AS
@@ -2067,7 +2067,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_StockTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_StockTrends
 GO
--- clsBusLogic.21 GetStockTrendsData (mdlReq_xHawkEye.23, StockTrends): the @NoOfRecords scrips that rose (@Trends 1) or
+-- clsBusLogic.21 GetStockTrendsData (mdlReq_xHawkEye.MarketTrends, StockTrends): the @NoOfRecords scrips that rose (@Trends 1) or
 -- fell most since the previous close, with the day's high and low (the 52-week ones as far as the data reach).
 CREATE PROCEDURE dbo.PROC_StockTrends @Exchange varchar(10), @GrpSeries varchar(10), @Trends bigint, @NoOfRecords int
 AS
@@ -2081,7 +2081,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_UnusualVolumeStocks') IS NOT NULL DROP PROCEDURE dbo.PROC_UnusualVolumeStocks
 GO
--- clsBusLogic.20 GetUnusualVolumeStocksData (mdlReq_xHawkEye.23, UnusualVolumeStocks): the scrips traded @Volume shares
+-- clsBusLogic.20 GetUnusualVolumeStocksData (mdlReq_xHawkEye.MarketTrends, UnusualVolumeStocks): the scrips traded @Volume shares
 -- or more today, the @NoOfRecords largest; PrevVolume what the clients carried in (BOD), VolumePerc today's against it.
 CREATE PROCEDURE dbo.PROC_UnusualVolumeStocks @Exchange varchar(10), @GrpSeries varchar(10), @Volume bigint, @NoOfRecords int
 AS
@@ -2099,7 +2099,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CircuitFilterSummary') IS NOT NULL DROP PROCEDURE dbo.PROC_CircuitFilterSummary
 GO
--- clsBusLogic.21 GetCircuitFilterSummary (mdlReq_xHawkEye.23, CircuitFilterSummary): per series the scrips whose last
+-- clsBusLogic.21 GetCircuitFilterSummary (mdlReq_xHawkEye.MarketTrends, CircuitFilterSummary): per series the scrips whose last
 -- rate stands at the upper or lower circuit of the scrip master.
 CREATE PROCEDURE dbo.PROC_CircuitFilterSummary
 AS
@@ -2113,7 +2113,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarketBulkDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketBulkDeals
 GO
--- clsBusLogic.21 GetMarketBulkDeals (mdlReq_xHawkEye.25, MarketBulkDeals): a client's buys or sells in a scrip summed over
+-- clsBusLogic.21 GetMarketBulkDeals (mdlReq_xHawkEye.ExchangeSummaries, MarketBulkDeals): a client's buys or sells in a scrip summed over
 -- the day when they reach one crore.
 CREATE PROCEDURE dbo.PROC_MarketBulkDeals
 AS
@@ -2129,7 +2129,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarketBlockDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketBlockDeals
 GO
--- clsBusLogic.21 GetMarketBlockDeals (mdlReq_xHawkEye.25, MarketBlockDeals): the single cash trades of five crore or more.
+-- clsBusLogic.21 GetMarketBlockDeals (mdlReq_xHawkEye.ExchangeSummaries, MarketBlockDeals): the single cash trades of five crore or more.
 CREATE PROCEDURE dbo.PROC_MarketBlockDeals
 AS
 BEGIN
@@ -2141,7 +2141,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_LiveMarketBulkDeals') IS NOT NULL DROP PROCEDURE dbo.PROC_LiveMarketBulkDeals
 GO
--- clsBusLogic.21 GetLiveMarketBulkDeals (mdlReq_xHawkEye.25, LiveMarketBulkDeals): PROC_MarketBulkDeals of the clients login
+-- clsBusLogic.21 GetLiveMarketBulkDeals (mdlReq_xHawkEye.ExchangeSummaries, LiveMarketBulkDeals): PROC_MarketBulkDeals of the clients login
 -- @LoginID sees, on BSE (@BSE 1) and NSE (@NSE 1); @Filter 1 the buys only, 2 the sells only.
 CREATE PROCEDURE dbo.PROC_LiveMarketBulkDeals @LoginID varchar(20), @BSE smallint, @NSE smallint, @Filter smallint
 AS
@@ -2159,7 +2159,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_InvestorCategorywiseTurnover') IS NOT NULL DROP PROCEDURE dbo.PROC_InvestorCategorywiseTurnover
 GO
--- clsBusLogic.21 GetInvestorCategorywiseTurnover (mdlReq_xHawkEye.25, InvestorCategorywiseTurnover): per day the buys and
+-- clsBusLogic.21 GetInvestorCategorywiseTurnover (mdlReq_xHawkEye.ExchangeSummaries, InvestorCategorywiseTurnover): per day the buys and
 -- sells of the clients (codes of the client master) and the proprietary ones (any other code), and both.
 CREATE PROCEDURE dbo.PROC_InvestorCategorywiseTurnover
 AS
@@ -2179,7 +2179,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TradingHighlights') IS NOT NULL DROP PROCEDURE dbo.PROC_TradingHighlights
 GO
--- clsBusLogic.21 GetTradingHighlights (mdlReq_xHawkEye.25, TradingHighlights): per segment the scrips traded, the shares
+-- clsBusLogic.21 GetTradingHighlights (mdlReq_xHawkEye.ExchangeSummaries, TradingHighlights): per segment the scrips traded, the shares
 -- (crore) and the turnover (crore) and its part of the whole.
 CREATE PROCEDURE dbo.PROC_TradingHighlights
 AS
@@ -2194,7 +2194,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarketTurnOver') IS NOT NULL DROP PROCEDURE dbo.PROC_MarketTurnOver
 GO
--- clsBusLogic.20 GetMarketTurnOverData (mdlReq_xHawkEye.22, MarketTurnOver): the derivative trades per instrument type:
+-- clsBusLogic.20 GetMarketTurnOverData (mdlReq_xHawkEye.MarginMonitor, MarketTurnOver): the derivative trades per instrument type:
 -- quantity (lakh), contracts, value (crore) and the put/call ratio of the option quantities; @LoginId (the caller puts
 -- the request's instrument name there) one instrument type, '' all. @Filter (the request's iTrends) stays unread:
 -- neither the server nor the data layer says which rows its number picks.
@@ -2210,7 +2210,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_DerivativesTrends') IS NOT NULL DROP PROCEDURE dbo.PROC_DerivativesTrends
 GO
--- clsBusLogic.20 GetDerivativeTrendsData (mdlReq_xHawkEye.23, DerivativesTrends): the @NoOfRecords contracts of instrument
+-- clsBusLogic.20 GetDerivativeTrendsData (mdlReq_xHawkEye.MarketTrends, DerivativesTrends): the @NoOfRecords contracts of instrument
 -- @Instrument ('' all) and expiry @Expiry (D2N, 0 all) whose open interest (the clients' open quantity) grew most
 -- (@Trends 1) or shrank most since the start of the day (BOD), with the change of the price.
 CREATE PROCEDURE dbo.PROC_DerivativesTrends @Instrument varchar(20), @Expiry bigint, @Trends tinyint, @NoOfRecords int
@@ -2230,7 +2230,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CustomerLastTrade') IS NOT NULL DROP PROCEDURE dbo.PROC_CustomerLastTrade
 GO
--- clsBusLogic.6 getCustomerLastTrade (mdlReq_xHawkEye.44 ProcessCustomerLastTradeRequest, CustomerLastTrade): each client's
+-- clsBusLogic.6 getCustomerLastTrade (mdlReq_xHawkEye.CustomerLastTrade ProcessCustomerLastTradeRequest, CustomerLastTrade): each client's
 -- last trade day per segment (NSE/BSE cash and F&O, MCX and NCDEX commodity, NSE and MCX currency), of symbol @ScripName
 -- ('' all).
 CREATE PROCEDURE dbo.PROC_CustomerLastTrade @LoginID varchar(20), @ScripName varchar(50)
@@ -2248,7 +2248,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AML_Trades') IS NOT NULL DROP PROCEDURE dbo.PROC_AML_Trades
 GO
--- clsBusLogic.6 getCustomerLastTradeAnalysis (mdlReq_xHawkEye.44, CustomerLastTrade1): each client's last trade in segment
+-- clsBusLogic.6 getCustomerLastTradeAnalysis (mdlReq_xHawkEye.CustomerLastTrade, CustomerLastTrade1): each client's last trade in segment
 -- @Segment and the days since; Color (ARGB) red past 180 days, yellow past 30, else green; @Filter > 0 only those idle that many
 -- days or more.
 CREATE PROCEDURE dbo.PROC_AML_Trades @LoginID varchar(20), @ClientCode varchar(20), @Filter int, @Segment varchar(20)
@@ -2267,7 +2267,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MCXNSESummary') IS NOT NULL DROP PROCEDURE dbo.PROC_MCXNSESummary
 GO
--- clsBusLogic.21 GetNSEMCXSummaryDetails (mdlReq_xHawkEye.24 ProcessNSEMCXSummary): each client's NSE and MCX dues (its
+-- clsBusLogic.21 GetNSEMCXSummaryDetails (mdlReq_xHawkEye.MarketDeals ProcessNSEMCXSummary): each client's NSE and MCX dues (its
 -- ledger there), collateral, margins, combined M2M, shortfall and the funds left.
 CREATE PROCEDURE dbo.PROC_MCXNSESummary @LoginID varchar(20)
 AS
@@ -2282,7 +2282,7 @@ GO
 -- ---------------------------------------------------------------- maal phodo: the sell-off of debit clients
 IF OBJECT_ID('dbo.Proc_MaalPhodoClientData') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientData
 GO
--- clsBusLogic.11 GetMaalProc1Data (mdlReq_xHawkEye.16 ProcessMaalProc1Request, NewMaalPhodoProc1; frmWelvinorSettings
+-- clsBusLogic.11 GetMaalProc1Data (mdlReq_xHawkEye.MaalProcessAndFiles ProcessMaalProc1Request, NewMaalPhodoProc1; frmWelvinorSettings
 -- Process 1): starts login @LoginID's sell-off anew with the clients whose ledger after M2M is in debit by more than @Amt.
 CREATE PROCEDURE dbo.Proc_MaalPhodoClientData @LoginID varchar(20), @Amt varchar(20)
 AS
@@ -2297,7 +2297,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MaalPhodo_Process_T7') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodo_Process_T7
 GO
--- clsBusLogic.11 GetMaalProc2Data (mdlReq_xHawkEye.16, NewMaalPhodoProc2; frmWelvinorSettings Process 2): the open
+-- clsBusLogic.11 GetMaalProc2Data (mdlReq_xHawkEye.MaalProcessAndFiles, NewMaalPhodoProc2; frmWelvinorSettings Process 2): the open
 -- positions of the clients of stage 1, each with the order that squares it off at the last rate.
 CREATE PROCEDURE dbo.Proc_MaalPhodo_Process_T7 @LoginID varchar(20)
 AS
@@ -2314,7 +2314,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MaalPhodoProcess3') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoProcess3
 GO
--- clsBusLogic.12 GetMaalProc3Data (mdlReq_xHawkEye.16, NewMaalPhodoProc3; frmWelvinorSettings Process 3): of each stage 2
+-- clsBusLogic.12 GetMaalProc3Data (mdlReq_xHawkEye.MaalProcessAndFiles, NewMaalPhodoProc3; frmWelvinorSettings Process 3): of each stage 2
 -- position the quantity that covers the client's debit (plus @Amt) at the last rate, as the sell-off orders.
 CREATE PROCEDURE dbo.Proc_MaalPhodoProcess3 @LoginID varchar(20), @Amt varchar(20)
 AS
@@ -2353,63 +2353,63 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataDisplay') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataDisplay
 GO
--- clsBusLogic.11 GetMaalDtFileData (mdlReq_xHawkEye.15 ProcessMaalDTRequest): the clients of stage 1 and their debit.
+-- clsBusLogic.11 GetMaalDtFileData (mdlReq_xHawkEye.AgeingAndMaalRequests ProcessMaalDTRequest): the clients of stage 1 and their debit.
 CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataDisplay @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 1, '', '', '', 0
 GO
 IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataAnalysisVal') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal
 GO
--- clsBusLogic.12 GetMaalValData, clsBusLogic.2 getMaalClientData (mdlReq_xHawkEye.16, NewMaalPhodoFile): a client's stage 2 positions.
+-- clsBusLogic.12 GetMaalValData, clsBusLogic.2 getMaalClientData (mdlReq_xHawkEye.MaalProcessAndFiles, NewMaalPhodoFile): a client's stage 2 positions.
 CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal @LoginID varchar(20), @ClientCode varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', '', @ClientCode, 0
 GO
 IF OBJECT_ID('dbo.Proc_MaalPhodoClientDataAnalysisVal1') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal1
 GO
--- clsBusLogic.12 GetMaalVal1Data, clsBusLogic.2/.3 (mdlReq_xHawkEye.16, .17, NewMaalPhodoFile1): a client's stage 3 orders.
+-- clsBusLogic.12 GetMaalVal1Data, clsBusLogic.2/.3 (mdlReq_xHawkEye.MaalProcessAndFiles, .UnPledgeAndBranchM2M, NewMaalPhodoFile1): a client's stage 3 orders.
 CREATE PROCEDURE dbo.Proc_MaalPhodoClientDataAnalysisVal1 @LoginID varchar(20), @ClientCode varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', @ClientCode, 0
 GO
 IF OBJECT_ID('dbo.PROC_MaalPhodoM2M') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoM2M
 GO
--- clsBusLogic.11 GetMaalPhodoM2MData (mdlReq_xHawkEye.15, NewMaalPhodoM2M): the stage 3 orders of exchange @Filter with the M2M.
+-- clsBusLogic.11 GetMaalPhodoM2MData (mdlReq_xHawkEye.AgeingAndMaalRequests, NewMaalPhodoM2M): the stage 3 orders of exchange @Filter with the M2M.
 CREATE PROCEDURE dbo.PROC_MaalPhodoM2M @Filter varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows '', 3, @Filter, '', '', 0
 GO
 IF OBJECT_ID('dbo.PROC_MaalPhodoM2M1') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoM2M1
 GO
--- clsBusLogic.11 GetMaalPhodoM2M1Data (mdlReq_xHawkEye.15, NewMaalPhodoM2M1): every stage 2 position with its M2M.
+-- clsBusLogic.11 GetMaalPhodoM2M1Data (mdlReq_xHawkEye.AgeingAndMaalRequests, NewMaalPhodoM2M1): every stage 2 position with its M2M.
 CREATE PROCEDURE dbo.PROC_MaalPhodoM2M1
 AS
     EXEC dbo.PROC_MainMaalRows '', 2, '', '', '', 0
 GO
 IF OBJECT_ID('dbo.Proc_MaalPhodo_Reverse') IS NOT NULL DROP PROCEDURE dbo.Proc_MaalPhodo_Reverse
 GO
--- clsBusLogic.10 GetReverseData (mdlReq_xHawkEye.15, .16: NewMaalPhodoReverse, 1, 2): the stage 3 orders of exchange @Filter turned round.
+-- clsBusLogic.10 GetReverseData (mdlReq_xHawkEye.AgeingAndMaalRequests, .MaalProcessAndFiles: NewMaalPhodoReverse, 1, 2): the stage 3 orders of exchange @Filter turned round.
 CREATE PROCEDURE dbo.Proc_MaalPhodo_Reverse @LoginID varchar(20), @Filter varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 3, @Filter, '', '', 1
 GO
 IF OBJECT_ID('dbo.PROC_MaalPhodoCashM2M1') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoCashM2M1
 GO
--- clsBusLogic.48 GetMaalPhodoCashM2M1Data (mdlReq_xHawkEye.47, MaalPhodoCashMTM1): the stage 2 cash positions with their M2M.
+-- clsBusLogic.48 GetMaalPhodoCashM2M1Data (mdlReq_xHawkEye.StatusUpdatesAndSending, MaalPhodoCashMTM1): the stage 2 cash positions with their M2M.
 CREATE PROCEDURE dbo.PROC_MaalPhodoCashM2M1 @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 2, '', 'C', '', 0
 GO
 IF OBJECT_ID('dbo.PROC_MaalPhodoCashM2M2') IS NOT NULL DROP PROCEDURE dbo.PROC_MaalPhodoCashM2M2
 GO
--- clsBusLogic.48 GetMaalPhodoCashM2M2Data (mdlReq_xHawkEye.47, MaalPhodoCashMTM2): the stage 3 cash orders with their M2M.
+-- clsBusLogic.48 GetMaalPhodoCashM2M2Data (mdlReq_xHawkEye.StatusUpdatesAndSending, MaalPhodoCashMTM2): the stage 3 cash orders with their M2M.
 CREATE PROCEDURE dbo.PROC_MaalPhodoCashM2M2 @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', 'C', '', 0
 GO
 IF OBJECT_ID('dbo.Proc_T7ClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_T7ClientI
 GO
--- clsBusLogic.2 getMaalPhodoFileData (mdlReq_xHawkEye.16 ProcessMaalPhodoFile, MaalPhodoFile), table BasketOrder: every stage 3 order.
+-- clsBusLogic.2 getMaalPhodoFileData (mdlReq_xHawkEye.MaalProcessAndFiles ProcessMaalPhodoFile, MaalPhodoFile), table BasketOrder: every stage 3 order.
 CREATE PROCEDURE dbo.Proc_T7ClientI @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 3, '', '', '', 0
@@ -2451,7 +2451,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_ReverseClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_ReverseClientI
 GO
--- clsBusLogic.3 getDownldReverseFileData (mdlReq_xHawkEye.16 ProcessDownloadReverseFiles), table BSEFORMAT: the BSE cash orders turned round.
+-- clsBusLogic.3 getDownldReverseFileData (mdlReq_xHawkEye.MaalProcessAndFiles ProcessDownloadReverseFiles), table BSEFORMAT: the BSE cash orders turned round.
 CREATE PROCEDURE dbo.Proc_ReverseClientI @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 3, 'B', 'C', '', 1
@@ -2479,7 +2479,7 @@ AS
 GO
 IF OBJECT_ID('dbo.Proc_MTMClientI') IS NOT NULL DROP PROCEDURE dbo.Proc_MTMClientI
 GO
--- clsBusLogic.3 getDownldMTMFileData (mdlReq_xHawkEye.16 ProcessDownloadMTMFiles), table BSEFORMAT: the BSE cash square-off orders of stage 2.
+-- clsBusLogic.3 getDownldMTMFileData (mdlReq_xHawkEye.MaalProcessAndFiles ProcessDownloadMTMFiles), table BSEFORMAT: the BSE cash square-off orders of stage 2.
 CREATE PROCEDURE dbo.Proc_MTMClientI @LoginID varchar(20)
 AS
     EXEC dbo.PROC_MainMaalRows @LoginID, 2, 'B', 'C', '', 0
@@ -2522,7 +2522,7 @@ GO
 -- ---------------------------------------------------------------- ageing, SMS and alerts
 IF OBJECT_ID('dbo.PROC_AgeingData') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingData
 GO
--- clsBusLogic.37 GetAgeingReportData, frmAgeing SubmitRequest (mdlReq_xHawkEye.31 ProcessAgeingReport): the clients whose
+-- clsBusLogic.37 GetAgeingReportData, frmAgeing SubmitRequest (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing ProcessAgeingReport): the clients whose
 -- ledger is in debit (@BalanceType 0, the form's first choice), in credit (1) or either, by more than @BalanceRs, whose oldest open voucher is more
 -- than @BalanceInfo days old and who have not traded for @TradesInfo days; Datadt that voucher's day (D2N). @ClientType
 -- 1 only the clients with a position, 2 only those without.
@@ -2543,7 +2543,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_NewAgeingReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NewAgeingReport
 GO
--- clsBusLogic.11 GetAgeingData (mdlReq_xHawkEye.15 ProcessAgeingNewReportRequest, sent as a table): each client's ledger
+-- clsBusLogic.11 GetAgeingData (mdlReq_xHawkEye.AgeingAndMaalRequests ProcessAgeingNewReportRequest, sent as a table): each client's ledger
 -- (segment @Segment: EQUITY, COMMODITY, '' both) by the age of its vouchers: up to 30 days, 31-60, 61-90 and older.
 CREATE PROCEDURE dbo.Proc_NewAgeingReport @LoginID varchar(20), @ClientCode varchar(20), @Segment varchar(20)
 AS
@@ -2562,7 +2562,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AgeingLedgerWiseData') IS NOT NULL DROP PROCEDURE dbo.Proc_AgeingLedgerWiseData
 GO
--- clsBusLogic.11 GetAgeingLedger, GetAgeingM2M (mdlReq_xHawkEye.15, AgeingNewReport): a client's vouchers with their age.
+-- clsBusLogic.11 GetAgeingLedger, GetAgeingM2M (mdlReq_xHawkEye.AgeingAndMaalRequests, AgeingNewReport): a client's vouchers with their age.
 CREATE PROCEDURE dbo.Proc_AgeingLedgerWiseData @LoginID varchar(20), @ClientCode varchar(20)
 AS
 BEGIN
@@ -2576,7 +2576,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_AgeingLowerGrid') IS NOT NULL DROP PROCEDURE dbo.PROC_AgeingLowerGrid
 GO
--- clsBusLogic.11 GetAgeingTradesData (mdlReq_xHawkEye.15, AgeingNewReport1): a client's buys, sells and net per scrip and
+-- clsBusLogic.11 GetAgeingTradesData (mdlReq_xHawkEye.AgeingAndMaalRequests, AgeingNewReport1): a client's buys, sells and net per scrip and
 -- day, of scrip @ScripCode ('' all) and day @DataDt (yyyy-mm-dd, '' all).
 CREATE PROCEDURE dbo.PROC_AgeingLowerGrid @LoginID varchar(20), @ClientCode varchar(20), @ScripCode varchar(50), @DataDt varchar(20)
 AS
@@ -2595,7 +2595,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ALLClientSMS') IS NOT NULL DROP PROCEDURE dbo.Proc_ALLClientSMS
 GO
--- clsBusLogic.26 GetDayEndSMSSummaryData (mdlReq_xHawkEye.26, DayEndSMSSummary): the day-end SMS of each client that traded
+-- clsBusLogic.26 GetDayEndSMSSummaryData (mdlReq_xHawkEye.OpeningBalAndCombinedScrip, DayEndSMSSummary): the day-end SMS of each client that traded
 -- in segment @Segment: its mobile (ClientData) and its day's buys, sells, M2M and ledger (MsgData); @ClientType 1 only
 -- the clients with a mobile number.
 CREATE PROCEDURE dbo.Proc_ALLClientSMS @ClientType smallint, @Segment varchar(20)
@@ -2613,7 +2613,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_OpeningBellSummary') IS NOT NULL DROP PROCEDURE dbo.Proc_OpeningBellSummary
 GO
--- clsBusLogic.26 GetOpeningBalSummaryData (mdlReq_xHawkEye.26: OpeningBalSummary, OpeningBalSummaryNew): the opening bell
+-- clsBusLogic.26 GetOpeningBalSummaryData (mdlReq_xHawkEye.OpeningBalAndCombinedScrip: OpeningBalSummary, OpeningBalSummaryNew): the opening bell
 -- message of each client with a ledger or a BOD position: its mobile (ClientData), ledger and BOD holding (MsgData).
 CREATE PROCEDURE dbo.Proc_OpeningBellSummary
 AS
@@ -2629,7 +2629,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_TickerSound') IS NOT NULL DROP PROCEDURE dbo.PROC_TickerSound
 GO
--- clsBusLogic.6 getTickerSound (mdlReq_xHawkEye.43 ProcessTickersoundRequest, TickerSound): the alerts that sound (PROC_AmdAlerts).
+-- clsBusLogic.6 getTickerSound (mdlReq_xHawkEye.WelvinorReports ProcessTickersoundRequest, TickerSound): the alerts that sound (PROC_AmdAlerts).
 -- @LoginID stays unread: the alerts are the server's own, set once for every login.
 CREATE PROCEDURE dbo.PROC_TickerSound @LoginID varchar(20)
 AS
@@ -2640,7 +2640,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DTFileGen') IS NOT NULL DROP PROCEDURE dbo.Proc_DTFileGen
 GO
--- clsBusLogic.10 GetDtFileGenData (mdlReq_xHawkEye.11 ProcessDTFileGenRequest, DTFileGen): the file format of serial @SrNo
+-- clsBusLogic.10 GetDtFileGenData (mdlReq_xHawkEye.DTReports ProcessDTFileGenRequest, DTFileGen): the file format of serial @SrNo
 -- ('' or 0 all). @LoginID stays unread: the file formats are the server's own, the same for every login.
 CREATE PROCEDURE dbo.Proc_DTFileGen @LoginID varchar(20), @SrNo varchar(10)
 AS
@@ -2653,7 +2653,7 @@ GO
 -- ---------------------------------------------------------------- orders, trade approval, GU sessions
 IF OBJECT_ID('dbo.proc_offlineorders') IS NOT NULL DROP PROCEDURE dbo.proc_offlineorders
 GO
--- clsBusLogic.6 setGenerateFile (mdlReq_xHawkEye.42 ProcessGenerateFileRequest, GenerateFile): moves the generated order
+-- clsBusLogic.6 setGenerateFile (mdlReq_xHawkEye.OfflineOrdersAndAlerts ProcessGenerateFileRequest, GenerateFile): moves the generated order
 -- file's rows (OfflineOrdersmcx1) into the offline orders.
 CREATE PROCEDURE dbo.proc_offlineorders
 AS
@@ -2667,7 +2667,7 @@ END
 GO
 IF OBJECT_ID('dbo.proc_OfflineOrdersHO') IS NOT NULL DROP PROCEDURE dbo.proc_OfflineOrdersHO
 GO
--- clsBusLogic.6 setOfflineOrdersHO (mdlReq_xHawkEye.42 ProcessOfflineOrdersHORequest): the offline orders entered today.
+-- clsBusLogic.6 setOfflineOrdersHO (mdlReq_xHawkEye.OfflineOrdersAndAlerts ProcessOfflineOrdersHORequest): the offline orders entered today.
 CREATE PROCEDURE dbo.proc_OfflineOrdersHO
 AS
 BEGIN
@@ -2677,7 +2677,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetTradesApproval') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTradesApproval
 GO
--- clsBusLogic.45 GetTradesApproval (mdlReq_xHawkEye.45 ProcessTradesApproval): the trades no dealer has taken yet.
+-- clsBusLogic.45 GetTradesApproval (mdlReq_xHawkEye.MTMAndTradeApproval ProcessTradesApproval): the trades no dealer has taken yet.
 CREATE PROCEDURE dbo.Proc_GetTradesApproval
 AS
 BEGIN
@@ -2688,7 +2688,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TradesRejection') IS NOT NULL DROP PROCEDURE dbo.Proc_TradesRejection
 GO
--- clsBusLogic.45 GetTradesRejection (mdlReq_xHawkEye.45 ProcessTradesRejection, TradeRejectGU): takes out trade @SrNo of
+-- clsBusLogic.45 GetTradesRejection (mdlReq_xHawkEye.MTMAndTradeApproval ProcessTradesRejection, TradeRejectGU): takes out trade @SrNo of
 -- client @ClientCode.
 CREATE PROCEDURE dbo.Proc_TradesRejection @SrNo int, @ClientCode varchar(20)
 AS
@@ -2699,7 +2699,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TradeReconcile') IS NOT NULL DROP PROCEDURE dbo.Proc_TradeReconcile
 GO
--- clsBusLogic.45 GetReconcileTrades (mdlReq_xHawkEye.45 ProcessTradeReconciliation): per segment and upload the trades,
+-- clsBusLogic.45 GetReconcileTrades (mdlReq_xHawkEye.MTMAndTradeApproval ProcessTradeReconciliation): per segment and upload the trades,
 -- quantity and value; @Filter 1 the NSE F&O trades the exchange modified (TradeNseFNOOrder status 12) instead.
 CREATE PROCEDURE dbo.Proc_TradeReconcile @Filter smallint
 AS
@@ -2714,7 +2714,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdGUTRades') IS NOT NULL DROP PROCEDURE dbo.Proc_amdGUTRades
 GO
--- clsBusLogic.48 AMDGUTrades (mdlReq_xHawkEye.47 ProcessTradeGU_StatusUpdate): keeps the status (message code @Flag) of
+-- clsBusLogic.48 AMDGUTrades (mdlReq_xHawkEye.StatusUpdatesAndSending ProcessTradeGU_StatusUpdate): keeps the status (message code @Flag) of
 -- trade session @SessionID.
 CREATE PROCEDURE dbo.Proc_amdGUTRades @Flag int, @SessionID varchar(50)
 AS
@@ -2727,7 +2727,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_amdGUTRMS') IS NOT NULL DROP PROCEDURE dbo.Proc_amdGUTRMS
 GO
--- clsBusLogic.48 AMDGURMS (mdlReq_xHawkEye.47 ProcessRMSGU_StatusUpdate): keeps the status of RMS session @SessionID.
+-- clsBusLogic.48 AMDGURMS (mdlReq_xHawkEye.StatusUpdatesAndSending ProcessRMSGU_StatusUpdate): keeps the status of RMS session @SessionID.
 CREATE PROCEDURE dbo.Proc_amdGUTRMS @Flag int, @SessionID varchar(50)
 AS
 BEGIN
@@ -2739,7 +2739,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GETDATAFORACTIVECLIENTS') IS NOT NULL DROP PROCEDURE dbo.PROC_GETDATAFORACTIVECLIENTS
 GO
--- clsBusLogic.6 getACTIVECLIENTSDATA (mdlReq_xHawkEye.42 activeclientstimer): the clients that traded today, with their
+-- clsBusLogic.6 getACTIVECLIENTSDATA (mdlReq_xHawkEye.OfflineOrdersAndAlerts activeclientstimer): the clients that traded today, with their
 -- trades, turnover and M2M.
 CREATE PROCEDURE dbo.PROC_GETDATAFORACTIVECLIENTS
 AS
@@ -2753,7 +2753,7 @@ GO
 -- ---------------------------------------------------------------- positions: BOD tree, combined, options, limits, obligations
 IF OBJECT_ID('dbo.Proc_ClientPositionBODTree') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBODTree
 GO
--- clsBusLogic.27 getCombinedClPosnBOD (mdlReq_xHawkEye.26 ProcessCombinedClPosnBODRequest): a client's positions in every segment.
+-- clsBusLogic.27 getCombinedClPosnBOD (mdlReq_xHawkEye.OpeningBalAndCombinedScrip ProcessCombinedClPosnBODRequest): a client's positions in every segment.
 CREATE PROCEDURE dbo.Proc_ClientPositionBODTree @ClientCode varchar(20)
 AS
 BEGIN
@@ -2763,7 +2763,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CurrCombinedClPosition') IS NOT NULL DROP PROCEDURE dbo.Proc_CurrCombinedClPosition
 GO
--- clsBusLogic.21 GetNSEBSESummaryDetailsResponse, GetNSEMCXSummaryDetailsResponse (mdlReq_xHawkEye.25: NSEBSESummaryDetails,
+-- clsBusLogic.21 GetNSEBSESummaryDetailsResponse, GetNSEMCXSummaryDetailsResponse (mdlReq_xHawkEye.ExchangeSummaries: NSEBSESummaryDetails,
 -- NSEMCXSummaryDetails): a client's positions in every segment behind one row of the NSE/BSE and NSE/MCX summaries.
 CREATE PROCEDURE dbo.Proc_CurrCombinedClPosition @ClientCode varchar(20), @LoginID varchar(20)
 AS
@@ -2771,7 +2771,7 @@ AS
 GO
 IF OBJECT_ID('dbo.proc_DGCXSUMMARYDETAILS') IS NOT NULL DROP PROCEDURE dbo.proc_DGCXSUMMARYDETAILS
 GO
--- clsBusLogic.3 getDGCXDETAILS (mdlReq_xHawkEye.40 ProcessDGCXSummary, code 19233): each commodity client's (one client's
+-- clsBusLogic.3 getDGCXDETAILS (mdlReq_xHawkEye.CRTReports ProcessDGCXSummary, code 19233): each commodity client's (one client's
 -- when @ClientCode is given) buys, sells, BOD, P&L, turnover, ledger after the day and margins.
 CREATE PROCEDURE dbo.proc_DGCXSUMMARYDETAILS @ClientCode varchar(20), @LoginID varchar(20)
 AS
@@ -2789,7 +2789,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_InTheMoneyOutTheMoney') IS NOT NULL DROP PROCEDURE dbo.Proc_InTheMoneyOutTheMoney
 GO
--- clsBusLogic.28 getInMoneyOutMoneyIData (mdlReq_xHawkEye.28, code 535): the clients' option positions in the money
+-- clsBusLogic.28 getInMoneyOutMoneyIData (mdlReq_xHawkEye.DealerSummaryAndITMOTM, code 535): the clients' option positions in the money
 -- (@Option 1), out of it (2) or both, within @TickValue of the spot price (0 any), of expiry @Expiry (D2N) when
 -- @ExpiryOption is 1.
 CREATE PROCEDURE dbo.Proc_InTheMoneyOutTheMoney @LoginID varchar(20), @TickValue int, @Option int, @ExpiryOption int, @Expiry int
@@ -2805,7 +2805,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_OptionITMOTM') IS NOT NULL DROP PROCEDURE dbo.PROC_OptionITMOTM
 GO
--- clsBusLogic.28 getInMoneyOutMoneyDataII (mdlReq_xHawkEye.28, code 536): every open option position with its spot price,
+-- clsBusLogic.28 getInMoneyOutMoneyDataII (mdlReq_xHawkEye.DealerSummaryAndITMOTM, code 536): every open option position with its spot price,
 -- in or out of the money and by how much.
 CREATE PROCEDURE dbo.PROC_OptionITMOTM @LoginID varchar(20)
 AS
@@ -2818,7 +2818,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MktWiseScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_MktWiseScripDetails
 GO
--- clsBusLogic.5 MarketWide4Scrip (mdlReq_xHawkEye.4 ProcessMarketWidePosnLimit, MarketWidePosnLimit): the clients' open
+-- clsBusLogic.5 MarketWide4Scrip (mdlReq_xHawkEye.TradesAndRiskyClients ProcessMarketWidePosnLimit, MarketWidePosnLimit): the clients' open
 -- interest in each contract of symbol @SymbolSeries.
 CREATE PROCEDURE dbo.Proc_MktWiseScripDetails @SymbolSeries varchar(60)
 AS
@@ -2830,7 +2830,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MWPosnClientLimit') IS NOT NULL DROP PROCEDURE dbo.PROC_MWPosnClientLimit
 GO
--- clsbusLogic.8 GetClientWisePosnLimitData (mdlReq_xHawkEye.8, mcReqPosnLimitClientWise_CombQty): each client's open
+-- clsbusLogic.8 GetClientWisePosnLimitData (mdlReq_xHawkEye.CustomerTurnover, mcReqPosnLimitClientWise_CombQty): each client's open
 -- quantity in an F&O underlying against its limit, 5% of every client's open quantity there; NPH the net position held.
 CREATE PROCEDURE dbo.PROC_MWPosnClientLimit @LoginID varchar(20)
 AS
@@ -2849,7 +2849,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BranchObligationNew') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchObligationNew
 GO
--- clsBusLogic.5 getBranchObligation (mdlReq_xHawkEye.5 ProcessBranchObligationRequest, code 209): per branch the day's cash
+-- clsBusLogic.5 getBranchObligation (mdlReq_xHawkEye.NetMarginAndObligation ProcessBranchObligationRequest, code 209): per branch the day's cash
 -- buys and sells and the obligation (sells - buys) of the clients login @BranchCode sees.
 CREATE PROCEDURE dbo.PROC_BranchObligationNew @BranchCode varchar(20)
 AS
@@ -2864,7 +2864,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ObligationBranch') IS NOT NULL DROP PROCEDURE dbo.Proc_ObligationBranch
 GO
--- clsBusLogic.6 getBranchObligationUni (mdlReq_xHawkEye.5 ProcessObligationBranchRequest, code 208): per branch the cash
+-- clsBusLogic.6 getBranchObligationUni (mdlReq_xHawkEye.NetMarginAndObligation ProcessObligationBranchRequest, code 208): per branch the cash
 -- obligation released (sells - buys) over every client.
 CREATE PROCEDURE dbo.Proc_ObligationBranch
 AS
@@ -2875,7 +2875,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_CompanyWisePosition') IS NOT NULL DROP PROCEDURE dbo.PROC_CompanyWisePosition
 GO
--- clsBusLogic.38 GetCompanyWisePosition (mdlReq_xHawkEye.32, CompanyWisePosition): per scrip the clients' BOD quantity
+-- clsBusLogic.38 GetCompanyWisePosition (mdlReq_xHawkEye.PayInPayout, CompanyWisePosition): per scrip the clients' BOD quantity
 -- (Column3-5), their beneficiary holding (HoldingData BEN, Column6-8) and pool holding (DPF, Column9-11) with the last
 -- rate and value, and the totals (Column12-13).
 CREATE PROCEDURE dbo.PROC_CompanyWisePosition @LoginID varchar(20)
@@ -2898,7 +2898,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_getproDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_getproDetails
 GO
--- clsBusLogic.6 getScripProDetails (mdlReq_xHawkEye.42 ProcessScripProDetailsRequest, sent as a table): the proprietary
+-- clsBusLogic.6 getScripProDetails (mdlReq_xHawkEye.OfflineOrdersAndAlerts ProcessScripProDetailsRequest, sent as a table): the proprietary
 -- trades (codes outside the client master) in symbol @Symbol ('' all) of the branches login @LoginID sees; @Holding 1
 -- the net per symbol instead.
 CREATE PROCEDURE dbo.Proc_getproDetails @LoginID varchar(20), @Holding int, @Symbol varchar(50)
@@ -2920,7 +2920,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetTextBox') IS NOT NULL DROP PROCEDURE dbo.Proc_GetTextBox
 GO
--- clsBusLogic.50 GetPMLAReport (mdlReq_xHawkEye.44 ProcessPMLAReport, sent as a table): the clients' trades in scrip
+-- clsBusLogic.50 GetPMLAReport (mdlReq_xHawkEye.CustomerLastTrade ProcessPMLAReport, sent as a table): the clients' trades in scrip
 -- @Scripname of 10 lakh and more (PMLA reporting).
 CREATE PROCEDURE dbo.Proc_GetTextBox @Loginid varchar(20), @Scripname varchar(50)
 AS
@@ -2934,7 +2934,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_AntimoneyLaundering') IS NOT NULL DROP PROCEDURE dbo.Proc_AntimoneyLaundering
 GO
--- clsBusLogic.44 GetAntimoneyLaundering (mdlReq_xHawkEye.45, AntimoneyLaundering): per day and scrip the quantity the
+-- clsBusLogic.44 GetAntimoneyLaundering (mdlReq_xHawkEye.MTMAndTradeApproval, AntimoneyLaundering): per day and scrip the quantity the
 -- clients login @LoginID sees traded (Volume) against all trades' quantity (ExchQty) and its percent.
 CREATE PROCEDURE dbo.Proc_AntimoneyLaundering @LoginID varchar(20)
 AS
@@ -2950,7 +2950,7 @@ GO
 -- ---------------------------------------------------------------- margin calculator, VaR, margin difference, risk lists
 IF OBJECT_ID('dbo.PROC_MarginCalculatorExpiry') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginCalculatorExpiry
 GO
--- clsBusLogic.15 GetMarginExpiry (mdlReq_xHawkEye.21 ProcessMarginExpiry, code 180): the expiries of the NSE F&O SPAN
+-- clsBusLogic.15 GetMarginExpiry (mdlReq_xHawkEye.MarginScripExpiryShortfall ProcessMarginExpiry, code 180): the expiries of the NSE F&O SPAN
 -- file (D2N), for the margin calculator's list.
 CREATE PROCEDURE dbo.PROC_MarginCalculatorExpiry
 AS
@@ -2961,7 +2961,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarginCalculatorScrip') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginCalculatorScrip
 GO
--- clsBusLogic.15 GetMarginScrip (mdlReq_xHawkEye.21 ProcessMarginScrip, code 180): the contracts of the NSE F&O SPAN file
+-- clsBusLogic.15 GetMarginScrip (mdlReq_xHawkEye.MarginScripExpiryShortfall ProcessMarginScrip, code 180): the contracts of the NSE F&O SPAN file
 -- with their lot size.
 CREATE PROCEDURE dbo.PROC_MarginCalculatorScrip
 AS
@@ -2972,7 +2972,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_VarMargin') IS NOT NULL DROP PROCEDURE dbo.PROC_VarMargin
 GO
--- clsBusLogic.6 getVarMargin (mdlReq_xHawkEye.41 ProcessVarMarginRequest, sent as a file): the VaR/exposure rate
+-- clsBusLogic.6 getVarMargin (mdlReq_xHawkEye.CRTIIAndLiveMargin ProcessVarMarginRequest, sent as a file): the VaR/exposure rate
 -- (percent) per scrip of segment @seg: 1 BSE (ExposureMarginBSE), 3 NSE currency, else NSE (ExposureMargin).
 CREATE PROCEDURE dbo.PROC_VarMargin @seg smallint
 AS
@@ -2988,7 +2988,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MarginDiffReport') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginDiffReport
 GO
--- clsBusLogic.6 getMarginDifferenceReport (mdlReq_xHawkEye.41, margindifferencereport, sent as a table): each client's
+-- clsBusLogic.6 getMarginDifferenceReport (mdlReq_xHawkEye.CRTIIAndLiveMargin, margindifferencereport, sent as a table): each client's
 -- margins per segment now and at the start of the day and the difference.
 CREATE PROCEDURE dbo.Proc_MarginDiffReport
 AS
@@ -3001,7 +3001,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientWiseScripWiseVaRMgn') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientWiseScripWiseVaRMgn
 GO
--- clsBusLogic.38 GetClientWiseScripWiseVarMgn (mdlReq_xHawkEye.35, ClientWiseScripWiseVarMgn): the clients' cash positions
+-- clsBusLogic.38 GetClientWiseScripWiseVarMgn (mdlReq_xHawkEye.VaRExposureAndControl, ClientWiseScripWiseVarMgn): the clients' cash positions
 -- in scrips whose VaR rate (ExposureMargin, percent) is @VarMgn or more, with the day's buys and sells.
 CREATE PROCEDURE dbo.PROC_ClientWiseScripWiseVaRMgn @LoginID varchar(20), @VarMgn int
 AS
@@ -3016,7 +3016,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_BranchWiseScripConcentrationReport') IS NOT NULL DROP PROCEDURE dbo.PROC_BranchWiseScripConcentrationReport
 GO
--- clsBusLogic.38 GetBranchWiseScripConcentrationReport (mdlReq_xHawkEye.34): per branch and scrip the net buying on NSE
+-- clsBusLogic.38 GetBranchWiseScripConcentrationReport (mdlReq_xHawkEye.UncoveredAndConcentration): per branch and scrip the net buying on NSE
 -- and BSE of @BuyValue or more, in scrips whose VaR rate is @VarMgnVal percent or more when @VarMgn is 1.
 CREATE PROCEDURE dbo.PROC_BranchWiseScripConcentrationReport @LoginID varchar(20), @VarMgn int, @VarMgnVal int, @BuyValue int
 AS
@@ -3032,7 +3032,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ProcessScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Proc_ProcessScripConcentration
 GO
--- clsBusLogic.44 ProcessScripConcentrationReport (mdlReq_xHawkEye.34, ProcessScripConcentration): works out anew each
+-- clsBusLogic.44 ProcessScripConcentrationReport (mdlReq_xHawkEye.UncoveredAndConcentration, ProcessScripConcentration): works out anew each
 -- client's scrip concentration (ScripConcentration) over the clients login @LoginID sees.
 CREATE PROCEDURE dbo.Proc_ProcessScripConcentration @LoginID varchar(20)
 AS
@@ -3048,7 +3048,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_VenScripConcentration') IS NOT NULL DROP PROCEDURE dbo.Proc_VenScripConcentration
 GO
--- clsBusLogic.44 getVenScripConc (mdlReq_xHawkEye.34 ProcessVenScripConcReport, sent as a table): the processed scrip
+-- clsBusLogic.44 getVenScripConc (mdlReq_xHawkEye.UncoveredAndConcentration ProcessVenScripConcReport, sent as a table): the processed scrip
 -- concentrations of scrip @Scrip ('' all) worth @Amt or more and @percent percent or more of the client's stock.
 CREATE PROCEDURE dbo.Proc_VenScripConcentration @LoginID varchar(20), @Scrip varchar(50) = '', @Amt int, @percent int
 AS
@@ -3061,7 +3061,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_RiskManagement') IS NOT NULL DROP PROCEDURE dbo.Proc_RiskManagement
 GO
--- clsBusLogic.11 GetRiskManagement (mdlReq_xHawkEye.13 ProcessRiskManagement, sent as a table): each client's funds,
+-- clsBusLogic.11 GetRiskManagement (mdlReq_xHawkEye.RemarksStatusAndWelvinor ProcessRiskManagement, sent as a table): each client's funds,
 -- margins, M2M, shortfall and the part of its funds used.
 CREATE PROCEDURE dbo.Proc_RiskManagement @LoginID varchar(20)
 AS
@@ -3075,7 +3075,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ApprovedScripList') IS NOT NULL DROP PROCEDURE dbo.Proc_ApprovedScripList
 GO
--- clsBusLogic.11 GetRiskObserv1 (mdlReq_xHawkEye.12 ProcessRiskObserv1, RiskObserv1, sent as a table): the cash scrips
+-- clsBusLogic.11 GetRiskObserv1 (mdlReq_xHawkEye.RiskObservations ProcessRiskObserv1, RiskObserv1, sent as a table): the cash scrips
 -- allowed to trade, with their VaR rate and the clients' open value in them.
 CREATE PROCEDURE dbo.Proc_ApprovedScripList @LoginID varchar(20)
 AS
@@ -3089,7 +3089,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_NBFCReport') IS NOT NULL DROP PROCEDURE dbo.Proc_NBFCReport
 GO
--- clsBusLogic.45 GetNBFCReport (mdlReq_xHawkEye.46 ProcessNBFCReport, sent as a table): the clients in debit with the stock
+-- clsBusLogic.45 GetNBFCReport (mdlReq_xHawkEye.OnlineMonitorAndOI ProcessNBFCReport, sent as a table): the clients in debit with the stock
 -- that funds it (NBFC), the debit's part of the stock; @Filter 1 only those whose debit passes half their stock.
 CREATE PROCEDURE dbo.Proc_NBFCReport @Filter smallint
 AS
@@ -3103,7 +3103,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_XtremOnline_MTF') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnline_MTF
 GO
--- clsBusLogic.10 GetMTFLiveDtData (mdlReq_xHawkEye.11, MTFLiveReport, sent as a table): the clients whose cash buys are
+-- clsBusLogic.10 GetMTFLiveDtData (mdlReq_xHawkEye.DTReports, MTFLiveReport, sent as a table): the clients whose cash buys are
 -- funded (margin trading): buys beyond their ledger, with the funded amount and their stock.
 CREATE PROCEDURE dbo.Proc_XtremOnline_MTF @LoginID varchar(20)
 AS
@@ -3117,7 +3117,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_XtremOnline_TWM') IS NOT NULL DROP PROCEDURE dbo.Proc_XtremOnline_TWM
 GO
--- clsBusLogic.10 GetTradingWithoutMoneyDtData (mdlReq_xHawkEye.11, TradingWithoutMoney, sent as a table): the clients that
+-- clsBusLogic.10 GetTradingWithoutMoneyDtData (mdlReq_xHawkEye.DTReports, TradingWithoutMoney, sent as a table): the clients that
 -- traded today with no credit in the ledger.
 CREATE PROCEDURE dbo.Proc_XtremOnline_TWM @LoginID varchar(20)
 AS
@@ -3130,7 +3130,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Xtrem_ONMI_23Leg') IS NOT NULL DROP PROCEDURE dbo.Proc_Xtrem_ONMI_23Leg
 GO
--- clsBusLogic.10 GetTwoThreeLegDtData (mdlReq_xHawkEye.12, TwoThreeLeg, sent as a table): the clients holding two or
+-- clsBusLogic.10 GetTwoThreeLegDtData (mdlReq_xHawkEye.RiskObservations, TwoThreeLeg, sent as a table): the clients holding two or
 -- more open F&O contracts of one underlying (spreads, two and three leg positions).
 CREATE PROCEDURE dbo.Proc_Xtrem_ONMI_23Leg @LoginID varchar(20)
 AS
@@ -3145,7 +3145,7 @@ GO
 -- ---------------------------------------------------------------- holdings (Welvinor) and pledges
 IF OBJECT_ID('dbo.Proc_WelvinorHoldingReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorHoldingReport
 GO
--- clsBusLogic.43 GetWelvinorHoldingReportData (mdlReq_xHawkEye.43, WelvinorHoldingReport): the clients' holdings now.
+-- clsBusLogic.43 GetWelvinorHoldingReportData (mdlReq_xHawkEye.WelvinorReports, WelvinorHoldingReport): the clients' holdings now.
 CREATE PROCEDURE dbo.Proc_WelvinorHoldingReport @LoginID varchar(20)
 AS
 BEGIN
@@ -3156,7 +3156,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_WelvinorBOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorBOReport
 GO
--- clsBusLogic.43 GetWelvinorBOReportData (mdlReq_xHawkEye.43, WelvinorBOReport): the holdings sold today (back office sells).
+-- clsBusLogic.43 GetWelvinorBOReportData (mdlReq_xHawkEye.WelvinorReports, WelvinorBOReport): the holdings sold today (back office sells).
 CREATE PROCEDURE dbo.Proc_WelvinorBOReport @LoginID varchar(20)
 AS
 BEGIN
@@ -3167,7 +3167,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_WelvinorCOReport') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorCOReport
 GO
--- clsBusLogic.43 GetWelvinorCOReportData (mdlReq_xHawkEye.43, WelvinorCOReport): the scrips bought today or sold short.
+-- clsBusLogic.43 GetWelvinorCOReportData (mdlReq_xHawkEye.WelvinorReports, WelvinorCOReport): the scrips bought today or sold short.
 CREATE PROCEDURE dbo.Proc_WelvinorCOReport @LoginID varchar(20)
 AS
 BEGIN
@@ -3179,7 +3179,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_WelvinorPositionConversion') IS NOT NULL DROP PROCEDURE dbo.Proc_WelvinorPositionConversion
 GO
--- clsBusLogic.43 GetWelvinorPositionConversionreportData (mdlReq_xHawkEye.43, WelvinorPositionConversionReport): the
+-- clsBusLogic.43 GetWelvinorPositionConversionreportData (mdlReq_xHawkEye.WelvinorReports, WelvinorPositionConversionReport): the
 -- day's buys to take to delivery (the quantity bought and not sold again).
 CREATE PROCEDURE dbo.Proc_WelvinorPositionConversion @LoginID varchar(20)
 AS
@@ -3191,7 +3191,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_GetPledgeHistData') IS NOT NULL DROP PROCEDURE dbo.PROC_GetPledgeHistData
 GO
--- clsBusLogic.49 GetPledgeHistory (mdlReq_MCXNCDEX REQ_GET_PLEDGE_HISTORICAL_DATA, mdlReq_xHawkEye.48, sent as a file):
+-- clsBusLogic.49 GetPledgeHistory (mdlReq_MCXNCDEX REQ_GET_PLEDGE_HISTORICAL_DATA, mdlReq_xHawkEye.PledgeHistoryAndRiskMonitor, sent as a file):
 -- the pledge allocations (PledgeAllocation) of day @Filter (yyyy-mm-dd, '' all) of the clients login @LoginID sees.
 CREATE PROCEDURE dbo.PROC_GetPledgeHistData @LoginID varchar(20), @Filter varchar(20)
 AS
@@ -3219,7 +3219,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_PledgeReportV') IS NOT NULL DROP PROCEDURE dbo.Proc_PledgeReportV
 GO
--- clsBusLogic.10 GetPledgeVData, clsBusLogic.44 GetWelvinorAnalysisDetails (mdlReq_xHawkEye.12, .13: PledgeReportV,
+-- clsBusLogic.10 GetPledgeVData, clsBusLogic.44 GetWelvinorAnalysisDetails (mdlReq_xHawkEye.RiskObservations, .RemarksStatusAndWelvinor: PledgeReportV,
 -- WelvinorAnalysisDetails, sent as tables): each client's pledged amount against its ledger debit and stock; @Filter 1
 -- only the clients whose debit passes the pledge.
 CREATE PROCEDURE dbo.Proc_PledgeReportV @LoginID varchar(20), @Filter int = 0
@@ -3237,7 +3237,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_UnPledgeReportI') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgeReportI
 GO
--- clsBusLogic.3 getUnPledgeReportI (mdlReq_xHawkEye.17, UnPledgeReportI, sent as a table): the clients whose pledge passes
+-- clsBusLogic.3 getUnPledgeReportI (mdlReq_xHawkEye.UnPledgeAndBranchM2M, UnPledgeReportI, sent as a table): the clients whose pledge passes
 -- their ledger debit, the excess that can be released (at most @MaxAmt when above 0) and its percent of the pledge,
 -- @Perc percent or more; @Filter 1 only clients with no debit at all. @Filter1 stays unread: neither the server nor the
 -- data layer says which rows its number picks.
@@ -3258,7 +3258,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_UnPledgeReportIDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_UnPledgeReportIDetails
 GO
--- clsBusLogic.3 getUnPledgeReportIDetails (mdlReq_xHawkEye.17, UnPledgeReportDetails, sent as a table): a client's pledge
+-- clsBusLogic.3 getUnPledgeReportIDetails (mdlReq_xHawkEye.UnPledgeAndBranchM2M, UnPledgeReportDetails, sent as a table): a client's pledge
 -- allocations; @Filter 1 only those of the pledge source (PLEDGE).
 CREATE PROCEDURE dbo.Proc_UnPledgeReportIDetails @ClientCode varchar(20), @Filter int
 AS
@@ -3272,7 +3272,7 @@ GO
 -- ---------------------------------------------------------------- banned contracts, commodity dealers and limits
 IF OBJECT_ID('dbo.PROC_BanCommsummary') IS NOT NULL DROP PROCEDURE dbo.PROC_BanCommsummary
 GO
--- clsBusLogic.18 BanCommsummary (mdlReq_xHawkEye.39, BanCommSummary): the clients' positions in the symbols in ban
+-- clsBusLogic.18 BanCommsummary (mdlReq_xHawkEye.BanCommAndQuery, BanCommSummary): the clients' positions in the symbols in ban
 -- (FOBanScrips) of segment @Segment (ExchSegment) with every client's open quantity there (ExchQty), the client's (OI) and
 -- its percent; @Holding 0 only the contracts traded today.
 CREATE PROCEDURE dbo.PROC_BanCommsummary @LoginID varchar(20), @Holding int, @Segment int
@@ -3291,7 +3291,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_BanCommTrades') IS NOT NULL DROP PROCEDURE dbo.Proc_BanCommTrades
 GO
--- clsBusLogic.34 GetBanCommTrades (mdlReq_xHawkEye.39 ProcessBanCommTrades): the day's trades of segment @Segment
+-- clsBusLogic.34 GetBanCommTrades (mdlReq_xHawkEye.BanCommAndQuery ProcessBanCommTrades): the day's trades of segment @Segment
 -- (ExchSegment) in the symbols in ban.
 CREATE PROCEDURE dbo.Proc_BanCommTrades @Segment int, @LoginID varchar(20)
 AS
@@ -3305,7 +3305,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_TradedBanComm') IS NOT NULL DROP PROCEDURE dbo.Proc_TradedBanComm
 GO
--- clsBusLogic.24 GetTradedBanCommReport (mdlReq_xHawkEye.39, TradedBanComm): the contracts of segment @Segment in ban that
+-- clsBusLogic.24 GetTradedBanCommReport (mdlReq_xHawkEye.BanCommAndQuery, TradedBanComm): the contracts of segment @Segment in ban that
 -- the clients hold, or (@IsTraded 1) traded today.
 CREATE PROCEDURE dbo.Proc_TradedBanComm @LoginId varchar(20), @Segment int, @IsTraded int
 AS
@@ -3340,7 +3340,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_DealerWiseCommReport') IS NOT NULL DROP PROCEDURE dbo.Proc_DealerWiseCommReport
 GO
--- clsBusLogic.10 GetCommodityTurnOver (mdlReq_xHawkEye.12, CommodityTurnOver, sent as a table): the commodity turnover
+-- clsBusLogic.10 GetCommodityTurnOver (mdlReq_xHawkEye.RiskObservations, CommodityTurnOver, sent as a table): the commodity turnover
 -- per dealer terminal and symbol (@ScripName, '' all) with its percent of the whole, @Percent percent or more; @Series
 -- (the caller puts the request's iToDate there, a D2N day; '' or 0 none) the trades up to that day. @Filter and @Filter1
 -- stay unread: neither the server nor the data layer says which rows their numbers pick.
@@ -3363,7 +3363,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_CommodityMTFReport') IS NOT NULL DROP PROCEDURE dbo.Proc_CommodityMTFReport
 GO
--- clsBusLogic.11 GetCommMTFData (mdlReq_xHawkEye.12 ProcessCommMTFReport, sent as a table): the commodity clients whose
+-- clsBusLogic.11 GetCommMTFData (mdlReq_xHawkEye.RiskObservations ProcessCommMTFReport, sent as a table): the commodity clients whose
 -- margin and M2M loss pass their commodity ledger, and the funding they need.
 CREATE PROCEDURE dbo.Proc_CommodityMTFReport @LoginID varchar(20)
 AS

@@ -1437,7 +1437,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_Globe_CommodityTMReport1') IS NOT NULL DROP PROCEDURE dbo.PROC_Globe_CommodityTMReport1
 GO
--- Commodity turnover-margin report (new): clsBusLogic.36 GetCommodityTMReportDataNew, clsBusLogic.45 GetCombinedTMLimit (mdlReq_MCXNCDEX.IpstaDGCXAndReports, mdlReq_xHawkEye.46).
+-- Commodity turnover-margin report (new): clsBusLogic.36 GetCommodityTMReportDataNew, clsBusLogic.45 GetCombinedTMLimit (mdlReq_MCXNCDEX.IpstaDGCXAndReports, mdlReq_xHawkEye.OnlineMonitorAndOI).
 CREATE PROCEDURE dbo.PROC_Globe_CommodityTMReport1
     @LoginID varchar(20) = '',
     @FilterType varchar(10) = '0'
@@ -2054,7 +2054,7 @@ GO
 IF OBJECT_ID('dbo.PROC_RCMTradesData') IS NOT NULL DROP PROCEDURE dbo.PROC_RCMTradesData
 GO
 -- Trades of a segment (@Type an ExchSegment) for the RCM check: clsBusLogic.36 GetCommRCMTrds, clsBusLogic.7 GetRCMData
--- (mdlReq_MCXNCDEX.M2MReportsAndRCM, mdlReq_xHawkEye.19); @Current / @History (the request's Filter and DataWithZero) are left unread:
+-- (mdlReq_MCXNCDEX.M2MReportsAndRCM, mdlReq_xHawkEye.RCMAndSpanDetails); @Current / @History (the request's Filter and DataWithZero) are left unread:
 -- the caller's values have no meaning the code states (which value picks today's or earlier trades).
 CREATE PROCEDURE dbo.PROC_RCMTradesData
     @LoginID varchar(20) = '',
@@ -2157,7 +2157,7 @@ GO
 IF OBJECT_ID('dbo.Proc_ScripDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripDetails
 GO
 -- The clients' positions in one scrip (@SymbolSeries) of the cash (@Segment C) or F&O (F) segments, of one option type
--- (@OptType, blank all): clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26).
+-- (@OptType, blank all): clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail (mdlReq_MCXSX, mdlReq_xHawkEye.OpeningBalAndCombinedScrip).
 CREATE PROCEDURE dbo.Proc_ScripDetails
     @OptType varchar(5) = '',
     @SymbolSeries varchar(60) = '',
@@ -2179,7 +2179,7 @@ GO
 IF OBJECT_ID('dbo.Proc_ScripDetailsNSEBSE') IS NOT NULL DROP PROCEDURE dbo.Proc_ScripDetailsNSEBSE
 GO
 -- The clients' positions in one scrip (@SymbolSeries) of the segment @Segment names, of one series (@Series, blank all):
--- clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail, GetScripAnalysisDetail (mdlReq_MCXSX, mdlReq_xHawkEye.26, .27).
+-- clsBusLogic.27 GetCashScripQtyDetail, GetMCXSXCashScripQtyDetail, GetScripAnalysisDetail (mdlReq_MCXSX, mdlReq_xHawkEye.OpeningBalAndCombinedScrip, .ScripAnalysisAndMktPosn).
 CREATE PROCEDURE dbo.Proc_ScripDetailsNSEBSE
     @Series varchar(5) = '',
     @SymbolSeries varchar(60) = '',
@@ -2553,7 +2553,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_ClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_ClientBackOFFICEDetails
 GO
--- A client's equity ledger: clsBusLogic.12 GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.18).
+-- A client's equity ledger: clsBusLogic.12 GetClientBackOfficeDetails, equity (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.ExchangeSummaryAndBackOffice).
 CREATE PROCEDURE dbo.PROC_ClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2563,7 +2563,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_CommodityClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
 GO
--- A client's commodity ledger: clsBusLogic.12 GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.18).
+-- A client's commodity ledger: clsBusLogic.12 GetClientBackOfficeDetails, commodity (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.ExchangeSummaryAndBackOffice).
 CREATE PROCEDURE dbo.PROC_CommodityClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',
@@ -2573,7 +2573,7 @@ AS
 GO
 IF OBJECT_ID('dbo.PROC_NDFCClientBackOFFICEDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
 GO
--- A client's ledger of every segment (NDFC): clsBusLogic.12 GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.18).
+-- A client's ledger of every segment (NDFC): clsBusLogic.12 GetClientBackOfficeDetails, NDFC (mdlReq_MCXNCDEX.MarginAndBackOffice, mdlReq_xHawkEye.ExchangeSummaryAndBackOffice).
 CREATE PROCEDURE dbo.PROC_NDFCClientBackOFFICEDetails
     @LoginID varchar(20) = '',
     @ClienTCode varchar(30) = '',

@@ -424,7 +424,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_ClientPositionBodCF') IS NOT NULL DROP PROCEDURE dbo.Proc_ClientPositionBodCF
 GO
--- clsBusLogic.getClientPositionCF with IsBOD (mdlReq_DashBoard/DashBoardNew ProcessDBClientRequest, mdlReq_xHawkEye.40
+-- clsBusLogic.getClientPositionCF with IsBOD (mdlReq_DashBoard/DashBoardNew ProcessDBClientRequest, mdlReq_xHawkEye.CRTReports
 -- ProcessCRTRequest), and through Proc_CSSRM_RTCurrency/RTCommodity: a client's positions of a segment (a code that is no
 -- segment's: all) with the BOD quantity, the day's buys and sells, the last rate, M2M, the client's margins and ledger,
 -- as ConvertDtSttoStru and ConvertDtSttoStruRTCurr read them.

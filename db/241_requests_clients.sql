@@ -1339,7 +1339,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFall
 GO
--- clsbuslogic.16.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
+-- clsbuslogic.16.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.MarginScripExpiryShortfall): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_MarginShortFall
     @LoginID varchar(50)
 AS
@@ -1364,7 +1364,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MarginShortfallNew') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginShortfallNew
 GO
--- clsBusLogic.24.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): the same report as PROC_MarginShortFall.
+-- clsBusLogic.24.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.MarginScripExpiryShortfall): the same report as PROC_MarginShortFall.
 CREATE PROCEDURE dbo.Proc_MarginShortfallNew
     @LoginID varchar(50)
 AS

@@ -574,7 +574,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_BillDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_BillDetails
 GO
--- clsBusLogic.31.GetBillDetails (mdlReq_xHawkEye.31 GetBillDetails): the day's bill of one client (@BillNo is the client
+-- clsBusLogic.31.GetBillDetails (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing GetBillDetails): the day's bill of one client (@BillNo is the client
 -- code): per cash scrip the sales (credit side) beside the purchases (debit side), and the bill's totals; the charges
 -- are not kept here and stay 0, so the bill value is sales less purchases.
 CREATE PROCEDURE dbo.Proc_BillDetails

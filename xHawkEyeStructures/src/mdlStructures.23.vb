@@ -3830,7 +3830,7 @@ Partial Public Module mdlStructures
         <Description("")> MSGLISTCLIENTPOSITION = 52507
         <Description("")> MSGINDBROKEAGEPOSTJRNLELGMETRIC = 52508
         <Description("")> MSGCUSTOMREPORTSREQ = 52509
-        ' xHawkEyeServer mdlReq_xHawkEye.31
+        ' xHawkEyeServer mdlReq_xHawkEye.AllSegmentPositionsAndAgeing
         <Description("")> MSGCD_OPNPOSNRES = 52510
     End Enum
 
