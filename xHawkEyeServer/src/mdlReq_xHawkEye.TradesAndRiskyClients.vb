@@ -335,9 +335,9 @@ Partial Module mdlReq_xHawkEye
     Public Sub SendRiskyClientDetails(ByVal RiskClientArr As xHawkEyeStructures.mdlStructures.RiskyClientRes, ByVal sMessageCode As xHawkEyeStructures.mdlStructures.MessageCodes, Optional ByVal SocketID As Integer = -1)
         Try
             Dim oRiskRes As New RiskyClientRes
-            Dim flag As Boolean
+            Dim bPendingPacket As Boolean
             oRiskRes.isLastPacket = 0
-            flag = False
+            bPendingPacket = False
 
             If IsNothing(RiskClientArr.RiskyClientsData) = False Then
                 If RiskClientArr.RiskyClientsData.GetUpperBound(0) >= 0 Then
@@ -345,7 +345,7 @@ Partial Module mdlReq_xHawkEye
                     For iIndex As Integer = 0 To RiskClientArr.RiskyClientsData.GetUpperBound(0)
                         ' isLastPacket is set before the chunk test so that when the count is an
                         ' exact multiple of 50, the full packet sent inside the loop is already
-                        ' marked last. flag is then False and no extra packet follows. Example:
+                        ' marked last. bPendingPacket is then False and no extra packet follows. Example:
                         ' 100 entries send at indexes 49 and 99, and the second packet carries
                         ' isLastPacket 1.
                         If iIndex = RiskClientArr.RiskyClientsData.GetUpperBound(0) Then
@@ -362,16 +362,16 @@ Partial Module mdlReq_xHawkEye
                             ' A fresh 50-slot array keeps the next, possibly partial, packet from
                             ' carrying entries of the one just sent.
                             ReDim oRiskRes.RiskyClientsData(49)
-                            flag = False
+                            bPendingPacket = False
                         Else
-                            flag = True
+                            bPendingPacket = True
                             oRiskRes.RiskyClientsData(iIndex Mod 50) = RiskClientArr.RiskyClientsData(iIndex)
                         End If
                     Next
-                    ' flag is True only when the final chunk is partial. Example: 120 entries send
+                    ' bPendingPacket is True only when the final chunk is partial. Example: 120 entries send
                     ' full packets at indexes 49 and 99, then indexes 100 to 119 go out here with
                     ' isLastPacket 1.
-                    If flag = True Then
+                    If bPendingPacket = True Then
                         oRiskRes.isLastPacket = 1
                         If g_alEntities.IndexOf(SocketID) = -1 Then
                             SendRiskyData2HO(oRiskRes, sMessageCode, SocketID)
@@ -398,9 +398,9 @@ Partial Module mdlReq_xHawkEye
     Public Sub SendClientReportDetails(ByVal ClientReportArr As xHawkEyeStructures.mdlStructures.ClientReportRes, ByVal sMessageCode As xHawkEyeStructures.mdlStructures.MessageCodes, Optional ByVal SocketID As Integer = -1)
         Try
             Dim oRiskyClientRes As New ClientReportRes
-            Dim flag As Boolean
+            Dim bPendingPacket As Boolean
             oRiskyClientRes.isLastPacket = 0
-            flag = False
+            bPendingPacket = False
             If IsNothing(ClientReportArr.ClientReportsData) = False Then
                 If ClientReportArr.ClientReportsData.GetUpperBound(0) >= 0 Then
                     ReDim oRiskyClientRes.ClientReportsData(99)
@@ -418,13 +418,13 @@ Partial Module mdlReq_xHawkEye
                                 SendClientData2HO(oRiskyClientRes, sMessageCode, SocketID)
                             End If
                             ReDim oRiskyClientRes.ClientReportsData(99)
-                            flag = False
+                            bPendingPacket = False
                         Else
-                            flag = True
+                            bPendingPacket = True
                             oRiskyClientRes.ClientReportsData(iIndex Mod 100) = ClientReportArr.ClientReportsData(iIndex)
                         End If
                     Next
-                    If flag = True Then
+                    If bPendingPacket = True Then
                         oRiskyClientRes.isLastPacket = 1
                         If g_alEntities.IndexOf(SocketID) = -1 Then
                             SendClientData2HO(oRiskyClientRes, sMessageCode, SocketID)
