@@ -2413,18 +2413,18 @@ Module SPAN
             Dim Start As Integer = 0
             Dim tcount As Integer = 0
             While True
-                Dim count1 As Integer = Decompress.Read(sData, Start, b)
+                Dim iBytesRead As Integer = Decompress.Read(sData, Start, b)
 
-                If count1 = 0 Then
+                If iBytesRead = 0 Then
                     Exit While
                 End If
                 ' The buffer grows by b after each non-empty read, so Start + b always fits.
                 ' Starting at 50,001 bytes, one read of 50,000 bytes leaves 100,002 bytes of room.
                 ReDim Preserve sData(sData.Length + b)
 
-                Start = Start + count1
+                Start = Start + iBytesRead
 
-                tcount = tcount + count1
+                tcount = tcount + iBytesRead
             End While
             outFile = New System.IO.FileStream(NewFileName, System.IO.FileMode.Create)
             outFile.Write(sData, 0, tcount)
