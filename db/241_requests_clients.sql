@@ -618,7 +618,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr') IS NOT NULL DROP PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
 GO
--- clsBusLogic.DorlalixAndGlobeReports.GetDorlalixCombinedReportIIData;clsBusLogic.TradeApprovalsAndOIV.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.10): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
+-- clsBusLogic.DorlalixAndGlobeReports.GetDorlalixCombinedReportIIData;clsBusLogic.TradeApprovalsAndOIV.GetCircuitObs2Det (mdlReq_Dorlalix, mdlReq_MoreReports.CircuitObservation): one row per client of the login, from DashClientRisk; @Filter 1 only the clients short of funds.
 CREATE PROCEDURE dbo.PROC_Dorlalix_CombinedReportIITestingthreaddcurr
     @LoginID varchar(50) = '',
     @ClientCode varchar(50) = '',
@@ -1339,7 +1339,7 @@ END
 GO
 IF OBJECT_ID('dbo.PROC_MarginShortFall') IS NOT NULL DROP PROCEDURE dbo.PROC_MarginShortFall
 GO
--- clsBusLogic.MarginCalcAndShortfall.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): one row per client of the login, from DashClientRisk.
+-- clsBusLogic.MarginCalcAndShortfall.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.MarginScripExpiryShortfall): one row per client of the login, from DashClientRisk.
 CREATE PROCEDURE dbo.PROC_MarginShortFall
     @LoginID varchar(50)
 AS
@@ -1364,7 +1364,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_MarginShortfallNew') IS NOT NULL DROP PROCEDURE dbo.Proc_MarginShortfallNew
 GO
--- clsBusLogic.RmsSnapshotsAndMarginReports.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.21): the same report as PROC_MarginShortFall.
+-- clsBusLogic.RmsSnapshotsAndMarginReports.GetMarginShortfallData (mdlReq_EVNOBEX, mdlReq_xHawkEye.MarginScripExpiryShortfall): the same report as PROC_MarginShortFall.
 CREATE PROCEDURE dbo.Proc_MarginShortfallNew
     @LoginID varchar(50)
 AS

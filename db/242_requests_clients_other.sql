@@ -574,7 +574,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_BillDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_BillDetails
 GO
--- clsBusLogic.ArbitrageAndUtilityRequests.GetBillDetails (mdlReq_xHawkEye.31 GetBillDetails): the day's bill of one client (@BillNo is the client
+-- clsBusLogic.ArbitrageAndUtilityRequests.GetBillDetails (mdlReq_xHawkEye.AllSegmentPositionsAndAgeing GetBillDetails): the day's bill of one client (@BillNo is the client
 -- code): per cash scrip the sales (credit side) beside the purchases (debit side), and the bill's totals; the charges
 -- are not kept here and stay 0, so the bill value is sales less purchases.
 CREATE PROCEDURE dbo.Proc_BillDetails
@@ -681,7 +681,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_GetZoneRemarks') IS NOT NULL DROP PROCEDURE dbo.Proc_GetZoneRemarks
 GO
--- clsBusLogic.ArbitrageAndBalanceHistory.ZoneRemarks (mdlReq_DALNELIX, mdlReq_MoreReports.8 zone remarks): the remarks the zones entered for a
+-- clsBusLogic.ArbitrageAndBalanceHistory.ZoneRemarks (mdlReq_DALNELIX, mdlReq_MoreReports.ArbitrageVIIAndZoneRemarks zone remarks): the remarks the zones entered for a
 -- client, newest first.
 CREATE PROCEDURE dbo.Proc_GetZoneRemarks
     @ClientCode varchar(20)
