@@ -1,4 +1,4 @@
--- Turnover, trade and trading-member requests read from the day's trades and the positions of db/213 (004
+-- Turnover, trade and trading-member requests read from the day's trades and the positions of db/213 (xHawkEyeServer
 -- mdlReq_xHawkEyeServer, mdlReq_TradeData, Notifier, mdlReq_CSS, mdlReq_DashBoard(New); xHawkEyeDataLayer clsBusLogic.TradesAndTurnover, .RiskyClientsAndPosnLimits, clsDashBoard).
 -- A trading member (TM) is the sub-broker a client trades through (CUSTOMERMASTER.SubBrokerCode); client code PRO marks
 -- the member's own trades.

@@ -1,4 +1,4 @@
--- The tables of the server's menus that 004's own SQL names (frmDisplayData, frmMappedEntityID, frmSearch, frmAllTrades'
+-- The tables of the server's menus that xHawkEyeServer's own SQL names (frmDisplayData, frmMappedEntityID, frmSearch, frmAllTrades'
 -- TradeMasterImport in db/001, MDIRiskPert.HelpMenuAndMenuRights, frmFundTrfDayUpdate, frmCustBankImport, frmProcess, mdlMaalPhodo,
 -- frmBulkPortfolioFile, frmFileImport/frmFileImport1, mdlCommon ValidateFilename), the reports' procedures their lists
 -- name, and the rows of the lists that nothing writes.

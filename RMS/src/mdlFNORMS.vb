@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The SPAN tables under the names the xHawkEyeServer SPANNEW reader uses. They are the tables of
-''' xSPAN.mdlCommon, not copies: both readers fill one set and both calculations read it (004
+''' xSPAN.mdlCommon, not copies: both readers fill one set and both calculations read it (xHawkEyeServer
 ''' MDIRiskPert.HelpMenuAndMenuRights enumerates xSPAN.mdlCommon.g_htRiskArrays and reads its entries as this module's
 ''' RAD). The structures themselves are xSPAN.mdlCommon.RAD, ContractDetails and StrikePrices.
 ''' </summary>

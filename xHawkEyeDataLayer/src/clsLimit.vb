@@ -4,7 +4,7 @@ Imports ClassLibrary.mdlCommon
 Imports ClassLibrary.mdlStructure
 
 Partial Public Class clsLimit
-    ' Its request structures (clsLimit.LimitApproval, ...) are 007's, reached through this base.
+    ' Its request structures (clsLimit.LimitApproval, ...) are xHawkEyeStructures', reached through this base.
     Inherits xHawkEyeStructures.clsLimit
 
     Public g_oClsUserLimit As New clsUser
