@@ -110,9 +110,13 @@ Public Class clsAutoProcess
 
                 MaintainLog("Started Checking for Span")
                 m_ofrmAutoPRocess.m_sFl2Dn = GetNextFile2Download(m_sExch, m_sConStr, m_Seg)
-                ' When no file is pending, this returns with the busy flag still set and the timer
-                ' not restarted.
-                If m_ofrmAutoPRocess.m_sFl2Dn = "" Then Exit Sub
+                ' When no file is pending, this clears the busy flag and restarts the timer before
+                ' returning.
+                If m_ofrmAutoPRocess.m_sFl2Dn = "" Then
+                    m_bIsinProcess = False
+                    m_ofrmAutoPRocess.Starttimer()
+                    Exit Sub
+                End If
 
                 MaintainLog("Next Span 2 be downloaded" + " " + m_ofrmAutoPRocess.m_sFl2Dn)
                 sDnPath = CreateURL(m_ofrmAutoPRocess.m_sFl2Dn, m_sURL, m_sUsrName, m_sPwd, m_sExch, m_sConStr, m_Seg)
@@ -151,8 +155,8 @@ Public Class clsAutoProcess
                     m_dnld._FileStatus = FileStatus.FileInDownloadProcess
                     m_dnld.UpdateFileStatus(FileStatus.FileInDownloadProcess)
                 End If
-                ' The timer restarts as soon as the download starts. Only the not-found paths in
-                ' this class clear the busy flag; a successful download leaves it set until
+                ' The timer restarts as soon as the download starts. Only the not-found, no-file and
+                ' error paths in this class clear the busy flag; a successful download leaves it set until
                 ' isSpanUploadDn is set True.
                 m_ofrmAutoPRocess.Starttimer()
 
@@ -161,6 +165,10 @@ Public Class clsAutoProcess
 
         Catch ex As Exception
             ErrorLog(ex)
+            m_bIsinProcess = False
+            If Not IsNothing(m_ofrmAutoPRocess) Then
+                m_ofrmAutoPRocess.Starttimer()
+            End If
         End Try
 
     End Sub
