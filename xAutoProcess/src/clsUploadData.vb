@@ -142,7 +142,7 @@ Public Class clsUploadData
 
                 m_sFolder = m_sFullPath.Substring(0, InStrRev(m_sFullPath, "\"))
 
-                m_sFileName = m_sFullPath.Replace(m_sFolder, "")
+                m_sFileName = m_sFullPath.Substring(m_sFolder.Length)
 
                 nPos = InStrRev(sFullPath, ".")
                 sExt = sFullPath.Substring(nPos)
