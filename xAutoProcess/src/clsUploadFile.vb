@@ -197,6 +197,7 @@ Public Class clsUploadFile
 
             sr = New StreamReader(fs)
             sLines = sr.ReadToEnd
+            sr.Close()
             sSplitLines = Nothing
 
             ' MD (matched case-sensitively), FNOBHAV, MARKETWIDEPOSNLIMIT and BANSECURITIES split
@@ -304,7 +305,7 @@ Public Class clsUploadFile
             ' we must specify what Field Type we have, the most common are Delimited or FixedWidth.
             ' we also need an array to hold the delimiters we will use.
 
-            Dim csvReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(m_sFileName)
+            Using csvReader As New Microsoft.VisualBasic.FileIO.TextFieldParser(m_sFileName)
             csvReader.TextFieldType = Microsoft.VisualBasic.FileIO.FieldType.Delimited
             ' Always comma-delimited. The first line is loaded like any other, whatever the split
             ' character and IgnoreFirstLine settings.
@@ -337,6 +338,7 @@ Public Class clsUploadFile
                 Next
                 dt.Rows.Add(drNew)
             Loop
+            End Using
 
             dt.AcceptChanges()
 
