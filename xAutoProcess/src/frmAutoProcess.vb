@@ -195,8 +195,8 @@ Public Class frmAutoProcess
             Else
                 Me.PgbSPAN.Maximum = 0
                 Me.PgbSPAN.Value = 0
-                ' "hh" is a 12-hour clock with no AM or PM marker, so 14:05 shows as 02:05.
-                Me.lblstatus.Text = m_sFl2Dn & " File Not Available. Checked on " & Now.ToString("dd-MMM-yyyy hh:mm:ss")
+                ' "HH" is a 24-hour clock, so 14:05 shows as 14:05.
+                Me.lblstatus.Text = m_sFl2Dn & " File Not Available. Checked on " & Now.ToString("dd-MMM-yyyy HH:mm:ss")
             End If
         Catch ex As Exception
             Call ClassLibrary.mdlCommon.ErrorLog(ex)
@@ -267,7 +267,7 @@ Public Class frmAutoProcess
             End If
             ' Polling starts as soon as the form opens. This runs after ValidConn, so the
             ' connection string and download path are already set for the first check.
-            Call btnStartUPLOADFNOSPAN.PerformClick()
+            Call btnStartUPLOADFNOSPAN_Click(btnStartUPLOADFNOSPAN, EventArgs.Empty)
             ' The designer leaves Maximum at its default of 100, so it must be zero here for the
             ' first RefreshStat to size the bar to the file and show it.
             Me.PgbSPAN.Maximum = 0
