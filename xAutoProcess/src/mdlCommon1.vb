@@ -161,10 +161,11 @@ Public Module mdlCommon1
             If sSpanflNm = "" Then
                 iRet = -1
             ElseIf Not sSpanflNm.IndexOf(".i") = -1 Then
-                ' Reads the one character three places after the start of ".i". For example,
-                ' "x.i01.zip" reads "1" and returns 2. A non-digit makes CInt throw, and the
+                ' Reads the characters between ".i" and the next dot. For example,
+                ' "x.i01.zip" and "x.i1.zip" read "1" and return 2. A non-digit makes CInt throw, and the
                 ' default of 1 is returned.
-                iRet = CInt(sSpanflNm.Substring(sSpanflNm.IndexOf(".i") + 3, 1)) + 1
+                Dim iSeqStart As Integer = sSpanflNm.IndexOf(".i") + 2
+                iRet = CInt(sSpanflNm.Substring(iSeqStart, sSpanflNm.IndexOf(".", iSeqStart) - iSeqStart)) + 1
             End If
         Catch ex As Exception
             ErrorLog(ex)
