@@ -23,6 +23,7 @@ Public Class frmGridSettings
         End Get
         Set(ByVal Value As String)
             m_sUserId = Value
+            m_objSettings.UserId = Value
         End Set
     End Property
 
@@ -241,31 +242,29 @@ Public Class frmGridSettings
 
     Private Sub chkShowGridLines_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles chkColLines.CheckedChanged, chkRowLines.CheckedChanged
         Try
-            ' The border from cell (0,0)'s style is used as a scratch value to work out the wanted
-            ' width and direction. Only the Normal style is changed below.
-            Dim bdBorder As C1.Win.C1FlexGrid.CellBorder = c1fgGrid.GetCellRange(0, 0).StyleNew.Border
-            With bdBorder
-                .Width = 1
-                If chkRowLines.Checked And chkColLines.Checked Then
-                    .Direction = C1.Win.C1FlexGrid.BorderDirEnum.Both
-                ElseIf chkRowLines.Checked Then
-                    .Direction = C1.Win.C1FlexGrid.BorderDirEnum.Horizontal
-                ElseIf chkColLines.Checked Then
-                    .Direction = C1.Win.C1FlexGrid.BorderDirEnum.Vertical
-                Else
-                    ' With neither line shown, Direction keeps its previous value. A width of 0 is
-                    ' what hides the lines.
-                    .Width = 0
-                End If
-            End With
+            ' Local values are used as scratch values to work out the wanted width and direction.
+            ' Only the Normal style is changed below.
+            Dim iWidth As Integer = 1
+            Dim bdDirection As C1.Win.C1FlexGrid.BorderDirEnum = c1fgGrid.Styles.Normal.Border.Direction
+            If chkRowLines.Checked And chkColLines.Checked Then
+                bdDirection = C1.Win.C1FlexGrid.BorderDirEnum.Both
+            ElseIf chkRowLines.Checked Then
+                bdDirection = C1.Win.C1FlexGrid.BorderDirEnum.Horizontal
+            ElseIf chkColLines.Checked Then
+                bdDirection = C1.Win.C1FlexGrid.BorderDirEnum.Vertical
+            Else
+                ' With neither line shown, Direction keeps its previous value. A width of 0 is
+                ' what hides the lines.
+                iWidth = 0
+            End If
 
             ' Marks the form dirty only when width or direction actually differs from the preview.
-            If Not c1fgGrid.Styles.Normal.Border.Width = bdBorder.Width OrElse _
-                c1fgGrid.Styles.Normal.Border.Direction <> bdBorder.Direction Then
+            If Not c1fgGrid.Styles.Normal.Border.Width = iWidth OrElse _
+                c1fgGrid.Styles.Normal.Border.Direction <> bdDirection Then
                 m_bDirty = True
                 btnApply.Enabled = True
-                c1fgGrid.Styles.Normal.Border.Width = bdBorder.Width
-                c1fgGrid.Styles.Normal.Border.Direction = bdBorder.Direction
+                c1fgGrid.Styles.Normal.Border.Width = iWidth
+                c1fgGrid.Styles.Normal.Border.Direction = bdDirection
             End If
 
         Catch ex As Exception
@@ -332,12 +331,11 @@ Public Class frmGridSettings
     Private Sub nudLineThickness_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudLineThickness.ValueChanged
         Try
             If Not m_bInitialising Then
+                m_bDirty = True
                 btnApply.Enabled = True
                 If chkPreview.Checked Then
                     ' Keeps the preview border's RGB and replaces only its alpha, so line colour
-                    ' and strength stay independent. Neither this handler nor the header one sets
-                    ' m_bDirty, so Ok saves a strength-only change only if something else already
-                    ' marked the form dirty.
+                    ' and strength stay independent.
                     c1fgGrid.Styles.Normal.Border.Color = WithOpacity((nudLineThickness.Value * 2.55), _
                         c1fgGrid.Styles.Normal.Border.Color)
                 End If
@@ -350,6 +348,7 @@ Public Class frmGridSettings
     Private Sub nudHdrLineThickness_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles nudHdrLineThickness.ValueChanged
         Try
             If Not m_bInitialising Then
+                m_bDirty = True
                 btnApply.Enabled = True
                 If chkPreview.Checked Then
                     c1fgGrid.Styles.Fixed.Border.Color = WithOpacity((nudHdrLineThickness.Value * 2.55), _
