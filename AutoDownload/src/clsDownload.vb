@@ -227,6 +227,7 @@ Public Class clsDownload
     End Sub
     Private Sub GetRightURL()
         Try
+            m_bFileExists = False
             Dim sURL As String = AssignDt(m_sRawURL, m_Date)
             ' Checks the given day and at most four earlier ones. If all fail, m_Date and sURL end
             ' one day before the last day checked, and m_bFileExists is False.
@@ -245,6 +246,7 @@ Public Class clsDownload
             m_waitObject.Set()
         Catch ex As Exception
             ErrorLog(ex)
+            m_waitObject.Set()
         End Try
     End Sub
     Public Sub PerformDownload()
