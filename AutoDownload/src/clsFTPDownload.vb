@@ -304,6 +304,7 @@ Public Class clsFTPDownload
         sFinalURL = bhavcopynsecurr(m_Date, m_sRawURL)
         If sFinalURL Is Nothing Then
           sFinalURL = AssignDt(m_sRawURL, m_Date)
+          nsecurrurl = m_Date
         End If
       Else
         nsecurrurl = m_Date
@@ -367,6 +368,9 @@ Public Class clsFTPDownload
       m_waitObject.Set()
     Catch ex As Exception
       ErrorLog(ex)
+      m_state.Exception = ex
+      RaiseEvent EchoError(ex, m_sKey)
+      m_waitObject.Set()
     End Try
   End Sub
 
@@ -393,23 +397,29 @@ Public Class clsFTPDownload
         bhavrequest.Method = "LIST"
 
 
-        Dim sr As StreamReader = New StreamReader(bhavrequest.GetResponse().GetResponseStream())
+        Dim bhavresponse As WebResponse = bhavrequest.GetResponse()
+        Dim sr As StreamReader = New StreamReader(bhavresponse.GetResponseStream())
+        Try
 
-        Dim Name As String = sr.ReadLine()
+          Dim Name As String = sr.ReadLine()
 
-        ' Characters 7–8 of the first listing line are read as a two-digit year. Only a year equal
-        ' to the current one accepts the URL; otherwise the date moves back one day. The loop has
-        ' no limit of its own and ends only on a match or an exception; an exception, including a
-        ' line shorter than 8 characters, makes the function return Nothing.
-        If CDbl("20" + Name.Substring(6, 2)) = DateTime.Today.Year Then
+          ' Characters 7–8 of the first listing line are read as a two-digit year. Only a year equal
+          ' to the current one accepts the URL; otherwise the date moves back one day. The loop has
+          ' no limit of its own and ends only on a match or an exception; an exception, including a
+          ' line shorter than 8 characters, makes the function return Nothing.
+          If CDbl("20" + Name.Substring(6, 2)) = DateTime.Today.Year Then
 
-          bhavrequest.GetResponse.Close()
-          bhavcopynsecurr = sFinalURL
-          Exit Do
+            bhavrequest.GetResponse.Close()
+            bhavcopynsecurr = sFinalURL
+            Exit Do
 
-        Else
-          bhavrequest.GetResponse.Close()
-        End If
+          Else
+            bhavrequest.GetResponse.Close()
+          End If
+        Finally
+          sr.Close()
+          bhavresponse.Close()
+        End Try
 
         sDateNsecurr = sDateNsecurr.AddDays(-1)
 
@@ -486,8 +496,8 @@ Public Class clsFTPDownload
       ' through EchoError. Before PerformDownload creates the request, m_FTPClient is Nothing and
       ' Abort throws after the flags are already set.
       m_state.Status = "Download Cancelled by user"
-      m_state.OperationComplete.Set()
       m_state.Cancelled = True
+      m_state.OperationComplete.Set()
       m_FTPClient.Abort()
     Catch ex As Exception
       ErrorLog(ex)
@@ -521,7 +531,7 @@ Public Class clsFTPDownload
             client.Proxy = New WebProxy(m_sProxyIP, m_iProxyPort)
             g_AutoDownload.Add(String.Format("WithProxy1 SessionID:{0}, URL:{1}, ProxyIP:{2}, ProxyPort:{3}, ProxyUserName:{4}, ProxyPwd:{5}, Port:{6}", g_sSessionID, m_uriSource.AbsolutePath, m_sProxyIP, m_iProxyPort, m_sProxyUserName, "****", client.ServicePoint.Address.Port))
           End If
-          If m_sProxyUserName <> "" AndAlso m_sProxyPwd <> "" Then
+          If client.Proxy IsNot Nothing AndAlso m_sProxyUserName <> "" AndAlso m_sProxyPwd <> "" Then
             client.Proxy.Credentials = New NetworkCredential(m_sProxyUserName, m_sProxyPwd)
             g_AutoDownload.Add(String.Format("WithProxy2  SessionID:{0}, URL:{1}, ProxyIP:{2}, ProxyPort:{3}, ProxyUserName:{4}, ProxyPwd:{5}, Port:{6}", g_sSessionID, m_uriSource.AbsolutePath, m_sProxyIP, m_iProxyPort, m_sProxyUserName, "****", client.ServicePoint.Address.Port))
           End If
@@ -580,13 +590,14 @@ Public Class clsFTPDownload
         getSizeRequest.Method = WebRequestMethods.Ftp.GetFileSize
 
         System.Windows.Forms.Application.DoEvents()
-        Dim response As FtpWebResponse = CType(getSizeRequest.GetResponse(), FtpWebResponse)
-        g_AutoDownload.Add("MSG: CODE:" & CStr(response.StatusCode) & ", MSg:" & response.StatusDescription)
+        Using response As FtpWebResponse = CType(getSizeRequest.GetResponse(), FtpWebResponse)
+          g_AutoDownload.Add("MSG: CODE:" & CStr(response.StatusCode) & ", MSg:" & response.StatusDescription)
 
-        System.Windows.Forms.Application.DoEvents()
+          System.Windows.Forms.Application.DoEvents()
 
-        bytes = response.ContentLength
-        m_sFileName = getSizeRequest.RequestUri.AbsolutePath.Substring(getSizeRequest.RequestUri.AbsolutePath.LastIndexOf("/") + 1)
+          bytes = response.ContentLength
+          m_sFileName = getSizeRequest.RequestUri.AbsolutePath.Substring(getSizeRequest.RequestUri.AbsolutePath.LastIndexOf("/") + 1)
+        End Using
 
         getSizeRequest = Nothing
 
