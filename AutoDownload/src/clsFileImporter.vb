@@ -161,9 +161,10 @@ Public Class clsUploadDataNew
     End Function
 
     ''' <summary>
-    ''' Reads the first record, so at least one record must have been loaded.
+    ''' Reads the first record, or returns an empty string when no record has been loaded.
     ''' </summary>
     Public Overrides Function ToString() As String
+        If ostUploadData.Length = 0 Then Return String.Empty
         Return ostUploadData(0).sFullPath
     End Function
 End Class
