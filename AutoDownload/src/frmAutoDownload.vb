@@ -399,14 +399,13 @@ Public Class frmAutoDownload
     ''' longer maps to a row.
     ''' </summary>
     Private Sub objDwnld_DownloadCompleted(ByVal Key As String, ByVal m_sSaveTo As String)
+        Dim gr As Row = Nothing
         Try
             If m_ProgBars.Count <> 0 Then
-                Dim gr As Row
                 Dim h_pb As HostedProgBar = m_ProgBars(Key)
                 UpdateProgBar(h_pb, 0)
                 gr = h_pb.Row()
                 DrawCircle(gr.Index, cfgDownload.Cols(cSTATUS).Index, Color.FromArgb(0, 128, 0))
-                AfterDownloadFile(gr)
                 h_pb = Nothing
                 Dim sKey As String = gr(cKEY).ToString
                 Dim sFile As String = String.Empty
@@ -512,6 +511,10 @@ Public Class frmAutoDownload
             End If
         Catch ex As Exception
             ErrorLog(ex)
+        Finally
+            ' Counted down only after the row's upload has started, so the last download does not
+            ' re-enable Start while its upload is still to run.
+            If gr IsNot Nothing Then AfterDownloadFile(gr)
         End Try
     End Sub
     ''' <summary>
@@ -714,6 +717,7 @@ Public Class frmAutoDownload
             If C1ZipFile.IsZipFile(sFileName) Then
                 Dim objZip As New C1ZipFile
                 objZip.Open(sFileName)
+                Try
                 Dim sDir As String = objFileInfo.DirectoryName
                 If Not Directory.Exists(sDir) Then Directory.CreateDirectory(sDir)
                 Dim iCount As Integer = 0
@@ -756,7 +760,9 @@ Public Class frmAutoDownload
                     End If
                     iCount += 1
                 Next
-                objZip.Close()
+                Finally
+                    objZip.Close()
+                End Try
             ElseIf objFileInfo.Extension = ".gz" Then
                 Decompressfile(sFileName)
                 ReDim sFileLst(0)
@@ -791,6 +797,7 @@ Public Class frmAutoDownload
                 End If
             Catch ex As Exception
                 sErrMsg = ex.Message
+                Throw
             End Try
         Loop
     End Sub
@@ -847,9 +854,9 @@ Public Class frmAutoDownload
             ErrorLog(ex)
             Return
         Finally
-            fsIn.Close()
-            gzStream.Close()
-            fsOut.Close()
+            If fsIn IsNot Nothing Then fsIn.Close()
+            If gzStream IsNot Nothing Then gzStream.Close()
+            If fsOut IsNot Nothing Then fsOut.Close()
         End Try
     End Sub
 
@@ -958,7 +965,7 @@ Public Class frmAutoDownload
                             For Each sKey1 As String In sKeys
                                 Dim objKey1 As clsFileStatus = CType(m_FileStatus(cKEY & sKey1), clsFileStatus)
                                 bCanUpload = bCanUpload AndAlso objKey1.Uploaded = True
-                                If bCanUpload = False Then Exit Sub
+                                If bCanUpload = False Then Exit For
                             Next
                             Dim objChildKey As clsFileStatus = CType(m_FileStatus(cKEY & sParentKeys(1)), clsFileStatus)
                             If bCanUpload AndAlso objChildKey.Downloaded AndAlso Not objChildKey.Uploaded Then
@@ -1033,17 +1040,19 @@ Public Class frmAutoDownload
                             For Each sKey1 As String In sKeys
                                 Dim objKey1 As clsFileStatus = CType(m_FileStatus(cKEY & sKey1), clsFileStatus)
                                 bCanUpload = bCanUpload AndAlso objKey1.Uploaded = True
-                                If bCanUpload = False Then Exit Sub
+                                If bCanUpload = False Then Exit For
                             Next
                             Dim objChildKey As clsFileStatus = CType(m_FileStatus(cKEY & sParentKeys(1)), clsFileStatus)
-                            If bCanUpload AndAlso objChildKey.Downloaded Then
+                            If bCanUpload AndAlso objChildKey.Downloaded AndAlso Not objChildKey.Uploaded Then
                                 gr.Item(cTIP) = objChildKey.File & " upload started" & vbNewLine & gr.Item(cTIP).ToString
+                                m_iNoofUploads += 1
+                                UpdateUploadCounter()
                                 RaiseEvent StartUpload(cKEY & sParentKeys(1), g_sSessionID)
                             End If
 
                         Else
                             Dim objChildKey As clsFileStatus = CType(m_FileStatus(cKEY & sChildKey), clsFileStatus)
-                            If objChildKey Is Nothing = False AndAlso objChildKey.Downloaded Then
+                            If objChildKey Is Nothing = False AndAlso objChildKey.Downloaded AndAlso Not objChildKey.Uploaded Then
                                 Dim h_Child As HostedProgBar = m_ProgBars(cKEY & sChildKey)
                                 Dim gr1 As Row = h_Child.Row
                                 gr1.Item(cTIP) = objChildKey.File & " started" & vbNewLine & gr1.Item(cTIP).ToString
@@ -1051,6 +1060,8 @@ Public Class frmAutoDownload
                                 If dr.Item("PostSp").ToString <> "" Then
                                     If CanProceed(cKEY & sChildKey, dr.Item("saveto").ToString) Then
                                         gr1.Item(cTIP) = dr.Item("ProcessName").ToString & " started" & vbNewLine & gr1.Item(cTIP).ToString
+                                        m_iNoofUploads += 1
+                                        UpdateUploadCounter()
                                         RaiseEvent StartDBAction(cKEY & sChildKey, dr.Item("PostSp").ToString)
                                     Else
                                         DrawCircle(gr1.Index, cfgDownload.Cols(cSTATUS).Index, Color.Yellow)
@@ -1059,6 +1070,8 @@ Public Class frmAutoDownload
                                 ElseIf dr.Item("saveto").ToString <> "" Then
                                     If CanProceed(cKEY & sChildKey, dr.Item("saveto").ToString) Then
                                         gr1.Item(cTIP) = objChildKey.File & " upload started" & vbNewLine & gr1.Item(cTIP).ToString
+                                        m_iNoofUploads += 1
+                                        UpdateUploadCounter()
                                         RaiseEvent StartUpload(cKEY & sChildKey, g_sSessionID)
                                     Else
                                         DrawCircle(gr1.Index, cfgDownload.Cols(cSTATUS).Index, Color.Yellow)
@@ -1488,13 +1501,18 @@ Public Class frmAutoDownload
             ' border will not be cut off when drawn
             rctCircle = New Rectangle(0, 0, rctCircle.Width - 1, rctCircle.Height - 1)
             ' this defines the circle
-            objGrphcs.FillEllipse(New SolidBrush(clrFill), rctCircle)
+            Dim objBrush As New SolidBrush(clrFill)
+            objGrphcs.FillEllipse(objBrush, rctCircle)
+            objBrush.Dispose()
 
             ' The border is the fill scaled to 20%, so LightGreen (144,238,144) gets a border of
             ' (29,48,29).
             Dim clrBorder As Color = Color.FromArgb(CInt(0.2 * clrFill.R), CInt(0.2 * clrFill.G), CInt(0.2 * clrFill.B))
             ' this defines the border
-            objGrphcs.DrawEllipse(New Pen(clrBorder), rctCircle)
+            Dim objPen As New Pen(clrBorder)
+            objGrphcs.DrawEllipse(objPen, rctCircle)
+            objPen.Dispose()
+            objGrphcs.Dispose()
             ' populate the cell image
             cfgDownload.SetCellImage(iRow, iCol, objBmp)
         Catch ex As Exception
@@ -1514,7 +1532,7 @@ Public Class frmAutoDownload
                 gr.Item(cDWNLDSTARTED) = False
                 m_iNoOfDwnlds -= 1
                 UpdateDnldCounter()
-                If m_iNoOfDwnlds = 0 Then EnableStartButton()
+                If m_iNoOfDwnlds = 0 AndAlso m_iNoofUploads = 0 Then EnableStartButton()
             End If
         Catch ex As Exception
             ErrorLog(ex)
@@ -1527,7 +1545,7 @@ Public Class frmAutoDownload
         Try
             m_iNoofUploads -= 1
             UpdateUploadCounter()
-            If m_iNoOfDwnlds = 0 AndAlso m_iNoOfDwnlds = 0 Then EnableStartButton()
+            If m_iNoOfDwnlds = 0 AndAlso m_iNoofUploads = 0 Then EnableStartButton()
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -1563,6 +1581,9 @@ Public Class frmAutoDownload
             Dim iCount As Integer
 
             m_ProgBars.Clear()
+            For iCtl As Integer = Me.cfgDownload.Controls.Count - 1 To 0 Step -1
+                If TypeOf Me.cfgDownload.Controls(iCtl) Is ProgressBar Then Me.cfgDownload.Controls(iCtl).Dispose()
+            Next
             Me.cfgDownload.Controls.Clear()
             If ccbSegment.CheckedItems.Count <> 0 Then
                 m_sSegment = CType(ccbSegment.CheckedItems(0), clsValDescPair).Value
