@@ -204,7 +204,9 @@ Public Class FrmExport
         Try
             If Me.InvokeRequired = True Then
                 Dim objDelegate As New dgIncrementPgb(AddressOf IncrementPgb)
-                Me.Invoke(objDelegate, iStep, iCnt)
+                Dim args As Object() = {iStep, iCnt}
+                Me.Invoke(objDelegate, args)
+                iCnt = CInt(args(1))
             Else
                 ' Advances only when the count is a multiple of iStep. Each advance adds 2, so 50
                 ' advances fill the bar's default 0 to 100 range.
@@ -357,7 +359,7 @@ Public Class FrmExport
             End If
             For Each Dr As DataRow In dt.Rows
                 For Each col As DataColumn In dt.Columns
-                    System.IO.File.AppendAllText(filename1, Dr(col).ToString + ",")
+                    System.IO.File.AppendAllText(filename1, CsvField(Dr(col).ToString) + ",")
                 Next
                 System.IO.File.AppendAllText(filename1, vbCrLf)
             Next
@@ -367,6 +369,13 @@ Public Class FrmExport
             ErrorLog(ex)
         End Try
     End Sub
+
+    Private Function CsvField(ByVal sValue As String) As String
+        If sValue.IndexOfAny(New Char() {","c, ControlChars.Cr, ControlChars.Lf}) >= 0 Then
+            Return """" & sValue.Replace("""", """""") & """"
+        End If
+        Return sValue
+    End Function
 
     Private Sub FrmExport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
