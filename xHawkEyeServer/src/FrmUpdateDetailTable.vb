@@ -55,6 +55,7 @@ Public Class frmUpdateDetailTable
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            MsgBox("Unable to load server details")
             Return Nothing
         End Try
     End Function
@@ -113,6 +114,7 @@ Public Class frmUpdateDetailTable
 
         Catch ex As Exception
             ErrorLog(ex)
+            MsgBox("unable to Updated")
         End Try
     End Sub
 
