@@ -151,7 +151,7 @@ Partial Public Class MDIRiskPert
             End If
 
         Catch ex As Exception
-
+            ErrorLog(ex)
         End Try
     End Sub
     Private Sub mnuFileMonthlyImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuFile_MonthlyImport.Click
