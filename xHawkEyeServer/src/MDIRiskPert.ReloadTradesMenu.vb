@@ -152,7 +152,7 @@ Partial Public Class MDIRiskPert
                             mnuTrans_TradesTN.PerformClick()
                         Case Is = "MTD"
                             g_iMCXSXTDLinesRead = 0
-                            g_iMCXSXTNRecds = 0
+                            g_iMCXSXTDRecds = 0
                             mnuTrans_TradesTD.PerformClick()
                         Case Is = "BD"
                             g_iBFLinesRead = 0
@@ -346,14 +346,17 @@ Partial Public Class MDIRiskPert
                 Cursor = Cursors.WaitCursor
 
                 ' The order reload clears the "OD" data and then opens the NSE FNO order import.
-                ' The import is opened only when ReloadTrades returns True; otherwise nothing is
-                ' shown.
+                ' The import is opened only when ReloadTrades returns True; otherwise an error
+                ' message is shown.
                 If ReloadTrades("OD") = True Then
                     Cursor = Cursors.Default
                     g_iCULinesRead = 0
                     g_iCURecds = 0
                     MsgBox("Now Upload NSE FNO Order File")
                     mnuTrans_OrderImports.PerformClick()
+                Else
+                    Cursor = Cursors.Default
+                    MsgBox("Error occured while reloading NSE FNO Order")
                 End If
             End If
         Catch ex As Exception
@@ -467,6 +470,7 @@ Partial Public Class MDIRiskPert
                 MsgBox("A Category Reload Done")
             End If
         Catch ex As Exception
+            Cursor = Cursors.Default
             ErrorLog(ex)
         End Try
     End Sub
@@ -490,6 +494,7 @@ Partial Public Class MDIRiskPert
                 MsgBox("B Category Reload Done")
             End If
         Catch ex As Exception
+            Cursor = Cursors.Default
             ErrorLog(ex)
         End Try
     End Sub
