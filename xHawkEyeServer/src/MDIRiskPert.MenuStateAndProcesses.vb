@@ -206,7 +206,7 @@ Partial Public Class MDIRiskPert
                     For j As Integer = 0 To dSps.Rows.Count - 1
                         sSPs = sSPs & dSps.Rows(j)("Text").ToString
                     Next
-                    sSPs = sSPs & "go" & Environment.NewLine
+                    sSPs = sSPs & Environment.NewLine & "go" & Environment.NewLine
                 Next
                 ' The file is opened for append, so each run adds a full copy after the earlier
                 ' ones. The text is built in memory first, so a failure on any procedure writes
@@ -254,8 +254,8 @@ Partial Public Class MDIRiskPert
     End Sub
 
     ''' <summary>
-    ''' Marshals to the UI thread before starting the segment process. Any exception is dropped
-    ''' without logging, and the caller is not told.
+    ''' Marshals to the UI thread before starting the segment process. Any exception is logged,
+    ''' and the caller is not told.
     ''' </summary>
     Public Sub StartAutoProcess(ByVal sSegment As String, ByVal seg As xHawkEyeStructures.Custom.ExchSegment)
         Try
@@ -266,6 +266,7 @@ Partial Public Class MDIRiskPert
                 mdlCommon.StartAutoProcess(sSegment, seg)
             End If
         Catch ex As Exception
+            ErrorLog(ex)
         End Try
     End Sub
 
@@ -430,8 +431,8 @@ Partial Public Class MDIRiskPert
 
     Private Sub EquityZeroLedBalProcess()
         Try
-            Dim dblAmount As Double
-            Dim dblZeroLedBal As Double
+            Dim dblAmount As Decimal
+            Dim dblZeroLedBal As Decimal
             Dim sClientCode As String = String.Empty
             Dim sPrevClientCode As String = String.Empty
             Dim sExch As String = String.Empty
@@ -443,7 +444,7 @@ Partial Public Class MDIRiskPert
             ' Clear the Data present in the zeroledbal table
             sSQL = "Truncate Table EquityZeroLedBal"
             ' The table is emptied before any ledger data is read. A failure at any later step,
-            ' such as a null Amount reaching CDbl, leaves it empty until the next run completes.
+            ' such as a null Amount reaching CDec, leaves it empty until the next run completes.
             objADO.ExecuteNonQuery(sSQL, g_sConnStr)
 
             ' Create the table Structure using datatable
@@ -466,7 +467,7 @@ Partial Public Class MDIRiskPert
                 If sExch <> sPrevExch Then
                     dblZeroLedBal = 0.0
                 End If
-                dblAmount = CDbl(dtData.Rows(i)("Amount"))
+                dblAmount = CDec(dtData.Rows(i)("Amount"))
                 Dim mFlag As String = dtData.Rows(i)("DrCr").ToString.Trim
                 ' Only "D" counts as a debit; any other flag, blank included, is added as a
                 ' credit. Example: D 500, C 300, C 200 gives -500, -200, 0.
@@ -476,12 +477,11 @@ Partial Public Class MDIRiskPert
                     dblZeroLedBal += dblAmount
                 End If
 
-                ' A row is written each time the running total reaches zero, not just at the end
-                ' of a group. C 100, D 100, C 50 records the pair after the second row though it
-                ' ends at 50, and a pair that returns to zero twice is recorded twice. The test is
-                ' exact on Double, so amounts that cancel in decimal can leave a tiny remainder
-                ' and be skipped.
-                If dblZeroLedBal = 0 Then
+                ' A row is written only at the end of a client and exchange group whose total is
+                ' zero. Amounts are summed as Decimal, so values that cancel in decimal give
+                ' exactly zero.
+                Dim bGroupEnd As Boolean = (i = dtData.Rows.Count - 1) OrElse dtData.Rows(i + 1)("ClientCode").ToString.ToUpper.Trim <> sClientCode OrElse dtData.Rows(i + 1)("Exchange").ToString.ToUpper.Trim <> sExch
+                If bGroupEnd AndAlso dblZeroLedBal = 0 Then
                     Dim dr As DataRow = dt.Rows.Add()
                     dr("ClientCode") = sClientCode
                     dr("Exch") = sExch
@@ -506,8 +506,8 @@ Partial Public Class MDIRiskPert
     ''' </summary>
     Private Sub CommodityZeroLedBalProcess()
         Try
-            Dim dblAmount As Double
-            Dim dblZeroLedBal As Double
+            Dim dblAmount As Decimal
+            Dim dblZeroLedBal As Decimal
             Dim sClientCode As String = String.Empty
             Dim sPrevClientCode As String = String.Empty
             Dim sExch As String = String.Empty
@@ -538,7 +538,7 @@ Partial Public Class MDIRiskPert
                 If sExch <> sPrevExch Then
                     dblZeroLedBal = 0.0
                 End If
-                dblAmount = CDbl(dtData.Rows(i)("Amount"))
+                dblAmount = CDec(dtData.Rows(i)("Amount"))
                 Dim mFlag As String = dtData.Rows(i)("DrCr").ToString.Trim
                 If mFlag = "D" Then
                     dblZeroLedBal += (dblAmount * -1)
@@ -546,7 +546,8 @@ Partial Public Class MDIRiskPert
                     dblZeroLedBal += dblAmount
                 End If
 
-                If dblZeroLedBal = 0 Then
+                Dim bGroupEnd As Boolean = (i = dtData.Rows.Count - 1) OrElse dtData.Rows(i + 1)("ClientCode").ToString.ToUpper.Trim <> sClientCode OrElse dtData.Rows(i + 1)("Exchange").ToString.ToUpper.Trim <> sExch
+                If bGroupEnd AndAlso dblZeroLedBal = 0 Then
                     Dim dr As DataRow = dt.Rows.Add()
                     dr("ClientCode") = sClientCode
                     dr("Exch") = sExch
