@@ -102,11 +102,11 @@ Public Module mdlCommonPointer
     End Function
 
     ''' <summary>
-    ''' The first ID issued is 1. With overflow checks on, the call after 65535 throws. The error is
-    ''' logged, 0 is returned and the counter stays at 65535, so every later call also returns 0.
+    ''' The first ID issued is 1. After 65535 the counter wraps, so the next ID issued is 1 again.
     ''' </summary>
     Public Function NewTraderReqID() As UInt16
         Try
+            If g_TraderReqID = UInt16.MaxValue Then g_TraderReqID = 0
             g_TraderReqID += 1UI
             NewTraderReqID = g_TraderReqID
         Catch ex As Exception
