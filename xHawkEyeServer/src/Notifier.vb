@@ -29,6 +29,7 @@ Public Class Notifier
                     .Enabled = True
                     .Start()
                 End With
+                Return True
             End If
 
         Catch ex As Exception
@@ -66,9 +67,9 @@ Public Class Notifier
                 & oDT.Rows(1)("Segment").ToString & " :: " & CStr(oDT.Rows(1)("TotalTrades").ToString) & vbCrLf _
                 & oDT.Rows(2)("Segment").ToString & " :: " & CStr(oDT.Rows(2)("TotalTrades").ToString) & ""
             If SendMsg2AllUsers(stMsgAll) Then
-                MsgBox("Message sent to all clients")
+                System.Diagnostics.Trace.WriteLine("Message sent to all clients")
             Else
-                MsgBox("Failed to send message to all clients")
+                System.Diagnostics.Trace.WriteLine("Failed to send message to all clients")
             End If
         Catch ex As Exception
             ErrorLog(ex)
