@@ -410,7 +410,7 @@ Module SPAN
                 If IsNothing(g_oClsAutoProcessNCDEX) = False AndAlso sType = "NX" Then
                     g_oClsAutoProcessNCDEX.isSpanUploadDn = True
                 End If
-                If IsNothing(g_oClsAutoProcessNSECOMM) = False AndAlso sType = "NM" Then
+                If IsNothing(g_oClsAutoProcessNSECOMM) = False AndAlso sType = "NG" Then
                     g_oClsAutoProcessNSECOMM.isSpanUploadDn = True
                 End If
                 If IsNothing(g_oClsAutoProcessBSECOMM) = False AndAlso sType = "BM" Then
@@ -422,7 +422,7 @@ Module SPAN
 
 
             Else
-                frmScripMast.UpdateStatus("File Not Found")
+                If IsNothing(frmScripMast) = False Then frmScripMast.UpdateStatus("File Not Found")
             End If
 
         Catch ex As Exception
@@ -430,7 +430,7 @@ Module SPAN
             ' types with no entry here write no upload log. Rows already written to the database
             ' stay.
             ErrorLog(ex)
-            MsgBox(ex)
+            MsgBox(ex.ToString)
             If sType = "SN" Then
                 UTIL.mdlCommon.CreateUploadLog(sFileName, "SPANFO", g_sConnStr, "Failed")
             ElseIf sType = "SC" Then
@@ -568,6 +568,38 @@ Module SPAN
 
                 End If
 
+                CalcSpanExp("MGU", True, True)
+                sQry = "UPDATE SPANExposureMgnMCXGU SET initspanmgn=0 WHERE initspanmgn IS NULL"
+                clsADO.ExecuteNonQuery(sQry, g_sConnStr)
+
+                sQry = "UPDATE SPANExposureMgnMCXGU SET initexpmgn=0 WHERE initexpmgn IS NULL"
+                clsADO.ExecuteNonQuery(sQry, g_sConnStr)
+
+                sQry = "Update SPANExposureMgnMCXGU " & _
+                           "SET InitSPANMgn= CASE WHEN InitSPANMgn  IS NULL THEN 0 ELSE InitSPANMgn END ," & _
+                           " InitExpMgn= CASE WHEN InitExpMgn IS NULL THEN 0 ELSE InitExpMgn END," & _
+                            " InitTendMgn= CASE WHEN InitTendMgn IS NULL THEN 0 ELSE InitTendMgn END ," & _
+                             " InitAddMgn= CASE WHEN InitAddMgn IS NULL THEN 0 ELSE InitAddMgn END ," & _
+                              " InitSpecialMgn= CASE WHEN InitSpecialMgn IS NULL THEN 0 ELSE InitSpecialMgn END"
+                clsADO.ExecuteNonQuery(sQry, g_sConnStr)
+
+                If gblVar.CalcSpanMCXECO = True Then
+                    CalcSpanExp("MECO", True, True)
+                    sQry = "UPDATE SPANExposureMgnMCXECO SET initspanmgn=0 WHERE initspanmgn IS NULL"
+                    clsADO.ExecuteNonQuery(sQry, g_sConnStr)
+
+                    sQry = "UPDATE SPANExposureMgnMCXECO SET initexpmgn=0 WHERE initexpmgn IS NULL"
+                    clsADO.ExecuteNonQuery(sQry, g_sConnStr)
+
+                    sQry = "Update SPANExposureMgnMCXECO " & _
+                               "SET InitSPANMgn= CASE WHEN InitSPANMgn  IS NULL THEN 0 ELSE InitSPANMgn END ," & _
+                               " InitExpMgn= CASE WHEN InitExpMgn IS NULL THEN 0 ELSE InitExpMgn END," & _
+                                " InitTendMgn= CASE WHEN InitTendMgn IS NULL THEN 0 ELSE InitTendMgn END ," & _
+                                 " InitAddMgn= CASE WHEN InitAddMgn IS NULL THEN 0 ELSE InitAddMgn END ," & _
+                                  " InitSpecialMgn= CASE WHEN InitSpecialMgn IS NULL THEN 0 ELSE InitSpecialMgn END"
+                    clsADO.ExecuteNonQuery(sQry, g_sConnStr)
+                End If
+
             ElseIf sType = "TX" Then
                 CalcSpanExp("X", True, True)
                 sQry = "UPDATE SPANExposureMgnMCXCurr SET initspanmgn=0 WHERE initspanmgn IS NULL"
@@ -687,7 +719,7 @@ Module SPAN
 
         Catch ex As Exception
             ErrorLog(ex)
-            MsgBox(ex)
+            MsgBox(ex.ToString)
             If sType = "SN" Then
                 UTIL.mdlCommon.CreateUploadLog(sFileName, "SPANFO", g_sConnStr, "Failed")
             ElseIf sType = "SC" Then
@@ -703,10 +735,10 @@ Module SPAN
             ElseIf sType = "DG" Then
                 UTIL.mdlCommon.CreateUploadLog(sFileName, "DGCXSPAN", g_sConnStr, "Failed")
             ElseIf sType = "NG" Then
-                ' In this path NG and BM failures are logged as "SPANFO".
-                UTIL.mdlCommon.CreateUploadLog(sFileName, "SPANFO", g_sConnStr, "Failed")
+                ' In this path NG and BM failures are logged as "SPANNEW".
+                UTIL.mdlCommon.CreateUploadLog(sFileName, "SPANNEW", g_sConnStr, "Failed")
             ElseIf sType = "BM" Then
-                UTIL.mdlCommon.CreateUploadLog(sFileName, "SPANFO", g_sConnStr, "Failed")
+                UTIL.mdlCommon.CreateUploadLog(sFileName, "SPANNEW", g_sConnStr, "Failed")
             End If
             If IsNothing(frmScripMast) = False Then frmScripMast.UpdateStatus("SPAN File Upload Failed.")
         End Try
@@ -2434,9 +2466,9 @@ Module SPAN
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            inFile.Close()
-            Decompress.Close()
-            outFile.Close()
+            If Not inFile Is Nothing Then inFile.Close()
+            If Not Decompress Is Nothing Then Decompress.Close()
+            If Not outFile Is Nothing Then outFile.Close()
         End Try
     End Sub
     ''' <summary>
