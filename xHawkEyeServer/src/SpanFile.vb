@@ -32,9 +32,10 @@ Module SpanFile
             ' FileShare.ReadWrite lets the file be opened while another process still holds it for
             ' writing.
             Dim objStreamS As New FileStream(sFullPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Dim objSWS As New StreamReader(objStreamS)
-
-            Dim content As String = objSWS.ReadToEnd()
+            Dim content As String
+            Using objSWS As New StreamReader(objStreamS)
+                content = objSWS.ReadToEnd()
+            End Using
             Dim futPfPattern As String = "<futPf[^>]*>(.*?)</futPf>"
             Dim pfCodePattern As String = "<pfCode[^>]*>(.*?)</pfCode>"
             Dim ClsPricePattern As String = "<priceScan[^>]*>(.*?)</priceScan>"
@@ -330,6 +331,7 @@ Module SpanFile
                     End If
                 Next
             End If
+            Return True
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -743,47 +745,47 @@ Module SpanFile
                 Case "PS03", "PS03BACKOFFICE", "PS03_ADJ", "PS03_GRD"
                     ' With GROUP BY and no qualifying rows the query yields no row at all, which
                     ' also ends as False.
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END  FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104)) And Exch='N' and ExchType='D'  GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END  FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112)) And Exch='N' and ExchType='D'  GROUP BY  Exch,Exchtype"
                 Case "PS03BSEFNO"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))And Exch='B' and ExchType='D'  GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))And Exch='B' and ExchType='D'  GROUP BY  Exch,Exchtype"
                 Case "PS03BSECURR"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))And Exch='B' and ExchType='U'  GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))And Exch='B' and ExchType='U'  GROUP BY  Exch,Exchtype"
                 Case "PS03CURRENCY"
-                    stradoView = " SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END  FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))And Exch='N' and ExchType='U'  GROUP BY  Exch,Exchtype"
+                    stradoView = " SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END  FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))And Exch='N' and ExchType='U'  GROUP BY  Exch,Exchtype"
                 Case "PS03MCX"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMcx WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))AND Exch='M' and Exchtype='M' GROUP BY  Exch,Exchtype "
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMcx WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))AND Exch='M' and Exchtype='M' GROUP BY  Exch,Exchtype "
                 Case "PS03MCXCURR"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMcx WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))AND Exch='M' and Exchtype='U' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMcx WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))AND Exch='M' and Exchtype='U' GROUP BY  Exch,Exchtype"
                 Case "PS03NCDEX"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterNCDEX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104)) GROUP BY  Exch,Exchtype "
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterNCDEX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112)) GROUP BY  Exch,Exchtype "
                 Case "TN"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='N' AND ExchType='C' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='N' AND ExchType='C' GROUP BY  Exch,Exchtype"
                 Case "TD"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='N' AND ExchType='D' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='N' AND ExchType='D' GROUP BY  Exch,Exchtype"
                 Case "TU"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='N' AND ExchType='U' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='N' AND ExchType='U' GROUP BY  Exch,Exchtype"
                 Case "TM"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMcx WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))AND Exch='M' and Exchtype='M' GROUP BY  Exch,Exchtype "
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMcx WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))AND Exch='M' and Exchtype='M' GROUP BY  Exch,Exchtype "
                 Case "TE"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterNCDEX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104)) GROUP BY  Exch,Exchtype "
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterNCDEX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112)) GROUP BY  Exch,Exchtype "
                 Case "TB"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='B' AND ExchType='C' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='B' AND ExchType='C' GROUP BY  Exch,Exchtype"
                 Case "BD"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='B' AND ExchType='D' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='B' AND ExchType='D' GROUP BY  Exch,Exchtype"
                 Case "BU"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='B' AND ExchType='U' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='B' AND ExchType='U' GROUP BY  Exch,Exchtype"
                 Case "MU"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMCX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and Exch='M' AND ExchType='U' GROUP BY  Exch,Exchtype"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripmasterMCX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and Exch='M' AND ExchType='U' GROUP BY  Exch,Exchtype"
                 Case "MN"
-                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)=0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripMasterMCX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON),104) >= Convert(varchar, getdate(), 104))and Exch='M' AND ExchType='N' GROUP BY Exch,ExchType"
+                    stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)=0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM ScripMasterMCX WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON),112) >= Convert(varchar, getdate(), 112))and Exch='M' AND ExchType='N' GROUP BY Exch,ExchType"
 
             End Select
             ' A name containing HOLDING or ISIN replaces any query chosen above and checks cash
             ' contracts across all exchanges.
             If sPS03Name.ToUpper.Contains("HOLDING") = True Then
-                stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and ExchType='C'"
+                stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and ExchType='C'"
             ElseIf sPS03Name.ToUpper.Contains("ISIN") = True Then
-                stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 104) >= Convert(varchar, getdate(), 104))and ExchType='C'"
+                stradoView = "SELECT CASE WHEN MAX(RECORDUPDATEDON)= 0 THEN 'NOT UPDATED' ELSE 'UPDATED' END FROM Scripmaster WITH(NOLOCK) WHERE(Convert(varchar, dbo.ntod(RECORDUPDATEDON), 112) >= Convert(varchar, getdate(), 112))and ExchType='C'"
             End If
             Dim objADO As New ClassLibrary.clsADO
             Dim strvaltoCheck As String = objADO.ExecuteScalarQuery(stradoView, g_sConnStr)
