@@ -35,6 +35,7 @@ Public Class clsDBAction
     ''' Reports through DBactionDone instead of throwing. A failure is logged and raised with False.
     ''' </summary>
     Public Sub PerformDBAction()
+        Dim bDone As Boolean = False
         Try
             'DB Part
             Dim db As New ClassLibrary.clsADO
@@ -43,12 +44,12 @@ Public Class clsDBAction
                 .ExecuteStoredProcedure(m_sConStr, Nothing)
             End With
             db = Nothing
-            ' A handler that throws here lands in the Catch, so listeners then get a second event,
-            ' with False.
+            ' A handler that throws here lands in the Catch, where it is only logged.
+            bDone = True
             RaiseEvent DBactionDone(m_sKey, True)
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
-            RaiseEvent DBactionDone(m_sKey, False)
+            If Not bDone Then RaiseEvent DBactionDone(m_sKey, False)
         End Try
     End Sub
 End Class
