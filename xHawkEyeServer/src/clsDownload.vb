@@ -298,7 +298,7 @@ Public Class clsDownload
                             ' 1048 bytes.
                             Dim iBuff() As Byte = New Byte(1047) {}
                             Dim iLen As Integer = 0
-                            Dim iDwnlded As Integer = 0
+                            Dim iDwnlded As Long = 0
 
                             Do
                                 iLen = oStrm.Read(iBuff, 0, iBuff.Length)
@@ -359,8 +359,9 @@ Public Class clsDownload
             End With
 
             ' This returns as soon as the download starts, so True means started, not
-            ' finished. The result arrives through DownloadCompleteHandler. Unlike the FTP
-            ' branch, the target folder is not created here.
+            ' finished. The result arrives through DownloadCompleteHandler. As in the FTP
+            ' branch, the target folder is created here if it does not exist.
+            chkNCreateDir(_DnLdPath)
             _WebClient.DownloadFileAsync(New Uri(URL), _DnLdPath & "\" & _FileName)
             Return True
         Catch wex As WebException
@@ -428,7 +429,7 @@ Public Class clsDownload
             ' Only every tenth progress event is passed on, using the same counter as the FTP
             ' loop.
             If (m_iCnt Mod 10) = 0 Then
-                RaiseEvent ProgressCallback(sender, e, _Key, eProcessStatus.DownloadDone.ToString, "")
+                RaiseEvent ProgressCallback(sender, e, _Key, eProcessStatus.DownloadStarted.ToString, "")
             End If
 
         Catch ex As Exception
