@@ -350,6 +350,8 @@ Public Class clsMastReq
                             If Not mdlServer.g_oServer.Exists(iSocketID) Then
                                 Exit Sub
                             End If
+                            iCountDetails = 0
+                            mdt.Details = New xHawkEyeStructures.Custom.FNOMasterDetArray(499) {}
                         End If
                     End If
                 Next
