@@ -68,7 +68,6 @@ Public Class clsOrders
                 Else
                     Exit Sub
                 End If
-            End SyncLock
             ' Traded quantity accumulates across fills, e.g. Qty 100 with fills of 60 then 40
             ' gives PendQty 40, then 0.
             stOrder.TradedQty = stOrder.TradedQty + stTrade.Qty
@@ -84,6 +83,7 @@ Public Class clsOrders
                     m_htOrders(stTrade.ExchOrdID) = stOrder
                 End SyncLock
             End If
+            End SyncLock
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -98,9 +98,13 @@ Public Class clsOrders
         Dim stOrdRep As OrderRep
         Dim stCancOrdReqCM As CancelOrdReqCM
         Dim stCancOrdReqFO As CancelOrdReqFO
+        Dim htSnap As Hashtable
         Try
+            SyncLock m_htOrders
+                htSnap = CType(m_htOrders.Clone(), Hashtable)
+            End SyncLock
             ' Only orders with quantity still pending are cancelled.
-            For Each oNode In m_htOrders
+            For Each oNode In htSnap
                 stOrdRep = oNode.Value
                 If (stOrdRep.Qty - stOrdRep.TradedQty) > 0 Then
                     ' ExchType "C" takes the cash path; every other value takes the
