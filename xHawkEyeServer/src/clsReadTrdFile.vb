@@ -106,6 +106,8 @@ Public Class clsReadTrdFile
         Dim iNewStartPosn As Long = 0
         Dim iStartPosn As Long = 0
         Dim iCurrPosn As Long = 0
+        Dim fs As System.IO.FileStream = Nothing
+        Dim sr As System.IO.StreamReader = Nothing
         Try
             RaiseEvent ShowStatus("Reading started")
             Dim iSecCount As Integer = SecondsFrom1980(Now)
@@ -130,6 +132,7 @@ Public Class clsReadTrdFile
                 Case eUploadType.NFO, eUploadType.NSECDSBC
                     m_seg = 2
                     iStartPosn = g_iNDLinesRead
+                    If m_UploadType = eUploadType.NSECDSBC Then iStartPosn = g_iNDPLinesRead
                     sColLen = {8, 2, 6, 10, 9, 10, 2, 25, 2, 3, 2, _
                                5, 3, _
                                1, 9, 12, _
@@ -377,8 +380,8 @@ Public Class clsReadTrdFile
 
                     ' FileShare.ReadWrite lets the file be opened while another process still
                     ' holds it open for writing.
-                    Dim fs As New System.IO.FileStream(m_sFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
-                    Dim sr As New System.IO.StreamReader(fs)
+                    fs = New System.IO.FileStream(m_sFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.ReadWrite)
+                    sr = New System.IO.StreamReader(fs)
 
                     ' The offset is in bytes and is set before the reader buffers anything, so the
                     ' first ReadLine starts there.
@@ -618,21 +621,28 @@ Public Class clsReadTrdFile
                                     ' For TORTAZO the procedure runs through GetDataTableFromSP
                                     ' instead of ExecuteStoredProcedure, so it still runs once on
                                     ' either path. Its result rows supply client codes joined by
-                                    ' commas. The alert goes to the handle g_htHOLoginIDs holds
-                                    ' for the last row's Loginid.
+                                    ' commas per Loginid. Each login gets its alert at the handle
+                                    ' g_htHOLoginIDs holds for it.
                                     If gblVar.ClientType.ToUpper = "TORTAZO" Then
                                         Dim dt11 As DataTable = objADO.GetDataTableFromSP(g_sConnStr)
                                         Dim cc As String = ""
                                         Dim lg As String = ""
+                                        Dim dcLogins As New System.Collections.Generic.Dictionary(Of String, String)
                                         If Not IsNothing(dt11) AndAlso dt11.Rows.Count > 0 Then
                                             For ii As Integer = 0 To dt11.Rows.Count - 1
                                                 lg = dt11.Rows(ii)("Loginid").ToString
-                                                If cc <> "" Then cc &= ","
-                                                cc &= dt11.Rows(ii)("ClientCode").ToString
+                                                cc = dt11.Rows(ii)("ClientCode").ToString
+                                                If dcLogins.ContainsKey(lg) Then
+                                                    dcLogins(lg) &= "," & cc
+                                                Else
+                                                    dcLogins.Add(lg, cc)
+                                                End If
                                             Next
                                         End If
-                                        Dim He As Integer = CInt(g_htHOLoginIDs(lg))
-                                        SendData2Clients(New AlertMessage_Data With {.Msg = "Trade Occured For: " & cc}, MessageCodes.MSG_TORTAZO_TradeAlert, He)
+                                        For Each kvLogin As System.Collections.Generic.KeyValuePair(Of String, String) In dcLogins
+                                            Dim He As Integer = CInt(g_htHOLoginIDs(kvLogin.Key))
+                                            SendData2Clients(New AlertMessage_Data With {.Msg = "Trade Occured For: " & kvLogin.Value}, MessageCodes.MSG_TORTAZO_TradeAlert, He)
+                                        Next
                                     Else
                                         objADO.ExecuteStoredProcedure(g_sConnStr)
                                     End If
@@ -711,11 +721,11 @@ Public Class clsReadTrdFile
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
                                     RaiseEvent TrdReadLog(Now.ToString("HH:mm:ss.ffff") & " - PROC_TradeNSEFNOUpload completed")
 
-                                    ' This case started from g_iNDLinesRead but records its end in
-                                    ' g_iNDPLinesRead; g_iNDLinesRead is left as it was. The same
+                                    ' This case started from g_iNDPLinesRead and records its end
+                                    ' there; g_iNDLinesRead is left as it was. The same
                                     ' rows are then loaded into a second staging table for
                                     ' Proc_TradeNSEFNOProUpload.
-                                    g_iNDPLinesRead = sr.BaseStream.Position
+                                    g_iNDPLinesRead = iNewStartPosn
 
                                     RaiseEvent TrdReadLog(Now.ToString("HH:mm:ss.ffff") & " - Truncate TradeNSEFNOProUpload started")
                                     objADO.ExecuteNonQuery("TRUNCATE TABLE TradeNSEFNOProUpload", g_sConnStr)
@@ -807,10 +817,9 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "TradesMCXCurrUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_TradesMCXCurrUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    ' Stores the file length at this moment, which includes bytes
-                                    ' appended after the loop finished. A later pass starts after
-                                    ' them.
-                                    g_iTXlinesRead = sr.BaseStream.Length
+                                    ' Stores the end of the last line read. A later pass starts
+                                    ' there.
+                                    g_iTXlinesRead = iNewStartPosn
 
                                     CalcSpanExp(dt, _
                                                 "Col4", _
@@ -826,9 +835,8 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "TradesNCDEXUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_TradesNCDEXUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    ' File length at this moment; a later pass starts after
-                                    ' anything appended since the loop ended.
-                                    g_iDXLinesRead = sr.BaseStream.Length
+                                    ' End of the last line read; a later pass starts there.
+                                    g_iDXLinesRead = iNewStartPosn
 
                                     CalcSpanNCDEX(dt, _
                                         "Col3", _
@@ -844,7 +852,7 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "OrderDataUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_OrderUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    ' File length at this moment, as in the NCDEX case.
+                                    ' File length at this moment.
                                     g_iOrderRecds = sr.BaseStream.Length
                                     g_iOrderRecdsCount = 0
 
@@ -865,11 +873,9 @@ Public Class clsReadTrdFile
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
                                     RaiseEvent TrdReadLog(Now.ToString("HH:mm:ss.ffff") & " - Proc_TradeBSENewUpload completed")
 
-                                    ' Stores the underlying stream position rather than
-                                    ' iNewStartPosn. That position counts everything the reader
-                                    ' has buffered, so the two can differ when the loop left early
-                                    ' at the row cap.
-                                    g_iBCLinesRead = sr.BaseStream.Position
+                                    ' Stores iNewStartPosn, the end of the last line read, so a
+                                    ' pass that left early at the row cap resumes after it.
+                                    g_iBCLinesRead = iNewStartPosn
 
                                     RaiseEvent TrdReadLog("------------------------------------------------- EndPosn:" & CStr(g_iBCLinesRead))
 
@@ -881,7 +887,7 @@ Public Class clsReadTrdFile
                                     objADO.BuildNewSQLCommand("PROC_TradeBSEFNOCSVUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
 
-                                    ' As in the BSE case, the stream position is stored, not
+                                    ' The stream position is stored, not
                                     ' iNewStartPosn.
                                     g_iBFLinesRead = sr.BaseStream.Position
 
@@ -963,10 +969,10 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "ODINBSETrade", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_ODINBSETradeUPloadNew")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    ' ODINBSE started from g_iODINBSELinesRead, but its end offset
-                                    ' and counter go to g_iMCXOrderLinesRead and
-                                    ' g_iMCXOrderLinesReadCount, the same globals MCXORDER uses.
-                                    g_iMCXOrderLinesRead = sr.BaseStream.Length
+                                    ' ODINBSE started from g_iODINBSELinesRead and its end offset
+                                    ' goes back there; its counter goes to
+                                    ' g_iMCXOrderLinesReadCount, the same counter MCXORDER uses.
+                                    g_iODINBSELinesRead = iNewStartPosn
                                     g_iMCXOrderLinesReadCount = 0
                                 Case eUploadType.MCXSXTN
                                     objADO.ExecuteNonQuery("TRUNCATE TABLE TradeMCXSXCashUpload", g_sConnStr)
@@ -1083,8 +1089,8 @@ Public Class clsReadTrdFile
                             RaiseEvent ReadLineLog(m_UploadType.ToString & ",Time:" & Now.ToString("hh:mm:ss tt") & ", EndPosn:" & CStr(iStartPosn))
 
                             ' Raised after the type's offset global was updated, so the saved
-                            ' value includes this pass. The reader and file are closed only on
-                            ' this path.
+                            ' value includes this pass. The reader and file are closed here and
+                            ' again in Finally on every path.
                             RaiseEvent SaveLastReadPosn()
                             sr.Close()
                             fs.Close()
@@ -1267,7 +1273,7 @@ Public Class clsReadTrdFile
                         g_iMCXOrderLinesRead = iOldStartPosn
 
                     Case (eUploadType.ODINBSE)
-                        g_iMCXOrderLinesRead = iOldStartPosn
+                        g_iODINBSELinesRead = iOldStartPosn
 
                     Case (eUploadType.MCXSXTN)
                         g_iMCXSXTNLinesRead = iOldStartPosn
@@ -1283,6 +1289,9 @@ Public Class clsReadTrdFile
 
                 RaiseEvent ReadComplete(Me, m_PrevData, 0)
             End If
+        Finally
+            If Not IsNothing(sr) Then sr.Close()
+            If Not IsNothing(fs) Then fs.Close()
         End Try
     End Sub
 
