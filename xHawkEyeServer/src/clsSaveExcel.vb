@@ -69,8 +69,8 @@ Public Class clsSaveExcel
             sfdSaveFD.Title = "Save As CSV"
             sfdSaveFD.Filter = "Excel files (*.csv)|*.csv"
             If sfdSaveFD.ShowDialog() = DialogResult.OK Then
-                sPath = sfdSaveFD.FileName
-                Grid.SaveGrid(sPath, C1.Win.C1FlexGrid.FileFormatEnum.TextComma)
+                Dim sFile As String = sfdSaveFD.FileName
+                Grid.SaveGrid(sFile, C1.Win.C1FlexGrid.FileFormatEnum.TextComma)
             End If
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
@@ -157,12 +157,12 @@ Public Class clsSaveExcel
                     sbDMXData.Append(dt.Rows(iRow)(iLength - 1).ToString.Trim)
                     sbDMXData.Append(vbCrLf)
                 Next
+                sDomain = sfdSaveFD.FileName.Substring(0, InStrRev(sfdSaveFD.FileName, ".") - 1)
+                sfdSaveFD.DefaultExt = sfdSaveFD.FileName.Substring(InStrRev(sfdSaveFD.FileName, ".") - 1)
+                Dim objWriter As New StreamWriter(sDomain & "." & sfdSaveFD.DefaultExt)
+                objWriter.Write(sbDMXData)
+                objWriter.Close()
             End If
-            sDomain = sfdSaveFD.FileName.Substring(0, InStrRev(sfdSaveFD.FileName, ".") - 1)
-            sfdSaveFD.DefaultExt = sfdSaveFD.FileName.Substring(InStrRev(sfdSaveFD.FileName, ".") - 1)
-            Dim objWriter As New StreamWriter(sDomain & "." & sfdSaveFD.DefaultExt)
-            objWriter.Write(sbDMXData)
-            objWriter.Close()
             ' Returns the same text that was written, or "" after a logged error.
             Return (sbDMXData.ToString())
         Catch ex As Exception
