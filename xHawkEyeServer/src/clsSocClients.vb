@@ -74,6 +74,7 @@ Public Class clsSocClients
         Try
             If Contains(sDlrCode) Then
                 m_Clients(sDlrCode).Disconnect()
+                m_Clients.Remove(sDlrCode)
             End If
             m_Clients.Add(sDlrCode, New clsSocClient(sDlrCode))
             m_Clients(sDlrCode).Connect(m_sIP, m_Port)
