@@ -131,6 +131,7 @@ Public Class clsTradesPointer
         Dim stPos As NetPosn
         Try
             stPos = New NetPosn()
+            SyncLock m_htTrades
             If m_htTrades.Contains(stTrade.ScripCode) Then
                 SyncLock m_htTrades
                     ' TrdRep is replaced by the latest trade, so square-off orders use that
@@ -159,6 +160,7 @@ Public Class clsTradesPointer
                     m_htTrades.Add(stTrade.ScripCode, stPos)
                 End SyncLock
             End If
+            End SyncLock
 
         Catch Err As Exception
             ErrorLog(Err)
@@ -173,6 +175,7 @@ Public Class clsTradesPointer
             ' Positions with zero net quantity, or with an ExchType other than "C" or "D", produce
             ' no order. An exception on any position ends the loop, and the remaining positions
             ' are not squared off.
+            SyncLock m_htTrades
             For Each de In m_htTrades
                 stPos = de.Value
                 If stPos.NetQty <> 0 Then
@@ -192,6 +195,7 @@ Public Class clsTradesPointer
                     End If
                 End If
             Next
+            End SyncLock
 
         Catch Err As Exception
             ErrorLog(Err)
