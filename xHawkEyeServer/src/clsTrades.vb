@@ -27,6 +27,7 @@ Public Class ClsTrades
 	Private m_Stop As Boolean
 	Private m_isError As Boolean
 	Private M_SEG As [Custom].ExchSegment
+	Private ReadOnly m_oReadLock As New Object
 
 #End Region
 
@@ -37,6 +38,7 @@ Public Class ClsTrades
 			m_sFileName = sFilePath
 			m_Stop = isStop
 			m_irow = iRow
+			M_SEG = Seg
 
 		Catch ex As Exception
 			ClassLibrary.mdlCommon.ErrorLog(ex)
@@ -186,7 +188,13 @@ Public Class ClsTrades
 				' means validation refused the file. Once in state 2 no further ticks read the
 				' file until the state is reset.
 				If shtCurrState = 0 OrElse shtCurrState = 1 Then
-					m_iTimerCount += ReadnUpdateFile() 'This Function returns nooftradecount to update in GUI
+					If Monitor.TryEnter(m_oReadLock) Then
+						Try
+							m_iTimerCount += ReadnUpdateFile() 'This Function returns nooftradecount to update in GUI
+						Finally
+							Monitor.Exit(m_oReadLock)
+						End Try
+					End If
 				End If
 				'Raise Event of Continuos trade Reading
 				RaiseEvent TradeFileContinuousRead(m_iTimerCount, m_irow - 1)
@@ -202,6 +210,7 @@ Public Class ClsTrades
 	''' raises ErrorOccured and sets IsErrorOccured.
 	''' </summary>
 	Private Function ReadnUpdateFile() As Long
+		Dim sr As StreamReader = Nothing
 		Try
 			Dim icolwidth() As Short = Nothing
 			Dim icurrfilepos As Long
@@ -217,6 +226,7 @@ Public Class ClsTrades
 
 				Case mdlCommon.eUploadType.NDeriv, mdlCommon.eUploadType.NDPro
 					icurrfilepos = mdlCommon.g_iNDLinesRead
+					If m_UploadType = mdlCommon.eUploadType.NDPro Then icurrfilepos = g_iNDPLinesRead
 					icolwidth = {8, 2, 6, 10, 9, 10, 2, 25, 2, 3, 2, 5, 3, 1, 9, 12, _
 					   1, 10, 12, 5, 7, 20, 20, 16, 5, 20, 15}
 
@@ -258,7 +268,7 @@ Public Class ClsTrades
 			If m_sFileName <> "" Then
 				If File.Exists(m_sFileName) Then
 					Dim fs As New FileStream(m_sFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-					Dim sr As New StreamReader(fs)
+					sr = New StreamReader(fs)
 
 					' icurrfilepos is a byte offset saved by the previous successful load, so only
 					' bytes appended since then are read. It must be set before the first read,
@@ -430,7 +440,7 @@ Public Class ClsTrades
 									adoCon.BuildNewSQLCommand("Proc_TradesMCXUpload")
 									adoCon.ExecuteStoredProcedure(g_sConnStr)
 									'****************************** SPAN
-									g_iMXLinesRead = sr.BaseStream.Length
+									g_iMXLinesRead = sr.BaseStream.Position
 									xSPAN.mdlSPAN.CalcSpanExp(tradebook, "Col4", "Col19", Seg, True, True, False, True, False, False, False, False)
 									Dim sUpdSql As String = "UPDATE SPANExposureMgnMCX SET initspanmgn=0 WHERE initspanmgn IS NULL;" & _
 									"UPDATE SPANExposureMgnMCX SET initexpmgn=0 WHERE initexpmgn IS NULL"
@@ -444,7 +454,7 @@ Public Class ClsTrades
 									adoCon.BuildNewSQLCommand("Proc_TradesMCXCurrUpload")
 									adoCon.ExecuteStoredProcedure(g_sConnStr)
 									'****************************** SPAN
-									g_iTXlinesRead = sr.BaseStream.Length
+									g_iTXlinesRead = sr.BaseStream.Position
 									xSPAN.mdlSPAN.CalcSpanExp(tradebook, "Col4", "Col19", Seg, True, True, True, True, False, False, False, False)
 									Dim sUpdSql As String = "UPDATE SPANExposureMgnMCX SET initspanmgn=0 WHERE initspanmgn IS NULL;" & _
 												 "UPDATE SPANExposureMgnMCX SET initexpmgn=0 WHERE initexpmgn IS NULL"
@@ -456,7 +466,7 @@ Public Class ClsTrades
 									adoCon.BuildNewSQLCommand("Proc_TradesNCDEXUpload")
 									adoCon.ExecuteStoredProcedure(g_sConnStr)
 									'****************************** SPAN
-									g_iDXLinesRead = sr.BaseStream.Length
+									g_iDXLinesRead = sr.BaseStream.Position
 
 									'calculation of Exposure and Span Maintainence margin
 									xSPAN.mdlSPAN.CalcSpanNCDEX(tradebook, "Col3", "Col17", True, True)
@@ -469,7 +479,7 @@ Public Class ClsTrades
 									adoCon.BulkCopy(tradebook, "OrderDataUpload", g_sConnStr, 300, 500)
 									adoCon.BuildNewSQLCommand("Proc_OrderUpload")
 									adoCon.ExecuteStoredProcedure(g_sConnStr)
-									g_iOrderRecds = sr.BaseStream.Length
+									g_iOrderRecds = sr.BaseStream.Position
 								Case Else
 									MsgBox("File Type is Invalid")
 
@@ -499,6 +509,8 @@ Public Class ClsTrades
 			RaiseEvent ErrorOccured(m_irow - 1)
 
 			Exit Function
+		Finally
+			If sr IsNot Nothing Then sr.Close()
 		End Try
 	End Function
 	Private Function ValidateTradeData(ByVal dt As DataTable) As Boolean
