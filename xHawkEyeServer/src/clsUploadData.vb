@@ -260,12 +260,16 @@ Public Class clsUploadData
 
     Public Property Separator() As String
         Get
-            ' Trim also strips spaces and tabs, so a tab or space separator is stored and returned
-            ' as an empty string. A value must be set before this is read.
-            Separator = m_sSeparator.Trim
+            ' A separator made only of whitespace, such as a tab or a space, is kept as given; any
+            ' other is stored trimmed. A value must be set before this is read.
+            Separator = m_sSeparator
         End Get
         Set(ByVal sNewVal As String)
-            m_sSeparator = sNewVal.Trim
+            If sNewVal.Trim <> "" Then
+                m_sSeparator = sNewVal.Trim
+            Else
+                m_sSeparator = sNewVal
+            End If
         End Set
     End Property
 
@@ -407,6 +411,7 @@ Public Class clsUploadData
                                 Else
                                     RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - Failed to read Exp Mgn to memory")
                                     CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+                                    Return False
                                 End If
                             ElseIf objUploadData.TableName.Trim.ToUpper = "NCDEXMARGIN" Then
                                 RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - Updating Expoure Margin")
@@ -416,6 +421,7 @@ Public Class clsUploadData
                                 Else
                                     RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - Failed to read Exp Mgn to memory")
                                     CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+                                    Return False
                                 End If
                             ElseIf objUploadData.TableName.Trim.ToUpper = "TMP_EXPMGN_BSECOMM" Then     'for upload of DWA BSECOMM exposure
                                 RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - Updating Expoure Margin")
@@ -426,6 +432,7 @@ Public Class clsUploadData
                                 Else
                                     RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - Failed to read Exp Mgn to memory")
                                     CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+                                    Return False
                                 End If
 
                             ElseIf objUploadData.TableName.Contains("PS03") Then
@@ -442,6 +449,7 @@ Public Class clsUploadData
                                 Else
                                     RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - SPAN Calculation Not Done. Please Upload SPAN File")
                                     CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+                                    Return False
                                 End If
                             ElseIf objUploadData.TableName.Contains("PS04") OrElse objUploadData.TableName.Contains("POCM") OrElse objUploadData.TableName.Contains("POTM") Then
 
@@ -453,6 +461,7 @@ Public Class clsUploadData
                                 Else
                                     RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - SPAN Calculation Not Done. Please Upload SPAN File")
                                     CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+                                    Return False
                                 End If
 
                             ElseIf objUploadData.TableName.Contains("PS06") Then
@@ -464,6 +473,7 @@ Public Class clsUploadData
                                 Else
                                     RaiseEvent EchoStatus(m_sKey, objUploadData.Description & " - SPAN Calculation Not Done. Please Upload SPAN File")
                                     CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+                                    Return False
                                 End If
 
 
@@ -494,10 +504,9 @@ Public Class clsUploadData
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            Return False
         End Try
-        ' The Catch logs an exception and falls through here, so the function returns True after a
-        ' failure as well as after a full upload. A margin step that logs Failed also ends here
-        ' with True.
+        ' Only a full upload, including any margin step, reaches here and returns True.
         Return True
     End Function
 
