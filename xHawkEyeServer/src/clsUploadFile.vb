@@ -299,7 +299,7 @@ Public Class clsUploadFile
                     oADO.BuildNewSQLCommand("Proc_FileUploadLogs")
                     oADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@FileName", FileName, ParameterDirection.Input)
                     dtError = oADO.GetDataTableFromSP(m_sConn)
-                    Dim stable = Application.StartupPath & "\logs\Hawkeye_Bod_Logs" & Now.Date.ToString("ddMMyyyy") & "\" & FileName & "_" & Now.Date.ToString("ddMMyyyy") & ".txt"
+                    Dim stable = Application.StartupPath & "\logs\Hawkeye_Bod_Logs\" & Now.Date.ToString("ddMMyyyy") & "\" & FileName & "_" & Now.Date.ToString("ddMMyyyy") & ".txt"
                     Dim sb As StringBuilder
                     Dim sbInvalid As StringBuilder
                     Dim objUtilities As New clsUtilities
@@ -398,7 +398,7 @@ Public Class clsUploadFile
     ''' A field wrapped as "|~...~|" may contain the separator. It is swapped for "|!@##@!|", split,
     ''' and the placeholder field gets the inner text back. Example: "A|~x|y~|B" split on "|" gives
     ''' A, x|y, B. Only the first wrapped field is handled. An unclosed "|~" makes Substring throw,
-    ''' and an empty array is returned.
+    ''' and Nothing is returned.
     ''' </summary>
     Private Function SplitLine(ByVal sLnCont As String, ByVal sSeparator As String) As String()
         Dim sTemp As String()
@@ -425,6 +425,7 @@ Public Class clsUploadFile
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            sTemp = Nothing
         End Try
         Return sTemp
     End Function
@@ -664,7 +665,7 @@ Public Class clsUploadFile
     ''' set, removing row 0 throws and False is returned.
     ''' </summary>
     Private Function ParseCSV(ByRef dt As DataTable) As Boolean
-        Dim csv As FileIO.TextFieldParser
+        Dim csv As FileIO.TextFieldParser = Nothing
         Dim sData As String()
         Try
             csv = New FileIO.TextFieldParser(m_sFileName)
@@ -695,13 +696,16 @@ Public Class clsUploadFile
         Catch ex As Exception
             ErrorLog(ex)
             Return False
+        Finally
+            If csv IsNot Nothing Then csv.Close()
         End Try
     End Function
 
 
     Private Function ParseCSVNew(ByRef dt As DataTable) As Boolean
+        Dim csv As FileIO.TextFieldParser = Nothing
         Try
-            Dim csv As New FileIO.TextFieldParser(m_sFileName)
+            csv = New FileIO.TextFieldParser(m_sFileName)
             csv.TextFieldType = FileIO.FieldType.Delimited
             csv.Delimiters = New String() {","}
             csv.HasFieldsEnclosedInQuotes = True
@@ -712,13 +716,12 @@ Public Class clsUploadFile
             While Not csv.EndOfData
                 iCntr += 1
                 Dim sData() As String = csv.ReadFields()
-                ' With m_bIgnoreFirstLine, line one is skipped while reading, and the first kept
-                ' row is also removed after the loop.
+                ' With m_bIgnoreFirstLine, line one is skipped while reading.
                 If iCntr = 1 AndAlso m_bIgnoreFirstLine = True Then
 
                 Else
 
-                    If sData.Length > dt.Columns.Count + 1 Then
+                    If sData.Length > dt.Columns.Count Then
                         For ind As Integer = dt.Columns.Count To sData.Length - 1
                             dt.Columns.Add("Col" & ind.ToString("000"))
                         Next
@@ -752,13 +755,12 @@ Public Class clsUploadFile
                 End If
             End While
             dt.AcceptChanges()
-            If m_bIgnoreFirstLine = True Then
-                dt.Rows.Remove(dt.Rows(0))
-            End If
             Return True
         Catch ex As Exception
             ErrorLog(ex)
             Return False
+        Finally
+            If csv IsNot Nothing Then csv.Close()
         End Try
     End Function
     Private Function ParseCSVOld(ByVal sFile As String) As DataTable
@@ -795,8 +797,9 @@ Public Class clsUploadFile
 
     Private Function ConvertXLS2CSVNew(ByVal sFileName As String) As String
         ConvertXLS2CSVNew = ""
+        Dim xlappObj As Excel.ApplicationClass = Nothing
         Try
-            Dim xlappObj As New Excel.ApplicationClass()
+            xlappObj = New Excel.ApplicationClass()
             xlappObj.Workbooks.Open(sFileName)
             xlappObj.PromptForSummaryInfo = False
             xlappObj.DisplayAlerts = False
@@ -817,6 +820,7 @@ Public Class clsUploadFile
             ConvertXLS2CSVNew = sCSVFileName
         Catch ex As Exception
             ErrorLog(ex)
+            If xlappObj IsNot Nothing Then xlappObj.Quit()
         End Try
     End Function
 
