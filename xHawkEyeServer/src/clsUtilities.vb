@@ -11,6 +11,7 @@ Public Class clsUtilities
             bf.Serialize(bm, obj)
             Return bm.ToArray()
         Catch ex As Exception
+            mdlCommon.ErrorLog(ex)
             Return Nothing
         End Try
     End Function
@@ -28,6 +29,7 @@ Public Class clsUtilities
 
             Return Obj
         Catch ex As Exception
+            mdlCommon.ErrorLog(ex)
             Return Nothing
         End Try
     End Function
