@@ -139,11 +139,14 @@ Public Class clsxAlert
             Dim sMsg As String
             If bisProcessing = False Then
                 bisProcessing = True
-                sMsg = GetndSendData()
-                If sMsg.Trim <> "" Then
-                    RaiseEvent SendDetails(sMsg)
-                End If
-                bisProcessing = False
+                Try
+                    sMsg = GetndSendData()
+                    If sMsg.Trim <> "" Then
+                        RaiseEvent SendDetails(sMsg)
+                    End If
+                Finally
+                    bisProcessing = False
+                End Try
             End If
         Catch ex As Exception
             mdlCommon.ErrorLog(ex)
