@@ -163,11 +163,14 @@ Public Class clsxNotifier
             Dim sMsg As String
             If bisProcessing = False Then
                 bisProcessing = True
-                sMsg = GetndSendData()
-                If sMsg.Trim <> "" Then
-                    RaiseEvent SendDetails(sMsg)
-                End If
-                bisProcessing = False
+                Try
+                    sMsg = GetndSendData()
+                    If sMsg.Trim <> "" Then
+                        RaiseEvent SendDetails(sMsg)
+                    End If
+                Finally
+                    bisProcessing = False
+                End Try
             End If
         Catch ex As Exception
             mdlCommon.ErrorLog(ex)
@@ -188,7 +191,7 @@ Public Class clsxNotifier
             If Not IsNothing(oDataTable) AndAlso oDataTable.Rows.Count > 0 Then
                 sMessage = m_sSettgName & vbCrLf
                 For iCtr = 0 To oDataTable.Rows.Count - 1
-                    sMessage = sMessage & "" & oDataTable.Rows(iCtr)("MSG").ToString.Trim
+                    sMessage = sMessage & vbCrLf & oDataTable.Rows(iCtr)("MSG").ToString.Trim
                 Next
             End If
         Catch ex As Exception
