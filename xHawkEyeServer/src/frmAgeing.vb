@@ -31,7 +31,7 @@ Public Class frmAgeing
 
     Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
         Try
-            Me.Dispose()
+            Me.Close()
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -141,7 +141,7 @@ Public Class frmAgeing
                     Next
                 Next
                 .Redraw = True
-                .AutoSizeCols(0, c1fgAgeingData.Cols.Count, 8)
+                .AutoSizeCols(0, c1fgAgeingData.Cols.Count - 1, 8)
             End With
             c1fgAgeingData.AllowEditing = False
         Catch ex As Exception
@@ -266,8 +266,9 @@ Public Class frmAgeing
                 .AddParameterToSQLCommand(SqlDbType.Decimal, "@BalanceRs", iBalancesRs, ParameterDirection.Input)
                 .AddParameterToSQLCommand(SqlDbType.VarChar, "@ColData", sColData, ParameterDirection.Input)
                 Dim dt As DataTable = .GetDataTableFromSP(g_sConnStr)
-                ' A null or empty table leaves bStatus False, so FetchData shows nothing.
-                If (Not IsNothing(dt) AndAlso dt.Rows.Count > 0) Then
+                ' A null table leaves bStatus False, so FetchData shows nothing. An empty table is
+                ' returned so FetchData reports that no data was found.
+                If (Not IsNothing(dt)) Then
                     SubmitRequest.bStatus = True
                     SubmitRequest.oRetObject = dt
                 End If
