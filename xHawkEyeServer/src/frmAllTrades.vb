@@ -421,11 +421,16 @@ Public Class frmAllTrades
             ldg.SmoothingMode = Drawing2D.SmoothingMode.AntiAlias
             ' Shrunk by one pixel so the outline's right and bottom edges fall inside the bitmap.
             Rect = New Rectangle(0, 0, Rect.Width - 1, Rect.Height - 1)
-            ldg.FillEllipse(New SolidBrush(Fillcolor), Rect)
+            Using br As New SolidBrush(Fillcolor)
+                ldg.FillEllipse(br, Rect)
+            End Using
             ' Outline is 20% of each fill channel. Green (0,128,0) gives (0,26,0), and red
             ' (255,0,0) gives (51,0,0).
             LineColor = Color.FromArgb(CInt(0.2 * Fillcolor.R), CInt(0.2 * Fillcolor.G), CInt(0.2 * Fillcolor.B))
-            ldg.DrawEllipse(New Pen(LineColor), Rect)
+            Using pn As New Pen(LineColor)
+                ldg.DrawEllipse(pn, Rect)
+            End Using
+            ldg.Dispose()
             Return bmp
         Catch ex As Exception
             ErrorLog(ex)
@@ -551,6 +556,10 @@ Public Class frmAllTrades
                 If objCls(Row - 1).isTradeStop = False Then
                     RPtr = Row - 1
                     objCls(RPtr).FileName = objUpLoader.FullPath
+                    RemoveHandler objCls(RPtr).ReloadDone, AddressOf ReloadDone
+                    RemoveHandler objCls(RPtr).ErrorOccured, AddressOf ErrorOccured
+                    RemoveHandler objCls(RPtr).TradeFileContinuousRead, AddressOf TradeContiuousFileCount
+                    RemoveHandler objCls(RPtr).UpdateNoofTradeCount, AddressOf TradeCount
                     AddHandler objCls(RPtr).ReloadDone, AddressOf ReloadDone
                     AddHandler objCls(RPtr).ErrorOccured, AddressOf ErrorOccured
                     AddHandler objCls(RPtr).TradeFileContinuousRead, AddressOf TradeContiuousFileCount
