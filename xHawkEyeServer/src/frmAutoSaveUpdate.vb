@@ -36,6 +36,7 @@ Public Class frmAutoSaveUpdate
     Private Sub frmAutoSaveUpdate_FormClosing(sender As Object, e As FormClosingEventArgs) Handles Me.FormClosing
         Try
             g_oMDIRiskPert.mnuTools_AutoSaveUpdate.Enabled = True
+            RemoveHandler g_oNotifierTest.SendDetails, AddressOf SendDetails2Users
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -76,7 +77,7 @@ Public Class frmAutoSaveUpdate
                         Next
                         AddHandler g_oNotifierTest.SendDetails, AddressOf SendDetails2Users
                         .Redraw = True
-                        .AutoSizeCols(0, cfgAutoSaveUpdate.Cols.Count, 8)
+                        .AutoSizeCols(0, cfgAutoSaveUpdate.Cols.Count - 1, 8)
                     End If
 
                 End With
@@ -137,6 +138,7 @@ Public Class frmAutoSaveUpdate
             End With
         Catch ex As Exception
             ErrorLog(ex)
+            MsgBox("time interval for row " & iRow & " could not be saved")
             Return False
         End Try
 
