@@ -87,13 +87,13 @@ Public Class frmBaseCapitalUpdate
 
     Private Sub frmBaseCapitalUpdate_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            c1fgBaseCapitalUpdate.AutoSizeCol(1)
-            c1fgBaseCapitalUpdate.AutoSizeCol(2)
             cmb_ValuesIn.Items.Add("Crore")
             cmb_ValuesIn.Items.Add("Lakh")
             cmb_ValuesIn.Items.Add("10Thousand")
             dt = GetData()
             FillBaseCapitalData(dt)
+            c1fgBaseCapitalUpdate.AutoSizeCol(1)
+            c1fgBaseCapitalUpdate.AutoSizeCol(2)
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -250,17 +250,25 @@ Public Class frmBaseCapitalUpdate
                         sExch = CType(.Rows(nRowCount)(0), Object)
                         dRow("BaseCapital") = CType(.Rows(nRowCount)(1), Object)
                         dBaseCapital = CType(.Rows(nRowCount)(1), Object)
-                        dRow("MarginBlocked") = CType(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(3), Object)
-                        dMargin = CType(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(3), Object)
+                        If Convert.ToString(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(3)) = "" Then
+                            dMargin = 0
+                        ElseIf Not Double.TryParse(Convert.ToString(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(3)), dMargin) Then
+                            MsgBox("Please Enter Numbers Only")
+                            Exit Sub
+                        End If
+                        dRow("MarginBlocked") = dMargin
                         ' Validation of Negative Value Entry For Early PayIn
-                        If CStr(.Rows(nRowCount)(2)) = "" Then
+                        If Convert.ToString(.Rows(nRowCount)(2)) = "" Then
                             dEarlyPayIn = 0
                         Else
-                            If CDbl(.Rows(nRowCount)(2)) < 0 Then
+                            If Not Double.TryParse(Convert.ToString(.Rows(nRowCount)(2)), dEarlyPayIn) Then
+                                MsgBox("Please Enter Numbers Only")
+                                Exit Sub
+                            End If
+                            If dEarlyPayIn < 0 Then
                                 MsgBox("Enter Positive Value for EarlyPayIn")
                                 Exit Sub
                             End If
-                            dEarlyPayIn = CDbl(.Rows(nRowCount)(2))
                         End If
 
                         ' Single quotes in the unit and the exchange are doubled so they stay
