@@ -158,8 +158,8 @@ Public Class frmBulkPortfolioFile
     Private Sub btnSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSave.Click
         Dim objclsADO As clsADO
         Try
-            ' Checks run only for non-CASH segments. For CASH the quantity and BSE/NSE choice are
-            ' read further down without these checks.
+            ' For CASH only the scrip, the side and the rate (a plain positive number) are checked;
+            ' its quantity and BSE/NSE choice are read further down without checks.
             If cmbSegment.SelectedItem.ToString <> "CASH" Then
                 Dim rate As Double = 0
                 If cmbSegment.Text = "" Or cmbScripNames.Text = "" Or cmbExpiry.Text = "" Or cmbBuySell.Text = "" Then
@@ -174,6 +174,17 @@ Public Class frmBulkPortfolioFile
                     MsgBox("Enter Proper Qty...!!!", MsgBoxStyle.Information)
                     txtMktLot.Text = ""
                     txtMktLot.Focus()
+                    Exit Sub
+                End If
+            Else
+                Dim rate As Double = 0
+                If cmbScripNames.Text = "" Or cmbBuySell.Text = "" Then
+                    MsgBox("Select Proper Value...!!!", MsgBoxStyle.Information)
+                    Exit Sub
+                ElseIf Not Double.TryParse(txtRate.Text, System.Globalization.NumberStyles.AllowDecimalPoint, System.Globalization.CultureInfo.InvariantCulture, rate) OrElse rate <= 0 Then
+                    MsgBox("Enter Proper Rate...!!!", MsgBoxStyle.Information)
+                    txtRate.Text = ""
+                    txtRate.Focus()
                     Exit Sub
                 End If
             End If
@@ -432,6 +443,7 @@ Public Class frmBulkPortfolioFile
                 p_sCallType = cmbCallPut.SelectedItem.ToString
                 expiry = CInt(DirectCast(cmbExpiry.SelectedItem, clsValDescPair).Value)
                 Dim ScripName As String = cmbScripNames.SelectedItem.ToString
+                cmbStrikePrice.Items.Clear()
 
                 If p_sCallType = "CALL" Then
                     p_sCallType = "CE"
