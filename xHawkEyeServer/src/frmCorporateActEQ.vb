@@ -39,7 +39,7 @@ Public Class frmCorporateActEQ
                 .BuildNewSQLCommand("PROC_CorporateActEQ")
 
                 .AddParameterToSQLCommand(SqlDbType.VarChar, "@NSESymbol", txtNSESymbol.Text.Trim(), ParameterDirection.Input)
-                .AddParameterToSQLCommand(SqlDbType.Decimal, "@Series", txtSeries.Text.Trim(), ParameterDirection.Input)
+                .AddParameterToSQLCommand(SqlDbType.VarChar, "@Series", txtSeries.Text.Trim(), ParameterDirection.Input)
                 .AddParameterToSQLCommand(SqlDbType.Decimal, "@BSEScripCode", txtBSEScripcode.Text.Trim(), ParameterDirection.Input)
                 .AddParameterToSQLCommand(SqlDbType.Decimal, "@iADjuFact", txtAdjstmentFactor.Text.Trim(), ParameterDirection.Input)
                 ' If no action type is selected, SelectedItem is Nothing and this call throws, so
