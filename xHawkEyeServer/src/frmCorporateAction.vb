@@ -211,8 +211,10 @@ Partial Public Class frmCorporateAction
                 With oclsADO
                     .BuildNewSQLCommand("proc_ReverseCrpAct")
                     .AddParameterToSQLCommand(SqlDbType.VarChar, "@Underlying", cmbUnderlying.SelectedItem.ToString, ParameterDirection.Input)
-                    .ExecuteStoredProcedure(g_sConnStr, Nothing)
-                    MsgBox("Corporate Action Reversed Successfuly")
+                    If (.ExecuteStoredProcedure(g_sConnStr, Nothing)) Then
+                        MsgBox("Corporate Action Reversed Successfuly")
+                    End If
+                    getlistofcorporateaction()
                 End With
             Else
                 cmbUnderlying.Focus()
