@@ -19,7 +19,7 @@ Public Class frmCorporateActionNew
 
             dt = New DataTable
 
-            grdDetails.OptionsView.ShowGroupPanel = False
+            CType(GridControl1.MainView, GridView).OptionsView.ShowGroupPanel = False
 
             btnProcess.Enabled = False
 
@@ -212,6 +212,8 @@ Public Class frmCorporateActionNew
 
             If objclsADO.ExecuteStoredProcedure(g_sConnStr) Then
                 MsgBox("Corporate Action Applied Successfully")
+                PopulateGrid()
+                Validate()
             Else
                 MsgBox("Error in Applying Corporate Action")
             End If
@@ -350,7 +352,7 @@ Public Class frmCorporateActionNew
 
             clsADO = Nothing
 
-            grdDetails.OptionsBehavior.Editable = False
+            CType(GridControl1.MainView, GridView).OptionsBehavior.Editable = False
 
         Catch ex As Exception
             ErrorLog(ex)
