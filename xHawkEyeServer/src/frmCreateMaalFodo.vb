@@ -119,7 +119,7 @@ Public Class frmCreateMaalFodo
                 End If
             Else
                 If cmbTradeTime.Visible Then
-                    For indCounter As Integer = 0 To arrTradeTime.GetUpperBound(0)
+                    For indCounter As Integer = 0 To 2
                         cmbTradeTime.Items.Add(New ClassLibrary.clsValDescPair(arrTradeTime(indCounter, 1), CStr(arrTradeTime(indCounter, 0)).Trim))
                     Next
                 End If
