@@ -16,7 +16,6 @@ Public Class frmCustBankImport
         Try
             lstFileInfo.Items.Add("File details: Customer bank details")
             lstFileInfo.Items.Add("Columns:")
-            lstFileInfo.Items.Add("Segment")
             lstFileInfo.Items.Add("ClientCode")
             lstFileInfo.Items.Add("Account No")
             lstFileInfo.Items.Add("Bank account type")
@@ -24,6 +23,7 @@ Public Class frmCustBankImport
             lstFileInfo.Items.Add("Branch code")
             lstFileInfo.Items.Add("Bank Code")
             lstFileInfo.Items.Add("A-Add,D-Delete")
+            lstFileInfo.Items.Add("Segment")
 
         Catch ex As Exception
             ErrorLog(ex)
@@ -70,6 +70,7 @@ Public Class frmCustBankImport
             Dim m_oFST As FileStream = New FileStream(m_sFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim m_oSR As StreamReader = New StreamReader(m_oFST)
             Dim m_sText As String = m_oSR.ReadToEnd()
+            m_oFST.Close()
             ' Only CRLF breaks lines, so an LF-only file becomes a single line. A trailing CRLF
             ' leaves an empty last item, which the field check below skips.
             Dim m_asText() As String = Split(m_sText, vbCrLf)
