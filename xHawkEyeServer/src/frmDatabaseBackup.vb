@@ -25,8 +25,8 @@ Public Class frmDatabaseBackup
                 DBNAme = xtbBackupPath.Text
                 objADO.BuildNewSQLCommand("Proc_DBBKUP")
                 objADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@DBPATH", DBNAme.ToString(), ParameterDirection.Input)
+                Me.Cursor = Cursors.WaitCursor
                 If (objADO.ExecuteStoredProcedure(g_sConnStr)) Then
-                    Me.Cursor = Cursors.WaitCursor
                     MsgBox("Backup Database Done")
                     sstatus = "Success"
                 Else
@@ -78,6 +78,7 @@ Public Class frmDatabaseBackup
             ' This is the connection's database name, not the folder path that btnBackup_Click
             ' sends as @DBPATH.
             DBNAme = objADOUpdate.Connection.Database.ToString
+            objADOUpdate.Connection.Close()
             ' Each text value has its single quotes doubled so it stays inside its SQL literal.
             ' The row is written for both outcomes.
             Dim sqlStr = "INSERT INTO Databaselog(DBName,DBBackupStatus ,DataDate ,BackupTakenBy) values ('" & Replace(DBNAme.ToString, "'", "''") & "','" & Replace(sstatus, "'", "''") & "'," & ClassLibrary.mdlCommon.D2N(Now) & ",'" & Replace(g_sServer, "'", "''") & "') "
