@@ -34,7 +34,7 @@ Public Class frmDayReset
 
     Private Sub btnReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReset.Click
         Try
-            If (ccbSeg.SelectedIndex <= 0) Then
+            If (ccbSeg.CheckedItems.Count = 0) Then
                 MsgBox("Kindly select segment to Reset")
             ElseIf (Not chkBOD.Checked AndAlso Not chkIntraDay.Checked) Then
                 MsgBox("Kindly select Data to Reset")
