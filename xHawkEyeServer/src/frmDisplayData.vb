@@ -819,10 +819,12 @@ ByVal sTableName As String) As Boolean
                         c1fgDisplayData.Select(oRange)
                         iNColIdex = iCol + 1
                         iNRowIdex = iRow
-                        ' When the match is in column 0, the previous-search column is left as it
-                        ' was.
+                        ' When the match is in column 0, the previous-search column wraps to the
+                        ' last column, so the backward search starts on the row above.
                         If iCol > 0 Then
                             iPColIdex = iCol - 1
+                        Else
+                            iPColIdex = c1fgDisplayData.Cols.Count - 1
                         End If
                         iPRowIdex = iRow
                         flg_found = True
