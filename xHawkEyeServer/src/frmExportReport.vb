@@ -62,7 +62,7 @@ Public Class frmExportReport
 
                 objSFD.InitialDirectory = objCFL.Folder
                 objSFD.Filter = objCFL.Filter
-                objSFD.ShowDialog()
+                If objSFD.ShowDialog() <> DialogResult.OK Then Exit Sub
                 objCFL.Update(objSFD.FileName)
                 cfgImport(e.Row, e.Col) = objCFL.ShortPath
                 cfgImport.Rows(e.Row).UserData = objCFL
@@ -94,11 +94,11 @@ Public Class frmExportReport
             sGeneral.Header.ForeColor = Color.White
             sGeneral.Header.Border.Color = System.Drawing.Color.FromArgb(50, 255, 255, 255)
             sGeneral.Header.Font = fntHead
-            sGeneral.Header.Border.Width = sGeneral.Content.Border.Width
 
             sGeneral.Content.BackColor = Color.White
             sGeneral.Content.ForeColor = Color.Black
             sGeneral.Content.Border.Width = 1
+            sGeneral.Header.Border.Width = sGeneral.Content.Border.Width
             sGeneral.Content.Border.Color = Color.FromArgb(50, Color.Gray.R, Color.Gray.G, Color.Gray.B)
             sGeneral.bAllowColResizing = True
             sGeneral.bAllowRowResizing = True
