@@ -75,13 +75,26 @@ Public Class frmFileImport
             btnImport.Enabled = False
             btnClose.Enabled = False
             Me.Cursor = Cursors.WaitCursor
-            ' Start returns at once, so the cursor and both buttons are restored while UploadData
-            ' is still running on the worker thread.
+            ' Start returns at once; the cursor and both buttons are restored by EndUpload once
+            ' UploadData has finished on the worker thread.
             Dim oThread As New System.Threading.Thread(AddressOf UploadData)
             oThread.Start()
-            Me.Cursor = Cursors.Default
-            btnClose.Enabled = True
-            btnImport.Enabled = True
+        Catch ex As Exception
+            Call ErrorLog(ex)
+            Call EndUpload()
+        End Try
+    End Sub
+
+    Private Sub EndUpload()
+        Try
+            ' BeginInvoke does not wait, so the worker ends even when the form is gone.
+            If Me.InvokeRequired Then
+                If Not Me.IsDisposed Then Me.BeginInvoke(New MethodInvoker(AddressOf EndUpload))
+            Else
+                Me.Cursor = Cursors.Default
+                btnClose.Enabled = True
+                btnImport.Enabled = True
+            End If
         Catch ex As Exception
             Call ErrorLog(ex)
         End Try
@@ -156,12 +169,6 @@ Public Class frmFileImport
 
                                 Next
 
-                                ' The flag is set once the extension check is reached, before the
-                                ' load, so an MG13 row whose load fails still opens frmDisplayData
-                                ' after the loop.
-                                If objUploadData.TableName.Contains("MG13") Or objUploadData.TableName.Contains("MG 13") Then
-                                    bMG13 = "True"
-                                End If
                                 If bAllowed Then
                                     ' objUploadFile is declared WithEvents, so assigning a new
                                     ' instance per row moves the UpdateStatus handler to that
@@ -181,7 +188,12 @@ Public Class frmFileImport
                                         Application.DoEvents()
                                         ' Unticking a loaded row keeps it out of a later Import
                                         ' run.
-                                        cfgImport.Rows(i)(cIMPORT) = False
+                                        Call UntickRow(i)
+                                        ' Only a row whose data was loaded opens frmDisplayData
+                                        ' after the loop.
+                                        If objUploadData.TableName.Contains("MG13") Or objUploadData.TableName.Contains("MG 13") Then
+                                            bMG13 = "True"
+                                        End If
                                         ' The file is archived before the exposure or SPAN
                                         ' recalculation below, so it is moved even when that step
                                         ' fails.
@@ -379,11 +391,13 @@ Public Class frmFileImport
             End If
         Catch ex As Exception
             Call ErrorLog(ex)
+        Finally
+            Call EndUpload()
         End Try
     End Sub
     ''' <summary>
     ''' Opens frmDisplayData as a child of the same MDI parent and sets mg13status. When called off
-    ''' the UI thread it re-invokes itself through Invoke. Any exception is dropped without logging.
+    ''' the UI thread it re-invokes itself through Invoke. Any exception is logged.
     ''' </summary>
     Public Sub abc(ByVal state As Object)
         Try
@@ -398,7 +412,7 @@ Public Class frmFileImport
                 mg13status = "True"
             End If
         Catch ex As Exception
-
+            Call ErrorLog(ex)
         End Try
     End Sub
     Delegate Sub dgabc(ByVal state As Object)
@@ -582,6 +596,11 @@ Public Class frmFileImport
     ''' </summary>
     Private Sub frmFileImport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         Try
+            ' The form stays open while an import is running on the worker thread.
+            If Not btnImport.Enabled Then
+                e.Cancel = True
+                Exit Sub
+            End If
             Dim objADO As New clsADO
             Dim objUploadData As clsUploadData
             For i As Int32 = 1 To cfgImport.Rows.Count - 1
@@ -651,6 +670,15 @@ Public Class frmFileImport
     End Sub
     Private Delegate Sub dgUpdatelbl(ByVal state As Object)
     Private Delegate Sub dguPDATELBLNEW(ByVal sStatus As String)
+
+    Private Sub UntickRow(ByVal iRow As Int32)
+        If Me.InvokeRequired Then
+            Me.Invoke(New dgUntickRow(AddressOf UntickRow), iRow)
+        Else
+            cfgImport.Rows(iRow)(cIMPORT) = False
+        End If
+    End Sub
+    Private Delegate Sub dgUntickRow(ByVal iRow As Int32)
 #End Region
 
 #Region " Grid Handling "
