@@ -88,6 +88,7 @@ Public Class frmFileImport1
     End Sub
 
     Private Sub btnImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnImport.Click
+        Dim oLogData As clsUploadData = Nothing
         Try
             Dim oUploadData As clsUploadData
             Dim sSplit() As String
@@ -104,8 +105,8 @@ Public Class frmFileImport1
             Me.Cursor = Windows.Forms.Cursors.WaitCursor
 
             oUploadData = xtbFileName.Tag
-            ' Element 1 is the text between the first and second dot. For "trade.v2.csv" the
-            ' extension checked is "v2". A name with no dot throws at the comparison below.
+            ' The last element is the text after the final dot. For "trade.v2.csv" the
+            ' extension checked is "csv". A name with no dot is compared whole.
             sSplit = xtbFileName.Text.Trim.Split(".")
             ' The Tag is Nothing when no FileImport row was found for this group. This line then
             ' throws, and the error is only logged.
@@ -121,7 +122,7 @@ Public Class frmFileImport1
                     bValid = True
                     Exit For
                 End If
-                If sSplit(1).ToString.Trim = sExtn(i).Substring(2, sExtn(i).Length - 2) Then
+                If sSplit(sSplit.GetUpperBound(0)).ToString.Trim = sExtn(i).Substring(2, sExtn(i).Length - 2) Then
                     bValid = True
                     Exit For
                 End If
@@ -129,9 +130,10 @@ Public Class frmFileImport1
 
             If bValid Then
 
-                ' "Started" is written before any branch runs. If a later step throws, no
-                ' "Success" or "Failed" entry follows it.
+                ' "Started" is written before any branch runs. If a later step throws, the Catch
+                ' block writes a "Failed" entry and tells the user.
                 UTIL.mdlCommon.CreateUploadLog(oUploadData.FileName, oUploadData.FileGroup, g_sConnStr, "Started")
+                oLogData = oUploadData
 
                 ' This group and "TradenseFNO" read the file into a DataTable and pass it to a
                 ' stored procedure. The other groups load the file straight into the configured
@@ -210,6 +212,16 @@ Public Class frmFileImport1
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            If Not oLogData Is Nothing Then
+                Try
+                    UTIL.mdlCommon.CreateUploadLog(oLogData.FileName, oLogData.FileGroup, g_sConnStr, "Failed")
+                Catch exLog As Exception
+                    ErrorLog(exLog)
+                End Try
+                lblStatus.Text = oLogData.Description & " - Upload failed"
+                lblStatus.Refresh()
+                MsgBox(oLogData.Description & " - Upload failed")
+            End If
         Finally
             Me.Cursor = Windows.Forms.Cursors.Default
             btnClose.Enabled = True
