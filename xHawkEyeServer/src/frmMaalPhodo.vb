@@ -40,6 +40,9 @@ Public Class frmMaalPhodo
             For i = 0 To arrTradeTime.GetUpperBound(0)
                 cmbTradeTime.Items.Add(New ClassLibrary.clsValDescPair(arrTradeTime(i, 1), CType(arrTradeTime(i, 0), String).Trim))
             Next
+            If cmbTradeTime.Items.Count > 0 Then
+                cmbTradeTime.SelectedIndex = 0
+            End If
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
         End Try
@@ -83,9 +86,8 @@ Public Class frmMaalPhodo
         Dim oClntType As xHawkEyeServer.mdlMaalPhodo.eCustomerType
 
         Try
-            ' A trade type must be selected first, since Load adds the items but never picks one;
-            ' with no selection this line throws, the error is only logged, and both grids stay
-            ' empty.
+            ' Load selects the first trade type, so a trade type is selected here unless the
+            ' user has cleared it.
             iTradeTime = CInt(CType(cmbTradeTime.SelectedItem, ClassLibrary.clsValDescPair).Value)
             oTblClientPos = xHawkEyeServer.mdlMaalPhodo.GetClientPosition4MaalPhodo(sClientCode, iTradeTime)
 
