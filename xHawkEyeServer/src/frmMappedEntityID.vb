@@ -124,7 +124,7 @@ Public Class frmMappedEntityID
             Dim dtMapped As New DataTable
             Dim l_StrLoginID As String = ""
             ' Show sends the login text shown in the list, not the Sno value. If nothing is picked
-            ' from the list, this line throws; the catch only resets the cursor and logs nothing.
+            ' from the list, this line throws; the catch resets the cursor and logs the error.
             l_StrLoginID = CType(Me.cmbSelect.SelectedItem, clsValDescPair).Description
             Dim l_sql As String = "SELECT * FROM DISPLAYDATA with(nolock) where isActive = 2 "
             dtMapped = l_ADO.GetDataTable(l_sql, g_sConnStr)
@@ -145,6 +145,7 @@ Public Class frmMappedEntityID
             Me.Cursor = Cursors.Default
         Catch ex As Exception
             Me.Cursor = Cursors.Default
+            ClassLibrary.mdlCommon.ErrorLog(ex)
         End Try
     End Sub
 
