@@ -117,7 +117,7 @@ Public Class frmMornProc
             Dim dtRunTime As Date = oADO.ExecuteScalarQuery(sQry, g_sConnStr)
 
             ' Both a default Date and the SQL Server base date 1900-01-01 mean no run is recorded.
-            If dtRunTime.ToBinary = 0 Or dtRunTime.ToString = "1/1/1900 12:00:00 AM" Then
+            If dtRunTime.ToBinary = 0 Or dtRunTime = New Date(1900, 1, 1) Then
                 Return "not been run today"
             Else
                 Return "run earlier at " + dtRunTime.ToString("HH:mm:ss")
@@ -187,9 +187,9 @@ Public Class frmMornProc
             Dim oADO As New clsADO
 
             ' Style 101 renders only the date, so this counts runs made on the server's current
-            ' day at any time. It counts only Proc_MorningProcess rows marked 'Done'.
+            ' day at any time. It counts only rows of this form's procedure marked 'Done'.
             strSQl = "SELECT count(*) NOofTime FROM DBLog..Log_StoredProcedure WITH (NOLOCK)" & _
-                   " WHERE Proc_Name='Proc_MorningProcess' AND Remarks='Done'" & _
+                   " WHERE Proc_Name='" & GetMorningType(m_sMorningType) & "' AND Remarks='Done'" & _
                    " AND convert(varchar, ProcessRunAt, 101) = convert(varchar, getdate(), 101)"
             dt = oADO.GetDataTable(strSQl, g_sConnStr)
             ' A count above Int16's 32767 throws, and the Catch returns 0.
