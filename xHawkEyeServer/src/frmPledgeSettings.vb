@@ -161,7 +161,7 @@ Public Class frmPledgeSettings
 
                     Dim dText As Double
                     If Double.TryParse(dtNew.Rows(RowCtr).Item("Value").ToString(), dText) = False Then
-                        If dtNew.Rows(RowCtr).Item(RowCtr).ToString() <> "" Then
+                        If dtNew.Rows(RowCtr).Item("Value").ToString() <> "" Then
                             MsgBox("Please Enter Numbers Only")
                             Exit Sub
                         End If
@@ -171,7 +171,7 @@ Public Class frmPledgeSettings
 
                     strCompName = CStr(dtNew.Rows(RowCtr).Item("CompanyName")).Trim
 
-                    ' Only the previous row's priority is compared. The rows were loaded in
+                    ' Each row's priority is compared with every earlier row. The rows were loaded in
                     ' Priority order, so equal priorities are normally next to each other. dtm1
                     ' starts at 0, so a first row with priority 0 is also rejected.
                     If dtm1 = CDbl(dtNew.Rows(RowCtr).Item("Priority")) Then
@@ -179,6 +179,13 @@ Public Class frmPledgeSettings
                         trans.Rollback()
                         Exit Sub
                     End If
+                    For PrevCtr As Integer = 0 To RowCtr - 1
+                        If CDbl(dtNew.Rows(PrevCtr).Item("Priority")) = CDbl(dtNew.Rows(RowCtr).Item("Priority")) Then
+                            MsgBox("You Cannot Assign Same Priority")
+                            trans.Rollback()
+                            Exit Sub
+                        End If
+                    Next
                     dtm1 = dtNew.Rows(RowCtr).Item("Priority")
 
                     Dim CompVal As Double = dtNew.Rows(RowCtr).Item("Value")
@@ -187,9 +194,11 @@ Public Class frmPledgeSettings
                     Dim FR As New FuncResponse
                     FR.oRetObject = Nothing
                     FR.bStatus = False
-                    Dim sSQL As String = " Update PledgeCompany SET  AmountIn='" & cmb_ValuesIn.Text.Replace("'", "''") & " ', Priority='" & dtm1 & "' ,Value='" & CompVal & "' WHERE CompanyName='" & strCompName.Replace("'", "''") & "'"
+                    Dim sSQL As String = " Update PledgeCompany SET  AmountIn='" & cmb_ValuesIn.Text.Replace("'", "''") & "', Priority='" & dtm1 & "' ,Value='" & CompVal & "' WHERE CompanyName='" & strCompName.Replace("'", "''") & "'"
 
-                    FR.bStatus = oCADO.ExecuteNonQuery(sSQL, g_sConnStr)
+                    sqlcmd.CommandText = sSQL
+                    sqlcmd.ExecuteNonQuery()
+                    FR.bStatus = True
 
                 Next
 
@@ -204,6 +213,8 @@ Public Class frmPledgeSettings
         Catch ex As Exception
             trans.Rollback()
             ErrorLog(ex)
+        Finally
+            sqlconn.Dispose()
         End Try
 
     End Sub
@@ -293,7 +304,7 @@ Public Class frmPledgeSettings
                 End If
 
             End If
-            oPR.iFromDate = D2N(dtpProcDate.Value)
+            oPR.DataWithZero = D2N(dtpProcDate.Value)
 
             ' The procedure runs when nothing was logged today, or when the user confirms a second
             ' run.
