@@ -15,11 +15,12 @@ Public Class frmPledgeSettings2
                 .WriteValue("DPStock", chkDPStock.CheckState)
                 .SaveToFile(bisEncrypted)
             End With
-            ' This runs after the preference file is saved, so an exception there skips
-            ' re-enabling the menu entry.
-            g_oMDIRiskPert.mnuTools_PledgeSettings2.Enabled = True
         Catch ex As Exception
             ErrorLog(ex)
+        Finally
+            ' This runs even when saving the preference file throws, so the menu entry is
+            ' always re-enabled.
+            g_oMDIRiskPert.mnuTools_PledgeSettings2.Enabled = True
         End Try
     End Sub
 
