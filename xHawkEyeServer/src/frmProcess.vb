@@ -503,7 +503,11 @@ Public Class frmProcess
             ' counter still holds the row being worked on, so the failure is shown on that row.
             ErrorLog(ex)
             c1Process.SetCellImage(counter, IColIndex, GetCellImage(ProcessSteps.ErrorOccured))
-            c1Process.Rows(counter).Item("Desc") = " Error occured in processing " & CurrSteps(counter - 1, 1)
+            If CurrSteps IsNot Nothing Then
+                c1Process.Rows(counter).Item("Desc") = " Error occured in processing " & CurrSteps(counter - 1, 1)
+            Else
+                c1Process.Rows(counter).Item("Desc") = " Error occured in processing " & c1Process.Rows(counter).Item("Process")
+            End If
         End Try
     End Sub
 
@@ -788,7 +792,7 @@ Public Class frmProcess
 
                 Dim IColIndex As Integer
                 With c1Process
-                    IColIndex = .Cols.IndexOf("Desc")
+                    IColIndex = .Cols.IndexOf("Status")
 
                     ' Covers data rows 1 to Rows.Count - 1 and skips the header.
                     For counter As Integer = 0 To .Rows.Count - 2
