@@ -83,7 +83,7 @@ Public Class frmQuerySolution
                     sQuery = xtbMessages.SelectedText
                 End If
                 dt2BP = New DataTable()
-                If sQuery.Substring(0, 6).ToUpper = "SELECT" Then
+                If IsSelectQuery(sQuery) Then
                     With oclsADO
                         dt2BP = .GetDataTable(sQuery, g_sConnStr)
                     End With
@@ -100,6 +100,24 @@ Public Class frmQuerySolution
             MsgBox("Error Occcured")
         End Try
     End Sub
+
+    Private Function IsSelectQuery(ByVal sQuery As String) As Boolean
+        Dim s As String = sQuery.TrimStart()
+        Do
+            If s.StartsWith("--", StringComparison.Ordinal) Then
+                Dim iEnd As Integer = s.IndexOf(vbLf, StringComparison.Ordinal)
+                If iEnd < 0 Then Return False
+                s = s.Substring(iEnd + 1).TrimStart()
+            ElseIf s.StartsWith("/*", StringComparison.Ordinal) Then
+                Dim iEnd As Integer = s.IndexOf("*/", 2, StringComparison.Ordinal)
+                If iEnd < 0 Then Return False
+                s = s.Substring(iEnd + 2).TrimStart()
+            Else
+                Exit Do
+            End If
+        Loop
+        Return s.StartsWith("SELECT", StringComparison.OrdinalIgnoreCase)
+    End Function
 
     Private Sub Query_Solution_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         Try
