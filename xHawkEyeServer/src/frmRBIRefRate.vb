@@ -7,6 +7,7 @@ Public Class frmRBIRefRate
     Private Sub frmRBIRefRate_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Try
             dt = GetData()
+            If dt Is Nothing Then MsgBox("Unable to load RBI reference rates")
             FillRBIRefRateData(dt)
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
@@ -79,6 +80,10 @@ Public Class frmRBIRefRate
         Dim rowNew As DataRow
         Dim dValue As Double
         Try
+            If dt Is Nothing Then
+                MsgBox("RBI reference rates were not loaded; update cancelled")
+                Return
+            End If
             With c1fgRBIRefRate
                 ' The table is emptied and rebuilt from the grid, keeping the loaded schema for
                 ' the bulk copy. Rows whose RBIRefRate cell is blank are dropped.
@@ -107,16 +112,28 @@ Public Class frmRBIRefRate
             End With
             dt.AcceptChanges()
             pADO = New ClassLibrary.clsADO()
+            Dim dtOld As DataTable = GetData()
+            If dtOld Is Nothing Then
+                MsgBox("Unable to read current RBI reference rates; update cancelled")
+                Return
+            End If
             ' The stored table is replaced whole: every row is truncated, then the rebuilt rows
-            ' are bulk-copied in.
+            ' are bulk-copied in. If the copy fails, the previous rows are put back.
             pADO.ExecuteNonQuery("Truncate Table RBIRefRate", g_sConnStr)
-            pADO.BulkCopy(dt, "RBIRefRate", g_sConnStr, 300, 500)
+            Try
+                pADO.BulkCopy(dt, "RBIRefRate", g_sConnStr, 300, 500)
+            Catch exCopy As Exception
+                pADO.ExecuteNonQuery("Truncate Table RBIRefRate", g_sConnStr)
+                pADO.BulkCopy(dtOld, "RBIRefRate", g_sConnStr, 300, 500)
+                Throw
+            End Try
             MsgBox("Data Updated")
             ' Reload the grid from the database, then push the rates into memory.
             frmRBIRefRate_Load(sender, e)
             xSPAN.mdlCommon.LoadRBIRefRate2Memory()
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
+            MsgBox("Update failed: " & ex.Message)
         End Try
     End Sub
 
