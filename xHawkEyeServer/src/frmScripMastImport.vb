@@ -296,7 +296,9 @@ Public Class frmScripMastImport
             Me.Cursor = Cursors.Default
             btnClose.Enabled = True
             btnImport.Enabled = True
-            CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+            If Not objUploadData Is Nothing Then
+                CreateUploadLog(objUploadData.FileName, objUploadData.FileGroup, g_sConnStr, "Failed")
+            End If
         End Try
 
     End Sub
@@ -412,12 +414,6 @@ Public Class frmScripMastImport
 
             Me.BringToFront()
 
-            ' The auto import runs before the stored interval is read below. Any timer it starts
-            ' uses m_Interval as it stands at this point.
-            If m_bAutoLoad AndAlso xtbFileName.Text <> "" Then
-                btnImport.PerformClick()
-            End If
-
             str = g_oUserINFO.ReadValue("Span_" & m_sSegment)
             m_Interval = Conv2Int(str)
             str_Punch = g_oUserINFO.ReadValue("MCXECO")
@@ -446,6 +442,12 @@ Public Class frmScripMastImport
                 End If
             End If
             xtbInterval.Text = m_Interval
+
+            ' The auto import runs after the stored interval is read above, so any timer it
+            ' starts uses that interval.
+            If m_bAutoLoad AndAlso xtbFileName.Text <> "" Then
+                btnImport.PerformClick()
+            End If
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -562,12 +564,14 @@ Public Class frmScripMastImport
     Private Sub tmrNCDEX_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrNCDEX.Tick
 
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             ' The timer runs on the UI thread, so SPAN.CalculateSPANFileNew blocks the window
             ' until it finishes. If Tag is Nothing, the exception is logged and the next Tick
             ' tries again.
             If Not m_busy Then
                 m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "NX")
@@ -576,7 +580,9 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
 
     End Sub
@@ -692,10 +698,10 @@ Public Class frmScripMastImport
             If m_sSegment = "MC" Then
                 Dim tmrMCX1 As System.Windows.Forms.Timer = tmrMCX
                 ' Only a running timer is updated. Disabling it first makes the countdown restart
-                ' from the new Interval, which here is m_Interval × 100000 ms (e.g. 4 → 400000).
+                ' from the new Interval, which here is m_Interval × 60000 ms (e.g. 4 → 240000).
                 If tmrMCX1.Enabled = True Then
                     tmrMCX1.Enabled = False
-                    tmrMCX1.Interval = m_Interval * 100000
+                    tmrMCX1.Interval = m_Interval * 60000
                     tmrMCX1.Enabled = True
                     tmrMCX1.Start()
                 End If
@@ -704,7 +710,7 @@ Public Class frmScripMastImport
                 Dim tmrBSE1 As System.Windows.Forms.Timer = tmrBSE
                 If tmrBSE1.Enabled = True Then
                     tmrBSE1.Enabled = False
-                    tmrBSE1.Interval = m_Interval * 100000
+                    tmrBSE1.Interval = m_Interval * 60000
                     tmrBSE1.Enabled = True
                     tmrBSE1.Start()
                 End If
@@ -713,7 +719,7 @@ Public Class frmScripMastImport
                 Dim tmrNCDEX1 As System.Windows.Forms.Timer = tmrNCDEX
                 If tmrNCDEX1.Enabled = True Then
                     tmrNCDEX1.Enabled = False
-                    tmrNCDEX1.Interval = m_Interval * 100000
+                    tmrNCDEX1.Interval = m_Interval * 60000
                     tmrNCDEX1.Enabled = True
                     tmrNCDEX1.Start()
                 End If
@@ -722,7 +728,7 @@ Public Class frmScripMastImport
                 Dim tmrMCX1 As System.Windows.Forms.Timer = tmrMCXSX
                 If tmrMCX1.Enabled = True Then
                     tmrMCX1.Enabled = False
-                    tmrMCX1.Interval = m_Interval * 100000
+                    tmrMCX1.Interval = m_Interval * 60000
                     tmrMCX1.Enabled = True
                     tmrMCX1.Start()
                 End If
@@ -731,7 +737,7 @@ Public Class frmScripMastImport
                 Dim tmrMCX1 As System.Windows.Forms.Timer = tmrNSEFNO
                 If tmrMCX1.Enabled = True Then
                     tmrMCX1.Enabled = False
-                    tmrMCX1.Interval = m_Interval * 100000
+                    tmrMCX1.Interval = m_Interval * 60000
                     tmrMCX1.Enabled = True
                     tmrMCX1.Start()
                 End If
@@ -740,7 +746,7 @@ Public Class frmScripMastImport
                 Dim tmrMCX1 As System.Windows.Forms.Timer = tmrNSESX
                 If tmrMCX1.Enabled = True Then
                     tmrMCX1.Enabled = False
-                    tmrMCX1.Interval = m_Interval * 100000
+                    tmrMCX1.Interval = m_Interval * 60000
                     tmrMCX1.Enabled = True
                     tmrMCX1.Start()
                 End If
@@ -749,7 +755,7 @@ Public Class frmScripMastImport
                 Dim tmrMCX1 As System.Windows.Forms.Timer = tmrDGCX
                 If tmrMCX1.Enabled = True Then
                     tmrMCX1.Enabled = False
-                    tmrMCX1.Interval = m_Interval * 100000
+                    tmrMCX1.Interval = m_Interval * 60000
                     tmrMCX1.Enabled = True
                     tmrMCX1.Start()
                 End If
