@@ -28,9 +28,15 @@ Public Class frmServerDetail
             ' This connection is opened only to read the database and data source names behind
             ' g_sConnStr.
             Dim objADO As New clsADO(g_sConnStr, 1200)
-            objADO.Open()
-            Dim Database As String = objADO.Connection.Database.ToString()
-            Dim datasource As String = objADO.Connection.DataSource.ToString()
+            Dim Database As String
+            Dim datasource As String
+            Try
+                objADO.Open()
+                Database = objADO.Connection.Database.ToString()
+                datasource = objADO.Connection.DataSource.ToString()
+            Finally
+                If objADO.Connection IsNot Nothing Then objADO.Connection.Dispose()
+            End Try
             SetGridDetail(dt, Database, datasource)
         Catch ex As Exception
             ErrorLog(ex)
