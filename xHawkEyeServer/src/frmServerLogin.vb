@@ -108,6 +108,7 @@ Public Class frmServerLogin
             gblVar.Seg4Viewing = iAllowedSeg
         Catch ex As Exception
             Call ErrorLog(ex)
+            Throw
         End Try
     End Sub
     ''' <summary>
