@@ -53,7 +53,7 @@ Public Class frmServerStatus
     Private Sub frmServerStatus_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
         Try
             ' Chr(27) is the Escape key.
-            If e.KeyChar = Chr(27) Then Me.Dispose()
+            If e.KeyChar = Chr(27) Then Me.Close()
         Catch ex As Exception
             ErrorLog(ex)
         End Try
