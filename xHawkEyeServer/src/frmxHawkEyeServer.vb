@@ -316,7 +316,7 @@ Public Class frmxHawkEyeServer
 
     Private Sub chkAutoSendNewTrades_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chkAutoSendNewTrades.CheckedChanged
         Try
-            gblPref.AutoSendTrades = chkSendRiskyClients.Checked
+            gblPref.AutoSendTrades = chkAutoSendNewTrades.Checked
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -863,7 +863,7 @@ Public Class frmxHawkEyeServer
             Dim oADo As New clsADO
             Dim sSQL As String = ""
             With cfgAlertPref
-                If CInt(.Rows(iRow).Item("TimeInterval")) < 1 Then
+                If .Cols.IndexOf("TimeInterval") <> -1 AndAlso CInt(.Rows(iRow).Item("TimeInterval")) < 1 Then
                     MsgBox("time interval must be greater than 0")
                     Return False
                 End If
