@@ -101,7 +101,7 @@ Public Module mdlClient
                 ' The whole buffer, header included, is kept, so the header is parsed again once
                 ' the payload completes. For example, with MsgLen 100, a buffer holding the header
                 ' and 60 payload bytes waits for at least 40 more.
-                If BytesRecd.Length < stRespHdr.MsgLen + iHdrSize Then
+                If BytesRecd.Length < stRespHdr.MsgLen + iHdrSize + If(stRespHdr.ErrorCode <> 0, Marshal.SizeOf(New PointerStructures.mdlPointer.ErrorMessage), 0) Then
                     m_cfdBytes(sKey) = BytesRecd
                     BytesRecd = {}
                     Exit While
@@ -303,7 +303,9 @@ Public Module mdlClient
                     g_oClTrades.AddClient(stRespHdr.LoginID, stRespHdr.FEUserID)
                 End If
                 g_oClTrades(stRespHdr.LoginID, stRespHdr.FEUserID).AddTrade(stTradeRep)
-                g_oClOrders(stRespHdr.LoginID, stRespHdr.FEUserID).UpdOrder(stTradeRep)
+                If g_oClOrders(stRespHdr.LoginID, stRespHdr.FEUserID) IsNot Nothing Then
+                    g_oClOrders(stRespHdr.LoginID, stRespHdr.FEUserID).UpdOrder(stTradeRep)
+                End If
             Next
             Dim l_objResp As New ClassLibrary.mdlStructure.FuncResponse
             ' Net position rows come from the database by the dealer connection's client code and
