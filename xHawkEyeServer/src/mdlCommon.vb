@@ -954,7 +954,7 @@ Public Module mdlCommon
             Next
 
         Catch ex As Exception
-
+            ErrorLog(ex)
         End Try
     End Sub
     Public Sub runtimerforsatelfno()
@@ -1066,7 +1066,7 @@ Public Module mdlCommon
                     Dim dr As Data.DataRow
 
                     line = sr.ReadLine()
-                    Dim iCount As Integer = sr.BaseStream.Length \ line.Length \ 500 + 1
+                    Dim iCount As Integer = If(String.IsNullOrEmpty(line), 1, sr.BaseStream.Length \ line.Length \ 500 + 1)
                     While Not line Is Nothing
                         ' Blank lines are skipped, but reading continues until the end of the
                         ' file.
@@ -1179,9 +1179,9 @@ Public Module mdlCommon
                 .DownloadFileAsync(url, sDownloadPath) ' async call to avoid ui freeze
             End With
         Catch ex As Exception
-            ' After an error, retries stop only when the hour is exactly 16 and the minute is past
-            ' 45. At any other time the download is tried again in five minutes.
-            If System.DateTime.Now.Hour = 16 And System.DateTime.Now.Minute > 45 Then
+            ' After an error, retries stop once the time is past 16:45. Before that the download
+            ' is tried again in five minutes.
+            If (System.DateTime.Now.Hour = 16 And System.DateTime.Now.Minute > 45) OrElse System.DateTime.Now.Hour > 16 Then
 
                 Exit Sub
             End If
@@ -2126,17 +2126,21 @@ Public Module mdlCommon
             query = "select * from sysobjects where type='P' and name= @name"
             Dim bExist As Boolean = False
             sqlconnection = New SqlClient.SqlConnection(g_sScripConnStr)
-            sqlconnection.Open()
-            sqlComm = New SqlClient.SqlCommand(query, sqlconnection)
-            sqlComm.Parameters.AddWithValue("@name", proc)
+            Using sqlconnection
+                sqlconnection.Open()
+                sqlComm = New SqlClient.SqlCommand(query, sqlconnection)
+                sqlComm.Parameters.AddWithValue("@name", proc)
 
-            sqlDR = sqlComm.ExecuteReader()
-            ' A single matching row is enough, so True is returned on the first read. No rows, or
-            ' an error, leaves the default False.
-            While sqlDR.Read()
-                bExist = True
-                Return bExist
-            End While
+                sqlDR = sqlComm.ExecuteReader()
+                Using sqlDR
+                    ' A single matching row is enough, so True is returned on the first read. No rows, or
+                    ' an error, leaves the default False.
+                    While sqlDR.Read()
+                        bExist = True
+                        Return bExist
+                    End While
+                End Using
+            End Using
 
         Catch ex As Exception
             ErrorLog(ex)
@@ -2378,7 +2382,7 @@ Public Module mdlCommon
                                     record(fieldCounter) = JulianToDateTime(dbfDate).AddTicks(tickDiff)
 
                                 Case "L"c
-                                    If CChar(CType(fieldStream.ReadByte, String)) = "Y"c Then
+                                    If ChrW(fieldStream.ReadByte) = "Y"c Then
                                         record(fieldCounter) = True
                                     Else
                                         record(fieldCounter) = False
@@ -2436,11 +2440,11 @@ Public Module mdlCommon
             Dim decimalPoints As Integer = 0
             Dim spaces As Integer = 0
             For Each c As Char In charArray
-                If Conv2Int(CStr(c)) >= 48 AndAlso Conv2Int(CStr(c)) <= 57 Then  'if the char present in this number is a valid numeric digit from 0 to 9
+                If AscW(c) >= 48 AndAlso AscW(c) <= 57 Then  'if the char present in this number is a valid numeric digit from 0 to 9
                     numericDigits += 1
-                ElseIf Conv2Int(CStr(c)) = 46 Then 'if the char present in this number is . (period)
+                ElseIf AscW(c) = 46 Then 'if the char present in this number is . (period)
                     decimalPoints += 1
-                ElseIf Conv2Int(CStr(c)) = 32 Then 'if the char present in this number is empty space
+                ElseIf AscW(c) = 32 Then 'if the char present in this number is empty space
                     spaces += 1
                 Else
                     Return False
@@ -2489,7 +2493,7 @@ Public Module mdlCommon
         dblD = dblJD - Math.Floor((2447 * dblJ) / 80)
         dblK = Math.Floor(dblJ / 11)
         dblM = dblJ + 2 - (12 * dblK)
-        dblY = 2015
+        dblY = 100 * (dblN - 49) + dblI + dblK
 
         JulianToDateTime = New DateTime(Convert.ToInt32(dblY), _
                                         Convert.ToInt32(dblM), _
@@ -2554,9 +2558,9 @@ Public Module mdlCommon
 
             ' If File Does not exist Create a Log file and write it from beginning
             ' Else Append a Log File
-            FileExists = Not (System.IO.File.Exists(sErrLogFileName))
+            FileExists = Not (System.IO.File.Exists(sCustomLogFileName))
             ' File attributes are read only when the log file already exists.
-            If Not (FileExists) Then FileAttrib = CType(System.IO.File.GetAttributes(sErrLogFileName), Microsoft.VisualBasic.FileAttribute)
+            If Not (FileExists) Then FileAttrib = CType(System.IO.File.GetAttributes(sCustomLogFileName), Microsoft.VisualBasic.FileAttribute)
             Dim sFormattedMsg As String = "-----------------------------------------"
 
             Dim sLog As String = ""
@@ -2566,7 +2570,7 @@ Public Module mdlCommon
 
             sFormattedMsg = sLog & " Extra : " & sLogCont & vbCrLf & sFormattedMsg
             sFormattedMsg = sFormattedMsg & vbCrLf
-            oFileIO.WriteToFile(sErrLogFileName, sFormattedMsg, FileExists)
+            oFileIO.WriteToFile(sCustomLogFileName, sFormattedMsg, FileExists)
 
         Catch ex As Exception
             ErrorLog(ex)
