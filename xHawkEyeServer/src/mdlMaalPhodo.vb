@@ -283,7 +283,7 @@ Module mdlMaalPhodo
             Dim Trav As Int32 = 0
 
             While pRetVal(Trav).iQty = 0 AndAlso Trav <= aNos.GetUpperBound(0)
-                pRetVal(Trav).iQty = CInt(aNos(0, 0))
+                pRetVal(Trav).iQty = CInt(aNos(Trav, 0))
                 pRetVal(Trav).iElem = Trav
                 dblReqAmt -= pRetVal(Trav).iQty * aNos(Trav, 1)
                 If dblReqAmt > 0 Then
@@ -705,7 +705,7 @@ Module mdlMaalPhodo
                             ' The cut is Floor(surplus / lot margin) lots, as a negative quantity.
                             ' For a long position (positive NetPosition), Max caps the cut at the
                             ' size of the whole position.
-                            iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), iNetPos * -1)
+                            iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), Math.Abs(iNetPos) * -1)
                             Dim bRetVal As Boolean = False
                             If oCustomerType = eCustomerType.Online Then
                                 bRetVal = UpdateRecord(dtONLINE, dr, iQty, oCustomerType, False)
@@ -737,6 +737,7 @@ Module mdlMaalPhodo
                         End If
                     Next
                 Catch ex As Exception
+                    Throw
                 End Try
 
                 ' Orders cut to a quantity of zero are removed here.
@@ -1072,7 +1073,7 @@ Module mdlMaalPhodo
                         iNetPos = dr("NetPosition")
                         iMktLot = dr("MktLot")
                         If dblAmt > dblEachLot Then
-                            iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), iNetPos * -1)
+                            iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), Math.Abs(iNetPos) * -1)
                             Dim bRetVal As Boolean = False
                             If oCustomerType = eCustomerType.Online Then
                                 bRetVal = UpdateRecord(dtONLINE, dr, iQty, oCustomerType, False)
@@ -1100,6 +1101,7 @@ Module mdlMaalPhodo
                         End If
                     Next
                 Catch ex As Exception
+                    Throw
                 End Try
 
                 If oCustomerType = eCustomerType.Online Then
@@ -2351,7 +2353,7 @@ Module mdlMaalPhodo
                             dtTest = getMaalPhodoDetails(dtTest, CDbl(xMaalFodoReq.MaalFodoReqDet(iCnt).LedgBal * -1), xMaalFodoReq.MaalFodoReqDet(iCnt).ClientCode, sCustType, "", ostElmeVexMaalPhodo.Segment)
                             ' Positions exist but no order came out of them, so the client code is
                             ' appended to exception.txt in the startup folder.
-                            If dtTest.Rows.Count = 0 Then
+                            If Not IsNothing(dtTest) AndAlso dtTest.Rows.Count = 0 Then
                                 Dim objWriter As New clsFileIO
                                 With objWriter
                                     .WriteToFile(Application.StartupPath & "\" & "exception.txt", xMaalFodoReq.MaalFodoReqDet(iCnt).ClientCode & "," & vbCrLf, False)
@@ -2393,7 +2395,7 @@ Module mdlMaalPhodo
 
             Return True
         Catch ex As Exception
-            MsgBox(ex)
+            MsgBox(ex.ToString)
             ErrorLog(ex)
             Return False
         End Try
