@@ -61,16 +61,21 @@ Module mdlReqRMDashBoard
                         .Delivery = CLng(dt.Rows(i)("Delivery") * 100)
                     End With
                     If (i + 1) Mod 100 = 0 Then
-                        stPacketToSend.Pktcount -= 1
-                        SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMDashBoard, SocketID)
-                        ReDim stPacketToSend.stRespData(99)
+                        If i <> dt.Rows.Count - 1 Then
+                            stPacketToSend.Pktcount -= 1
+                            SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMDashBoard, SocketID)
+                            ReDim stPacketToSend.stRespData(99)
+                        End If
                     End If
                 Next
                 stPacketToSend.Pktcount = 0
                 SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMDashBoard, SocketID)
+            Else
+                SendCSSMsg(SocketID, oFuncResp.Msg)
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendCSSMsg(SocketID, "Failed to Process to get Dashboard Data", Msgcd)
         End Try
     End Sub
 
@@ -200,7 +205,7 @@ Module mdlReqRMDashBoard
                                     .Segment = dt.Rows(j)("Segment").ToString
                                     .TotalClients = dt.Rows(j)("TotalTrades")
                                 End With
-                                If (j + 1) Mod 50 = 0 Then
+                                If (j + 1) Mod 100 = 0 Then
                                     stPacketToSend.Pktcount -= 1
                                     SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMSegWiseActiveTraders, SocketID)
                                     ReDim stPacketToSend.stRespData(99)
@@ -406,6 +411,7 @@ Module mdlReqRMDashBoard
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendCSSMsg(SocketID, "Failed to Process to get Gauge Data", Msgcd)
         End Try
     End Sub
     Private Sub ProcessRMDBM2MReq(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes)
