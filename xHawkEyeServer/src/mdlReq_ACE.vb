@@ -124,11 +124,9 @@ Module mdlReq_ACE
                                 End If
                             End If
                         End With
-                        ' This sends each full block of 150 as soon as it fills. Unlike the other
-                        ' handlers, there is no check for the last row here. When the row count is
-                        ' an exact multiple of 150, the last full block goes out here and the
-                        ' final send below follows with an empty array.
-                        If (i + 1) Mod 150 = 0 Then
+                        ' This sends each full block of 150 as soon as it fills, unless it ends on
+                        ' the last row. That block is left for the final send below, marked 0.
+                        If (i + 1) Mod 150 = 0 AndAlso Not i = dtResult.Rows.Count - 1 Then
                             .Pktcount = .Pktcount - 1
                             If strMsg.Trim = "Client" Then
                                 SendData2Clients(BOARes, MessageCodes.medRESPONSE_ACE_CLPOSN_POSN, SocketID)
@@ -140,7 +138,7 @@ Module mdlReq_ACE
                             ReDim .stClPosnData(149)
                         End If
                     Next
-                    ' The closing packet is marked 0 and holds the rows after the last full block.
+                    ' The closing packet is marked 0 and holds the rows not yet sent.
                     .Pktcount = 0
                     If strMsg.Trim = "Client" Then
                         SendData2Clients(BOARes, MessageCodes.medRESPONSE_ACE_CLPOSN_POSN, SocketID)
