@@ -249,7 +249,7 @@ Module mdlReq_AllCommodity
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, ExRes.Msg, Msgcd)
+            SendErrorMsg(SocketID, "Unable to Process All Commodity Risk Report Request", Msgcd)
         End Try
     End Sub
 
