@@ -428,12 +428,12 @@ Module mdlReq_Alvomex
                             .Nameofbank = oCheque_Details.Rows(i).Item("Nameofbank").ToString
                             .Remarks = oCheque_Details.Rows(i).Item("REMARK").ToString
                         End With
-                        If (i + 1) Mod 120 = 0 Then
-                            If i <> oCheque_Details.Rows.Count - 1 Then
-                                oResponse.PktCount -= 1
-                                SendData2Clients(oResponse, MessageCodes.GETCHEQUEREQUEST, SocketId)
-                                oResponse.Data = New MarginShortFallReply_Data(119) {}
-                            End If
+                    End If
+                    If (i + 1) Mod 120 = 0 Then
+                        If i <> oCheque_Details.Rows.Count - 1 Then
+                            oResponse.PktCount -= 1
+                            SendData2Clients(oResponse, MessageCodes.GETCHEQUEREQUEST, SocketId)
+                            oResponse.Data = New MarginShortFallReply_Data(119) {}
                         End If
                     End If
                 Next
