@@ -270,6 +270,7 @@ Public Module mdlReq_CSS
                 Dim imod As Integer
                 Dim PktCnt As Integer
                 PktCnt = CInt((Math.Ceiling(dt.Rows.Count / 100)))
+                stCSSClPosn.Pktcount = PktCnt
                 For i = 0 To dt.Rows.Count - 1
                     Dim ii As Integer
                     ii = i Mod 100
@@ -850,6 +851,7 @@ Public Module mdlReq_CSS
             oRes.stClientPosnRespData(iRow).NetValue = Convert.ToSingle(mdlCommon.getDecDataIFColExists(DtRow, "NetValue"))
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         End Try
     End Sub
     Private Sub ConvertDtSttoStruNSESX(ByRef oRes As stClientPositionResponse, ByVal DtRow As DataRow, ByVal iRow As Integer, Optional ByVal isBod As Boolean = False)
@@ -938,6 +940,7 @@ Public Module mdlReq_CSS
             oRes.stClientPosnRespData(iRow).NetValue = Convert.ToSingle(mdlCommon.getDecDataIFColExists(DtRow, "NetValue"))
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         End Try
     End Sub
     Private Sub ConvertDtSttoStruMCXSX(ByRef oRes As stClientPositionResponse, ByVal DtRow As DataRow, ByVal iRow As Integer, Optional ByVal isBod As Boolean = False)
@@ -1010,7 +1013,7 @@ Public Module mdlReq_CSS
                 End If
                 oRes.stClientPosnRespData(iRow).StrikePrice = mdlCommon.getNumDataIFColExists(DtRow, "STRIKEPRICE")
 
-                If DtRow.Table.Columns.IndexOf("AZCat") <> -1 Then
+                If DtRow.Table.Columns.IndexOf("Series") <> -1 Then
                     oRes.stClientPosnRespData(iRow).OptType = (CStr(DtRow("Series")))
                 Else
                     oRes.stClientPosnRespData(iRow).OptType = ""
@@ -1025,6 +1028,7 @@ Public Module mdlReq_CSS
             oRes.stClientPosnRespData(iRow).NetValue = Convert.ToSingle(mdlCommon.getDecDataIFColExists(DtRow, "NetValue"))
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         End Try
     End Sub
 End Module
