@@ -300,7 +300,7 @@ Partial Public Module mdlReq_ClientPosition
                             SendData2Clients(CRTData, MessageCodes.MSG_CLIENT_POSITIONDATA_ALL_BOD_C, SocketID)
                         ElseIf Segment = "FQ" Then
                             'Send Cash FQ BOD
-                            SendData2Clients(CRTData, MessageCodes.MSG_ALL_CLIENT_POSITIONDATA_RRSP_BOD_FQ, SocketID)
+                            SendData2Clients(CRTData, MessageCodes.MSG_ALL_CLIENT_POSITIONDATA_RRSP_BOD_FQ_UNI, SocketID)
                         End If
                     Else
                         If Segment = "CF" Then
@@ -320,10 +320,9 @@ Partial Public Module mdlReq_ClientPosition
                             SendData2Clients(CRTData, MessageCodes.MSG_ALL_CLIENT_POSITIONDATA_RRSP_TRANS_F, SocketID)
                         End If
                     End If
-                Else
-                    ' Reached when there are no rows, or when the rows exactly filled whole
-                    ' packets (e.g. 60 rows), which were already sent in the loop. The terminal
-                    ' then gets the business layer's message.
+                ElseIf dtTable.Rows.Count = 0 Then
+                    ' Reached only when there are no rows. The terminal then gets the business
+                    ' layer's message.
                     SendErrorMsg(SocketID, oUpdateRequest.Msg, MsgCd)
                 End If
             Else
@@ -422,9 +421,9 @@ Partial Public Module mdlReq_ClientPosition
                         TransCount = TransCount + 1
                     End If
 
-                    ' True only for the last row, so the send after the loop runs whenever the
-                    ' table has any rows. Only an empty table reaches the error branch below.
-                    If ((i + 1) Mod dtTable.Rows.Count = 0) Then
+                    ' True only for the last row when it was not already sent in a full packet,
+                    ' so the send after the loop runs whenever rows remain. Only an empty table reaches the error branch below.
+                    If ((i + 1) Mod dtTable.Rows.Count = 0) AndAlso TransCount <> 0 Then
                         IsRemain = True
                     End If
                 Next
@@ -466,7 +465,7 @@ Partial Public Module mdlReq_ClientPosition
                             SendData2Clients(CRTData, MessageCodes.MSG_CLIENT_POSITIONDATA_ALL_TRANS_F, SocketID)
                         End If
                     End If
-                Else
+                ElseIf dtTable.Rows.Count = 0 Then
                     SendErrorMsg(SocketID, oUpdateRequest.Msg, MsgCd)
                 End If
             Else
