@@ -393,7 +393,7 @@ Partial Module mdlReq_ClientPosition
         If bDataAvailable = True Then
           iPktCount -= 1
           oPosngResp.Pktcount = iPktCount
-          SendData2Clients(oPosngResp, MessageCodes.PA_AllClientPositionResponse, SocketID)
+          SendData2Clients(oPosngResp, MessageCodes.PA_ClientPositionResponse, SocketID)
         End If
       Else
         SendErrorMsg(SocketID, udtResponse.Msg, MsgCd)
