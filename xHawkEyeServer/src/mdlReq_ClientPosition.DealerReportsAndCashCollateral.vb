@@ -274,8 +274,8 @@ Partial Public Module mdlReq_ClientPosition
                     End If
                 Next
                 ' Sends the partly filled last packet. bExecute is False when the table is empty
-                ' or the row count is an exact multiple of 30, and both of those cases go to the
-                ' Else branch.
+                ' or the row count is an exact multiple of 30, and only the empty case goes to the
+                ' ElseIf branch.
                 If bExecute Then
                     pktcount = pktcount - 1
                     oResp.Pktcount = pktcount
@@ -296,7 +296,7 @@ Partial Public Module mdlReq_ClientPosition
                             SendData2Clients(oResp, MessageCodes.CLIENT_POS_F_RESPONSE, SocketID)
                         End If
                     End If
-                Else
+                ElseIf oDt.Rows.Count = 0 Then
                     SendErrorMsg(SocketID, oFundResp.Msg, MsgCd)
                 End If
             Else
@@ -337,8 +337,8 @@ Partial Public Module mdlReq_ClientPosition
             End If
 
             If dr.Table.Columns.IndexOf("NetFund") <> -1 Then
-                ' Here CLng rounds to whole rupees before the scaling. 12.34 becomes 1200.
-                oTemp.NetFund = CLng(CDbl(dr("NetFund"))) * 100.0
+                ' Scaled before CLng. 12.34 becomes 1234.
+                oTemp.NetFund = CLng(CDbl(dr("NetFund")) * 100)
             End If
 
             If dr.Table.Columns.IndexOf("ExchVar") <> -1 Then
@@ -358,15 +358,15 @@ Partial Public Module mdlReq_ClientPosition
             End If
 
             If dr.Table.Columns.IndexOf("NBFCLedger") <> -1 Then
-                oTemp.NBFCLedger = CLng(CDbl(dr("NBFCLedger"))) * 100.0
+                oTemp.NBFCLedger = CLng(CDbl(dr("NBFCLedger")) * 100)
             End If
 
             If dr.Table.Columns.IndexOf("NBFCValue") <> -1 Then
-                oTemp.NBFCValue = CLng(CDbl(dr("NBFCValue"))) * 100.0
+                oTemp.NBFCValue = CLng(CDbl(dr("NBFCValue")) * 100)
             End If
 
             If dr.Table.Columns.IndexOf("NBFCAfterAHC") <> -1 Then
-                oTemp.NBFCAferAHC = CLng(CDbl(dr("NBFCAfterAHC"))) * 100.0
+                oTemp.NBFCAferAHC = CLng(CDbl(dr("NBFCAfterAHC")) * 100)
             End If
 
         Catch ex As Exception
