@@ -219,7 +219,7 @@ Partial Module mdlReq_Currency
                     With RepsonsePkt.stShortRepCurrData(i)
                         .BranchCode = dtData.Rows(cnt)("BranchID")
                         .ClientCode = dtData.Rows(cnt)("ClientCode")
-                        If IsNumeric(dtData.Rows(cnt)("ScripCode")) Then iTokenNo = CInt(dtData.Rows(cnt)("ScripCode"))
+                        If IsNumeric(dtData.Rows(cnt)("ScripCode")) Then iTokenNo = CInt(dtData.Rows(cnt)("ScripCode")) Else iTokenNo = 0
                         .TokenNo = iTokenNo
                         .ScripCode = dtData.Rows(cnt)("ScripCode")
                         .SymbolSeries = dtData.Rows(cnt)("SymbolSeries")
@@ -249,11 +249,11 @@ Partial Module mdlReq_Currency
                     End With
                     If (cnt + 1) Mod 200 = 0 Then
                         If cnt = dtData.Rows.Count - 1 Then Exit For
+                        RepsonsePkt.Pktcount = RepsonsePkt.Pktcount - 1
                         SendData2Clients(RepsonsePkt, MessageCodes.CommCurrOpenPos, SocketID)
                         ' A new array keeps a shorter final batch from carrying rows of the batch
                         ' just sent.
                         ReDim RepsonsePkt.stShortRepCurrData(199)
-                        RepsonsePkt.Pktcount = RepsonsePkt.Pktcount - 1
                     End If
                 Next
                 ' The last packet always goes out with count 0, even when the table is empty.
