@@ -148,7 +148,7 @@ Partial Module mdlReq_Currency
                     oSummDataRes.stSummData(iSummDataIndx).ClientCode = dtSummData.Rows(iRow)("ClientCode").ToString.Trim
                     oSummDataRes.stSummData(iSummDataIndx).ClientName = dtSummData.Rows(iRow)("ClientName").ToString.Trim
                     oSummDataRes.stSummData(iSummDataIndx).BranchName = dtSummData.Rows(iRow)("BranchName").ToString.Trim()
-                    oSummDataRes.stSummData(iSummDataIndx).BuyValue = CType(dtSummData.Rows(iRow)("SellValue"), Double) * 100
+                    oSummDataRes.stSummData(iSummDataIndx).BuyValue = CType(dtSummData.Rows(iRow)("BuyValue"), Double) * 100
                     oSummDataRes.stSummData(iSummDataIndx).SellValue = CType(dtSummData.Rows(iRow)("SellValue"), Double) * 100
                     oSummDataRes.stSummData(iSummDataIndx).LedgerBal = CType(dtSummData.Rows(iRow)("LedgerBal"), Double) * 100
                     oSummDataRes.stSummData(iSummDataIndx).Holding = CType(dtSummData.Rows(iRow)("Holding"), Double) * 100
