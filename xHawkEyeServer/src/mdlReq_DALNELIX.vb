@@ -129,15 +129,14 @@ Module mdlReq_DALNELIX
                             .XM2MData(i).ApprovedUncoveredLimit = CLng(dtRes.Rows(iCtr)("ApprovedUncoveredLimit"))
                         End If
                         If (dtRes.Columns.IndexOf("ApprovedBy") <> -1) Then
-                            ' CStr throws on a DBNull cell, whereas ToString, used above, yields
-                            ' "". A null in ApprovedBy, Remarks, ZoneRemarks, Ageing or FamilyCode
-                            ' ends the reply with an error.
-                            .XM2MData(i).ApprovedBy = CStr(dtRes.Rows(iCtr)("ApprovedBy"))
+                            ' CStr throws on a DBNull cell, whereas ToString yields "". A null in
+                            ' ZoneRemarks, Ageing or FamilyCode ends the reply with an error.
+                            .XM2MData(i).ApprovedBy = dtRes.Rows(iCtr)("ApprovedBy").ToString
                         Else
                             .XM2MData(i).ApprovedBy = ""
                         End If
                         If (dtRes.Columns.IndexOf("Remarks") <> -1) Then
-                            .XM2MData(i).Remarks = CStr(dtRes.Rows(iCtr)("Remarks"))
+                            .XM2MData(i).Remarks = dtRes.Rows(iCtr)("Remarks").ToString
                         Else
                             .XM2MData(i).Remarks = ""
                         End If
