@@ -191,7 +191,7 @@ Module mdlReq_DashBoard
                                     .Segment = dtTemp.Rows(j).Item("Segment").ToString
                                     .TotalClients = CType(dtTemp.Rows(j).Item("TotalTrades"), Int64)
                                 End With
-                                If (j + 1) Mod 50 = 0 Then
+                                If (j + 1) Mod 100 = 0 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     Call SendData2Clients(structCEo, MessageCodes.msgResDashBCEOActiveTraders, SocketID)
                                     ReDim structCEo.stRespData(99)
@@ -499,7 +499,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("FL"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashPositionLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -584,7 +584,7 @@ Module mdlReq_DashBoard
                                         End Select
                                     End If
 
-                                    ReDim structCEo.stRespData(49)
+                                    ReDim structCEo.stRespData(99)
                                 End If
                             Next
 
@@ -698,7 +698,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("FS"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientsWisePositionLotFS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -718,7 +718,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OCL"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientsWisePositionLotOpenCoverLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -738,7 +738,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OCS"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientPositionOCS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -758,7 +758,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OPL"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashClientsWisePositionOpenPartialLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -778,7 +778,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OPS"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashClientsWisePositionOpenPartialShort, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -798,7 +798,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("NL"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientWisePositionNL, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -818,7 +818,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("NS"), Int64)
                                         End With
-                                        If (j + 1) Mod 50 = 0 Then
+                                        If (j + 1) Mod 100 = 0 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientWisePositionNS, SocketID)
                                             ReDim structCEo.stRespData(99)
