@@ -314,8 +314,8 @@ Module mdlReq_DashBoardNew
                                     .sngLong = oDt_RetTurnOver.Rows(intRNo).Item("Long")
                                     .sngShort = oDt_RetTurnOver.Rows(intRNo).Item("Short")
                                     .sngLong = oDt_RetTurnOver.Rows(intRNo).Item("Long")
-                                    .M2M = oDt_RetTurnOver.Rows(intRNo).Item("M2MCrore")
-                                    .sngPayInOut = oDt_RetTurnOver.Rows(intRNo).Item("PayInOut")
+                                    .M2M = Math.Round(CDbl(oDt_RetTurnOver.Rows(intRNo).Item("M2MCrore")) * 100)
+                                    .sngPayInOut = Math.Round(CDbl(oDt_RetTurnOver.Rows(intRNo).Item("PayInOut")) * 100)
                                     ' CInt on the Client column also rounds halves to even and
                                     ' throws on DBNull. That exception ends this thread's loop
                                     ' through the catch below, so the later tables of the DataSet
@@ -429,7 +429,7 @@ Module mdlReq_DashBoardNew
                                     .TotalClients = oDt_RetTurnOver.Rows(intRNo).Item("TotalTrades")
                                 End With
 
-                                If (intRNo + 1) Mod 50 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 Then
 
                                     '' Decrement Pktcount Value by 1 for Every Packet
                                     st_RtrsCnt.Pktcount -= 1
@@ -994,8 +994,8 @@ Module mdlReq_DashBoardNew
                                             .TotalClients = oDt_RetTurnOver.Rows(intRNo).Item("FL")
                                         End With
 
-                                        '' For Every 50 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 50 = 0 Then
+                                        '' For Every 100 rows we will Send the data to the Client
+                                        If (intRNo + 1) Mod 100 = 0 Then
                                             st_FL.Pktcount -= 1
                                             SendData2Clients(st_FL, mdlStructures.MessageCodes.SCRIP_GRAPH_FILL_LONG, SocketID)
 
@@ -1141,9 +1141,9 @@ Module mdlReq_DashBoardNew
                             st_TopM2MProfit.Pktcount = Math.Ceiling(oDt_RetTurnOver.Rows.Count / 50)
 
                             For intRNo As Integer = 0 To oDt_RetTurnOver.Rows.Count - 1
-                                '' Dividing the Symbol Wise data into chunks of 100 records
+                                '' Dividing the Symbol Wise data into chunks of 50 records
                                 '' In each chunk we are calculating the Columns(Turnover,TotalTrades,ActiveClients,Long,Short,M2M etc.)
-                                Dim intRowNo As Integer = intRNo Mod 100
+                                Dim intRowNo As Integer = intRNo Mod 50
 
                                 ' Each row holds a profit entry and a loss entry side by side:
                                 ' ClientCode with M2M from Profit, and ClientCode2 with M2MLoss
@@ -1167,7 +1167,7 @@ Module mdlReq_DashBoardNew
                                     SendData2Clients(st_TopM2MProfit, mdlStructures.MessageCodes.INTRA_TopTenM2M, SocketID)
 
                                     '' Re initializing the Data Packet Array which is going to be sent to the Client
-                                    ReDim st_TopM2MProfit.stRespData(49)
+                                    ReDim st_TopM2MProfit.stRespData(99)
                                 End If
                             Next
 
