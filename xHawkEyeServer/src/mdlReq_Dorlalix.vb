@@ -464,7 +464,7 @@ Public Module mdlReq_Dorlalix
                         If dt.Columns.IndexOf("AllowMarginTrading") <> -1 Then .AllowMarginTrading = dt.Rows(i).Item("AllowMarginTrading").ToString.Trim
                         If dt.Columns.IndexOf("AllowIntraDeliveryOrders") <> -1 Then .AllowIntraDelOrder = dt.Rows(i).Item("AllowIntraDeliveryOrders").ToString.Trim
                         If dt.Columns.IndexOf("CommLedbal") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("CommLedbal")) * 100)
-                        If dt.Columns.IndexOf("Commdayobl") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("CommLedbal")) * 100)
+                        If dt.Columns.IndexOf("Commdayobl") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("Commdayobl")) * 100)
                         If dt.Columns.IndexOf("Comminitialmrg") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("Comminitialmrg")) * 100)
                         If dt.Columns.IndexOf("CommtotalCurrmrg") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("CommtotalCurrmrg")) * 100)
                         If dt.Columns.IndexOf("Commoptionliqvalue") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("Commoptionliqvalue")) * 100)
@@ -1069,7 +1069,7 @@ Public Module mdlReq_Dorlalix
                         .AddlChar1 = dt.Rows(i).Item("BranchId").ToString.Trim
                         .AddlChar2 = dt.Rows(i).Item("Type").ToString.Trim
                         .ClientLocation = dt.Rows(i).Item("State").ToString.Trim
-                        .DealerTO = CType(dt.Rows(i).Item("DealerTO"), Long) * 100.0
+                        .DealerTO = CType(dt.Rows(i).Item("DealerTO"), Double) * 100
                         .DWBW = CType(dt.Rows(i).Item("DWBW"), Double) * 100
                         .BranchTO = CType(dt.Rows(i).Item("BranchTO"), Double) * 100
                         .BWSW = CType(dt.Rows(i).Item("BWSW"), Double) * 100
@@ -1317,14 +1317,19 @@ Public Module mdlReq_Dorlalix
                     End If
                 End If
             Catch ex As Exception
-
+                ErrorLog(ex)
             End Try
 
             Dim mRequestData As New xHawkEyeStructures.mdlStructures.ClientPosnRequest
             mRequestData = CType(ClientServer.mdlCommon.Bytes2Struct(Bytes2Process, mRequestData.GetType), xHawkEyeStructures.mdlStructures.ClientPosnRequest)
             If mRequestData.ScripName.ToLower.Trim.Contains("interval=") = True Then
 
-                Dim strinterval1 As String = mRequestData.ScripName.Trim.Replace("interval=", "")
+                Dim strinterval1 As String = Strings.Replace(mRequestData.ScripName.Trim, "interval=", "", 1, -1, CompareMethod.Text).Trim
+                Dim iParsedInterval As Integer
+                If Not Integer.TryParse(strinterval1, iParsedInterval) Then
+                    SendErrorMsg(SocketID, "Invalid interval", xHawkEyeStructures.mdlStructures.MessageCodes.SPL_ERROR)
+                    Return
+                End If
                 With g_oUserINFO
                     .WriteValue("dorlalixdualreport", strinterval1)
                     .SaveToFile(bisEncrypted)
