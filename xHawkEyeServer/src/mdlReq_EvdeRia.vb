@@ -832,9 +832,11 @@ Module mdlReq_EvdeRia
 
             FR = g_oBusLogic.StartStopSms(stEVNOBEXDataReq)
 
-            ' A reply is sent only on success or on an exception. A failure reported without an
-            ' exception sends nothing back.
+            ' A reply carrying the business layer's message is sent on success and on a reported
+            ' failure alike.
             If FR.bStatus = True Then
+                SendErrorMsg(SocketID, FR.Msg, Msgcd)
+            Else
                 SendErrorMsg(SocketID, FR.Msg, Msgcd)
             End If
         Catch ex As Exception
