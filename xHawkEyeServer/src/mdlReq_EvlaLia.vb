@@ -1,5 +1,6 @@
 Imports ClassLibrary
 Imports ClientServer
+Imports System.Collections.Generic
 
 Public Module mdlReq_EvlaLia
     ''' <summary>
@@ -58,7 +59,7 @@ Public Module mdlReq_EvlaLia
             retStruct.GroupID = dr("GroupID").ToString.Trim
             retStruct.T2T = dr("TtoT").ToString.Trim
             ' Amounts are scaled by 100 to carry two decimals, so 1234.56 becomes 123456. CDbl
-            ' throws on DBNull, and the catch below absorbs it.
+            ' throws on DBNull, and the catch below logs it and passes it on.
             retStruct.CurrentBalance = (CDbl(dr("CurrentBalance"))) * 100
             retStruct.SpanMargin = (CDbl(dr("SpanMargin"))) * 100
             retStruct.NetDr = (CDbl(dr("NetDr"))) * 100
@@ -92,6 +93,7 @@ Public Module mdlReq_EvlaLia
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         End Try
         Return retStruct
     End Function
@@ -222,9 +224,15 @@ Public Module mdlReq_EvlaLia
     End Sub
     Private Sub ProcessClCdDetails(ByVal Bytes2Process As Byte(), ByVal SocketID As Integer, ByVal Msgcd As xHawkEyeStructures.mdlStructures.MessageCodes)
         Try
-            ' Static, so this list outlives the call and is shared by every socket. It gathers
+            ' Static, so these lists outlive the call. Each socket has its own list, which gathers
             ' client-list packets until one arrives with SendComplete = 1.
-            Static oMaalPhodoClList As New ArrayList
+            Static oMaalPhodoClLists As New Dictionary(Of Integer, ArrayList)
+            SyncLock oMaalPhodoClLists
+            Dim oMaalPhodoClList As ArrayList = Nothing
+            If Not oMaalPhodoClLists.TryGetValue(SocketID, oMaalPhodoClList) Then
+                oMaalPhodoClList = New ArrayList
+                oMaalPhodoClLists(SocketID) = oMaalPhodoClList
+            End If
             Dim oMiretorClientDetRep As xHawkEyeStructures.mdlStructures.MiretorClientDetRepMaalPhodo = New xHawkEyeStructures.mdlStructures.MiretorClientDetRepMaalPhodo()
             oMiretorClientDetRep = Bytes2Struct(Bytes2Process, oMiretorClientDetRep.GetType)
             oMaalPhodoClList.Add(oMiretorClientDetRep)
@@ -307,11 +315,13 @@ Public Module mdlReq_EvlaLia
                     SendErrorMsg(SocketID, " NO Data Found For Maal Phodo File ", Msgcd)
                 End If
             End If
+            End SyncLock
         Catch ex As Exception
-            ' Only logged. A failed conversion in a row, such as DBNull or a value out of range
-            ' for CShort, CInt or CLng, leaves the client with no reply or with only the packets
-            ' already sent.
+            ' Logged and answered with an error. A failed conversion in a row, such as DBNull or a
+            ' value out of range for CShort, CInt or CLng, or a failed save, ends the reply after
+            ' any packets already sent.
             ErrorLog(ex)
+            SendExcepError(Msgcd, SocketID)
         End Try
     End Sub
     ''' <summary>
