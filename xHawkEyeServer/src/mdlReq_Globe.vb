@@ -146,7 +146,7 @@ Module mdlReq_Globe
                         .BranchID = CStr(Dt.Rows(i)("BranchID")).Trim()
                         .ClientCode = CStr(Dt.Rows(i)("ClientCode")).Trim()
                         If .ClientCode.Trim = "" Then
-                            Stop
+                            If System.Diagnostics.Debugger.IsAttached Then Stop
                         End If
                         .ClientName = CStr(Dt.Rows(i)("ClientName")).Trim()
                         ' Amounts and percentages go out multiplied by 100, so a deposit of
@@ -1556,8 +1556,9 @@ Module mdlReq_Globe
                     End If
                 Next
                 ' At this point one packet is always left over for any non-empty table, so this
-                ' closing decrement sets the count to 0 for the last packet.
-                iPktCount = iPktCount - 1
+                ' closing decrement sets the count to 0 for the last packet. An empty table is
+                ' already at 0.
+                If iPktCount > 0 Then iPktCount = iPktCount - 1
                 stMrgRep.Pktcount = iPktCount
                 SendData2Clients(stMrgRep, xHawkEyeStructures.mdlStructures.MessageCodes.REQ_STRESSPOINTREPORT, SocketID)
             Else
