@@ -109,11 +109,11 @@ Module mdlReq_ICEX
                             End If
                         End If
 
-                        ' Here a full batch of 150 is sent inside the loop even when it holds the
-                        ' last row. The closing send below follows every time. With 320 rows the
+                        ' A full batch of 150 that holds the last row is not sent inside the loop,
+                        ' so the closing send below carries it. With 320 rows the
                         ' count starts at 3, the packets carry 2 and 1, and the closing packet
                         ' carries 0 with 20 rows.
-                        If (iCnt + 1) Mod 150 = 0 Then
+                        If (iCnt + 1) Mod 150 = 0 AndAlso Not iCnt = odt.Rows.Count - 1 Then
                             oClPosData.Pktcount -= 1
                             If sRepName.Trim = "Client" Then
                                 SendData2Clients(oClPosData, MessageCodes.ResICEXClPosnwithBOD, SocketID)
