@@ -73,7 +73,7 @@ Partial Module mdlReq_MCXNCDEX
                         End If
                     End If
                 Next
-                intPktCount = intPktCount - 1
+                intPktCount = Math.Max(intPktCount - 1, 0)
                 stsummData.Pktcount = intPktCount
                 SendData2Clients(stsummData, MessageCodes.GetCommArbitrageReportI_Response, SocketID)
             Else
@@ -139,7 +139,7 @@ Partial Module mdlReq_MCXNCDEX
                         End If
                     End If
                 Next
-                intPktCount = intPktCount - 1
+                intPktCount = Math.Max(intPktCount - 1, 0)
                 stsummData.Pktcount = intPktCount
                 SendData2Clients(stsummData, MessageCodes.GetCommArbitrageReportI_Detail_Response, SocketID)
             Else
