@@ -175,10 +175,9 @@ Public Class clsUploadData
                     m_sShortPath = sFullPath
                 End If
                 ' Folder keeps its trailing backslash ("C:\data\in\"). A path with no backslash
-                ' gives an empty Folder, and the Replace below then throws. FullPath and Changed
-                ' are already updated by then.
+                ' gives an empty Folder, and FileName is then the whole path.
                 m_sFolder = m_sFullPath.Substring(0, InStrRev(m_sFullPath, "\"))
-                m_sFileName = m_sFullPath.Replace(m_sFolder, "")
+                m_sFileName = m_sFullPath.Substring(m_sFolder.Length)
 
                 ' InStrRev is 1-based, so Substring(iPos) starts after the dot: "f.txt" gives
                 ' "txt" and the filter "txt files (*.txt)|*.txt|All files (*.*)|*.*". With no dot,
