@@ -154,6 +154,7 @@ Public Class clsUploadFile
             Dim iLen As Integer
 
             strContent = streamRead.ReadToEnd()
+            streamRead.Close()
 
             ' Only these two tables are split on a bare LF. Every other file needs CRLF line ends,
             ' or it is read as a single line.
