@@ -217,6 +217,7 @@ Public Class clsWinScp
             m_waitObject.Set()
         Catch ex As Exception
             ErrorLog(ex)
+            m_waitObject.Set()
         End Try
     End Sub
 
