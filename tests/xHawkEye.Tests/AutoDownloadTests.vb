@@ -48,6 +48,13 @@ Public Class AutoDownloadTests
                     Application.DoEvents()
                     Thread.Sleep(50)
                 Loop
+                ' The download is done but its upload has not reported back, so Start stays off.
+                dtEnd = Now.AddMilliseconds(500)
+                Do While Now < dtEnd
+                    Application.DoEvents()
+                    Thread.Sleep(50)
+                Loop
+                Assert.False(CType(frm.Controls.Find("btnStart", True)(0), Button).Enabled)
             Finally
                 frm.Close()
                 AutoDownloadTestDb.Exec(sConn, "DELETE FROM autodownload WHERE sno = @sno", "@sno", iSno)
