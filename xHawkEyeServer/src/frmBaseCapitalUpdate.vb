@@ -141,7 +141,7 @@ Public Class frmBaseCapitalUpdate
                             .Rows(nRowCount + 1)(3) = dt.Rows(nRowCount)(4)
                         Next
                         c1fgBaseCapitalUpdate.Redraw = True
-                        c1fgBaseCapitalUpdate.AutoSizeCols(0, c1fgBaseCapitalUpdate.Cols.Count, 1)
+                        c1fgBaseCapitalUpdate.AutoSizeCols(0, c1fgBaseCapitalUpdate.Cols.Count - 1, 1)
                         c1fgBaseCapitalUpdate.Cols("Exch").AllowEditing = False
                         c1fgBaseCapitalUpdate.Cols("BaseCapital").Format = "##,##0.00 ;(##,##0.00)"
                         c1fgBaseCapitalUpdate.Cols("EarlyPayIn").Format = "##,##0.00 ;(##,##0.00)"
