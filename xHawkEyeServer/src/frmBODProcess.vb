@@ -364,7 +364,7 @@ Public Class frmBODProcess
                     objBODProcess.sDBName = CStr(oDt.Rows(i)("DBName")).Trim()
                     c1fgUploadData.Rows(i + 1).UserData = objBODProcess
 
-                    c1fgUploadData.AutoSizeCols(0, c1fgUploadData.Cols.Count, 3)
+                    c1fgUploadData.AutoSizeCols(0, c1fgUploadData.Cols.Count - 1, 3)
                 Next
                 ' Rows were already ticked above. If the box was already checked, this raises no
                 ' CheckedChanged event.
