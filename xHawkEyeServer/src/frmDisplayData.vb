@@ -218,7 +218,7 @@ Public Class frmDisplayData
                         .Redraw = True
                         ' The third argument of AutoSizeCols is extra width in pixels added to
                         ' each fitted column.
-                        .AutoSizeCols(0, .Cols.Count, 6)
+                        .AutoSizeCols(0, .Cols.Count - 1, 6)
 
                     End If
 
@@ -257,7 +257,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 3)
+                        .AutoSizeCols(0, .Cols.Count - 1, 3)
 
                     End If
 
@@ -294,7 +294,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 3)
+                        .AutoSizeCols(0, .Cols.Count - 1, 3)
 
                     End If
 
@@ -338,7 +338,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 6)
+                        .AutoSizeCols(0, .Cols.Count - 1, 6)
 
                     End If
 
@@ -391,7 +391,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 8)
+                        .AutoSizeCols(0, .Cols.Count - 1, 8)
 
                     End If
 
@@ -444,7 +444,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 8)
+                        .AutoSizeCols(0, .Cols.Count - 1, 8)
 
                     End If
 
@@ -503,7 +503,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 8)
+                        .AutoSizeCols(0, .Cols.Count - 1, 8)
 
                     End If
 
@@ -537,7 +537,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 1)
+                        .AutoSizeCols(0, .Cols.Count - 1, 1)
 
                     End If
 
@@ -572,7 +572,7 @@ Public Class frmDisplayData
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 1)
+                        .AutoSizeCols(0, .Cols.Count - 1, 1)
 
                     End If
 
@@ -966,7 +966,7 @@ ByVal sTableName As String) As Boolean
                         Next
 
                         .Redraw = True
-                        .AutoSizeCols(0, c1fgDisplayData.Cols.Count, 8)
+                        .AutoSizeCols(0, c1fgDisplayData.Cols.Count - 1, 8)
 
                     End If
 
