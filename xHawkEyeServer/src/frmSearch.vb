@@ -140,7 +140,7 @@ Public Class frmSearch
                         Next
                         .Redraw = True
                         ' The 8 adds extra width to each auto-sized column.
-                        .AutoSizeCols(0, c1fgSearchData.Cols.Count, 8)
+                        .AutoSizeCols(0, c1fgSearchData.Cols.Count - 1, 8)
                     End If
                 End With
             End If
