@@ -161,6 +161,17 @@ Public Class ServerMenuTests
             ClickIn(frm, "btnReset")
         End Using
         Assert.Equal("40001", CStr(Scalar("SELECT ScripCode FROM ClientPositionDaily WHERE ClientCode = 'RT01'")))
+        ' Checking a segment leaves the list's selection where it was: the reset takes the checked segments.
+        DatabaseTests.Exec("INSERT INTO ClientPositionDaily (ClientCode, Type, Seg, Exch, ExchType, ScripCode, NetQty, Rate, Value) VALUES ('RT01', 'TN', 0, 'N', 'C', '2885', 5, 2500, 12500)")
+        Using frm As New xHawkEyeServer.frmDayReset
+            frm.Show()
+            Dim ccbSeg = Ctl(Of CheckComboBoxTest.CheckedComboBox)(frm, "ccbSeg")
+            ccbSeg.SetItemChecked(0, False)
+            ccbSeg.SetItemChecked(1, True)
+            Ctl(Of CheckBox)(frm, "chkBOD").Checked = True
+            ClickIn(frm, "btnReset")
+        End Using
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM ClientPositionDaily WHERE ClientCode = 'RT01' AND Seg = 0")))
     End Sub
 
     ''' <summary>
