@@ -1028,9 +1028,9 @@ Public Module mdlCommon
                     ' equal. An empty first line is therefore handled the same way as an empty
                     ' file.
                     If line = Nothing Then
-                        ' Retrying stops only when the hour is 16 or later and the minute is past
-                        ' 45. Otherwise the file is polled again in five minutes.
-                        If System.DateTime.Now.Hour >= 16 And System.DateTime.Now.Minute > 45 Then
+                        ' Retrying stops once the time is past 16:45. Otherwise the file is
+                        ' polled again in five minutes.
+                        If (System.DateTime.Now.Hour = 16 And System.DateTime.Now.Minute > 45) OrElse System.DateTime.Now.Hour > 16 Then
 
                             Exit Sub
                         Else
