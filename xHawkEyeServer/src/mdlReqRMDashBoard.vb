@@ -166,7 +166,7 @@ Module mdlReqRMDashBoard
                                     .sngPayInOut = dt.Rows(j)("PayInOut")
                                     .sngCLIPRO = CInt(dt.Rows(j)("Client"))
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dt.Rows.Count - 1 Then
                                     stPacketToSend.Pktcount -= 1
                                     SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMSegWiseTurnover, SocketID)
                                     ReDim stPacketToSend.stRespData(99)
@@ -186,7 +186,7 @@ Module mdlReqRMDashBoard
                                     .TurnOver = CLng(dt.Rows(j)("TurnOver") * 100)
                                     .TotalClients = dt.Rows(j)("TotalTrades")
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dt.Rows.Count - 1 Then
                                     stPacketToSend.Pktcount -= 1
                                     SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMSegWiseTurnoverOtherSeg, SocketID)
                                     ReDim stPacketToSend.stRespData(99)
@@ -205,7 +205,7 @@ Module mdlReqRMDashBoard
                                     .Segment = dt.Rows(j)("Segment").ToString
                                     .TotalClients = dt.Rows(j)("TotalTrades")
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dt.Rows.Count - 1 Then
                                     stPacketToSend.Pktcount -= 1
                                     SendData2Clients(stPacketToSend, MessageCodes.MsgCd_RMSegWiseActiveTraders, SocketID)
                                     ReDim stPacketToSend.stRespData(99)
