@@ -130,7 +130,7 @@ Module mdlReq_DALNELIX
                         End If
                         If (dtRes.Columns.IndexOf("ApprovedBy") <> -1) Then
                             ' CStr throws on a DBNull cell, whereas ToString yields "". A null in
-                            ' ZoneRemarks, Ageing or FamilyCode ends the reply with an error.
+                            ' Ageing or FamilyCode ends the reply with an error.
                             .XM2MData(i).ApprovedBy = dtRes.Rows(iCtr)("ApprovedBy").ToString
                         Else
                             .XM2MData(i).ApprovedBy = ""
@@ -161,7 +161,7 @@ Module mdlReq_DALNELIX
                             .XM2MData(i).RemarksAmt = CLng(CDbl(dtRes.Rows(iCtr)("RemarksAmt")) * 100)
                         End If
                         If (dtRes.Columns.IndexOf("ZoneRemarks") <> -1) Then
-                            .XM2MData(i).ZoneRemarks = CStr(dtRes.Rows(iCtr)("ZoneRemarks"))
+                            .XM2MData(i).ZoneRemarks = dtRes.Rows(iCtr)("ZoneRemarks").ToString
                         Else
                             .XM2MData(i).ZoneRemarks = ""
                         End If
@@ -472,7 +472,7 @@ Module mdlReq_DALNELIX
                         .XM2MData(i).SMgn = CLng(CDbl(dtRes.Rows(iCtr)("SMgn")) * 100)
 
                         If (dtRes.Columns.IndexOf("Remarks") <> -1) Then
-                            .XM2MData(i).Remarks = CStr(dtRes.Rows(iCtr)("Remarks"))
+                            .XM2MData(i).Remarks = dtRes.Rows(iCtr)("Remarks").ToString
                         Else
                             .XM2MData(i).Remarks = ""
                         End If
@@ -496,7 +496,7 @@ Module mdlReq_DALNELIX
                             .XM2MData(i).ExpUnderlying = CLng(CDbl(dtRes.Rows(iCtr)("ExpUnderlying")) * 100)
                         End If
                         If (dtRes.Columns.IndexOf("ZoneRemarks") <> -1) Then
-                            .XM2MData(i).ZoneRemarks = CStr(dtRes.Rows(iCtr)("ZoneRemarks"))
+                            .XM2MData(i).ZoneRemarks = dtRes.Rows(iCtr)("ZoneRemarks").ToString
                         Else
                             .XM2MData(i).ZoneRemarks = ""
                         End If
