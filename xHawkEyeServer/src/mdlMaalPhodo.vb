@@ -841,7 +841,7 @@ Module mdlMaalPhodo
                             iNetPos = dr("NetPosition")
                             iMktLot = dr("MktLot")
                             If dblAmt > dblEachLot Then
-                                iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), iNetPos * -1)
+                                iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), Math.Abs(iNetPos) * -1)
                                 Dim bRetVal As Boolean = False
                                 If oCustomerType = eCustomerType.Online Then
                                     bRetVal = UpdateRecord(dtONLINE, dr, iQty, oCustomerType, False)
@@ -1199,7 +1199,7 @@ Module mdlMaalPhodo
                             iNetPos = dr("NetPosition")
                             iMktLot = dr("MktLot")
                             If dblAmt > dblEachLot Then
-                                iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), iNetPos * -1)
+                                iQty = Math.Max(CInt(Math.Floor(dblAmt / dblEachLot) * iMktLot * -1), Math.Abs(iNetPos) * -1)
                                 Dim bRetVal As Boolean = False
                                 If oCustomerType = eCustomerType.Online Then
                                     bRetVal = UpdateRecord(dtONLINE, dr, iQty, oCustomerType, False)
