@@ -200,4 +200,38 @@ Public Class ImportTests
         Assert.Equal(3000.0, CDbl(dt.Rows(0)("Total")), 3)
         Assert.Equal(Path.GetFileName(sFile), Rows("SELECT TOP 1 FName FROM UploadFileName WHERE FType = 'SPAN' ORDER BY DataDt DESC").Rows(0)(0).ToString)
     End Sub
+
+    ''' <summary>
+    ''' A dBase file as a DBF upload reads it (mdlCommon ReadDBF): numeric, date, logical and timestamp fields keep their values.
+    ''' </summary>
+    <Fact>
+    Public Sub DbfFileKeepsItsNumbersDatesAndFlags()
+        Dim aFields() As String = {"AMT,N,8", "QTY,N,5", "DT,D,8", "FLG,L,1", "TS,T,8"}
+        Dim oData As New MemoryStream
+        Dim w As New BinaryWriter(oData)
+        w.Write(CByte(3)) : w.Write(New Byte() {125, 1, 15}) : w.Write(1)
+        w.Write(CShort(32 + 32 * aFields.Length + 1)) : w.Write(CShort(1 + 8 + 5 + 8 + 1 + 8)) : w.Write(New Byte(19) {})
+        For Each sField As String In aFields
+            Dim a() As String = sField.Split(","c)
+            w.Write(Text.Encoding.ASCII.GetBytes(a(0).PadRight(11, Chr(0)))) : w.Write(CByte(AscW(a(1)))) : w.Write(0)
+            w.Write(CByte(a(2))) : w.Write(New Byte(14) {})
+        Next
+        w.Write(CByte(13))
+        ' One record: 123.50, 42, 15 Jan 2025, Y and 15 Jan 2025 (Julian day 2460691) 10:00.
+        w.Write(Text.Encoding.ASCII.GetBytes("   123.50   4220250115Y"))
+        w.Write(2460691) : w.Write(36000000)
+        w.Write(CByte(26))
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "dbf_" & Guid.NewGuid.ToString("N") & ".dbf")
+        File.WriteAllBytes(sFile, oData.ToArray)
+        Try
+            Dim dt As DataTable = ReadDBF(sFile)
+            Assert.Equal(123.5D, CDec(dt.Rows(0)("AMT")))
+            Assert.Equal(42, CInt(dt.Rows(0)("QTY")))
+            Assert.Equal(#1/15/2025#, CDate(dt.Rows(0)("DT")))
+            Assert.True(CBool(dt.Rows(0)("FLG")))
+            Assert.Equal(#1/15/2025 10:00:00 AM#, CDate(dt.Rows(0)("TS")))
+        Finally
+            File.Delete(sFile)
+        End Try
+    End Sub
 End Class
