@@ -124,8 +124,8 @@ Module mdlReq_DashBoard
                             ' Pktcount counts down as full packets go out, and the last packet
                             ' always carries 0. With 250 rows it starts at 3, the two full packets
                             ' carry 2 and 1, and the 50-row tail carries 0. With exactly 200 rows
-                            ' the full packets carry 1 and 0, and a further packet of cleared
-                            ' entries follows with 0. With no rows only that empty packet is sent.
+                            ' the first full packet carries 1 and the second is left for the last
+                            ' send with 0. With no rows only that empty packet is sent.
                             structCEo.Pktcount = Math.Ceiling(dtTemp.Rows.Count / 100)
                             'Step1 : Reading First data from the datarow
 
@@ -142,7 +142,7 @@ Module mdlReq_DashBoard
                                     ' In this table TotalClients carries the TotalTrades column.
                                     .TotalClients = CType(dtTemp.Rows(j).Item("TotalTrades"), Int64)
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     Call SendData2Clients(structCEo, MessageCodes.msgResDashBCEOTurnover, SocketID)
                                     ' ReDim replaces the array with 100 default entries, so a
@@ -170,7 +170,7 @@ Module mdlReq_DashBoard
                                     .TurnOver = CDbl(dtTemp.Rows(j).Item("TurnOver")) * 100
                                     .TotalClients = CType(dtTemp.Rows(j).Item("TotalTrades"), Int64)
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     Call SendData2Clients(structCEo, MessageCodes.msgResDashBCEOTurnoverOthSeg, SocketID)
                                     ReDim structCEo.stRespData(99)
@@ -191,7 +191,7 @@ Module mdlReq_DashBoard
                                     .Segment = dtTemp.Rows(j).Item("Segment").ToString
                                     .TotalClients = CType(dtTemp.Rows(j).Item("TotalTrades"), Int64)
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     Call SendData2Clients(structCEo, MessageCodes.msgResDashBCEOActiveTraders, SocketID)
                                     ReDim structCEo.stRespData(99)
@@ -268,7 +268,7 @@ Module mdlReq_DashBoard
                                     If CDbl(dtTemp.Rows(j).Item("TurnOver")) <> -1 Then .TurnOver = CDbl(dtTemp.Rows(j).Item("TurnOver")) * 100
                                     If CDbl(dtTemp.Rows(j).Item("NoOfClients")) <> -1 Then .TotalClients = CType(dtTemp.Rows(j).Item("NoOfClients"), Int64)
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
 
                                     ' StrValue1 chooses the message code for both the full and the
@@ -308,7 +308,7 @@ Module mdlReq_DashBoard
                                     If CDbl(dtTemp.Rows(j).Item("TurnOver")) <> -1 Then .TurnOver = CDbl(dtTemp.Rows(j).Item("TurnOver")) * 100
                                     If CDbl(dtTemp.Rows(j).Item("NoOfClients")) <> -1 Then .TotalClients = CType(dtTemp.Rows(j).Item("NoOfClients"), Int64)
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     Call SendData2Clients(structCEo, MessageCodes.msgResDashBCEOTopMgnScripWise, SocketID)
                                     ReDim structCEo.stRespData(99)
@@ -331,7 +331,7 @@ Module mdlReq_DashBoard
                                     ' the money fields.
                                     .Percent = CSng(dtTemp.Rows(j).Item("Position"))
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     Call SendData2Clients(structCEo, MessageCodes.msgResDashBExpMktPositionOthSeg, SocketID)
                                     ReDim structCEo.stRespData(99)
@@ -359,7 +359,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("FS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBPositionLotFS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -379,7 +379,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OCL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBEPositionLotOpenCoverLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -399,7 +399,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OCS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBPositionOCS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -419,7 +419,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OPL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashPositionLotOpenPartialLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -439,7 +439,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OPS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashPositionLotOpenPartialShort, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -459,7 +459,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("NL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBExpMktPositionNL, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -479,7 +479,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("NS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBExpMktPositionNS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -499,7 +499,7 @@ Module mdlReq_DashBoard
                                             .Name = dtTemp.Rows(j).Item("ScripCodeNse").ToString   'scripCodeNse
                                             .TotalClients = CType(dtTemp.Rows(j).Item("FL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashPositionLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -557,7 +557,7 @@ Module mdlReq_DashBoard
                                     .ClientCode = CType(dtTemp.Rows(j).Item("ClientCode"), String).Trim
                                     .M2M = CDbl(dtTemp.Rows(j).Item("M2M")) * 100
                                 End With
-                                If (j + 1) Mod 50 = 0 Then
+                                If (j + 1) Mod 50 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
 
                                     If DataReq.iVal2 = 0 Then 'M2M
@@ -630,7 +630,7 @@ Module mdlReq_DashBoard
                                     .TotalMgn = CDbl(dtTemp.Rows(j).Item("TotalMgn")) * 100
                                     .M2M = CDbl(dtTemp.Rows(j).Item("M2M")) * 100
                                 End With
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     ' Only "CU" selects the margin-used-CU code; every other
                                     ' value, blank included, uses the general margin-used code.
@@ -663,7 +663,7 @@ Module mdlReq_DashBoard
                                 structCEo.stRespData(index).Name = CType(dtTemp.Rows(j).Item("BranchName"), String)
                                 structCEo.stRespData(index).M2M = CDbl(dtTemp.Rows(j).Item("M2M")) * 100
                                 structCEo.stRespData(index).TurnOver = CDbl(dtTemp.Rows(j).Item("TurnOver")) * 100
-                                If (j + 1) Mod 100 = 0 Then
+                                If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                     structCEo.Pktcount = structCEo.Pktcount - 1
                                     ' With iVal2 other than 0 or 1, the rows are still read but no
                                     ' packet is sent for this table, not even the final one.
@@ -698,7 +698,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("FS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientsWisePositionLotFS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -718,7 +718,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OCL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientsWisePositionLotOpenCoverLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -738,7 +738,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OCS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientPositionOCS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -758,7 +758,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OPL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashClientsWisePositionOpenPartialLot, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -778,7 +778,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("OPS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashClientsWisePositionOpenPartialShort, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -798,7 +798,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("NL"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientWisePositionNL, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -818,7 +818,7 @@ Module mdlReq_DashBoard
                                             .ClientCode = CType(dtTemp.Rows(j).Item("Clientcode"), String)
                                             .TotalClients = CType(dtTemp.Rows(j).Item("NS"), Int64)
                                         End With
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBClientWisePositionNS, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -840,7 +840,7 @@ Module mdlReq_DashBoard
                                         structCEo.stRespData(index).ClientCode = dtTemp.Rows(j).Item("Clientcode").ToString
                                         structCEo.stRespData(index).TotalClients = CType(dtTemp.Rows(j).Item("FL"), Int64)
 
-                                        If (j + 1) Mod 100 = 0 Then
+                                        If (j + 1) Mod 100 = 0 AndAlso j <> dtTemp.Rows.Count - 1 Then
                                             structCEo.Pktcount = structCEo.Pktcount - 1
                                             Call SendData2Clients(structCEo, MessageCodes.msgResDashBPositionLotClientsWise, SocketID)
                                             ReDim structCEo.stRespData(99)
@@ -1507,10 +1507,9 @@ Module mdlReq_DashBoard
                         .TradeNo = CDbl(dtRes.Rows(j).Item("ExposureMgn")) * 100
                     End With
 
-                    ' Unlike the trades stream there is no last-row check here. With exactly 100
-                    ' rows the packets carry 1 and 0, and then a third, empty packet follows with
-                    ' 0.
-                    If (j + 1) Mod 50 = 0 Then
+                    ' As in the trades stream, a full packet holding the last row is left for the
+                    ' final send, so exactly 100 rows give packets carrying 1 and 0.
+                    If (j + 1) Mod 50 = 0 AndAlso j <> dtRes.Rows.Count - 1 Then
                         stClTrdRes.Pktcount = stClTrdRes.Pktcount - 1
                         Call SendData2Clients(stClTrdRes, MessageCodes.msgResDashClientMgn, SocketID)
                         ReDim stClTrdRes.TradePos(49)
