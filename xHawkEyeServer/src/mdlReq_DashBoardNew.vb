@@ -163,7 +163,7 @@ Module mdlReq_DashBoardNew
                     End With
 
                     '' For Every 100 rows we will Send the data to the Client
-                    If (intRNo + 1) Mod 100 = 0 Then
+                    If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> dt_Data.Rows.Count - 1 Then
 
                         ' Decremented before the send, so the first full chunk already carries one
                         ' less than the chunk count.
@@ -179,9 +179,8 @@ Module mdlReq_DashBoardNew
                 Next
                 '' Sending the Content Data to the Client
                 st_RespData.Pktcount = 0
-                ' This packet is always sent, even when the last full chunk already went out
-                ' above. With exactly 200 rows the client gets packets carrying 1, 0 and 0, and
-                ' the last one holds only default slots.
+                ' A full chunk holding the last row is left to this packet, so exactly 200 rows
+                ' give packets carrying 1 and 0.
                 SendData2Clients(st_RespData, mdlStructures.MessageCodes.SCRIP_DASHBOARD_DETAILS_REQ, SocketID)
             Else
                 ' The failure text goes back under this request's own code, not under INFORMATION
@@ -324,7 +323,7 @@ Module mdlReq_DashBoardNew
                                 End With
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
 
                                     ' Uses the same countdown as the other 100-row senders, so a
                                     ' full chunk carries the number of chunks still counted, and
@@ -342,9 +341,8 @@ Module mdlReq_DashBoardNew
 
                             '' Sending the Content Data to the Client
                             st_RespTurnOver.Pktcount = 0
-                            ' With an exact multiple of 100 rows, the last full chunk already
-                            ' carries 0 and this packet follows with 0 and only default slots. An
-                            ' empty table sends just this packet.
+                            ' With an exact multiple of 100 rows, the last full chunk goes out
+                            ' here with 0. An empty table sends just this packet with default slots.
                             SendData2Clients(st_RespTurnOver, mdlStructures.MessageCodes.REFRESH_CEO_BOARD, SocketID)
 
                             '====================================================================================================
@@ -379,7 +377,7 @@ Module mdlReq_DashBoardNew
                                 End With
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
 
                                     st_RespTurnOtherSeg.Pktcount -= 1
 
@@ -429,7 +427,7 @@ Module mdlReq_DashBoardNew
                                     .TotalClients = oDt_RetTurnOver.Rows(intRNo).Item("TotalTrades")
                                 End With
 
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
 
                                     '' Decrement Pktcount Value by 1 for Every Packet
                                     st_RtrsCnt.Pktcount -= 1
@@ -549,7 +547,7 @@ Module mdlReq_DashBoardNew
                                 End With
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                     st_TopScrip.Pktcount -= 1
 
                                     ' "TB" sends under SCRIP_WISE_Turnover and "TD" under
@@ -613,7 +611,7 @@ Module mdlReq_DashBoardNew
 
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                     st_TopMgnScripWise.Pktcount -= 1
 
                                     '' Sending the Content Data to the Client
@@ -659,7 +657,7 @@ Module mdlReq_DashBoardNew
 
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                     st_TotPosn.Pktcount -= 1
 
                                     '' Sending the Content Data to the Client
@@ -716,7 +714,7 @@ Module mdlReq_DashBoardNew
 
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_FS.Pktcount -= 1
 
                                             SendData2Clients(st_FS, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_FS, SocketID)
@@ -756,7 +754,7 @@ Module mdlReq_DashBoardNew
 
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_OCL.Pktcount -= 1
                                             SendData2Clients(st_OCL, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_OCL, SocketID)
 
@@ -796,7 +794,7 @@ Module mdlReq_DashBoardNew
                                         End With
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_OCS.Pktcount -= 1
                                             SendData2Clients(st_OCS, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_OCS, SocketID)
 
@@ -835,7 +833,7 @@ Module mdlReq_DashBoardNew
                                         End With
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_OPL.Pktcount -= 1
                                             SendData2Clients(st_OPL, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_OPL, SocketID)
 
@@ -875,7 +873,7 @@ Module mdlReq_DashBoardNew
                                         End With
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_OPS.Pktcount -= 1
                                             SendData2Clients(st_OPS, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_OPS, SocketID)
 
@@ -915,7 +913,7 @@ Module mdlReq_DashBoardNew
                                         End With
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_NL.Pktcount -= 1
                                             SendData2Clients(st_NL, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_NL, SocketID)
 
@@ -954,7 +952,7 @@ Module mdlReq_DashBoardNew
                                         End With
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_NS.Pktcount -= 1
                                             SendData2Clients(st_NS, mdlStructures.MessageCodes.SCRIP_GRAPH_TOTAL_NS, SocketID)
 
@@ -995,7 +993,7 @@ Module mdlReq_DashBoardNew
                                         End With
 
                                         '' For Every 100 rows we will Send the data to the Client
-                                        If (intRNo + 1) Mod 100 = 0 Then
+                                        If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                             st_FL.Pktcount -= 1
                                             SendData2Clients(st_FL, mdlStructures.MessageCodes.SCRIP_GRAPH_FILL_LONG, SocketID)
 
@@ -1081,7 +1079,7 @@ Module mdlReq_DashBoardNew
 
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                     st_TopMgn.Pktcount -= 1
 
                                     ' "CU" sends under INTRA_TopTenMGN_CU and any other value
@@ -1161,7 +1159,7 @@ Module mdlReq_DashBoardNew
 
 
                                 '' For Every 50 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 50 = 0 Then
+                                If (intRNo + 1) Mod 50 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                     st_TopM2MProfit.Pktcount -= 1
 
                                     SendData2Clients(st_TopM2MProfit, mdlStructures.MessageCodes.INTRA_TopTenM2M, SocketID)
@@ -1248,7 +1246,7 @@ Module mdlReq_DashBoardNew
 
 
                                 '' For Every 100 rows we will Send the data to the Client
-                                If (intRNo + 1) Mod 100 = 0 Then
+                                If (intRNo + 1) Mod 100 = 0 AndAlso intRNo <> oDt_RetTurnOver.Rows.Count - 1 Then
                                     st_M2M.Pktcount -= 1
 
                                     '' Here Branch M2m detail contains the turn over1 and Turn Over2
@@ -1429,7 +1427,7 @@ Module mdlReq_DashBoardNew
                         .PayInPayOutWords = dt_Data.Rows(intRNo).Item("PayInOutWords").ToString
                     End With
                     '' For Every 100 rows we will Send the data to the Client
-                    If (intRNo + 1) Mod (100) = 0 Then
+                    If (intRNo + 1) Mod (100) = 0 AndAlso intRNo <> dt_Data.Rows.Count - 1 Then
                         st_TurnOver.Pktcount -= 1
                         '' Sending the Content Data to the Client
                         SendData2Clients(st_TurnOver, mdlStructures.MessageCodes.REFRESH_CEO_BOARD, SocketID)
@@ -2212,9 +2210,9 @@ Module mdlReq_DashBoardNew
                         .TradeNo = Math.Round(CDbl(dtClientMgn.Rows.Item(intIndex).Item("ExposureMgn")) * 100)
                     End With
 
-                    ' There is no last-row check here, unlike the trade handlers. With exactly 100
-                    ' rows the packets carry 1, 0 and then 0 again with only default slots.
-                    If (intIndex + 1) Mod 50 = 0 Then
+                    ' As in the trade handlers, a full chunk holding the last row is left for the
+                    ' final send, so exactly 100 rows give packets carrying 1 and 0.
+                    If (intIndex + 1) Mod 50 = 0 AndAlso intIndex <> dtClientMgn.Rows.Count - 1 Then
                         st_ClientTrades.Pktcount -= 1
                         SendData2Clients(st_ClientTrades, mdlStructures.MessageCodes.CLIENT_MGN_DATA, SocketID)
                         ReDim st_ClientTrades.TradePos(49)
