@@ -161,9 +161,8 @@ Module mdlReq_SPOT
 
 
     ''' <summary>
-    ''' Same layout as the SPOT handler, but a full packet is sent even when it holds the last row.
-    ''' When the row count is a multiple of 150, the rows end in a packet marked 0, and then an
-    ''' empty packet marked 0 follows after the loop. For example, 300 rows give 1, 0, 0.
+    ''' Same layout as the SPOT handler: a full packet that holds the last row is left for the
+    ''' final send, so 300 rows give packets marked 1 and 0.
     ''' </summary>
     Public Sub ProcessNCMBClientPositionwithBODRequest(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes)
         Dim oFuncResponse As New ClassLibrary.mdlStructure.FuncResponse
@@ -220,15 +219,15 @@ Module mdlReq_SPOT
                                 .ExposureMgn = CSng(oDt.Rows(iRow)("ExposureMgn"))
                             End If
                         End If
-                        If (iRow + 1) Mod 150 = 0 Then
+                        If (iRow + 1) Mod 150 = 0 AndAlso Not iRow = oDt.Rows.Count - 1 Then
                             packet.Pktcount -= 1
                             If sSeg.Trim = "Client" Then
                                 SendData2Clients(packet, mdlStructures.MessageCodes.NCMBCLIENTPOSITIONWITHBODRESPONSE, SocketID)
                             ElseIf sSeg.Trim = "All" Then
                                 SendData2Clients(packet, mdlStructures.MessageCodes.ALLNCMBCLIENTPOSITIONWITHBODRESPONSE, SocketID)
                             End If
-                            ' The array is replaced after every full packet. That is why the
-                            ' trailing packet in the exact-multiple case is empty.
+                            ' The array is replaced after every full packet. A full packet that
+                            ' ends on the last row is left for the final send below, marked 0.
                             packet.stClPosnData = New mdlStructSPOT.stSPOTClientPositionData(150 - 1) {}
                         End If
                     End With
