@@ -96,9 +96,14 @@ Public Class CommodityRequestTests
     ''' <summary>
     ''' The request of login CLIENT1 (a head-office login) for client sClient ("" every client): "P" a ClientPosnRequest,
     ''' "D" a ClientPositionDataRequest, "N" a stClientPosnRequestNew, "E" a stEVNOBEXDataRequest; "F" a ClientPosnRequest
-    ''' with Filter 1; "X" with Filter 1, Filter1 1 and the Expiry of the seeded trades (5 Feb 2027).
+    ''' with Filter 1; "X" with Filter 1, Filter1 1 and the Expiry of the seeded trades (5 Feb 2027); "B" a stDealerIDRequest for branch sClient in NSE currency (3).
     ''' </summary>
     Friend Shared Function Request(ByVal sKind As String, ByVal sClient As String) As Byte()
+        If sKind = "B" Then
+            Dim stDlr As New stDealerIDRequest
+            stDlr.LoginID = "CLIENT1" : stDlr.DealerID = sClient : stDlr.BranchCode = "" : stDlr.Segment = "3"
+            Return ClientServer.mdlCommon.Struct2Bytes(stDlr)
+        End If
         If sKind = "N" Then
             Dim stNew As New stClientPosnRequestNew
             stNew.LoginID = "CLIENT1" : stNew.ClientCode = sClient : stNew.Segment = ""
@@ -259,6 +264,7 @@ Public Class CommodityRequestTests
     <InlineData(MessageCodes.MCRequestCURREXM2MSummmary, "P", "", MessageCodes.CU_Currency_M2M_Summary, "CMX01", 860.0)>
     <InlineData(MessageCodes.MCRequestCurrencyTurnOver, "P", "", MessageCodes.CURR_TURNOVER, "NSE", 7200.0)>
     <InlineData(MessageCodes.MCRequestCurrencyBrWiseSum, "F", "", MessageCodes.CURR_BRWISE_SUMMARY, "BR01", 1.0, "BR02")>
+    <InlineData(MessageCodes.MCRequestCurrencyBrWiseSumDetails, "B", "BR01", MessageCodes.CURR_DEALER_DETAILS, "CMX01", 5000.0)>
     Public Sub Currency_RequestAnswersFromTheRows(ByVal MsgCd As MessageCodes, ByVal sKind As String, ByVal sClient As String,
                                                   ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double, Optional ByVal sAbsent As String = "")
         Dim aPayLoad() As Byte = Ask(MsgCd, sKind, sClient, RepCd)
