@@ -183,7 +183,7 @@ Public Class clsUploadData
                 ' Folder keeps its trailing backslash, e.g. "C:\Data\NSE\", so removing it from
                 ' the path leaves just "f.csv".
                 m_sFolder = m_sFullPath.Substring(0, InStrRev(m_sFullPath, "\"))
-                m_sFileName = m_sFullPath.Replace(m_sFolder, "")
+                m_sFileName = m_sFullPath.Substring(m_sFolder.Length)
                 iPos = InStrRev(sFullPath, ".")
                 sFileExt = sFullPath.Substring(iPos)
             End If
