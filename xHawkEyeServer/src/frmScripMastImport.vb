@@ -27,7 +27,7 @@ Public Class frmScripMastImport
     Private m_MDIMenuItem As ToolStripMenuItem
     Private objUploadData As New clsUploadData
     ''' <summary>
-    ''' Raised by tmrNCDEX_Tick while a calculation runs. IncrementPgb calls DoEvents, which can
+    ''' Raised by the timers' Tick handlers while a calculation runs. IncrementPgb calls DoEvents, which can
     ''' dispatch another Tick in the middle of that calculation.
     ''' </summary>
     Private m_busy As Boolean = False
@@ -589,8 +589,11 @@ Public Class frmScripMastImport
 
     Private Sub tmrMCX_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrMCX.Tick
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             If Not m_busy Then
+                m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "MC")
@@ -599,14 +602,19 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
     End Sub
 
     Private Sub tmrMCXSX_Tick(sender As Object, e As EventArgs) Handles tmrMCXSX.Tick
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             If Not m_busy Then
+                m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "TX")
@@ -615,14 +623,19 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
     End Sub
 
     Private Sub tmrNSESX_Tick(sender As Object, e As EventArgs) Handles tmrNSESX.Tick
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             If Not m_busy Then
+                m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "SC")
@@ -631,14 +644,19 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
     End Sub
 
     Private Sub tmrDGCX_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrDGCX.Tick
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             If Not m_busy Then
+                m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "DG")
@@ -647,13 +665,18 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
     End Sub
     Private Sub tmrNSEFNO_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrNSEFNO.Tick
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             If Not m_busy Then
+                m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "SN")
@@ -662,14 +685,19 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
     End Sub
 
     Private Sub tmrBSE_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tmrBSE.Tick
         Dim objUploadData As New clsUploadData
+        Dim bStarted As Boolean = False
         Try
             If Not m_busy Then
+                m_busy = True
+                bStarted = True
                 Me.Cursor = Cursors.WaitCursor
                 objUploadData = xtbFileName.Tag
                 SPAN.CalculateSPANFileNew(objUploadData.FullPath, Me, "BF")
@@ -678,7 +706,9 @@ Public Class frmScripMastImport
         Catch ex As Exception
             ErrorLog(ex)
         Finally
-            m_busy = False
+            If bStarted Then
+                m_busy = False
+            End If
         End Try
     End Sub
 
