@@ -255,6 +255,29 @@ Public Class ServerMenuTests
     End Sub
 
     ''' <summary>
+    ''' Tools > Pledge Settings, Update with the third company given the first one's priority: the save is refused, so the
+    ''' stored priorities stay distinct.
+    ''' </summary>
+    <Fact>
+    Public Sub PledgeSettings_UpdateWithARepeatedPrioritySavesNoRow()
+        Dim sReset() As String = {"UPDATE PledgeCompany SET Priority = 1, AmountIn = 'Crore', Value = 5 WHERE CompanyName = 'Own Funds'", "UPDATE PledgeCompany SET Priority = 2, AmountIn = 'Crore', Value = 10 WHERE CompanyName = 'Bank Pledge'", "DELETE FROM PledgeCompany WHERE CompanyName = 'Test Pledge'"}
+        DatabaseTests.Exec(sReset)
+        DatabaseTests.Exec("INSERT INTO PledgeCompany (CompanyName, CompanyNo, Priority, AmountIn, Value) VALUES ('Test Pledge', 3, 3, 'Crore', 1)")
+        NeedMdi()
+        Try
+            Using frm As New xHawkEyeServer.frmPledgeSettings
+                frm.Show()
+                Dim dtNew = CType(GetType(xHawkEyeServer.frmPledgeSettings).GetField("dtNew", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm), DataTable)
+                dtNew.Rows(2)("Priority") = 1
+                ClickIn(frm, "btnUpdate")
+            End Using
+            Assert.Equal(3, CInt(Scalar("SELECT Priority FROM PledgeCompany WHERE CompanyName = 'Test Pledge'")))
+        Finally
+            DatabaseTests.Exec(sReset)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Maal Phodo > Online Clients: the client's ledger balance and net margin (ledger plus the mark to market of its
     ''' positions at the last rate) and its open positions, the cash position first.
     ''' </summary>
