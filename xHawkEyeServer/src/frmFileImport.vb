@@ -151,13 +151,14 @@ Public Class frmFileImport
                                         ' Only the first filter piece that is not "*" is ever
                                         ' compared. If the file name has a dot, the file is
                                         ' accepted whether or not its extension matches. sAllowed
-                                        ' holds the extension on a match and stays empty
+                                        ' holds the extension (the text after the last dot) on a
+                                        ' match and stays empty
                                         ' otherwise, e.g. "x.txt" against "*.csv" gives bAllowed
                                         ' True and sAllowed "". A name without a dot is accepted
                                         ' only through a "*" piece.
                                         If sFiles.Length > 1 Then
-                                            If sFiles(1).ToString.Trim = sFilter(k).Substring(2, sFilter(k).Length - 2) Then
-                                                sAllowed = sFiles(1).ToString.Trim()
+                                            If sFiles(sFiles.GetUpperBound(0)).ToString.Trim = sFilter(k).Substring(2, sFilter(k).Length - 2) Then
+                                                sAllowed = sFiles(sFiles.GetUpperBound(0)).ToString.Trim()
                                             Else
                                                 sAllowed = ""
                                             End If
