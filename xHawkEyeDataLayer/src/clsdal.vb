@@ -322,7 +322,7 @@ Public Class clsDAL
             dt = objADO.ExecuteScalarQuery(sSQL, m_sConnStr)
             ' Both the default DateTime and the 1900-01-01 value count as "not run", so a NULL or
             ' zero result from the procedure reads the same as no run.
-            If dt.ToBinary = 0 Or dt.ToString = "1/1/1900 12:00:00 AM" Then
+            If dt.ToBinary = 0 Or dt = New Date(1900, 1, 1) Then
                 rStat.bStatus = False
                 rStat.Msg = "not been run Today"
             Else
