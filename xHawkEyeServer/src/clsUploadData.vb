@@ -370,8 +370,8 @@ Public Class clsUploadData
                             ' match and empty otherwise. A name without a dot is rejected unless a
                             ' later entry is "*.*".
                             If (FileArr.Length) > 1 Then
-                                If FileArr(1).ToString.Trim() = sExtFilter(iFilterCounter).Substring(2, sExtFilter(iFilterCounter).Length - 2) Then
-                                    fileExt = FileArr(1).ToString.Trim()
+                                If FileArr(FileArr.GetUpperBound(0)).ToString.Trim() = sExtFilter(iFilterCounter).Substring(2, sExtFilter(iFilterCounter).Length - 2) Then
+                                    fileExt = FileArr(FileArr.GetUpperBound(0)).ToString.Trim()
                                 Else
                                     fileExt = ""
                                 End If

@@ -413,8 +413,8 @@ Public Class frmBODProcess
                                         bExtensionExists = True
                                         Exit For
                                     ElseIf arrFileName.Length > 1 Then                                              'RHT20130918
-                                        If arrFileName(1).ToString.Trim = sExtns(ext).Substring(2, sExtns(ext).Length - 2) Then
-                                            sSec = arrFileName(1).ToString.Trim
+                                        If arrFileName(arrFileName.GetUpperBound(0)).ToString.Trim = sExtns(ext).Substring(2, sExtns(ext).Length - 2) Then
+                                            sSec = arrFileName(arrFileName.GetUpperBound(0)).ToString.Trim
                                         End If
                                         bExtensionExists = True
                                         Exit For
