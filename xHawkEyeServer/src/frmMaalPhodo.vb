@@ -134,7 +134,7 @@ Public Class frmMaalPhodo
                         Next
                     Next
                     .Redraw = True
-                    .AutoSizeCols(0, c1ActualData.Cols.Count, 1)
+                    .AutoSizeCols(0, c1ActualData.Cols.Count - 1, 1)
                 End If
 
             End With

@@ -103,7 +103,7 @@ Public Class frmMappedEntityID
                             Next
                         Next
                         .Redraw = True
-                        .AutoSizeCols(0, c1fgMappedEntityID.Cols.Count, 8)
+                        .AutoSizeCols(0, c1fgMappedEntityID.Cols.Count - 1, 8)
                     End If
                 End With
             End If

@@ -40,7 +40,7 @@ Public Class frmQuerySolution
                             Next
                         Next
                         .Redraw = True
-                        .AutoSizeCols(0, c1fgQueryDetails.Cols.Count, 8)
+                        .AutoSizeCols(0, c1fgQueryDetails.Cols.Count - 1, 8)
                     End If
                 End With
             End If

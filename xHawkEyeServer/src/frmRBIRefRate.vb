@@ -44,7 +44,7 @@ Public Class frmRBIRefRate
                             .Rows(iRow + 1).Item(2) = dt.Rows(iRow).Item(2)
                         Next
                         .Redraw = True
-                        .AutoSizeCols(0, .Cols.Count, 1)
+                        .AutoSizeCols(0, .Cols.Count - 1, 1)
                         ' UnderLying identifies each row, so only the two rate columns can be
                         ' edited.
                         .Cols.Item("UnderLying").AllowEditing = False

@@ -734,7 +734,7 @@ Public Class frmxHawkEyeServer
                         AddHandler g_oNotifierTest.SendDetails, AddressOf SendDetails2Users
                         .Redraw = True
                         ' The third argument adds 8 pixels of extra width to each column.
-                        .AutoSizeCols(0, cfgNotifierPref.Cols.Count, 8)
+                        .AutoSizeCols(0, cfgNotifierPref.Cols.Count - 1, 8)
                     End If
                 End With
             End If
@@ -784,7 +784,7 @@ Public Class frmxHawkEyeServer
 
                         AddHandler g_oAlertTest.SendDetails, AddressOf SendDetails2Users
                         .Redraw = True
-                        .AutoSizeCols(0, cfgAlertPref.Cols.Count, 8)
+                        .AutoSizeCols(0, cfgAlertPref.Cols.Count - 1, 8)
                     End If
                 End With
             End If
