@@ -852,8 +852,8 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "OrderDataUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_OrderUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    ' File length at this moment.
-                                    g_iOrderRecds = sr.BaseStream.Length
+                                    ' End of the last line read, as in the NCDEX case.
+                                    g_iOrderRecds = iNewStartPosn
                                     g_iOrderRecdsCount = 0
 
                                 Case eUploadType.BSE 'Depending on Upload Type, populate appropriate table.
@@ -887,9 +887,8 @@ Public Class clsReadTrdFile
                                     objADO.BuildNewSQLCommand("PROC_TradeBSEFNOCSVUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
 
-                                    ' The stream position is stored, not
-                                    ' iNewStartPosn.
-                                    g_iBFLinesRead = sr.BaseStream.Position
+                                    ' As in the BSE case, iNewStartPosn is stored.
+                                    g_iBFLinesRead = iNewStartPosn
 
                                     CalcSpanExpBSE(dt, "Col7", "Col35", "Col36", True, True, True, True)
                                     Dim sUpdSql As String = "update spanExposureMgnBSE SET initspanmgn=0 WHERE initspanmgn IS NULL;UPDATE SPANExposureMgnBSE SET initexpmgn=0 WHERE initexpmgn IS NULL"
@@ -900,7 +899,7 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "TradesDGCXUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("PROC_TradesDGCXUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iDGCXLinesReads = sr.BaseStream.Position
+                                    g_iDGCXLinesReads = iNewStartPosn
                                     CalcSpanDGCX(dt, "Col3", _
                                                   "Col17", True, True)
 
@@ -912,7 +911,7 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "TradesIPSTAUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("PROC_TradesIPSTAUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iIPSTALinesReads = sr.BaseStream.Position
+                                    g_iIPSTALinesReads = iNewStartPosn
                                     CalcSpanIPSTA(dt, "Col3", _
                                                   "Col17", True, True)
 
@@ -924,7 +923,7 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "TradeBSECurrCSVUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("PROC_TradeBSECurrCSVUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iBXLinesRead = sr.BaseStream.Position
+                                    g_iBXLinesRead = iNewStartPosn
                                     CalcSpanExpBSE(dt, "Col5", "Col34", "Col35", True, True, True, False)
                                     Dim sUpdSql As String = "UPDATE SPANExposureMgnBSECurr SET initspanmgn=0 WHERE initspanmgn IS NULL;UPDATE SPANExposureMgnBSECurr SET initexpmgn=0 WHERE initexpmgn IS NULL"
                                     objADO.ExecuteNonQuery(sUpdSql, g_sConnStr)
@@ -940,21 +939,21 @@ Public Class clsReadTrdFile
                                         RaiseEvent SendNewNSETrades2Client(dt1, _
                                                                            "B")
                                     End If
-                                    g_iICEXlinesRead = sr.BaseStream.Position
+                                    g_iICEXlinesRead = iNewStartPosn
                                     g_iICEXlinesReadCount = 0
                                 Case eUploadType.NSELSPOT
                                     objADO.ExecuteNonQuery("TRUNCATE TABLE TradesNSELSpotUpload", g_sConnStr)
                                     objADO.BulkCopy(dt, "TradesNSELSpotUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_TradesNSELSpotUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iNSLinesRead = sr.BaseStream.Length
+                                    g_iNSLinesRead = iNewStartPosn
                                     g_iNSLinesReadCount = 0
                                 Case eUploadType.NCME
                                     objADO.ExecuteNonQuery("TRUNCATE TABLE NCMETradesUpload", g_sConnStr)
                                     objADO.BulkCopy(dt, "NCMETradesUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_NCMETradesUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iNCMELinesRead = sr.BaseStream.Length
+                                    g_iNCMELinesRead = iNewStartPosn
                                     g_iNCMELinesReadCount = 0
                                 Case eUploadType.MCXORDER
                                     ' There is no truncate before this bulk copy, so rows already
@@ -963,7 +962,7 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "MCXOrder", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_MCXOrderUPloadNew")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iMCXOrderLinesRead = sr.BaseStream.Length
+                                    g_iMCXOrderLinesRead = iNewStartPosn
                                     g_iMCXOrderLinesReadCount = 0
                                 Case eUploadType.ODINBSE
                                     objADO.BulkCopy(dt, "ODINBSETrade", g_sConnStr, 300, 500)
@@ -979,14 +978,14 @@ Public Class clsReadTrdFile
                                     objADO.BulkCopy(dt, "TradeMCXSXCashUpload", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_TradeMCXSXCashUpload")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iMCXSXTNLinesRead = sr.BaseStream.Position
+                                    g_iMCXSXTNLinesRead = iNewStartPosn
                                     g_iMCXSXTNLinesReadCount = 0
                                 Case eUploadType.MCXSXTD
                                     objADO.ExecuteNonQuery("TRUNCATE TABLE TRADEMCXSXFOUPLOAD", g_sConnStr)
                                     objADO.BulkCopy(dt, "TRADEMCXSXFOUPLOAD", g_sConnStr, 300, 500)
                                     objADO.BuildNewSQLCommand("Proc_TRADEMCXSXFOUPLOADuploadnew")
                                     objADO.ExecuteStoredProcedure(g_sConnStr)
-                                    g_iMCXSXTDLinesRead = sr.BaseStream.Position
+                                    g_iMCXSXTDLinesRead = iNewStartPosn
                                     g_iMCXSXTDLinesReadCount = 0
                                 Case eUploadType.SLBM
                                     iSecCount = SecondsFrom1980(Now)
