@@ -388,11 +388,11 @@ Public Class ServerMenuTests
     ''' <summary>
     ''' The processes File > Holding Import, Cheque Upload, Master Data Import, Masters > NSE BSE Mapping and Day End RMS >
     ''' Zero Balance Process, each from its menu item, answering Yes: each turns the test's uploaded rows into what the
-    ''' reports read (stock, ledger balance, mapping, zero-balance clients).
+    ''' reports read (stock, ledger balance, mapping, zero-balance clients; a ledger that only passes through zero is none).
     ''' </summary>
     <Fact>
     Public Sub MenuProcesses_TurnTheUploadedRowsIntoStockLedgerAndMapping()
-        DatabaseTests.Exec("DELETE FROM HoldingData WHERE ClientCode = 'HI01'", "DELETE FROM ChequeUpload WHERE ClientCode = 'CQ01'", "DELETE FROM Ledger WHERE ClientCode IN ('CQ01', 'MD01', 'ZB01')",
+        DatabaseTests.Exec("DELETE FROM HoldingData WHERE ClientCode = 'HI01'", "DELETE FROM ChequeUpload WHERE ClientCode = 'CQ01'", "DELETE FROM Ledger WHERE ClientCode IN ('CQ01', 'MD01', 'ZB01', 'ZB02')",
              "DELETE FROM ScripMaster WHERE ScripCode IN (49906, 49907, 59907)", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MD01'",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('N', 'C', 49907, 'NBTEST', 'EQ', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
              "INSERT INTO ScripMaster (Exch, ExchType, ScripCode, Name, Series, MktLot, ISIN, RecordUpdatedOn) VALUES ('B', 'C', 59907, 'NBTEST', 'A', 1, 'INNBTEST0001', DATEDIFF(second, '1980-01-01', GETDATE()))",
@@ -403,7 +403,8 @@ Public Class ServerMenuTests
             New With {.Menu = "mnuFile_ChequeUpload", .Rows = "INSERT INTO ChequeUpload (ClientCode, ChequeNo, Amount) VALUES ('CQ01', '000123', 2500)", .Check = "SELECT LedBal FROM DERLedBal WHERE ClientCode = 'CQ01'", .Expected = "2500"},
             New With {.Menu = "mnuFile_MasterDataImport", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) VALUES ('MD01', 'BSE', 'EQUITY', 300, 'D')", .Check = "SELECT LedBal FROM DERLedBal WHERE ClientCode = 'MD01'", .Expected = "-300"},
             New With {.Menu = "mnuMast_NBMapping", .Rows = "DELETE FROM ScripNseBseMapping WHERE LDCode = '59907'", .Check = "SELECT NSESymbol FROM ScripNseBseMapping WHERE LDCode = '59907'", .Expected = "NBTEST"},
-            New With {.Menu = "mnuDER_ZeroBalProcess", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'D' UNION ALL SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'C'", .Check = "SELECT Exch FROM EquityZeroLedBal WHERE ClientCode = 'ZB01'", .Expected = "NSE"}}
+            New With {.Menu = "mnuDER_ZeroBalProcess", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, Amount, DrCr) SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'D' UNION ALL SELECT 'ZB01', 'NSE', 'EQUITY', 100, 'C'", .Check = "SELECT Exch FROM EquityZeroLedBal WHERE ClientCode = 'ZB01'", .Expected = "NSE"},
+            New With {.Menu = "mnuDER_ZeroBalProcess", .Rows = "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) SELECT 'ZB02', 'NSE', 'EQUITY', '2026-04-01', 100, 'C' UNION ALL SELECT 'ZB02', 'NSE', 'EQUITY', '2026-04-02', 100, 'D' UNION ALL SELECT 'ZB02', 'NSE', 'EQUITY', '2026-04-03', 50, 'C'", .Check = "SELECT COUNT(*) FROM EquityZeroLedBal WHERE ClientCode = 'ZB02'", .Expected = "0"}}
         NeedMdi()
         Using tmrAnswer As New Timer With {.Interval = 200}
             AddHandler tmrAnswer.Tick, AddressOf AnswerYes
