@@ -115,6 +115,36 @@ Public Class ImportTests
     End Sub
 
     ''' <summary>
+    ''' An ODIN BSE trade file and then an MCX order file, each read by clsReadTrdFile from its start: each type keeps its own
+    ''' offset, so the MCX order file's order reaches Orders after the longer ODIN BSE file was read.
+    ''' </summary>
+    <Fact>
+    Public Sub OdinBseAndMcxOrderFilesKeepTheirOwnOffsets()
+        g_sConnStr = DatabaseTests.ConnStr()
+        If gblVar.ClientType Is Nothing Then gblVar.ClientType = "STD"
+        Dim sOdin As String = Path.Combine(Path.GetTempPath(), "odin_" & Guid.NewGuid.ToString("N") & ".txt")
+        Dim sMcx As String = Path.Combine(Path.GetTempPath(), "mcxord_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllText(sOdin, Line(24, "|", "1=OB1;3=ODINTEST;21=" & New String("X"c, 30) & ";22=" & New String("X"c, 30)) & vbCrLf)
+        File.WriteAllText(sMcx, Line(40, ",", "0=MO1;1=B;2=1;3=70000;4=OPEN;9=GOLD;26=MOC01;30=10:15:20") & vbCrLf)
+        Try
+            Assert.True(New clsADO().ExecuteNonQuery("DELETE FROM Orders WHERE ClientCode = 'MOC01'", g_sConnStr))
+            g_iODINBSELinesRead = 0 : g_iMCXOrderLinesRead = 0
+            For Each oPass In {New With {.Type = eUploadType.ODINBSE, .File = sOdin}, New With {.Type = eUploadType.MCXORDER, .File = sMcx}}
+                Dim oRead As New clsReadTrdFile("", 0)
+                oRead.UploadType = oPass.Type
+                oRead.FileName = oPass.File
+                oRead.ReadTrdFile(Nothing)
+            Next
+        Finally
+            File.Delete(sOdin)
+            File.Delete(sMcx)
+        End Try
+        Dim dt As DataTable = Rows("SELECT Symbol FROM Orders WHERE ClientCode = 'MOC01'")
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal("GOLD", dt.Rows(0)("Symbol").ToString)
+    End Sub
+
+    ''' <summary>
     ''' A configured upload (group sGroup of FileImport) of a file of its own through its class (xHawkEyeServer clsUploadData, as
     ''' frmFileImport and the automatic uploads run it), the upload's settings read from its FileImport row.
     ''' </summary>
