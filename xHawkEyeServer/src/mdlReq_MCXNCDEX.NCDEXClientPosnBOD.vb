@@ -150,8 +150,9 @@ Partial Module mdlReq_MCXNCDEX
                 SendErrorMsg(SocketID, "No Data", Msgcd)
             End If
         Catch ex As Exception
-            ' On an exception the client gets no reply; only the log records it.
+            ' On an exception the log records it and the client gets an error message.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to Process ITM OTM Request", Msgcd)
         End Try
     End Sub
     Public Sub ProcessNCDEXClientPosnBODRequest(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal segment As String, ByVal Msgcd As MessageCodes)
