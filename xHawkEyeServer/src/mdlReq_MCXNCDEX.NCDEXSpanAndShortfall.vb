@@ -221,7 +221,7 @@ Partial Module mdlReq_MCXNCDEX
                 ' Nothing is sent when the table has no rows, so in that case the client gets no
                 ' reply at all. Only the first row's FType is used, and it is carried in the
                 ' FileName field.
-                If IsNothing(oDt) = False And oDt.Rows.Count >= 1 Then
+                If IsNothing(oDt) = False AndAlso oDt.Rows.Count >= 1 Then
                     oData.FileName = oDt.Rows(0)("FType").ToString
                     oData.SendComplete = 0
                     SendData2Clients(oData, MessageCodes.NSEFOPercentage, SocketID)
