@@ -54,7 +54,7 @@ Partial Module mdlReq_MCXNCDEX
                         .IncDecExpMargin = CSng(dt.Rows(cnt)("IncDecExpMargin"))
                         .IncDecTotMargin = CSng(dt.Rows(cnt)("IncDecTotMargin"))
                         .NetObligation = CSng(dt.Rows(cnt)("NetObligation"))
-                        If dt.Columns.IndexOf("ClientName") <> -1 And dt.Rows(cnt)("ClientName").ToString <> "" Then .ClientName = dt.Rows(cnt)("ClientName")
+                        If dt.Columns.IndexOf("ClientName") <> -1 AndAlso dt.Rows(cnt)("ClientName").ToString <> "" Then .ClientName = dt.Rows(cnt)("ClientName")
                         If dt.Columns.IndexOf("BranchCode") <> -1 Then
                             .BranchCode = dt.Rows(cnt)("BranchCode")
                         Else
