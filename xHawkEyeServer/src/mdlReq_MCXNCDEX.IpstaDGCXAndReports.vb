@@ -265,7 +265,7 @@ Partial Module mdlReq_MCXNCDEX
             Dim dtOrderBook As New DataTable
             dtOrderBook = g_oBusLogic.GetDealMoneyReport(oReq)
             ' An empty table is answered with "No Data" under this report's message code. An
-            ' exception is only logged, and the client gets no reply.
+            ' exception is logged and answered with an error under the same code.
             If dtOrderBook.Rows.Count >= 1 Then
                 SendDt2Client(SocketID, dtOrderBook, MessageCodes.MCX_DEAL_MONEY_REPORT)
             Else
@@ -273,6 +273,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to Process Deal Money Report Request", MessageCodes.MCX_DEAL_MONEY_REPORT)
         End Try
     End Sub
     Public Sub Processreport1(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes)
@@ -290,7 +291,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ErrorLog(ex)
-
+            SendErrorMsg(SocketID, "Unable to Process Report Request", MessageCodes.MCX_DATA_REPORT1)
         End Try
     End Sub
     Public Sub Processreport2(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes)
@@ -308,6 +309,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to Process Report Request", MessageCodes.MCX_DATA_REPORT2)
         End Try
     End Sub
 
@@ -329,6 +331,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to Process Report Request", MessageCodes.MCX_DATA_REPORT5)
         End Try
     End Sub
 #End Region
