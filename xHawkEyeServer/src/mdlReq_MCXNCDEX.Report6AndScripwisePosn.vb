@@ -24,9 +24,10 @@ Partial Module mdlReq_MCXNCDEX
                 SendErrorMsg(SocketID, "No Data", MessageCodes.ReportType_Sp6_MCX_NCDEX)
             End If
         Catch ex As Exception
-            ' Any exception ends here once logged, so a failed decode or query sends the client no
-            ' reply at all.
+            ' Any exception is logged, then a failed decode or query gets an error reply under the
+            ' same report code.
             ClassLibrary.mdlCommon.ErrorLog(ex)
+            SendErrorMsg(SocketID, "Error processing request", MessageCodes.ReportType_Sp6_MCX_NCDEX)
         End Try
     End Sub
 
