@@ -238,6 +238,7 @@ Partial Module mdlReq_MCXNCDEX
                         objStructClPosn_MCX.Pktcount = Pktcnt
                         ConvertDtSttoStruMCX(objStructClPosn_MCX, Dt.Rows(i), j, False)
                         If segment = "MCX" Then
+                            SendData2Clients(objStructClPosn_MCX, MessageCodes.MCX_CLIENT_CLPOSNBOD_RES, SocketID)
                         Else
                             If segment = "MXU" Then
                                 SendData2Clients(objStructClPosn_MCX, MessageCodes.MCXCUR_CLIENT_CLPOSNBOD_RES, SocketID)
