@@ -275,7 +275,7 @@ Partial Module mdlReq_MCXNCDEX
     ''' This sends the name and date of the latest MCX margin file as one packet.
     ''' </summary>
     Public Sub ProcessMCXSPANFileDisplay(ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
-        ' This is declared outside Try so the Catch can still read its Msg when sending the error.
+        ' This is declared outside Try.
         Dim oResult As New ClassLibrary.mdlStructure.FuncResponse
         Try
             oResult = g_oBusLogic.GetMCXSPANFileName()
@@ -299,7 +299,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, oResult.Msg, MsgCd)
+            SendErrorMsg(SocketID, "Unable to Process MCX SPAN File Name Request", MsgCd)
         End Try
     End Sub
 #End Region
