@@ -451,7 +451,8 @@ Module mdlReq_MCXSX
             Dim oAllposnfilter As New Allposnfilter
             oAllposnfilter = Bytes2Struct(Bytes2Process, oAllposnfilter.GetType)
             ' A blank Segement from the desk falls back to the dispatcher's segment. A non-blank
-            ' one overrides it and decides the reply code below.
+            ' one overrides it for the query only; the reply code below follows the dispatcher's
+            ' segment, as in ProcessAllClientsCRTRequestUni.
             If oAllposnfilter.Segement = "" Then
                 oAllposnfilter.Segement = Segment
             End If
@@ -754,6 +755,7 @@ Module mdlReq_MCXSX
                 dt = oResponse.oRetObject
                 Dim oM2MSummaryRes As New M2MSummaryRes
                 ReDim oM2MSummaryRes.M2MCFSummary(49)
+                oM2MSummaryRes.PktCount = Math.Ceiling(dt.Rows.Count / 50)
                 For iIndex As Integer = 0 To dt.Rows.Count - 1
                     Dim index As Integer = iIndex Mod 50
                     oM2MSummaryRes.M2MCFSummary(index).SymbolSeries = dt.Rows(iIndex)("ScripName").ToString
