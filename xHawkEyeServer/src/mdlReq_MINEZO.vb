@@ -415,7 +415,7 @@ Module mdlReq_MINEZO
                 retStruct.ExpMgn = CDbl(dr("ExpMgn")) * 100
             End If
 
-            retStruct.LEDBAL = CDbl(dr("LedBal"))
+            retStruct.LEDBAL = CDbl(dr("LedBal")) * 100
 
             If dr.Table.Columns.IndexOf("TotalMgn") <> -1 Then
                 retStruct.TotalMgn = CDbl(dr("TotalMgn")) * 100
