@@ -182,9 +182,9 @@ Partial Public Class clsBusLogic
     End Function
     ''' <summary>
     ''' Saves the per-lender pledge quantities of every row in dt. Only the client types "ACH" and
-    ''' "MEH" are handled; any other value makes no call and returns a response whose Msg was never
+    ''' "MEH" are handled; any other value makes no call and returns a success whose Msg was never
     ''' assigned. An empty table also returns without calling the procedure, while a Nothing table
-    ''' throws inside the Try and yields Nothing.
+    ''' throws inside the Try and yields the failure response.
     ''' </summary>
     Public Function GetPledgeQty(ByVal dt As DataTable, ByVal sClientType As String) As FuncResponse
         Try
@@ -193,8 +193,7 @@ Partial Public Class clsBusLogic
             Dim obj As New ClassLibrary.clsADO
 
             ' Each row is a separate stored-procedure call. If one call throws, the loop stops,
-            ' the rows already sent stay sent, and the method returns Nothing instead of a
-            ' response.
+            ' the rows already sent stay sent, and the method returns the failure response.
             For index = 0 To dt.Rows.Count - 1
                 If sClientType = "ACH" Then
                     obj.BuildNewSQLCommand("Proc_SavePledgeQty")
@@ -222,6 +221,7 @@ Partial Public Class clsBusLogic
                     ofrResponse.Msg = CStr(dt.Rows.Count) + "Data Saved"
                 End If
             Next
+            ofrResponse.bStatus = True
 
             Return ofrResponse
         Catch ex As Exception
@@ -229,15 +229,15 @@ Partial Public Class clsBusLogic
             Dim ofrResponse As New FuncResponse
             ofrResponse.bStatus = False
             ofrResponse.Msg = " Failed to Process Pledge New Report Data "
-            Return Nothing
+            Return ofrResponse
         End Try
     End Function
 
     ''' <summary>
     ''' Saves one reconciled pledged quantity per client and scrip row. Each row needs ClientCode,
     ''' ScripCodeNse and PledgedQty columns. An empty table makes no call and leaves Msg unassigned.
-    ''' A Nothing table or a failing call is logged and returns Nothing, and rows sent before the
-    ''' failure stay sent.
+    ''' A Nothing table or a failing call is logged and returns a failure response, and rows sent
+    ''' before the failure stay sent.
     ''' </summary>
     Public Function GetReconcileQty(ByVal dt As DataTable) As FuncResponse
         Try
@@ -257,6 +257,7 @@ Partial Public Class clsBusLogic
                 ' Saved".
                 ofrResponse.Msg = CStr(dt.Rows.Count) + "Data Saved"
             Next
+            ofrResponse.bStatus = True
 
             Return ofrResponse
         Catch ex As Exception
@@ -264,7 +265,7 @@ Partial Public Class clsBusLogic
             Dim ofrResponse As New FuncResponse
             ofrResponse.bStatus = False
             ofrResponse.Msg = " Failed to Process Pledge New Report Data "
-            Return Nothing
+            Return ofrResponse
         End Try
     End Function
 #End Region

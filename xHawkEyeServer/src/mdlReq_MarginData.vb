@@ -1110,12 +1110,12 @@ Public Module mdlReq_MarginData
                             .M2MCFSummary(Indx).AdditionalMgn = dtGridDataTemp.Rows(i).Item("AddMgn") * 100
                             .M2MCFSummary(Indx).SpecialMgn = dtGridDataTemp.Rows(i).Item("SpecialMgn") * 100
                             .M2MCFSummary(Indx).TenderMgn = dtGridDataTemp.Rows(i).Item("TendMgn") * 100
-                            If (i + 1) Mod 50 = 0 Then
-                                If i <> dtGridDataTemp.Rows.Count - 1 Then
-                                    .PktCount = .PktCount - 1
-                                    SendData2Clients(StM2MSum, 18016, SocketID)
-                                    ReDim .M2MCFSummary(49)
-                                End If
+                        End If
+                        If (i + 1) Mod 50 = 0 Then
+                            If i <> dtGridDataTemp.Rows.Count - 1 Then
+                                .PktCount = .PktCount - 1
+                                SendData2Clients(StM2MSum, 18016, SocketID)
+                                ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
@@ -2035,12 +2035,12 @@ Public Module mdlReq_MarginData
                                 .MCUR_EXPOSURE_MARGIN = DTGrpMgnWs.Rows(i).Item("MCUR_EXPOSURE_MARGIN")
                                 .TOTALBALANCE = DTGrpMgnWs.Rows(i).Item("TOTALBALANCE")
                             End With
-                            If (i + 1) Mod 120 = 0 Then
-                                If i <> DTGrpMgnWs.Rows.Count - 1 Then
-                                    .PktCount = .PktCount - 1
-                                    SendData2Clients(StGrpMgnWsRes, 19250, SocketID)
-                                    ReDim .Data(119)
-                                End If
+                        End If
+                        If (i + 1) Mod 120 = 0 Then
+                            If i <> DTGrpMgnWs.Rows.Count - 1 Then
+                                .PktCount = .PktCount - 1
+                                SendData2Clients(StGrpMgnWsRes, 19250, SocketID)
+                                ReDim .Data(119)
                             End If
                         End If
 
@@ -2148,7 +2148,7 @@ Public Module mdlReq_MarginData
                         If Not DTClSumm.Columns.IndexOf("UnBookedMTM") = -1 Then
                             .stSummData(Indx).BHCMarginPerc = DTClSumm.Rows(i).Item("UnBookedMTM") * 100
                         End If
-                        If Not DTClSumm.Columns.IndexOf("RealDiff") = -1 Then
+                        If Not DTClSumm.Columns.IndexOf("Difference") = -1 Then
                             .stSummData(Indx).AHCMarginPercNew = DTClSumm.Rows(i).Item("Difference") * 100
                         End If
                         If Not DTClSumm.Columns.IndexOf("CoverPerc") = -1 Then
@@ -2424,9 +2424,13 @@ Public Module mdlReq_MarginData
                 ClSendRecv.Clear()
                 Dim tempSize As Long = 0
                 oData = g_oBusLogic.GetPledgeQty(dt, gblVar.ClientType)
-                ' The "Data Saved" reply goes out through SendErrorMsg after GetPledgeQty returns,
-                ' whatever oData holds. The text is the only signal the terminal receives.
-                SendErrorMsg(SocketID, "Data Saved", MsgCd)
+                ' The "Data Saved" reply goes out through SendErrorMsg when GetPledgeQty reports
+                ' success, and its message otherwise. The text is the only signal the terminal receives.
+                If oData.bStatus = True Then
+                    SendErrorMsg(SocketID, "Data Saved", MsgCd)
+                Else
+                    SendErrorMsg(SocketID, oData.Msg, MsgCd)
+                End If
             End If
         Catch ex As Exception
             ' The shared buffer is cleared before logging, so a failed save does not leave its
@@ -2463,13 +2467,13 @@ Public Module mdlReq_MarginData
         Dim dt As DataTable
         Dim stReq As New mdlStructures.ClientPosnRequest
         Dim oData As New ClassLibrary.mdlStructure.FuncResponse
+        ' This Static buffer belongs to ProcessSaveReconcileQty alone. It is shared across all
+        ' calls and sockets, and unlike the pledge save it collects packets until one arrives
+        ' with SendComp set.
+        Static ClSendRecv As New ClassLibrary.clsSendRecvDT
         Try
 
             oData = New ClassLibrary.mdlStructure.FuncResponse
-            ' This Static buffer belongs to ProcessSaveReconcileQty alone. It is shared across all
-            ' calls and sockets, and unlike the pledge save it collects packets until one arrives
-            ' with SendComp set.
-            Static ClSendRecv As New ClassLibrary.clsSendRecvDT
             Dim strClList As ClassLibrary.mdlCommon.ByteData
             dt = New DataTable
             ' Each call adds one ByteData piece. Pieces are gathered in arrival order until one
@@ -2487,11 +2491,16 @@ Public Module mdlReq_MarginData
                 Dim tempSize As Long = 0
                 oData = g_oBusLogic.GetReconcileQty(dt)
 
-                SendErrorMsg(SocketID, "Data Saved", MsgCd)
+                If oData.bStatus = True Then
+                    SendErrorMsg(SocketID, "Data Saved", MsgCd)
+                Else
+                    SendErrorMsg(SocketID, oData.Msg, MsgCd)
+                End If
             End If
         Catch ex As Exception
-            ' This catch does not clear ClSendRecv, so pieces added before the exception stay in
+            ' This catch clears ClSendRecv, so pieces added before the exception do not stay in
             ' the buffer and become part of the next reconcile request.
+            ClSendRecv.Clear()
             ErrorLog(ex)
             SendErrorMsg(SocketID, "Unable to Process Pledge Report New Request", MsgCd)
         End Try
