@@ -12,6 +12,14 @@ Public Module mdlReq_Masters
     Private WithEvents m_objPkts3 As New ClientServer.clsFilePackets
     Private WithEvents m_objPkts4 As New ClientServer.clsFilePackets
     Public ClientCode As String
+    Private ReadOnly m_ClientCodes As New Dictionary(Of Integer, String)
+    Private Function GetClientCode(ByVal SocketID As Integer) As String
+        SyncLock m_ClientCodes
+            Dim code As String = Nothing
+            If m_ClientCodes.TryGetValue(SocketID, code) Then Return code
+        End SyncLock
+        Return ClientCode
+    End Function
     Public Function ProcessBytesResMasters(ByVal BytesRes() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes) As Boolean
         'Purpose             : Process the received bytes
 
@@ -57,6 +65,9 @@ Public Module mdlReq_Masters
             Dim stReq As New ClientMasterRequest
             stReq = ClientServer.mdlCommon.Bytes2Struct(Bytes2Process, stReq.GetType)
             ClientCode = stReq.ClientCode
+            SyncLock m_ClientCodes
+                m_ClientCodes(SocketID) = stReq.ClientCode
+            End SyncLock
             objFuncResp = g_oBusLogic.AMDClientMaster(stReq)
             If objFuncResp.bStatus AndAlso (stReq.AMDFlag = eAMDFlag.Added OrElse stReq.AMDFlag = eAMDFlag.Updated) Then
                 Dim dt As New DataTable
@@ -126,11 +137,13 @@ Public Module mdlReq_Masters
                 Dim objFileIO As New ClassLibrary.clsFileIO
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
-                objFuncResp = g_oBusLogic.AMDClientMasterSPAN(dt, ClientCode)
+                objFuncResp = g_oBusLogic.AMDClientMasterSPAN(dt, GetClientCode(SocketID))
+                If Not objFuncResp.bStatus Then SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
                 m_objPkts.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, ex.Message, MsgCd)
         End Try
     End Sub
     Public Sub ProcessClientMasterExposure(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
@@ -144,11 +157,12 @@ Public Module mdlReq_Masters
                 Dim objFileIO As New ClassLibrary.clsFileIO
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
-                objFuncResp = g_oBusLogic.AMDClientMasterExposure(dt, ClientCode)
+                objFuncResp = g_oBusLogic.AMDClientMasterExposure(dt, GetClientCode(SocketID))
                 m_objPkts1.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, ex.Message, MsgCd)
         End Try
     End Sub
     Public Sub ProcessClientMasterMTM(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
@@ -162,11 +176,12 @@ Public Module mdlReq_Masters
                 Dim objFileIO As New ClassLibrary.clsFileIO
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
-                objFuncResp = g_oBusLogic.AMDClientMasterMTM(dt, ClientCode)
+                objFuncResp = g_oBusLogic.AMDClientMasterMTM(dt, GetClientCode(SocketID))
                 m_objPkts2.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, ex.Message, MsgCd)
         End Try
     End Sub
     Public Sub ProcessClientMasterPositionLimit(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
@@ -180,11 +195,12 @@ Public Module mdlReq_Masters
                 Dim objFileIO As New ClassLibrary.clsFileIO
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
-                objFuncResp = g_oBusLogic.AMDClientMasterPositionLimit(dt, ClientCode)
+                objFuncResp = g_oBusLogic.AMDClientMasterPositionLimit(dt, GetClientCode(SocketID))
                 m_objPkts3.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, ex.Message, MsgCd)
         End Try
     End Sub
     Public Sub ProcessClientMasterCMTMLink(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
@@ -198,11 +214,13 @@ Public Module mdlReq_Masters
                 Dim objFileIO As New ClassLibrary.clsFileIO
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
-                objFuncResp = g_oBusLogic.AMDClientMasterCMTMLink(dt, ClientCode)
+                objFuncResp = g_oBusLogic.AMDClientMasterCMTMLink(dt, GetClientCode(SocketID))
+                If Not objFuncResp.bStatus Then SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
                 m_objPkts4.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, ex.Message, MsgCd)
         End Try
     End Sub
     Public Sub ProcessAdvClientMaster(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
@@ -259,8 +277,10 @@ Public Module mdlReq_Masters
                 Dim objFileIO As New ClassLibrary.clsFileIO
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
-                objFuncResp = g_oBusLogic.AMDNonStockUpdation(dt, ClientCode)
+                objFuncResp = g_oBusLogic.AMDNonStockUpdation(dt, GetClientCode(SocketID))
                 If objFuncResp.bStatus Then
+                    SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
+                Else
                     SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
                 End If
                 m_objPkts.Clear(udtFileData.FileName)
