@@ -374,8 +374,9 @@ Partial Public Module mdlReq_MoreReports
             End If
 
         Catch ex As Exception
-            ' Failures here are only logged, and no error reply goes to the client.
+            ' Failures here are logged, and the client gets an error reply.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, ex.Message, Msgcd)
         End Try
     End Sub
 
