@@ -140,6 +140,7 @@ Partial Public Module mdlReq_MoreReports
                             If oClientPosnReq2.Segment = "CF" Then
                                 SendData2Clients(oClientPosnResp, MessageCodes.CF_SP4, SocketID)
                             End If
+                            ReDim oClientPosnResp.stClPosnData(149)
                         ElseIf oClientPosnReq2.IsBod = 0 Then
                             If oClientPosnReq2.Segment = "CF" Then
                                 SendData2Clients(oClientPosnResp, MessageCodes.CF_SP4, SocketID)
