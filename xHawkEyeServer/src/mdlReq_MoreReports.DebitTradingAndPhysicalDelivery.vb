@@ -210,7 +210,7 @@ Partial Public Module mdlReq_MoreReports
     ''' and repeated in every packet.
     ''' </summary>
     Public Sub ProcessPhysicalDeliveryDetails(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
-        ' Declared outside Try so the Catch block can send its Msg.
+        ' Declared outside Try, before the request is parsed.
         Dim objResult As New ClassLibrary.mdlStructure.FuncResponse
         Try
             Dim objCPR As New ClientPosnRequest
@@ -267,7 +267,7 @@ Partial Public Module mdlReq_MoreReports
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, objResult.Msg, MsgCd)
+            SendErrorMsg(SocketID, "Unable to process Physical Delivery Details Request", MsgCd)
         End Try
     End Sub
 
