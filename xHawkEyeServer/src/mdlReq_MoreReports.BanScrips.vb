@@ -276,9 +276,9 @@ Partial Public Module mdlReq_MoreReports
                         .SellQty = odt.Rows(intCnt)("SellQty")
                         .SellAvgRate = CDbl(odt.Rows(intCnt)("Sellprice")) * 100
                         .NetQty = odt.Rows(intCnt)("NetQty")
-                        ' NetAmt is converted to a whole number before scaling, so 10.6 becomes 11
-                        ' and then 1100.
-                        .NetAmt = CLng(odt.Rows(intCnt)("NetAmt")) * 100
+                        ' NetAmt is scaled by 100 and then converted to a whole number, so 10.6
+                        ' becomes 1060.
+                        .NetAmt = CLng(CDbl(odt.Rows(intCnt)("NetAmt")) * 100)
                         .ExchQty = odt.Rows(intCnt)("ExchQty")
                         .QtyPerC = CDbl(odt.Rows(intCnt)("Perc")) * 100
                         .TerminalID = odt.Rows(intCnt)("TerminalID")
@@ -345,9 +345,9 @@ Partial Public Module mdlReq_MoreReports
                         .SellQty = odt.Rows(intCnt)("SellQty")
                         .SellAvgRate = CDbl(odt.Rows(intCnt)("Sellprice")) * 100
                         .NetQty = odt.Rows(intCnt)("NetQty")
-                        ' As in the summary, NetAmt is converted to a whole number before being
-                        ' multiplied by 100.
-                        .NetAmt = CLng(odt.Rows(intCnt)("NetAmt")) * 100
+                        ' As in the summary, NetAmt is multiplied by 100 before being converted
+                        ' to a whole number.
+                        .NetAmt = CLng(CDbl(odt.Rows(intCnt)("NetAmt")) * 100)
                         .ExchQty = odt.Rows(intCnt)("ExchQty")
                         .QtyPerC = CDbl(odt.Rows(intCnt)("Perc")) * 100
                         .TerminalID = odt.Rows(intCnt)("TerminalID")
