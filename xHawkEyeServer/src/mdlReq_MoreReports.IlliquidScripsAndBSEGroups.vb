@@ -356,10 +356,10 @@ Partial Public Module mdlReq_MoreReports
                         End If
                     End If
                 Next
-                ' The final send decrements once more, so with at least one row the last packet
-                ' carries 0. For example, 450 rows give Ceiling(2.25) = 3, and the packets carry
+                ' The final packet always carries 0 to mark the end, even with no rows. For
+                ' example, 450 rows give Ceiling(2.25) = 3, and the packets carry
                 ' 2, 1, 0.
-                PktCount = PktCount - 1
+                PktCount = 0
                 stBSECashResponse.Pktcount = PktCount
                 mdlServer.SendData2Clients(stBSECashResponse, MessageCodes.MT_getBSEGroupWiseCashQtyResponse, SocketID)
             Else
