@@ -266,14 +266,14 @@ Partial Public Module mdlReq_MoreReports
                                 ElseIf Segment.Trim = "NCDEX" Then
                                     SendData2Clients(stResp, MessageCodes.Resp_ScripWiseDailyRateHistory_NCDEX, SocketID)
                                 End If
+                                stResp.stScripData = New stScripWiseQtyData(199) {}
                             End If
-                            stResp.stScripData = New stScripWiseQtyData(199) {}
                         End If
                     End With
                 Next
-                ' The final packet takes one more decrement, so in the 450-row case it goes out
+                ' The final packet always carries 0, so in the 450-row case it goes out
                 ' with 0 after the counts 2 and 1.
-                PktCount = PktCount - 1
+                PktCount = 0
                 stResp.Pktcount = PktCount
                 If Segment.Trim = "EQ" Then
                     SendData2Clients(stResp, MessageCodes.Resp_ScripWiseDailyRateHistory_EQ, SocketID)
