@@ -783,7 +783,7 @@ Module mdlReq_UCX
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, FuncRes.Msg, MsgCd)
+            SendErrorMsg(SocketID, "Unable to Process UCX Our Market Position Request", MsgCd)
         End Try
     End Sub
 
