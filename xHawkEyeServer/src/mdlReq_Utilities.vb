@@ -279,7 +279,7 @@ Public Module mdlReq_Utilities
                         Dim oAlImageData As New ArrayList
                         oAlImageData.Add(oStImageData)
                         oStData.oAlImageData = oAlImageData
-                        oStClientData.isImageDataComplete = False
+                        oStData.isImageDataComplete = (oStImageData.SendComplete = 1)
                         slClientData.Add(SocketID, oStData)
                     End If
                 Case MessageCodes.SUTIL_SAVEREQUEST
@@ -383,7 +383,7 @@ Public Module mdlReq_Utilities
                         Dim oAlImageData As New ArrayList
                         oAlImageData.Add(oStImageData)
                         oStData.oAlFileData = oAlImageData
-                        oStClientData.isImageDataComplete = False
+                        oStData.isFileDataComplete = (oStImageData.SendComplete = 1)
                         slCirData.Add(SocketID, oStData)
                     End If
                 Case MessageCodes.Utility_Cir_Upld_Req
@@ -1099,7 +1099,7 @@ Public Module mdlReq_Utilities
                 Exit Sub
             End If
             Do While ImageData.Length > 0
-                If ImageData.Length < DataToSend.Length Then
+                If ImageData.Length <= DataToSend.Length Then
                     DataToSend = ImageData
                     SendData2Clients(CreateStructure(DataToSend, 1, stReportReq, iSocketID, MsgCd), MessageCodes.Util_ReturnChq, iSocketID)
                     Exit Do
