@@ -220,7 +220,7 @@ Partial Module mdlReq_xHawkEye
             PositionReq = Bytes2Struct(Bytes2Process, PositionReq.GetType)
             Dim dt As New DataTable
             Response = g_oBusLogic.GetRiskHeaders(PositionReq)
-            ' When bStatus is false nothing is sent, not even an error message.
+            ' When bStatus is false an error message is sent instead of data.
             If Response.bStatus Then
                 Dim dtRiskObrv1 As New DataTable
                 dtRiskObrv1 = Response.oRetObject
@@ -230,18 +230,17 @@ Partial Module mdlReq_xHawkEye
                 ' per intermediate packet.
                 ClData.Pktcount = Math.Ceiling(dtRiskObrv1.Rows.Count / 150)
                 For i As Integer = 0 To dtRiskObrv1.Rows.Count - 1
-                    ' Slot in the 150-entry array. Rows keep their position by overall row number
-                    ' rather than restarting at 0 after each send.
+                    ' Slot in the 150-entry array. It restarts at 0 after each send.
                     Dim indx As Integer = i Mod 150
                     ' Without a DispName column, ClientName keeps its default value.
                     If dtRiskObrv1.Columns.IndexOf("DispName") <> -1 Then
                         ClData.stClPosnData(indx).ClientName = CStr(dtRiskObrv1.Rows(i).Item("DispName"))
                     End If
 
-                    ' A packet goes out after every 60th row, except when that row is the last.
-                    ' For example, 120 rows send once after row 60, and rows 61 to 120 go in the
+                    ' A packet goes out after every 150th row, except when that row is the last.
+                    ' For example, 300 rows send once after row 150, and rows 151 to 300 go in the
                     ' final packet, so there is never an empty trailing packet.
-                    If (i + 1) Mod 60 = 0 Then
+                    If (i + 1) Mod 150 = 0 Then
                         If i <> dtRiskObrv1.Rows.Count - 1 Then
                             SendData2Clients(ClData, MessageCodes.RiskHeadersResponse, SocketID)
                             ' A fresh array after each send, so rows already sent are not
@@ -257,11 +256,14 @@ Partial Module mdlReq_xHawkEye
                 ' Also runs for zero rows, sending a single packet of 150 default entries with
                 ' Pktcount 0.
                 SendData2Clients(ClData, MessageCodes.RiskHeadersResponse, SocketID)
+            Else
+                SendErrorMsg(SocketID, "Unable to process Risk Headers Request", MsgCd)
             End If
         Catch ex As Exception
-            ' Failures are only logged here. Unlike the chunked handlers, no error message is sent
+            ' Failures are logged and, as in the chunked handlers, an error message is sent
             ' to the client.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to process Risk Headers Request", MsgCd)
         End Try
     End Sub
     ''' <summary>
