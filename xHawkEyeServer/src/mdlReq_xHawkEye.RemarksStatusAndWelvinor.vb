@@ -138,12 +138,15 @@ Partial Friend Module mdlReq_xHawkEye
                 Next
                 oresp.Pktcount = 0
                 SendData2Clients(oresp, MessageCodes._ID_CLI_GET_PLEDGE_STATUS, SocketID)
+            Else
+                SendErrorMsg(SocketID, "Unable to process Pledge Status Request", MsgCd)
             End If
 
         Catch ex As Exception
-            ' Failures here are only logged and no error message is sent back. A false bStatus
-            ' sends nothing.
+            ' Failures here are logged and an error message is sent back, as for a false
+            ' bStatus.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to process Pledge Status Request", MsgCd)
         End Try
 
     End Sub
@@ -178,11 +181,14 @@ Partial Friend Module mdlReq_xHawkEye
                 Next
                 oresp.Pktcount = 0
                 SendData2Clients(oresp, MessageCodes._ID_CLI_GET_MAALPHODO_STATUS, SocketID)
+            Else
+                SendErrorMsg(SocketID, "Unable to process Maal Phodo Status Request", MsgCd)
             End If
 
         Catch ex As Exception
-            ' As in the pledge handler, failures are only logged.
+            ' As in the pledge handler, failures are logged and an error message is sent back.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to process Maal Phodo Status Request", MsgCd)
         End Try
 
     End Sub
