@@ -176,7 +176,7 @@ Partial Module mdlReq_xHawkEye
                     End If
 
                     If (dtMarginData.Columns.IndexOf("NRMLCurrMargin") <> -1) Then
-                        stResp.stMarginData(intCount).SebiMTFDebit = CDbl(dtMarginData.Rows(intI)("NRMLCurrMargin")) * 100
+                        stResp.stMarginData(intCount).NRMLCurrMargin = CDbl(dtMarginData.Rows(intI)("NRMLCurrMargin")) * 100
                     End If
 
                     If (dtMarginData.Columns.IndexOf("CurrMTM") <> -1) Then
