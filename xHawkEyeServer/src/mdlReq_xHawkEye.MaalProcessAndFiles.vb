@@ -129,14 +129,14 @@ Partial Module mdlReq_xHawkEye
             End If
 
         Catch ex As Exception
-            ' An exception is only logged here. Unlike the report requests, no message goes back
-            ' to the client.
+            ' An exception is logged and, like the report requests, a message goes back to the
+            ' client.
             ErrorLog(ex)
-
+            SendErrorMsg(SocketID, "Error in Process1", MsgCd)
         End Try
     End Sub
     ''' <summary>
-    ''' Same shape as ProcessMaalProc1Request, for process 2. An exception is only logged.
+    ''' Same shape as ProcessMaalProc1Request, for process 2. An exception is logged and reported.
     ''' </summary>
     Sub ProcessMaalProc2Request(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
         Try
@@ -153,11 +153,11 @@ Partial Module mdlReq_xHawkEye
 
         Catch ex As Exception
             ErrorLog(ex)
-
+            SendErrorMsg(SocketID, "Error in Process2", MsgCd)
         End Try
     End Sub
     ''' <summary>
-    ''' Same shape as ProcessMaalProc1Request, for process 3. An exception is only logged.
+    ''' Same shape as ProcessMaalProc1Request, for process 3. An exception is logged and reported.
     ''' </summary>
     Sub ProcessMaalProc3Request(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
         Try
@@ -174,7 +174,7 @@ Partial Module mdlReq_xHawkEye
 
         Catch ex As Exception
             ErrorLog(ex)
-
+            SendErrorMsg(SocketID, "Error in Process3", MsgCd)
         End Try
     End Sub
     ''' <summary>
@@ -264,8 +264,8 @@ Partial Module mdlReq_xHawkEye
     ''' Client report, chunked as in ProcessMaalReverse1Request under GetMaalFileRequest.
     ''' </summary>
     Sub ProcessMaalFileRequest(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal MsgCd As MessageCodes)
-        ' Declared outside the Try so the Catch can read its Msg. The Try never sets it, so the
-        ' Catch sends whatever New left there.
+        ' Declared outside the Try so the Catch can read its Msg. The Try never sets it; the
+        ' Catch fills it before sending.
         Dim oResponse As New FuncResponse
         Try
 
@@ -299,6 +299,7 @@ Partial Module mdlReq_xHawkEye
             Loop
         Catch ex As Exception
             ErrorLog(ex)
+            oResponse.Msg = "Unable to process New MaalPhodo Client Report Request"
             SendErrorMsg(SocketID, oResponse.Msg, MsgCd)
         End Try
     End Sub
@@ -341,6 +342,7 @@ Partial Module mdlReq_xHawkEye
             Loop
         Catch ex As Exception
             ErrorLog(ex)
+            oResponse.Msg = "Unable to process New MaalPhodo Client Report Request"
             SendErrorMsg(SocketID, oResponse.Msg, MsgCd)
         End Try
     End Sub
@@ -383,7 +385,8 @@ Partial Module mdlReq_xHawkEye
             Loop
         Catch ex As Exception
             ErrorLog(ex)
-            ' Same as in ProcessMaalFileRequest: the text comes from the untouched oResponse.
+            ' Same as in ProcessMaalFileRequest: the text is set on oResponse before sending.
+            oResponse.Msg = "Unable to process MaalPhodo File Request"
             SendErrorMsg(SocketID, oResponse.Msg, MsgCd)
         End Try
     End Sub
@@ -427,6 +430,7 @@ Partial Module mdlReq_xHawkEye
             Loop
         Catch ex As Exception
             ErrorLog(ex)
+            oResponse.Msg = "Unable to process MTM File Download Request"
             SendErrorMsg(SocketID, oResponse.Msg, MsgCd)
         End Try
     End Sub
@@ -469,6 +473,7 @@ Partial Module mdlReq_xHawkEye
             Loop
         Catch ex As Exception
             ErrorLog(ex)
+            oResponse.Msg = "Unable to process Reverse File Download Request"
             SendErrorMsg(SocketID, oResponse.Msg, MsgCd)
         End Try
     End Sub
