@@ -462,7 +462,7 @@ Partial Module mdlReq_xHawkEye
 
                 stM2MRes = New mdlStructures.M2MSummaryRes
                 stM2MRes.M2MCFSummary = New mdlStructures.M2MSummary(49) {}
-
+                stM2MRes.PktCount = Math.Ceiling(dtM2MSummary.Rows.Count / 50)
 
                 For LoopCount = 0 To dtM2MSummary.Rows.Count - 1
 
