@@ -47,14 +47,14 @@ Partial Module mdlReq_xHawkEye
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("LedBal") <> -1 Then
-                        tRes.M2MCFSummary(arrIndex).LedBal = CLng(m_dtscripwise.Rows(i)("LedBal")) * 100
+                        tRes.M2MCFSummary(arrIndex).LedBal = CLng(CDbl(m_dtscripwise.Rows(i)("LedBal")) * 100)
                     End If
                     If m_dtscripwise.Columns.IndexOf("Holding") <> -1 Then
-                        tRes.M2MCFSummary(arrIndex).BOD = CLng(m_dtscripwise.Rows(i)("Holding")) * 100
+                        tRes.M2MCFSummary(arrIndex).BOD = CLng(CDbl(m_dtscripwise.Rows(i)("Holding")) * 100)
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("NetHolding") <> -1 Then
-                        tRes.M2MCFSummary(arrIndex).NetHold = CLng(m_dtscripwise.Rows(i)("NetHolding")) * 100
+                        tRes.M2MCFSummary(arrIndex).NetHold = CLng(CDbl(m_dtscripwise.Rows(i)("NetHolding")) * 100)
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("Utilization %") <> -1 Then
@@ -63,15 +63,15 @@ Partial Module mdlReq_xHawkEye
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("BODSpan") <> -1 Then
-                        tRes.M2MCFSummary(arrIndex).BODSpan = CLng(m_dtscripwise.Rows(i)("BODSpan")) * 100
+                        tRes.M2MCFSummary(arrIndex).BODSpan = CLng(CDbl(m_dtscripwise.Rows(i)("BODSpan")) * 100)
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("BODExp") <> -1 Then
-                        tRes.M2MCFSummary(arrIndex).BODExp = CLng(m_dtscripwise.Rows(i)("BODExp")) * 100
+                        tRes.M2MCFSummary(arrIndex).BODExp = CLng(CDbl(m_dtscripwise.Rows(i)("BODExp")) * 100)
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("FD/BG") <> -1 Then
-                        tRes.M2MCFSummary(arrIndex).FDBG = CLng(m_dtscripwise.Rows(i)("FD/BG")) * 100
+                        tRes.M2MCFSummary(arrIndex).FDBG = CLng(CDbl(m_dtscripwise.Rows(i)("FD/BG")) * 100)
                     End If
 
                     If m_dtscripwise.Columns.IndexOf("Branch") <> -1 Then
