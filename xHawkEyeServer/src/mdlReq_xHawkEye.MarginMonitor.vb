@@ -366,7 +366,7 @@ Partial Module mdlReq_xHawkEye
                 Dim iNoofPkts As Integer
                 ' Example: 25 rows gives 3, and packets go out as 2, 1, 0. 20 rows gives 2, and
                 ' packets go out as 1, 0. An empty table gives 0, so a single packet is sent with
-                ' Pktcount -1.
+                ' Pktcount 0.
                 iNoofPkts = Math.Ceiling(oFOClientDT.Rows.Count / 10)
                 oFinalResponse.stMktTOData = New stMarketTurnOverData(9) {}
                 Dim PktIndex As Integer
@@ -393,7 +393,7 @@ Partial Module mdlReq_xHawkEye
                 Next ii
                 ' This decrement is what brings the last packet to 0. The margin reports set 0
                 ' directly instead.
-                iNoofPkts = iNoofPkts - 1
+                iNoofPkts = Math.Max(iNoofPkts - 1, 0)
                 oFinalResponse.Pktcount = iNoofPkts
                 SendData2Clients(oFinalResponse, MessageCodes.FO_MarketTurnOver, SocketID)
             Else
