@@ -221,8 +221,9 @@ Partial Module mdlReq_xHawkEye
                 SendErrorMsg(SocketID, stResp.Msg, MsgCd)
             End If
         Catch ex As Exception
-            ' In this handler an exception is only logged. The client gets no error message.
+            ' In this handler an exception is logged and the client gets an error message.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, stResp.Msg, MsgCd)
         End Try
     End Sub
 
@@ -317,8 +318,9 @@ Partial Module mdlReq_xHawkEye
                 SendErrorMsg(SocketID, stResp.Msg, MsgCd)
             End If
         Catch ex As Exception
-            ' An exception is only logged here, so the client gets no reply for a failed request.
+            ' An exception is logged here, and the client gets an error reply for a failed request.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, stResp.Msg, MsgCd)
         End Try
     End Sub
 
