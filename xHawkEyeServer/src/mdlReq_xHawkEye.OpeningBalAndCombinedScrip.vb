@@ -413,11 +413,11 @@ Partial Module mdlReq_xHawkEye
                         NoOfPkts = NoOfPkts - 1
                         RequiredPkt.Pktcount = NoOfPkts
                         ConvertDtSttoStru(RequiredPkt, dtClientData.Rows(i), respCount, False)
-                        ' Packets are sent only when pSegment equals "C" or "F" exactly, with no
-                        ' trim. For any other value, the rows are converted but nothing is sent.
-                        If pSegment = "C" Then
+                        ' Packets are sent only when the trimmed pSegment is "C" or "F". For any
+                        ' other value, the rows are converted but nothing is sent.
+                        If pSegment.Trim = "C" Then
                             SendData2Clients(RequiredPkt, MessageCodes.ScripwiseCASHSampleQty, SocketID)
-                        ElseIf pSegment = "F" Then
+                        ElseIf pSegment.Trim = "F" Then
                             SendData2Clients(RequiredPkt, MessageCodes.ScripwiseFNOSampleQty, SocketID)
                         End If
                         ReDim RequiredPkt.stClientPosnRespData(29)
@@ -431,9 +431,9 @@ Partial Module mdlReq_xHawkEye
                 If ConFlag = True Then
                     NoOfPkts = NoOfPkts - 1
                     RequiredPkt.Pktcount = NoOfPkts
-                    If pSegment = "C" Then
+                    If pSegment.Trim = "C" Then
                         SendData2Clients(RequiredPkt, MessageCodes.ScripwiseCASHSampleQty, SocketID)
-                    ElseIf pSegment = "F" Then
+                    ElseIf pSegment.Trim = "F" Then
                         SendData2Clients(RequiredPkt, MessageCodes.ScripwiseFNOSampleQty, SocketID)
                     End If
                 End If
