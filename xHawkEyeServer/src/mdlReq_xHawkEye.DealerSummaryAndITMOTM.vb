@@ -141,7 +141,7 @@ Partial Module mdlReq_xHawkEye
                         .SymbolSeries = CStr(dt.Rows(index)("SymbolSeries"))
                         .BOD = CType(dt.Rows(index)("BOD"), Long)
                         .Rate = CType(dt.Rows(index)("Rate"), Single)
-                        .LastRate = CType(dt.Rows(index)("LastRate"), Long)
+                        .LastRate = CType(dt.Rows(index)("LastRate"), Single)
                         .SpotPrice = CType(dt.Rows(index)("SpotPrice"), Single)
                         .BuyQty = CType(dt.Rows(index)("BuyQty"), Long)
                         .BuyAvgRate = CType(dt.Rows(index)("BuyPrice"), Single)
@@ -341,8 +341,7 @@ Partial Module mdlReq_xHawkEye
         Dim PktRem As Integer
         Try
             FuncRetData = g_oBusLogic.GetContextMenuData()
-            ' When the business layer reports failure, nothing is sent. Only an exception produces
-            ' an error reply.
+            ' When the business layer reports failure, its message is sent back as an error reply.
             If FuncRetData.bStatus = True Then
                 ContextData = New Data.DataTable
                 ContextData = CType(FuncRetData.oRetObject, Data.DataTable)
@@ -367,6 +366,8 @@ Partial Module mdlReq_xHawkEye
                 ' Pktcount 0 marks the final packet, as in the other replies.
                 StRetData.Pktcount = 0
                 SendData2Clients(StRetData, MessageCodes.MSG_CODE_CONTEXT_MENU_DATA, SocketID)
+            Else
+                SendErrorMsg(SocketID, FuncRetData.Msg, Msgcd)
             End If
         Catch ex As Exception
             ErrorLog(ex)
