@@ -291,8 +291,8 @@ Partial Module mdlReq_xHawkEye
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            ' The error reply reuses the business response's message rather than a fixed text.
-            mdlServer.SendErrorMsg(SocketID, oClientPosDataResponse.Msg, MsgCd)
+            ' The error reply carries a fixed text rather than the business response's message.
+            mdlServer.SendErrorMsg(SocketID, "Unable to Process Client Position Data Request", MsgCd)
         End Try
     End Sub
 
