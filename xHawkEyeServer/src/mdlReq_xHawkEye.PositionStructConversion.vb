@@ -153,7 +153,7 @@ Partial Module mdlReq_xHawkEye
             End If
 
             If DtRow.Table.Columns.IndexOf("SellValue") <> -1 Then
-                oRes.stClientPosnRespData(iRow).SellValue = CLng(DtRow.Item("SellValue"))
+                oRes.stClientPosnRespData(iRow).SellValue = Conv2Sng(DtRow.Item("SellValue"))
             End If
 
             oRes.stClientPosnRespData(iRow).BODValue = getDecDataIFColExists(DtRow, "BODValue")
@@ -449,7 +449,7 @@ Partial Module mdlReq_xHawkEye
 
             If DtRow.Table.Columns.IndexOf("offlinestatus") <> -1 Then
                 If DtRow.Item("offlinestatus") Is DBNull.Value Then
-                    oRes.stClientPosnRespData(iRow).offlinestatus = DtRow.Item("offlinestatus")
+                    oRes.stClientPosnRespData(iRow).offlinestatus = Nothing
                 Else
                     oRes.stClientPosnRespData(iRow).offlinestatus = DtRow.Item("offlinestatus")
                 End If
