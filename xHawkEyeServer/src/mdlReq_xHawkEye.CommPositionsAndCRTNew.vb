@@ -179,7 +179,7 @@ Partial Module mdlReq_xHawkEye
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, lFuncResponse.Msg, MsgCd)
+            SendErrorMsg(SocketID, "Error to Process 'ProcessNseCommClientPositionDataRequest'", MsgCd)
         End Try
     End Sub
 #End Region
@@ -322,7 +322,7 @@ Partial Module mdlReq_xHawkEye
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, lFuncResponse.Msg, MsgCd)
+            SendErrorMsg(SocketID, "Error to Process 'ProcessBseCommClientPositionDataRequest'", MsgCd)
         End Try
     End Sub
 
@@ -389,7 +389,7 @@ Partial Module mdlReq_xHawkEye
                         SendData2Clients(lClientPositionResponse, MessageCodes.AllClientsCRTNEWResponse, SocketID)
                     End If
 
-                Else
+                ElseIf lDtClientData.Rows.Count = 0 Then
                     SendErrorMsg(SocketID, lClientPosnResponse.Msg, MessageCodes.AllClientsCRTResponse)
                 End If
             Else
@@ -461,7 +461,7 @@ Partial Module mdlReq_xHawkEye
 
                     End If
 
-                Else
+                ElseIf lDtClientData.Rows.Count = 0 Then
                     SendErrorMsg(SocketID, lClientPosnResponse.Msg, MsgCd)
                 End If
             Else
