@@ -240,7 +240,7 @@ Partial Module mdlReq_xHawkEye
                 stExchWisePayInPayoutResp.Pktcount = Math.Ceiling(dtExchWisePayInPayout.Rows.Count / 200)
                 With dtExchWisePayInPayout
                     For i As Integer = 0 To dtExchWisePayInPayout.Rows.Count - 1
-                        Dim k As Integer = (i Mod 50)
+                        Dim k As Integer = (i Mod 200)
                         With stExchWisePayInPayoutResp.stExchangeWisePayInPayoutDerivativeSegment(k)
                             .Segment = dtExchWisePayInPayout.Rows(i)("Segment")
                             ' CLng rounds to the nearest whole number, with halves going to the
@@ -254,7 +254,7 @@ Partial Module mdlReq_xHawkEye
                             ' The PayInPayOut column fills the PayInOut field.
                             .PayInOut = CLng(dtExchWisePayInPayout.Rows(i)("PayInPayOut"))
                         End With
-                        If ((i + 1) Mod 50) = 0 Then
+                        If ((i + 1) Mod 200) = 0 Then
                             If Not i = dtExchWisePayInPayout.Rows.Count - 1 Then
                                 stExchWisePayInPayoutResp.Pktcount = stExchWisePayInPayoutResp.Pktcount - 1
                                 SendData2Clients(stExchWisePayInPayoutResp, MessageCodes.MSG_EXCH_WISE_PAYIN_PAYOUT_DER_RESPONSE, SocketID)
