@@ -68,8 +68,9 @@ Partial Module mdlReq_xHawkEye
 
         Catch ex As Exception
             ' A value that cannot be converted, such as DBNull in a scaled column, throws and is
-            ' logged here. The entry is still returned with the fields set before the failure.
+            ' logged here. The exception is passed on to the caller.
             ErrorLog(ex)
+            Throw
 
 
         End Try
