@@ -279,7 +279,7 @@ Partial Module mdlReq_xHawkEye
             If oFuncResp.bStatus Then
                 SendErrorMsg(SocketID, oFuncResp.Msg, MsgCd)
             Else
-                Return
+                SendErrorMsg(SocketID, oFuncResp.Msg, MsgCd)
             End If
 
         Catch ex As Exception
@@ -341,7 +341,7 @@ Partial Module mdlReq_xHawkEye
             Loop
         Catch ex As Exception
             ErrorLog(ex)
-            SendErrorMsg(SocketID, oFuncResp.Msg, MsgCd)
+            SendErrorMsg(SocketID, "Unable to Process  Ven Scrip Concentration Report", MsgCd)
         End Try
     End Sub
 End Module
