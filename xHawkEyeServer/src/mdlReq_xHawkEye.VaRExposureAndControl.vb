@@ -11,6 +11,8 @@ Imports RMS
 
 Partial Module mdlReq_xHawkEye
 
+    Private ReadOnly m_oBranchIDLock As New Object()
+
     '******************************Client Wise Scrip wise Var Margin***********************************************
 
     Private Function PopulateStructfromDr_ClientWiseScripWiseVaRMgn(ByVal dr As DataRow) As stClientWiseScripWiseVarMgn
@@ -30,6 +32,7 @@ Partial Module mdlReq_xHawkEye
 
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         End Try
         Return stClientWiseScripWiseVaRMgn
     End Function
@@ -227,17 +230,13 @@ Partial Module mdlReq_xHawkEye
         Try
             Dim udtReq As New ClientPosnRequest
             udtReq = CType(Bytes2Struct(Bytes2Process, udtReq.GetType), ClientPosnRequest)
-            If IsNothing(g_dtBranchID) Then
-                objResponse = g_oBusLogic.GetBranchIds()
-                g_dtBranchID = CType(objResponse.oRetObject, DataTable)
-            ElseIf g_dtBranchID.Rows.Count = 0 Then
-                SyncLock g_dtBranchID
+            SyncLock m_oBranchIDLock
+                If IsNothing(g_dtBranchID) OrElse g_dtBranchID.Rows.Count = 0 Then
                     objResponse = g_oBusLogic.GetBranchIds()
                     g_dtBranchID = CType(objResponse.oRetObject, DataTable)
-                End SyncLock
-            End If
-            g_dtBranchID.DefaultView.RowFilter = getLineageQry(udtReq.LoginID)
-            DtPos = g_dtBranchID.DefaultView.ToTable
+                End If
+                DtPos = New DataView(g_dtBranchID, getLineageQry(udtReq.LoginID), "", DataViewRowState.CurrentRows).ToTable
+            End SyncLock
             udtResp = New HeirarchyDataRes
             ReDim udtResp.Data(99)
             udtResp.PktCount = CInt(Math.Ceiling(DtPos.Rows.Count / 100))
