@@ -38,7 +38,7 @@ Partial Module mdlReq_xHawkEye
                     oClntSumm.stSummData(Pos).BranchID = oBranchSummary.Rows(i)("BranchId").ToString.Trim
                     oClntSumm.stSummData(Pos).BranchName = oBranchSummary.Rows(i)("BranchName").ToString.Trim
                     ' Amounts are multiplied by 100 before packing, so 1234.56 becomes 123456. A
-                    ' DBNull column makes this throw, and the request is abandoned.
+                    ' DBNull column makes this throw, and the client is sent an error message.
                     oClntSumm.stSummData(Pos).BuyValue = oBranchSummary.Rows(i)("BuyAmt") * 100
                     oClntSumm.stSummData(Pos).SellValue = oBranchSummary.Rows(i)("SellAmt") * 100
                     oClntSumm.stSummData(Pos).LedgerBal = oBranchSummary.Rows(i)("LedgerBal") * 100
@@ -80,6 +80,7 @@ Partial Module mdlReq_xHawkEye
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Failed to process Branch Summary Report", Msgcd)
         End Try
     End Sub
 
