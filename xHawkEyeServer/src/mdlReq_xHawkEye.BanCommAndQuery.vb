@@ -208,7 +208,7 @@ Partial Module mdlReq_xHawkEye
                         .Exch = CType(IlliquidScripData.Rows(i)("Exch"), String)
                         .BOD = CLng(IlliquidScripData.Rows(i)("BOD"))
                         .BuyQty = CLng(IlliquidScripData.Rows(i)("BuyQty"))
-                        .BuyAvgRate = CLng(CLng(IlliquidScripData.Rows(i)("BuyPrice")) * 100)
+                        .BuyAvgRate = CLng(CDbl(IlliquidScripData.Rows(i)("BuyPrice")) * 100)
                         .SellQty = CLng(IlliquidScripData.Rows(i)("SellQty"))
                         .SellAvgRate = DBNull2Dbl(IlliquidScripData.Rows(i)("Sellprice")) * 100
                         .NetQty = CLng(IlliquidScripData.Rows(i)("NetQty"))
