@@ -130,6 +130,7 @@ Partial Module mdlReq_xHawkEye
                         If iIndex <> oDt.Rows.Count - 1 Then
                             stScripRes.SendComplete = 0
                             SendData2Clients(stScripRes, MessageCodes.marketWide, SocketID)
+                            ReDim stScripRes.scripFileData(4)
                         End If
                     End If
                 Next
@@ -275,9 +276,9 @@ Partial Module mdlReq_xHawkEye
     Sub ProcessRiskyClientRequest(Optional ByVal SocketID As Integer = -1, Optional ByVal MsgCd As MessageCodes = MessageCodes.RiskyClientResHO)
         Try
             ' Registering before sending is needed because SendRiskyData2HO sends nothing, even to
-            ' a named socket, while g_slRiskyclientReqHO is empty. ArrayList.Add does not check
-            ' for duplicates, so a repeated request lists the socket twice.
-            If SocketID <> -1 Then
+            ' a named socket, while g_slRiskyclientReqHO is empty. A socket already listed is
+            ' not added again.
+            If SocketID <> -1 AndAlso Not g_slRiskyclientReqHO.Contains(SocketID) Then
                 g_slRiskyclientReqHO.Add(SocketID)
             End If
             ' With SocketID -1, each list is pushed to every registered socket. MsgCd is used only
@@ -296,7 +297,7 @@ Partial Module mdlReq_xHawkEye
     ''' <param name="SocketID">Socket ID of client</param>
     Sub ProcessRiskyClientRequestComm(Optional ByVal SocketID As Integer = -1, Optional ByVal MsgCd As MessageCodes = MessageCodes.RiskyClientResHO)
         Try
-            If SocketID <> -1 Then
+            If SocketID <> -1 AndAlso Not g_slRiskyclientReqHO.Contains(SocketID) Then
                 g_slRiskyclientReqHO.Add(SocketID)
             End If
             ' Uses the same registration list as the HO request but sends lists 2 and 3.
