@@ -130,7 +130,7 @@ Partial Module mdlReq_xHawkEye
 
             oFuncResponse = g_oBusLogic.getDGCXDETAILS(oClientPosnRequest.ClientCode.Trim, oClientPosnRequest.LoginID.Trim)
             Dim dt As New DataTable
-            ' A failed lookup sends no reply from this method.
+            ' A failed lookup is answered with an error under the message code passed in.
             If oFuncResponse.bStatus Then
                 Dim oClientSummaryTable As New DataTable
                 oClientSummaryTable = oFuncResponse.oRetObject
@@ -223,11 +223,14 @@ Partial Module mdlReq_xHawkEye
                 ' empty entries with PktCount 0.
                 oClientSummaryData.PktCount = 0
                 mdlServer.SendData2Clients(oClientSummaryData, MessageCodes.SP_RE_DGCX_Summary, SocketID)
+            Else
+                SendErrorMsg(SocketID, oFuncResponse.Msg, MsgCd)
             End If
 
         Catch ex As Exception
-            ' An exception is only logged, and no error goes back to the socket.
+            ' An exception is logged, and an error goes back to the socket.
             ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to Process DGCX Summary", MsgCd)
         End Try
     End Sub
 #End Region
