@@ -174,7 +174,7 @@ Partial Module mdlReq_xHawkEye
 						j = 0
 					Else
 						blnBalanceRemaining = True
-						ConvertDtSttoStruBSE(stClientPosnResp, dt.Rows(k), j, False)
+						ConvertDtSttoStruBSEforho(stClientPosnResp, dt.Rows(k), j, False)
 						j += 1
 					End If
 				Next
