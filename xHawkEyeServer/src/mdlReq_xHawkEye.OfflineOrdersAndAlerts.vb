@@ -1,6 +1,7 @@
 Imports ClassLibrary
 Imports ClientServer
 Imports System.IO
+Imports System.Collections.Generic
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports xHawkEyeStructures.mdlStructures
 
@@ -70,38 +71,62 @@ Partial Module mdlReq_xHawkEye
         Try
             Dim dt As New DataTable
             dt.Clear()
-            Static ccListener5 As New ClassLibrary.clsSendRecvDT
+            Static ccListeners5 As New Dictionary(Of Integer, ClassLibrary.clsSendRecvDT)
+            Dim ccListener5 As ClassLibrary.clsSendRecvDT = Nothing
+            SyncLock ccListeners5
+                If Not ccListeners5.TryGetValue(SocketID, ccListener5) Then
+                    ccListener5 = New ClassLibrary.clsSendRecvDT
+                    ccListeners5.Add(SocketID, ccListener5)
+                End If
+            End SyncLock
             Dim Recvobject As New ClassLibrary.mdlCommon.ByteData
             Recvobject = ClientServer.Bytes2Struct(Bytes2Process, Recvobject.GetType)
             ccListener5.Add(Recvobject)
             If Recvobject.SendComp = True Then
-                dt = ccListener5.GetDT(True)
-                ccListener5.Clear()
-                Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
-                oComRet = g_oBusLogic.setOfflineOrders(dt)
+                Try
+                    dt = ccListener5.GetDT(True)
+                    Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
+                    oComRet = g_oBusLogic.setOfflineOrders(dt)
+                    If oComRet.bStatus = False Then
+                        SendErrorMsg(SocketID, oComRet.Msg, Msgcd)
+                    End If
+                Finally
+                    ccListener5.Clear()
+                    SyncLock ccListeners5
+                        ccListeners5.Remove(SocketID)
+                    End SyncLock
+                End Try
             End If
         Catch ex As Exception
             ErrorLog(ex)
         End Try
     End Sub
 
+    Private ReadOnly htdailyalertsLock As New Object
+
     Public Sub ProcessDailyAlerts(ByVal Bytes2Process() As Byte, ByVal SocketID As Integer, ByVal Msgcd As xHawkEyeStructures.mdlStructures.MessageCodes)
         Try
 
             Dim objstreq As New xHawkEyeStructures.mdlStructures.ClientPosnRequest
             objstreq = ClientServer.Bytes2Struct(Bytes2Process, objstreq.GetType)
-            If htdailyalerts IsNot Nothing Then
-                If htdailyalerts.ContainsValue(objstreq.LoginID) Then
-                    If objstreq.Filter = 0 Then
-                        htdailyalerts.Remove(SocketID)
+            SyncLock htdailyalertsLock
+                If htdailyalerts IsNot Nothing Then
+                    If htdailyalerts.ContainsValue(objstreq.LoginID) Then
+                        If objstreq.Filter = 0 Then
+                            For Each oldKey As Object In New ArrayList(htdailyalerts.Keys)
+                                If Object.Equals(htdailyalerts(oldKey), objstreq.LoginID) Then htdailyalerts.Remove(oldKey)
+                            Next
+                        Else
+                            htdailyalerts(SocketID) = objstreq.LoginID
+                        End If
+                    Else
+                        htdailyalerts.Add(SocketID, objstreq.LoginID)
                     End If
                 Else
+                    htdailyalerts = New Hashtable
                     htdailyalerts.Add(SocketID, objstreq.LoginID)
                 End If
-            Else
-                htdailyalerts = New Hashtable
-                htdailyalerts.Add(SocketID, objstreq.LoginID)
-            End If
+            End SyncLock
             If htdailyalerts.Count > 0 Then
 
                 If Not activeclientstimer.Enabled Then
@@ -144,12 +169,16 @@ Partial Module mdlReq_xHawkEye
             Dim webresponsehash As DictionaryEntry
 
             Dim Posndata() As Byte
-            For Each webresponsehash In htdailyalerts
+            Dim alertsSnapshot As Hashtable
+            SyncLock htdailyalertsLock
+                alertsSnapshot = DirectCast(htdailyalerts.Clone(), Hashtable)
+            End SyncLock
+            For Each webresponsehash In alertsSnapshot
                 ProcessDailyAlertsresp(Posndata, webresponsehash.Key, MessageCodes.ResDailyAlerts)
             Next
 
         Catch ex As Exception
-
+            ErrorLog(ex)
         End Try
     End Sub
 
@@ -201,14 +230,14 @@ Partial Module mdlReq_xHawkEye
                 ccListener7.Clear()
                 Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
                 oComRet = g_oBusLogic.setOfflineOrdersmcx(dt)
+                If g_slClients.Count > 0 Then
+                    Dim clientid As Integer
+                    For clientid = 0 To g_slClients.Count - 1
+                        ProcessOfflineOrdersHORequest(Bytes2Process, g_slClients.Item(g_slClients.GetKey(clientid)), MessageCodes.ResOfflineOrdersho)
+                    Next
+                End If
+                SendData2Clients(-1, MessageCodes.ResMcxOfflineOrders, SocketID)
             End If
-            If g_slClients.Count > 0 Then
-                Dim clientid As Integer
-                For clientid = 0 To g_slClients.Count - 1
-                    ProcessOfflineOrdersHORequest(Bytes2Process, g_slClients.Item(g_slClients.GetKey(clientid)), MessageCodes.ResOfflineOrdersho)
-                Next
-            End If
-            SendData2Clients(-1, MessageCodes.ResMcxOfflineOrders, SocketID)
 
         Catch ex As Exception
             ErrorLog(ex)
