@@ -191,13 +191,13 @@ Partial Module mdlReq_xHawkEye
                         If dtPosn.Columns.IndexOf("Family") <> -1 Then oPosnData.stRelData(iPktsCntr).Family = dtPosn.Rows(iLoopCnt).Item("Family").ToString.Trim
                         If dtPosn.Columns.IndexOf("RMCode") <> -1 Then oPosnData.stRelData(iPktsCntr).RMCode = dtPosn.Rows(iLoopCnt).Item("RMCode").ToString.Trim
                         If dtPosn.Columns.IndexOf("ISIN") <> -1 Then oPosnData.stRelData(iPktsCntr).ISINno = dtPosn.Rows(iLoopCnt).Item("ISIN").ToString.Trim
+                    End If
 
-                        If (iLoopCnt + 1) Mod 50 = 0 Then
-                            If iLoopCnt <> dtPosn.Rows.Count - 1 Then
-                                SendData2Clients(oPosnData, MessageCodes.GETWELVINORBOREPORTDATARESPONSE, SocketID)
-                                oPosnData.stRelData = New stRelClientData(49) {}
-                                oPosnData.PktCount -= 1
-                            End If
+                    If (iLoopCnt + 1) Mod 50 = 0 Then
+                        If iLoopCnt <> dtPosn.Rows.Count - 1 Then
+                            SendData2Clients(oPosnData, MessageCodes.GETWELVINORBOREPORTDATARESPONSE, SocketID)
+                            oPosnData.stRelData = New stRelClientData(49) {}
+                            oPosnData.PktCount -= 1
                         End If
                     End If
                 Next
@@ -220,9 +220,9 @@ Partial Module mdlReq_xHawkEye
             oPosnReq = Bytes2Struct(Bytes2Process, oPosnReq.GetType)
             Dim dtRetTable As New DataTable
             dtRetTable = g_oBusLogic.GetWelvinorPositionConversionreportData(oPosnReq)
-            ' At least two rows are needed here. A one-row or empty table is answered with "No
-            ' Data", while the customer-trade handler accepts a single row.
-            If dtRetTable.Rows.Count > 1 Then
+            ' At least one row is needed here. An empty table is answered with "No
+            ' Data", as in the customer-trade handler.
+            If dtRetTable.Rows.Count > 0 Then
 
                 ' If compression yields no bytes, the loop below never runs and the client gets
                 ' nothing.
@@ -322,7 +322,7 @@ Partial Module mdlReq_xHawkEye
 
             dtRetTable = g_oBusLogic.GetCustomerTrade(oPosnReq)
 
-            ' One row is enough here. An empty table gets no reply at all, not even an error.
+            ' One row is enough here. An empty table is answered with "No Data".
             If dtRetTable.Rows.Count >= 1 Then
 
                 Dim l_bteArr() As Byte = fsObj.CompressDataTable(dtRetTable)
@@ -355,13 +355,14 @@ Partial Module mdlReq_xHawkEye
 
                 Loop
             Else
-
+                SendErrorMsg(SocketID, "No Data", Msgcd)
                 Exit Sub
             End If
 
         Catch ex As Exception
-            ' Errors are only logged; no message goes to the client.
+            ' Errors are logged and reported to the client.
             ClassLibrary.mdlCommon.ErrorLog(ex)
+            SendErrorMsg(SocketID, "Unable to process Customer Trade Request", Msgcd)
 
         End Try
 
