@@ -361,15 +361,12 @@ Partial Module mdlReq_xHawkEye
             ' The packet is added before the completion check, so the closing packet's content is
             ' included.
             oclsSendRecvDT.Add(CliDtPkt)
-            CliDtPkt.SendComp = True
             If CliDtPkt.SendComp = True Then
                 TradesApprovalDT = oclsSendRecvDT.GetDT(True)
                 ' Reset after the table is taken, so the next batch starts empty.
                 oclsSendRecvDT.Clear()
                 Dim rowCounter As Long = 0
-                For Each col As DataColumn In TradesApprovalDT.Columns
-                    Dim frRes As FuncResponse = g_oBusLogic.GetTradesRejection(TradesApprovalDT)
-                Next
+                Dim frRes As FuncResponse = g_oBusLogic.GetTradesRejection(TradesApprovalDT)
             End If
         Catch ex As Exception
             ' Errors are only logged, and the sender gets no reply.
