@@ -100,6 +100,9 @@ Partial Module mdlReq_xHawkEye
                     SendErrorMsg(SocketID, "Invalid data size", MsgCd)
                     Exit Sub
                 End If
+                ' The packets are cleared before anything below can throw, so a resend under
+                ' this FileName starts empty.
+                m_objPktsGuTrades.Clear(oFileData.FileName)
 
                 ' A FileSize of 0 gives an empty array (0 To -1), which is legal in VB.
                 ReDim Preserve bData(0 To oFileData.FileSize - 1)
@@ -120,10 +123,6 @@ Partial Module mdlReq_xHawkEye
                 Else
                     SendErrorMsg(SocketID, foStat.Msg, MsgCd)
                 End If
-
-                ' This runs only on the normal path. If anything above throws, the packets
-                ' stay buffered under this FileName.
-                m_objPktsGuTrades.Clear(oFileData.FileName)
             End If
 
         Catch ex As Exception
