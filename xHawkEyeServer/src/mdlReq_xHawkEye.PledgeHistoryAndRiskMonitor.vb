@@ -123,7 +123,7 @@ Partial Module mdlReq_xHawkEye
                     pktCount = pktCount - 1
                     stresponse.Pktcount = pktCount
                     SendData2Clients(stresponse, MessageCodes.OnlineDataResp, SocketID)
-                Else
+                ElseIf dt.Rows.Count = 0 Then
                     SendErrorMsg(SocketID, oGroup.Msg, Msgcd)
                 End If
             Else
