@@ -98,6 +98,7 @@ Partial Module mdlReq_xHawkEye
                 dt = stfResponse.oRetObject
                 Dim stSummaryReportResponse As New SummaryReportResponse
                 ReDim stSummaryReportResponse.SummaryData(149)
+                stSummaryReportResponse.Pktcount = Math.Ceiling(dt.Rows.Count / 150)
                 Dim lngOffset, i As Integer
                 For i = 0 To dt.Rows.Count - 1
                     lngOffset = i Mod 150
@@ -158,12 +159,12 @@ Partial Module mdlReq_xHawkEye
     ''' set is handed on only once the packet flagged as last arrives.
     ''' </summary>
     Public Sub ProcessMaalFodoRequest(ByVal Bytes2Process() As Byte, ByVal iSocketID As Integer, ByVal MsgCd As MessageCodes)
+        ' Static makes the list outlive each call, so packets from earlier calls are still
+        ' here. The key is the socket ID, so a socket can build only one request at a time.
+        Static arrSocketReq As New SortedList
         Try
             Dim stMaalFodoRequest As New MaalFodoRequest
             stMaalFodoRequest = ClientServer.mdlCommon.Bytes2Struct(Bytes2Process, stMaalFodoRequest.GetType)
-            ' Static makes the list outlive each call, so packets from earlier calls are still
-            ' here. The key is the socket ID, so a socket can build only one request at a time.
-            Static arrSocketReq As New SortedList
             ' The first packet from this socket starts a new list.
             If arrSocketReq.IndexOfKey(iSocketID) = -1 Then
                 Dim arrMaalFodoReq As New ArrayList
@@ -185,6 +186,7 @@ Partial Module mdlReq_xHawkEye
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            arrSocketReq.Remove(iSocketID)
             SendErrorMsg(iSocketID, "Error in ProcessMaalFodoRequest", MsgCd)
         End Try
 
