@@ -259,6 +259,10 @@ Partial Module mdlReq_xHawkEye
             For i = 0 To 14
                 If oTradeUpdationReq.TradePos(i).DealerID <> "" Then
                     Dim udtResGetTradesData As FuncResponse = g_oBusLogic.GetTradesDataUpdate(oTradeUpdationReq.TradePos(i).OrdTrdNo.Trim, oTradeUpdationReq.TradePos(i).Segment.Trim, oTradeUpdationReq.TradePos(i).DealerID.Trim, oTradeUpdationReq.TradePos(i).LoginId.Trim)
+                    If Not udtResGetTradesData.bStatus Then
+                        SendErrorMsg(SocketID, udtResGetTradesData.Msg, MsgCd)
+                        Exit Sub
+                    End If
                 End If
             Next
             If oTradeUpdationReq.SendComp Then
@@ -278,6 +282,10 @@ Partial Module mdlReq_xHawkEye
             For i = 0 To TradeUpdationRes.cNoOfRecs - 1
                 If oTradeUpdationReq.TradePos(i).DealerID <> "" Then
                     Dim udtResGetTradesData As FuncResponse = g_oBusLogic.GetTradesDataUpdateNew(oTradeUpdationReq.TradePos(i).ClientName.Trim, oTradeUpdationReq.TradePos(i).DealerID.Trim, oTradeUpdationReq.TradePos(i).SalesPersonName.Trim)
+                    If Not udtResGetTradesData.bStatus Then
+                        SendErrorMsg(SocketID, udtResGetTradesData.Msg, MsgCd)
+                        Exit Sub
+                    End If
                 End If
             Next
             If oTradeUpdationReq.SendComp Then
