@@ -96,7 +96,7 @@ Module mdlreq_Utils
                 iCntLastQty = -1
                 oRes.NoOfRecords = 50
                 oRes.DownloadComplete = 0
-                For Each r In dv.Table.Rows
+                For Each r In dv.ToTable().Rows
                     ' Prices are sent multiplied by 100. Example: 123.45 becomes 12345.
                     oRes.Data(iCtr).LastRate = CDbl(r("LastRate")) * 100
                     oRes.Data(iCtr).ATP = CDbl(r("ATP")) * 100
@@ -284,9 +284,9 @@ Module mdlreq_Utils
                 Dim oRdata As xHawkEyeStructures.mdlStructures.stGetScripNames
                 oRdata = New xHawkEyeStructures.mdlStructures.stGetScripNames
 
-                ' Pktcount starts at Ceiling(rows / 100) and drops by one before each intermediate
+                ' Pktcount starts at Ceiling(rows / 50) and drops by one before each intermediate
                 ' send.
-                oRdata.Pktcount = Math.Ceiling(dt.Rows.Count / 100)
+                oRdata.Pktcount = Math.Ceiling(dt.Rows.Count / 50)
                 For i = 0 To dt.Rows.Count - 1
                     Dim k As Integer = i Mod 100
                     oRdata.Name = dt.Rows(i).Item("NAME").ToString
