@@ -223,6 +223,7 @@ Partial Public Class clsLimit
             Dim strCheck As String = "SELECT COunt(*) FROm LIMITRELEASEREQUESTS WHERE REQUESTBY=@EntityId AND ClientCode=@ClientCode AND isFreed=0 AND ReqId=@ReqId"
             Using oConn As New SqlConnection(LimitConnectionString)
                 oConn.Open()
+                Using oTran As SqlTransaction = oConn.BeginTransaction()
                 For i = 0 To alData.Count - 1
                     ' Every element of alData must be a LimitRelease. Any other type throws on
                     ' this assignment and ends in the Catch with "Error requesting".
@@ -231,7 +232,7 @@ Partial Public Class clsLimit
                         ' Entries with a blank EntityId are skipped. A Nothing EntityId or
                         ' ClientCode throws on Trim instead.
                         If stREq.LimitReleaseData(p).EntityId.Trim <> "" Then
-                            Using oCheckCmd As New SqlCommand(strCheck, oConn)
+                            Using oCheckCmd As New SqlCommand(strCheck, oConn, oTran)
                                 oCheckCmd.Parameters.AddWithValue("@EntityId", stREq.LimitReleaseData(p).EntityId.Trim)
                                 oCheckCmd.Parameters.AddWithValue("@ClientCode", stREq.LimitReleaseData(p).ClientCode.Trim)
                                 oCheckCmd.Parameters.AddWithValue("@ReqId", stREq.LimitReleaseData(p).iReqId)
@@ -239,13 +240,13 @@ Partial Public Class clsLimit
                             End Using
                             ' A pending match ends the whole call with this message at once, and
                             ' later entries are not tried. Rows inserted earlier in this call
-                            ' stay, because the inserts run without a transaction.
+                            ' are rolled back with the uncommitted transaction.
                             If iVal > 0 Then
                                 stFnRes.bStatus = False
                                 stFnRes.Msg = "Previous request not yet cleared"
                                 Return stFnRes
                             End If
-                            Using oInsertCmd As New SqlCommand(strInsert, oConn)
+                            Using oInsertCmd As New SqlCommand(strInsert, oConn, oTran)
                                 oInsertCmd.Parameters.AddWithValue("@ReqId", stREq.LimitReleaseData(p).iReqId)
                                 oInsertCmd.Parameters.AddWithValue("@EntityId", stREq.LimitReleaseData(p).EntityId.Trim)
                                 oInsertCmd.Parameters.AddWithValue("@ClientCode", stREq.LimitReleaseData(p).ClientCode.Trim)
@@ -257,6 +258,8 @@ Partial Public Class clsLimit
                         End If
                     Next p
                 Next i
+                oTran.Commit()
+                End Using
             End Using
             ' bVal holds only the result of the last insert made. If no entry has a non-blank
             ' EntityId, nothing is inserted and the call reports "Failed to submit request".
