@@ -441,7 +441,7 @@ Partial Public Class clsBusLogic
     End Function
 
     ''' <summary>
-    ''' The Catch here does not call ErrorLog, so a failure returns Nothing with no log entry.
+    ''' The Catch here calls ErrorLog, so a failure returns Nothing after a log entry.
     ''' </summary>
     Public Function GetMTFLiveDtData(ByVal stDtDetails As ClientPosnRequest) As DataTable
         Try
@@ -462,6 +462,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process MTF Live Data"}
             Return Nothing
         End Try
@@ -469,7 +470,7 @@ Partial Public Class clsBusLogic
     End Function
 
     ''' <summary>
-    ''' As in GetMTFLiveDtData, the Catch does not log. A failure and a missing result both return
+    ''' Unlike GetMTFLiveDtData, the Catch does not log. A failure and a missing result both return
     ''' Nothing.
     ''' </summary>
     Public Function GetTradingWithoutMoneyDtData(ByVal stDtDetails As ClientPosnRequest) As DataTable
@@ -545,6 +546,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process Pledge Report V"}
             Return Nothing
         End Try
@@ -554,7 +556,7 @@ Partial Public Class clsBusLogic
 
 #Region "Commodity TurnOver"
     ''' <summary>
-    ''' The Catch does not log. An error and a Nothing result both reach the caller as Nothing.
+    ''' The Catch logs the error. An error and a Nothing result both reach the caller as Nothing.
     ''' </summary>
     Public Function GetCommodityTurnOver(ByVal stDtDetails As ClientPosnRequest) As DataTable
 
@@ -586,6 +588,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process Commodity TurnOver Report"}
             Return Nothing
         End Try
