@@ -28,6 +28,7 @@ Partial Public Class clsBusLogic
             ' as Nothing.
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Commodity MTF Report"
@@ -320,6 +321,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Client Remarks"
