@@ -447,7 +447,7 @@ Partial Public Class clsBusLogic
 
     ''' <summary>
     ''' Returns the table as fetched, including an empty one. It returns Nothing on a missing
-    ''' table or any exception, and makes no ErrorLog call.
+    ''' table or any exception, and an exception is passed to ErrorLog first.
     ''' </summary>
     Public Function getMaalClientData(ByVal stDtDetails As ClientPosnRequest) As DataTable
         Try
@@ -468,6 +468,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim fResp As New FuncResponse
             fResp.bStatus = False
             fResp.Msg = "Failed to Process Client Analysis Data"
@@ -496,6 +497,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim fResp As New FuncResponse
             fResp.bStatus = False
             fResp.Msg = "Failed to Process Client Analysis Data"
@@ -577,6 +579,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim fResp As New FuncResponse
             fResp.bStatus = False
             fResp.Msg = "Failed to Process Client Analysis Data"
