@@ -4,6 +4,7 @@ Imports ClassLibrary
 Imports ClassLibrary.mdlCommon
 Imports ClassLibrary.mdlStructure
 Imports System.Data.SqlClient
+Imports System.Text.RegularExpressions
 
 Partial Public Class clsBusLogic
     Inherits clsLimit
@@ -169,6 +170,10 @@ Partial Public Class clsBusLogic
             Dim sWhereMbrclientSumm As String = ""
             Dim sWhereMbrclientMTM As String = ""
 
+            If ReqStru.Series.Trim <> "" AndAlso Not IsSummaryMTMFilterValid(ReqStru.Series.Trim) Then
+                Return New FuncResponse With {.bStatus = False, .Msg = "Invalid MTM Filter For Summary Report"}
+            End If
+
             If Not (ReqStru.ClientCode.Trim = "" OrElse ReqStru.Series.Trim = "") Then
                 sWhere = " WHERE C.BranchID = '" + ReqStru.ClientCode.Trim.Replace("'", "''") + "'"
                 sWhereMbrclientMTM = "AND X.MTMPerc " + ReqStru.Series.Trim + ""
@@ -212,6 +217,10 @@ Partial Public Class clsBusLogic
             ErrorLog(ex)
             Return New FuncResponse With {.bStatus = False, .Msg = "Failed to Process For Summary Report"}
         End Try
+    End Function
+
+    Private Function IsSummaryMTMFilterValid(ByVal sSeries As String) As Boolean
+        Return Regex.IsMatch(sSeries, "^\s*((<=|>=|<>|!=|=|<|>)\s*-?[0-9]+(\.[0-9]+)?|BETWEEN\s+-?[0-9]+(\.[0-9]+)?\s+AND\s+-?[0-9]+(\.[0-9]+)?)\s*$", RegexOptions.IgnoreCase)
     End Function
 
 
