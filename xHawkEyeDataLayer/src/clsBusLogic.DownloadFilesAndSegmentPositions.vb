@@ -113,7 +113,7 @@ Partial Public Class clsBusLogic
 
     ''' <summary>
     ''' Returns the table from the client analysis procedure for one login and client code, or
-    ''' Nothing on any failure. Exceptions here are not passed to ErrorLog, so this method writes no
+    ''' Nothing on any failure. Exceptions here are passed to ErrorLog, so this method writes a
     ''' log entry when it fails.
     ''' </summary>
     Public Function getMaalClientAnalysisData(ByVal stDtDetails As ClientPosnRequest) As DataTable
@@ -142,13 +142,14 @@ Partial Public Class clsBusLogic
             Dim fnResp As New ClassLibrary.mdlStructure.FuncResponse
             fnResp.bStatus = False
             fnResp.Msg = "Failed to Process Client Analysis Data"
+            ErrorLog(ex)
             Return Nothing
         End Try
     End Function
 
     ''' <summary>
     ''' Returns the unpledge report for one login. No client code is sent, so the rows are scoped
-    ''' only by the login and the four numeric inputs. Returns Nothing on any failure, without
+    ''' only by the login and the four numeric inputs. Returns Nothing on any failure, after
     ''' logging.
     ''' </summary>
     Public Function getUnPledgeReportI(ByVal stDtDetails As ClientPosnRequest) As DataTable
@@ -179,13 +180,14 @@ Partial Public Class clsBusLogic
             Dim fnResp As New ClassLibrary.mdlStructure.FuncResponse
             fnResp.bStatus = False
             fnResp.Msg = "Failed to Process UnPledgeReport I Report"
+            ErrorLog(ex)
             Return Nothing
         End Try
     End Function
 
     ''' <summary>
     ''' Detail rows for one client code under the given Filter. LoginID is not sent. Returns Nothing
-    ''' on any failure, without logging.
+    ''' on any failure, after logging.
     ''' </summary>
     Public Function getUnPledgeReportIDetails(ByVal stDtDetails As ClientPosnRequest) As DataTable
         Try
@@ -211,6 +213,7 @@ Partial Public Class clsBusLogic
             Dim fnResp As New ClassLibrary.mdlStructure.FuncResponse
             fnResp.bStatus = False
             fnResp.Msg = "Failed to Process UnPledgeReport I Report"
+            ErrorLog(ex)
             Return Nothing
         End Try
     End Function
