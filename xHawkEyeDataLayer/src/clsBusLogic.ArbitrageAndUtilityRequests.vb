@@ -249,8 +249,8 @@ Partial Public Class clsBusLogic
             ' bStatus and Msg are reset here. After return they reflect only this second block,
             ' not the trades block above.
             oFuncRes.bStatus = False
-            If Not IsNothing(oDataTable) Then
-                If oDataTable.Rows.Count >= 1 Then
+            If Not IsNothing(oDAvgDT) Then
+                If oDAvgDT.Rows.Count >= 1 Then
                     oFuncRes.bStatus = True
                     oFuncRes.Msg = ""
                     oDAvgDT.TableName = "TradesAvgData"
