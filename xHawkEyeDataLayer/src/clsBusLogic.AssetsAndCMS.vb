@@ -178,9 +178,9 @@ Partial Public Class clsBusLogic
             End If
 
             If iAssetId = 0 Then
-                stRetvalues.bStatus = True
-            Else
                 stRetvalues.bStatus = False
+            Else
+                stRetvalues.bStatus = True
             End If
         Catch ex As Exception
             ErrorLog(ex)
