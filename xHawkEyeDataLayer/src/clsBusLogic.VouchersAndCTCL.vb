@@ -324,6 +324,7 @@ Partial Public Class clsBusLogic
                 cmdDisplay.Parameters.AddWithValue("@DateFrom", CStr(oDataRequest.DisplayRqData.DateFrom))
                 cmdDisplay.Parameters.AddWithValue("@DateTo", CStr(oDataRequest.DisplayRqData.DateTo))
             End If
+            If sSql.EndsWith("WHERE ") Then sSql = sSql.Substring(0, sSql.Length - 6)
             cmdDisplay.CommandText = sSql
             Using cnDisplay As New SqlConnection(Me.ConnectionString)
                 cmdDisplay.Connection = cnDisplay
@@ -376,11 +377,13 @@ Partial Public Class clsBusLogic
             Dim i As Integer
             oFuncRes.oRetObject = Nothing
             oFuncRes.bStatus = False
+            Dim bAllOk As Boolean = True
             For i = 0 To OUpdate.DisplayUpdateData.Length - 1
                 If OUpdate.DisplayUpdateData(i).TerminalID <> Nothing Then
                     sSql = "UPDATE CTCL SET status='1' WHERE ctclterminalid='" & OUpdate.DisplayUpdateData(i).TerminalID.Trim.Replace("'", "''") & "' "
+                    bAllOk = objCLSADO.ExecuteNonQuery(sSql, Me.ConnectionString) AndAlso bAllOk
+                    oFuncRes.bStatus = bAllOk
                 End If
-                oFuncRes.bStatus = objCLSADO.ExecuteNonQuery(sSql, Me.ConnectionString)
             Next
             Return oFuncRes
         Catch ex As Exception
