@@ -70,7 +70,7 @@ Partial Public Class clsBusLogic
             ' Expiry is sent as BigInt, so it must fit a 64-bit integer. Values that do not
             ' convert fail inside the catch.
             oADO.AddParameterToSQLCommand(SqlDbType.BigInt, "@ExpiryDt", ReqStru.Expiry, ParameterDirection.Input)
-            oADO.AddParameterToSQLCommand(SqlDbType.Int, "@Option", ReqStru.Expiry, ParameterDirection.Input)
+            oADO.AddParameterToSQLCommand(SqlDbType.Int, "@Option", ReqStru.Filter, ParameterDirection.Input)
             dt = oADO.GetDataTableFromSP(ConnectionString)
             If Not IsNothing(dt) Then
                 If dt.Rows.Count >= 1 Then
@@ -185,7 +185,7 @@ Partial Public Class clsBusLogic
             Dim oADO As New clsADO
             oADO.BuildNewSQLCommand(g_SP_PROC_ACELatestSPAN)
             oADO.AddParameterToSQLCommand(SqlDbType.BigInt, "@ExpiryDt", ReqStru.Expiry, ParameterDirection.Input)
-            oADO.AddParameterToSQLCommand(SqlDbType.Int, "@Option", ReqStru.Expiry, ParameterDirection.Input)
+            oADO.AddParameterToSQLCommand(SqlDbType.Int, "@Option", ReqStru.Filter, ParameterDirection.Input)
             dt = oADO.GetDataTableFromSP(ConnectionString)
             If Not IsNothing(dt) Then
                 If dt.Rows.Count >= 1 Then
