@@ -319,6 +319,7 @@ Partial Public Class clsBusLogic
             End If
             Return Nothing
         Catch ex As Exception
+            ErrorLog(ex)
             Dim objFunResp As New FuncResponse
             objFunResp.bStatus = False
             objFunResp.Msg = "Failed to Process Analysis Report"
