@@ -346,9 +346,10 @@ Partial Public Class clsBusLogic
     ''' <summary>
     ''' Sends every row whose SELECT column is true to Proc_TradesApproval, one procedure call per
     ''' row. Each call stands alone, so if a later row throws, rows already sent stay approved. If
-    ''' an exception is logged, the caller receives Nothing, because the Catch branch has no Return.
+    ''' an exception is logged, the caller receives bStatus False and the count already approved.
     ''' </summary>
     Public Function GetTradesApproval1(dt As DataTable) As FuncResponse
+        Dim nCount As Integer = 0
         Try
             Dim oResp As New FuncResponse
             Dim oDetails As New stClientDetails
@@ -366,7 +367,9 @@ Partial Public Class clsBusLogic
                     dadDetails.AddParameterToSQLCommand(SqlDbType.Int, "@SrNo", dt.Rows(i)("SrNo"), ParameterDirection.Input)
                     dadDetails.AddParameterToSQLCommand(SqlDbType.VarChar, "@ClientCode", dt.Rows(i)("ClientCode"), ParameterDirection.Input)
                     dadDetails.ExecuteStoredProcedure(ConnectionString)
-                    oResp.Msg = CStr(dt.Rows.Count) & "Approved Successfully"
+                    nCount += 1
+                    oResp.bStatus = True
+                    oResp.Msg = CStr(nCount) & "Approved Successfully"
                 End If
             Next
             Return oResp
@@ -375,16 +378,18 @@ Partial Public Class clsBusLogic
             mdlCommon.ErrorLog(ex)
             Dim oResp As New FuncResponse
             oResp.bStatus = False
-            oResp.Msg = " Failed to Approve Trades "
+            oResp.Msg = " Failed to Approve Trades " & CStr(nCount) & " Approved"
+            Return oResp
         End Try
     End Function
 
     ''' <summary>
     ''' Mirror of GetTradesApproval1 that calls Proc_TradesRejection instead. It has the same rules:
     ''' per-row calls, SELECT must convert to Boolean, rows already sent stay rejected if a later
-    ''' one throws, and the result is Nothing after a logged exception.
+    ''' one throws, and a logged exception gives bStatus False with the count already rejected.
     ''' </summary>
     Public Function GetTradesRejection(dt As DataTable) As FuncResponse
+        Dim nCount As Integer = 0
         Try
             Dim oResp As New FuncResponse
             Dim oDetails As New stClientDetails
@@ -396,7 +401,9 @@ Partial Public Class clsBusLogic
                     dadDetails.AddParameterToSQLCommand(SqlDbType.Int, "@SrNo", dt.Rows(i)("SrNo"), ParameterDirection.Input)
                     dadDetails.AddParameterToSQLCommand(SqlDbType.VarChar, "@ClientCode", dt.Rows(i)("ClientCode"), ParameterDirection.Input)
                     dadDetails.ExecuteStoredProcedure(ConnectionString)
-                    oResp.Msg = CStr(dt.Rows.Count) & "Rejected Successfully"
+                    nCount += 1
+                    oResp.bStatus = True
+                    oResp.Msg = CStr(nCount) & "Rejected Successfully"
                 End If
             Next
             Return oResp
@@ -405,7 +412,8 @@ Partial Public Class clsBusLogic
             mdlCommon.ErrorLog(ex)
             Dim oResp As New FuncResponse
             oResp.bStatus = False
-            oResp.Msg = " Failed to Rejected Trades "
+            oResp.Msg = " Failed to Rejected Trades " & CStr(nCount) & " Rejected"
+            Return oResp
         End Try
     End Function
 #End Region
