@@ -232,10 +232,11 @@ Partial Public Class clsBusLogic
     End Function
     ''' <summary>
     ''' Only the client code goes to the procedure, so the rows to apply must already be in
-    ''' tmp_RMSCheckDtls when it runs. Keep the bulk copy first. Errors are only logged, so the
-    ''' caller learns nothing of a failed copy or call.
+    ''' tmp_RMSCheckDtls when it runs. Keep the bulk copy first. Errors are logged and reported
+    ''' to the caller through bStatus and Msg.
     ''' </summary>
     Public Function AMDClientMasterSPAN(ByVal dt As DataTable, ByVal clientCode As String) As mdlStructure.FuncResponse
+        Dim bStatus As New mdlStructure.FuncResponse
         Try
             Dim objADo As New clsADO
             ' The SPAN, exposure, MTM and position-limit methods all stage into this same table
@@ -243,10 +244,13 @@ Partial Public Class clsBusLogic
             objADo.BulkCopy(dt, "tmp_RMSCheckDtls", Me.ConnectionString, 300, 500)
             objADo.BuildNewSQLCommand("Proc_amdClientMasterSPAN")
             objADo.AddParameterToSQLCommand(SqlDbType.VarChar, "@Clientcode", clientCode, ParameterDirection.Input)
-            objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
+            bStatus.bStatus = objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
         Catch ex As Exception
             ErrorLog(ex)
+            bStatus.bStatus = False
+            bStatus.Msg = " Failed to Process ClientMaster SPAN Data "
         End Try
+        Return bStatus
     End Function
     ''' <summary>
     ''' The procedure gets only the client code and reads the staged rows from tmp_RMSCheckDtls, so
@@ -295,18 +299,23 @@ Partial Public Class clsBusLogic
     End Function
     ''' <summary>
     ''' Stages into tmp_CMTMLink rather than tmp_RMSCheckDtls, then runs the link procedure for this
-    ''' client code. The copy must precede the call, and errors are only logged.
+    ''' client code. The copy must precede the call, and errors are logged and reported through
+    ''' bStatus and Msg.
     ''' </summary>
     Public Function AMDClientMasterCMTMLink(ByVal dt As DataTable, ByVal clientCode As String) As mdlStructure.FuncResponse
+        Dim bStatus As New mdlStructure.FuncResponse
         Try
             Dim objADo As New clsADO
             objADo.BulkCopy(dt, "tmp_CMTMLink", Me.ConnectionString, 300, 500)
             objADo.BuildNewSQLCommand("Proc_amdClientMasterCMTMLink")
             objADo.AddParameterToSQLCommand(SqlDbType.VarChar, "@Clientcode", clientCode, ParameterDirection.Input)
-            objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
+            bStatus.bStatus = objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
         Catch ex As Exception
             ErrorLog(ex)
+            bStatus.bStatus = False
+            bStatus.Msg = " Failed to Process ClientMaster CMTM Link Data "
         End Try
+        Return bStatus
     End Function
     ''' <summary>
     ''' Fetches one client's master data of the given Type. bStatus is set True only when rows come
