@@ -519,6 +519,7 @@ Partial Public Class clsBusLogic
 
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim stResponse As FuncResponse = New FuncResponse
             stResponse.bStatus = False
             stResponse.Msg = "Failed to Process Cash M2M Data"
@@ -552,6 +553,7 @@ Partial Public Class clsBusLogic
 
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim stResponse As FuncResponse = New FuncResponse
             stResponse.bStatus = False
             stResponse.Msg = "Failed to Process Cash M2M Data"
@@ -587,6 +589,7 @@ Partial Public Class clsBusLogic
 
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim stResponse As FuncResponse = New FuncResponse
             stResponse.bStatus = False
             stResponse.Msg = "Failed to Process Online Risk Report"
@@ -618,6 +621,7 @@ Partial Public Class clsBusLogic
 
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim stResponse As FuncResponse = New FuncResponse
             stResponse.bStatus = False
             stResponse.Msg = "Failed to Process Online Risk Report Family"
