@@ -352,7 +352,7 @@ Partial Public Class clsBusLogic
     End Function
     ''' <summary>
     ''' This bulk-loads the rows of dt into dbo.OfflineOrders. On success the response is returned
-    ''' as constructed, with no Msg or oRetObject set.
+    ''' with bStatus True and no Msg or oRetObject set.
     ''' </summary>
     Public Function setOfflineOrders(dt As DataTable) As FuncResponse
         Try
@@ -384,6 +384,7 @@ Partial Public Class clsBusLogic
                 ' ArgumentNullException.
                 bulkCopy.WriteToServer(dt)
             End Using
+            objServiceResp.bStatus = True
             Return objServiceResp
 
         Catch ex As Exception
@@ -403,15 +404,16 @@ Partial Public Class clsBusLogic
             objServiceResp = objADO.GetDataTableFromSP(ConnectionString)
             Return objServiceResp
         Catch ex As Exception
-            ' Any exception here is swallowed without a call to ErrorLog and turned into Nothing.
+            ErrorLog(ex)
+            ' Any exception here is logged and turned into Nothing.
             ' A Nothing table from the procedure comes back the same way, so callers must check
             ' for Nothing and cannot tell the two apart.
             Return Nothing
         End Try
     End Function
     ''' <summary>
-    ''' This bulk-loads the rows of dt into OfflineOrdersmcx. On success the response is returned as
-    ''' constructed, with no Msg or oRetObject set.
+    ''' This bulk-loads the rows of dt into OfflineOrdersmcx. On success the response is returned with
+    ''' bStatus True and no Msg or oRetObject set.
     ''' </summary>
     Public Function setOfflineOrdersmcx(dt As DataTable) As FuncResponse
         Try
@@ -440,6 +442,7 @@ Partial Public Class clsBusLogic
                 bulkCopy.ColumnMappings.Add("EnteredAt", "enteredat")
                 bulkCopy.WriteToServer(dt)
             End Using
+            objServiceResp.bStatus = True
             Return objServiceResp
 
         Catch ex As Exception
@@ -449,7 +452,7 @@ Partial Public Class clsBusLogic
     End Function
     ''' <summary>
     ''' This loads dt into OfflineOrdersmcx1 and then runs proc_offlineorders. On success the
-    ''' response is returned as constructed.
+    ''' response is returned with bStatus True.
     ''' </summary>
     Public Function setGenerateFile(dt As DataTable) As FuncResponse
         Try
@@ -464,7 +467,7 @@ Partial Public Class clsBusLogic
             ' proc_offlineorders is set up before the copy but runs only after BulkCopy returns
             ' without an exception. If the copy throws, the procedure is never run.
             objADO.BulkCopy(dt, "OfflineOrdersmcx1", ConnectionString, 300, 500)
-            objADO.ExecuteStoredProcedure(ConnectionString, Nothing)
+            objServiceResp.bStatus = objADO.ExecuteStoredProcedure(ConnectionString, Nothing)
             Return objServiceResp
 
         Catch ex As Exception
