@@ -68,7 +68,7 @@ Partial Public Class clsBusLogic
             DataADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@DealerId", sDealerID.Trim, ParameterDirection.Input)
             DataADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", sSeg.Trim, ParameterDirection.Input)
 
-            DataADO.GetDataTableFromSP(ConnectionString)
+            FR.bStatus = Not IsNothing(DataADO.GetDataTableFromSP(ConnectionString))
 
             Return FR
         Catch ex As Exception
@@ -92,7 +92,7 @@ Partial Public Class clsBusLogic
             DataADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@DealerId", sDealerID.Trim, ParameterDirection.Input)
             DataADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@SalesPerson", sSalesPerson.Trim, ParameterDirection.Input)
 
-            DataADO.GetDataTableFromSP(ConnectionString)
+            FR.bStatus = Not IsNothing(DataADO.GetDataTableFromSP(ConnectionString))
 
             Return FR
         Catch ex As Exception
