@@ -554,7 +554,7 @@ Partial Public Class clsBusLogic
             ' yet committed.
             strSql = " SELECT Feature,Title,Description FROM WHATSNEW WN WITH(NOLOCK) INNER JOIN " & vbCrLf _
                 & " WhatsNewFeatures WF WITH(NOLOCK) ON WN.SrNo=WF.SrNo AND WN.SrNo IN (SELECT MAX(SrNo) FROM " & vbCrLf _
-                & " WhatsNew WI WITH(NOLOCK) WHERE WN.ProductName='" & g_sClientProductName.Trim.Replace("'", "''") & "')"
+                & " WhatsNew WI WITH(NOLOCK) WHERE WI.ProductName='" & g_sClientProductName.Trim.Replace("'", "''") & "')"
             dtResults = DA.GetDataTable(strSql, ConnectionString)
             If Not IsNothing(dtResults) Then
                 If dtResults.Rows.Count > 0 Then
