@@ -225,6 +225,7 @@ Partial Public Class clsBusLogic
 
                 stRes.Msg = "Circular Upload Saved Successfully"
             Else
+                stRes.bStatus = False
                 stRes.Msg = "Failed to save Circular Upload"
             End If
         Catch ex As Exception
