@@ -690,17 +690,14 @@ Public Class ClsDashBoard
                 Dim sSeg As String = ""
                 If stCDBLoadReq.StrValue1.Trim = "" Or stCDBLoadReq.StrValue1.Trim = "" Then
                     sSeg = "TD"
-                    ' Writing the default back into StrValue1 changes what the later blocks of
-                    ' this same call read. With iReport 0 and an empty StrValue1, block 26 then
-                    ' sends iVal2 as @IsLoss instead of 0, and block 31 sends "TD" as @OpType.
-                    ' Block 12 runs before this line and still sees the empty value.
-                    stCDBLoadReq.StrValue1 = sSeg.Trim
+                    ' The default stays in sSeg, so the later blocks of this same call still read
+                    ' the StrValue1 that the caller passed.
                 Else
                     sSeg = stCDBLoadReq.StrValue1.Trim
                 End If
 
                 oClsADO.BuildNewSQLCommand("Proc_CDB_ClientWiseMgn")
-                oClsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@Seg", stCDBLoadReq.StrValue1.Trim, ParameterDirection.Input)
+                oClsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@Seg", sSeg, ParameterDirection.Input)
 
                 Dim dtMgn As DataTable
                 dtMgn = oClsADO.GetDataTableFromSP(ConnectionString)
@@ -754,8 +751,7 @@ Public Class ClsDashBoard
                 End If
 
             End If
-            ' This block reads StrValue1 after the margin block may have replaced an empty value
-            ' with "TD".
+            ' This block reads StrValue1 as the caller passed it.
             If stCDBLoadReq.iReport = 31 Or stCDBLoadReq.iReport = 0 Then
                 bProcessed = True
                 oClsADO.BuildNewSQLCommand("Proc_CDBLongShort")
@@ -1346,7 +1342,7 @@ Public Class ClsDashBoard
             Dim stClntDtls As New mdlStructures.stClientDetails
             oClsADO.BuildNewSQLCommand("Proc_CSS_ClientPositionData")
             oClsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@ClientCode", pClientCode.Trim, ParameterDirection.Input)
-            oClsADO.AddParameterToSQLCommand(SqlDbType.SmallInt, "@IsBOD", 1, ParameterDirection.Input)
+            oClsADO.AddParameterToSQLCommand(SqlDbType.SmallInt, "@IsBOD", If(IsBOD, 1, 0), ParameterDirection.Input)
             oClsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", pSegment.Trim, ParameterDirection.Input)
             oClsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@LoginID", pLoginID.Trim, ParameterDirection.Input)
 
