@@ -117,7 +117,7 @@ Partial Public Class clsLimit
             ' return uncommitted rows.
             sSQL = "SELECT * FROM WithDrawalRequest  WITH(NOLOCK) WHERE isProcessed='True' AND PODNO='' AND Vendor=''"
             dt = oClsADO.GetDataTable(sSQL, Me.LimitConnectionString)
-            If Not IsNothing(dt) And dt.Rows.Count > 0 Then
+            If Not IsNothing(dt) AndAlso dt.Rows.Count > 0 Then
                 mReturn.bStatus = True
                 mReturn.oRetObject = dt
             Else
@@ -245,12 +245,12 @@ Partial Public Class clsLimit
             ' wildcards.
             Dim sSQL As String = "SELECT TOP 1 *,2 RC FROM EntityMaster WITH(NOLOCK) WHERE Lineage Like '%" & LoginID.Trim.Replace("'", "''") & "%'"
             dtLinLogin = oclsADO.GetDataTable(sSQL, Me.LimitConnectionString)
-            ' If a query returns no row, Rows(0) throws. The Catch only logs, so the function then
-            ' returns 0.
-            RCbolin = dtLinLogin.Rows(0).Item("RC")
+            ' A query that returns no row adds nothing. On any other error the Catch only logs, so
+            ' the function then returns 0.
+            RCbolin = If(dtLinLogin.Rows.Count > 0, CInt(dtLinLogin.Rows(0).Item("RC")), 0)
             sSQL = "SELECT TOP 1 *,1 RC FROM EntityMaster WITH(NOLOCK) WHERE BackOfficeLogin Like '%" & LoginID.Trim.Replace("'", "''") & "%'"
             dtBackOfficeLogin = oclsADO.GetDataTable(sSQL, Me.LimitConnectionString)
-            RCbo = dtBackOfficeLogin.Rows(0).Item("RC")
+            RCbo = If(dtBackOfficeLogin.Rows.Count > 0, CInt(dtBackOfficeLogin.Rows(0).Item("RC")), 0)
             Return RCbolin + RCbo
         Catch ex As Exception
             ErrorLog(ex)
@@ -293,7 +293,7 @@ Partial Public Class clsLimit
 
             ' An empty result sets "No Details" with bStatus False, the same flag an error
             ' produces.
-            If Not IsNothing(dtReqDetail) And dtReqDetail.Rows.Count > 0 Then
+            If Not IsNothing(dtReqDetail) AndAlso dtReqDetail.Rows.Count > 0 Then
                 oResponse.bStatus = True
                 oResponse.Msg = ""
                 oResponse.oRetObject = dtReqDetail
