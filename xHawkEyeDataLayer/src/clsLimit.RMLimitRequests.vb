@@ -148,7 +148,7 @@ Partial Public Class clsLimit
                 End If
                 Dim BRej As Boolean = False
                 If (oSearchRequest.Status.Trim <> "@") Then
-                    If (oSearchRequest.Status.Trim = "REJECTED" OrElse oSearchRequest.Status.Trim = "RMSSTATUS") Then
+                    If (oSearchRequest.Status.Trim = "REJECTED") Then
                         sQuery += " (SELECT * FROM "
                         BRej = True
                     End If
@@ -244,7 +244,7 @@ Partial Public Class clsLimit
                 ' row per transaction.
                 If oSearchRequest.Status.Trim <> "@" Then
                     If oSearchRequest.Status.Trim = "IN PROCESS" Then
-                        sQuery += "AND  LRT.UpdatedOn IN (SELECT MAX(UPDATEDON) FROM LimitRequestTransaction LRI  WITH(NOLOCK) WHERE LRT.ReqId=LRI.ReqId AND Status NOT IN (7,8,9)) AND Status=2  OR iReRequested=1" & vbCrLf
+                        sQuery += "AND  (LRT.UpdatedOn IN (SELECT MAX(UPDATEDON) FROM LimitRequestTransaction LRI  WITH(NOLOCK) WHERE LRT.ReqId=LRI.ReqId AND Status NOT IN (7,8,9)) AND Status=2  OR iReRequested=1)" & vbCrLf
                     ElseIf oSearchRequest.Status.Trim = "APPROVED" Then
                         ' Keeps the transaction row that matches the latest non-re-requested
                         ' status 5 entry.
