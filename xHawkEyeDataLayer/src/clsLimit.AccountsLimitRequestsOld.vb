@@ -114,9 +114,9 @@ Partial Public Class clsLimit
                 Else
                     If strBranch = "" Or strBranch = "0" Then
                         qry += " WHERE BRANCHID IN ( " & _
-                                " SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT entityid FROM entitymaster WHERe Lineage LIKE '%\' + " & _
-                                "(  SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WHERE BACKOFFICELOGIN LIKE '%\' + '" + oSearchRequest.LoginID.Trim().Replace("'", "''") + "' + '\%' )" & _
-                                "+ '\%'))  " & vbCrLf
+                                " SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT EM.entityid FROM entitymaster EM INNER JOIN " & _
+                                "  ENTITYMASTER BO ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" + oSearchRequest.LoginID.Trim().Replace("'", "''") + "' + '\%' " & _
+                                "))  " & vbCrLf
                         qry += " AND LRT.UpdatedOn NOT IN (SELECT MAX(UpdatedOn) FROM LimitRequestTransaction LI WHERE LRT.ReqId=LI.ReqID HAVING MAX(Status)=14)" & vbCrLf
                     Else
                         qry += " WHERE  BranchId = '" + strBranch.Replace("'", "''") + "' AND LRT.UpdatedOn NOT IN (SELECT MAX(UpdatedOn) FROM LimitRequestTransaction LI WHERE LRT.ReqId=LI.ReqID HAVING MAX(Status) IN (14,16))" & vbCrLf
@@ -207,9 +207,9 @@ Partial Public Class clsLimit
                 Else
                     If strBranch = "" Or strBranch = "0" Then
                         qry += " WHERE BRANCHID IN ( " & _
-                                " SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT entityid FROM entitymaster WHERe Lineage LIKE '%\' + " & _
-                                "(  SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WHERE BACKOFFICELOGIN LIKE '%\' + '" + oSearchRequest.LoginID.Trim().Replace("'", "''") + "' + '\%' )" & _
-                                "+ '\%'))  " & vbCrLf
+                                " SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT EM.entityid FROM entitymaster EM INNER JOIN " & _
+                                "  ENTITYMASTER BO ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" + oSearchRequest.LoginID.Trim().Replace("'", "''") + "' + '\%' " & _
+                                "))  " & vbCrLf
                         qry += " AND LRT.UpdatedOn NOT IN (SELECT MAX(UpdatedOn) FROM LimitRequestTransaction LI WHERE LRT.ReqId=LI.ReqID HAVING MAX(Status)=14)" & vbCrLf
                     Else
                         qry += " WHERE  BranchId = '" + strBranch.Replace("'", "''") + "' AND LRT.UpdatedOn NOT IN (SELECT MAX(UpdatedOn) FROM LimitRequestTransaction LI WHERE LRT.ReqId=LI.ReqID HAVING MAX(Status) IN (14,16))" & vbCrLf
