@@ -32,7 +32,7 @@ Partial Public Class clsLimit
             oADO.BuildNewSQLCommand("Proc_NetMarginPayout")
             dt = oADO.GetDataTableFromSP(LimitConnectionString)
 
-            If IsNothing(dt) = False And dt.Rows.Count > 0 Then
+            If IsNothing(dt) = False AndAlso dt.Rows.Count > 0 Then
                 For i As Integer = 0 To dt.Rows.Count - 1 Step 1
                     bStatus = PerformCalc(dt.Rows(i))
                     If bStatus = True Then
@@ -50,9 +50,9 @@ Partial Public Class clsLimit
                         ' every TempPayouts row for the client today. It runs after either branch.
                         sTempPayoutQuery = "UPDATE TempPayouts SET STatus='APPROVED' WHERE Clientcode='" & CStr(dt.Rows(i).Item("ClientCode")).Trim.Replace("'", "''") & "' AND ProcessDate BETWEEN " & D2N(ProcessDateFrom) & " AND " & D2N(ProcessDateTo) & " "
 
-                        ' bisSuccess is overwritten on each row, so the final status reflects only
-                        ' the last row processed.
-                        bisSuccess = oADO.ExecuteNonQuery(sPayoutquery, LimitConnectionString)
+                        ' bisSuccess stays True once any row's request update succeeds, so the
+                        ' final status reflects every row processed.
+                        bisSuccess = oADO.ExecuteNonQuery(sPayoutquery, LimitConnectionString) OrElse bisSuccess
                         oADO.ExecuteNonQuery(PayincludingEquity, LimitConnectionString)
 
                     Else
@@ -61,7 +61,7 @@ Partial Public Class clsLimit
 
                         sTempPayoutQuery = "UPDATE TempPayouts SET STatus='REJECTED' WHERE Clientcode='" & CStr(dt.Rows(i).Item("ClientCode")).Trim.Replace("'", "''") & "' AND ProcessDate BETWEEN " & D2N(ProcessDateFrom) & " AND " & D2N(ProcessDateTo) & " "
 
-                        bisSuccess = oADO.ExecuteNonQuery(sPayoutquery, LimitConnectionString)
+                        bisSuccess = oADO.ExecuteNonQuery(sPayoutquery, LimitConnectionString) OrElse bisSuccess
 
                     End If
                     oADO.ExecuteNonQuery(sTempPayoutQuery, LimitConnectionString)
