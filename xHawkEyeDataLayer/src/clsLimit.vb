@@ -110,9 +110,9 @@ Partial Public Class clsLimit
                         sInsert = "INSERT INTO TempPayouts SELECT ReqID,BranchId,CustomerId,ClientName,0.0,ReqDate,'Will be rejected',ProcessDate,Segment FROM WithDrawalRequest  WITH(NOLOCK) WHERE CustomerId='" & CStr(DtToPROCESS.Rows(inu)("ClientCode")).Trim.Replace("'", "''") & "' AND ProcessDate BETWEEN " & D2N(CDate(DateAdd(DateInterval.Day, -1, System.DateTime.Now).ToString("dd-MMM-yyyy"))) & " AND " & D2N(Date.Now) & "  AND isProcessed='False' AND ReqId=" & CInt(DtToPROCESS.Rows(inu)("ReqId")) & " "
 
                     End If
-                    ' bSuccess holds only the result of the last insert, so the reported status
-                    ' reflects the final row.
-                    bSuccess = Oclsado.ExecuteNonQuery(sInsert, LimitConnectionString)
+                    ' bSuccess becomes True once any insert stages a row, so the reported status
+                    ' reflects the whole run rather than the final row.
+                    If Oclsado.ExecuteNonQuery(sInsert, LimitConnectionString) Then bSuccess = True
                 Next
             End If
 
