@@ -250,8 +250,8 @@ Partial Public Class clsBusLogic : Inherits clsLimit
 
             If dtClntRTRisk.Rows.Count > 0 Then
                 ' iRowPos stays within 0 to Rows.Count - 1, so it always fits the array sized
-                ' above. A failed row is logged inside ConvertData2Structure and does not stop the
-                ' loop.
+                ' above. A failed row is logged inside ConvertData2Structure and rethrown, which
+                ' stops the loop.
                 For iRowPos As Integer = 0 To dtClntRTRisk.Rows.Count - 1
                     Me.ConvertData2Structure(oRiskyClntRes, dtClntRTRisk.Rows(iRowPos), iRowPos)
                 Next
@@ -260,7 +260,7 @@ Partial Public Class clsBusLogic : Inherits clsLimit
             Return oRiskyClntRes
         Catch ex As Exception
             ErrorLog(ex)
-            ' Nothing is returned only if an exception escapes the sizing step. The caller then
+            ' Nothing is returned if an exception escapes the sizing step or a row. The caller then
             ' reports "Unable to get Risky Clients".
             Return Nothing
         End Try
@@ -328,9 +328,8 @@ Partial Public Class clsBusLogic : Inherits clsLimit
                 .MACode = dtRow("MACode").ToString
                 .MAName = dtRow("MAName").ToString
                 ' Each amount is scaled by 100 before it is stored. Example: a LedgerBal of 12.34
-                ' becomes 1234. CDbl throws on a DBNull column. The catch below then leaves this
-                ' field and every later one at default for this row only. The caller's loop still
-                ' continues with the next row.
+                ' becomes 1234. CDbl throws on a DBNull column. The catch below logs the error and
+                ' rethrows it, so the caller reports failure rather than a half-filled row.
                 .LegderBal = CDbl(dtRow("LedgerBal")) * 100
                 .FNOPosition = CDbl(dtRow("FNOPosition")) * 100
                 .FNOMTM = CDbl(dtRow("FNOMTM")) * 100
@@ -356,6 +355,7 @@ Partial Public Class clsBusLogic : Inherits clsLimit
             End With
         Catch ex As Exception
             ErrorLog(ex)
+            Throw
         End Try
     End Sub
 
