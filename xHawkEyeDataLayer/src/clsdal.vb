@@ -120,7 +120,7 @@ Public Class clsDAL
                         ' The array is the function's return value, so a cast failure partway
                         ' through the loop returns the rows filled so far. An empty or missing
                         ' result returns Nothing.
-                        ReDim getServerMenus(dt.Rows.Count)
+                        ReDim getServerMenus(dt.Rows.Count - 1)
                         ' getServerMenus(i) would call this function again: fill the same array through a local.
                         Dim arrMenus() As stMenu = getServerMenus
                         For i As Integer = 0 To dt.Rows.Count - 1
@@ -286,12 +286,12 @@ Public Class clsDAL
             Dim sSQL As String
             Dim objADO = New clsADO
             ' If no row has DBBackupStatus 'Success', MAX yields NULL and ISNULL substitutes 0.
-            ' The string check below is what separates that fallback from a real backup date.
+            ' The date check below is what separates that fallback from a real backup date.
             sSQL = "SELECT  isnull(dbo.ntod(MAX(DataDate)),0)  DataDate FROM Databaselog WITH(NOLOCK) WHERE DBBackupStatus='Success' "
             Dim dt As DataTable
             dt = objADO.GetDataTable(sSQL, m_sConnStr)
             If Not IsNothing(dt) AndAlso dt.Rows.Count >= 1 Then
-                If Not dt.Rows(0)(0).ToString = "1/1/1900 12:00:00 AM" Then
+                If Not CDate(dt.Rows(0)(0)) = New Date(1900, 1, 1) Then
                     rStat.bStatus = True
                     rStat.Msg = CDate(dt.Rows(0)(0)).ToString("dd-MMM-yyyy HH:mm:ss")
                 Else
