@@ -713,7 +713,7 @@ Public Module mdlCommon
     ''' </summary>
     Public Function isParameterExists(ByVal SpName As String, ByVal ParamName As String, ByVal sConn As String) As Boolean
         Try
-            Dim sqlConnection As New System.Data.SqlClient.SqlConnection
+            Using sqlConnection As New System.Data.SqlClient.SqlConnection
             sqlConnection.ConnectionString = sConn
             Dim sqlCmd As New System.Data.SqlClient.SqlCommand
             sqlCmd.Connection = sqlConnection
@@ -735,6 +735,7 @@ Public Module mdlCommon
                     Return True
                 End If
             Next
+            End Using
         Catch ex As Exception
             Call ErrorLog(ex)
         End Try
