@@ -77,8 +77,8 @@ Public Class clsBCMasterUpdate
 
 
     ''' <summary>
-    ''' Text-file rule: status "1", "S" or "I", or group "R", gives "N". Comparisons are exact, so a
-    ''' status padded with spaces is not matched here.
+    ''' Text-file rule: status "1", "S" or "I", or group "R", gives "N". Comparisons are exact, so
+    ''' ReadBCMaster trims the status before the call.
     ''' </summary>
     Private Function isAllowedinMaster(ByVal SuspStatus As String, ByVal GroupName As String) As String
         Try
@@ -143,7 +143,7 @@ Public Class clsBCMasterUpdate
                         End If
                         If sLine <> "" Then
                             slines = Split(sLine, "|")
-                            Dim sAllowed As String = isAllowedinMaster(slines(cSTATUS_BC), slines(cGROUPNAME_BC))
+                            Dim sAllowed As String = isAllowedinMaster(slines(cSTATUS_BC).Trim(), slines(cGROUPNAME_BC))
 
                             ' The allowed flag is computed first, but lines whose status field is
                             ' blank are dropped.
@@ -216,7 +216,7 @@ Public Class clsBCMasterUpdate
 
             Dim oTable As DataTable
             If File.Exists(sFilePath) Then
-                Dim oStreamReader As FileStream = File.OpenRead(sFilePath)
+                Using oStreamReader As FileStream = File.OpenRead(sFilePath)
                 Dim lLength As Long = oStreamReader.Length
                 Dim buff() As Byte
                 Dim lBytesRead As Long
@@ -266,6 +266,7 @@ Public Class clsBCMasterUpdate
 
                 ' The full length is sent at the end so progress reaches the start value.
                 RaiseEvent IncrementCounter(lLength)
+                End Using
 
 
                 If oTable.Rows.Count > 0 Then
