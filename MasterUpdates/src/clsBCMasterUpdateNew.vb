@@ -66,7 +66,7 @@ Public Class clsBCMasterUpdateNew
 
     ''' <summary>
     ''' Returns "Y" only when both tests pass: the first rejects rows whose status is not "1" unless
-    ''' the group is "R", and the second rejects any status other than "S" or "I".
+    ''' the group is "R", and the second rejects status "S" or "I".
     ''' </summary>
     Private Function isAllowedinMaster(ByVal SuspStatus As String, ByVal GroupName As String) As String
 
@@ -75,7 +75,7 @@ Public Class clsBCMasterUpdateNew
                 Return "N"
             End If
 
-            If SuspStatus <> "S" And SuspStatus <> "I" Then
+            If SuspStatus = "S" Or SuspStatus = "I" Then
                 Return "N"
             End If
 
@@ -94,7 +94,7 @@ Public Class clsBCMasterUpdateNew
 
             If System.IO.File.Exists(sFilePath) = True Then
 
-                Dim filestr As System.IO.FileStream = System.IO.File.OpenRead(sFilePath)
+                Using filestr As System.IO.FileStream = System.IO.File.OpenRead(sFilePath)
                 Dim buffer() As Byte
 
                 Dim iFileSize As Long = filestr.Length
@@ -155,6 +155,7 @@ Public Class clsBCMasterUpdateNew
                 End If
                 RaiseEvent UpdatingMasterComplete()
                 Return True
+                End Using
             Else
                 RaiseEvent ErrorUpdatingMaster("BSE Cash Scrip Master file not found")
                 Exit Try
@@ -226,7 +227,7 @@ Public Class clsBCMasterUpdateNew
                         If i Mod 100 = 0 Then
                             RaiseEvent IncrementCounter(i)
                         End If
-                        System.Array.Copy(Buff, 0, buffer, 0, buffer.Length - 1)
+                        System.Array.Copy(Buff, 0, buffer, 0, buffer.Length)
                         b = BuildStru(buffer, b.GetType)
 
                         Dim smsg As String = isAllowedinMaster(b)
@@ -305,7 +306,7 @@ Public Class clsBCMasterUpdateNew
                         RaiseEvent IncrementCounter(i)
                     End If
 
-                    System.Array.Copy(Buff, 0, buffer, 0, buffer.Length - 1)
+                    System.Array.Copy(Buff, 0, buffer, 0, buffer.Length)
                     b = BuildStru(buffer, b.GetType)
                     Dim r1 As DataRow = ODT.NewRow
                     r1("scripcode") = b.Scripcode
