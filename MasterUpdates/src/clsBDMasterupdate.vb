@@ -79,6 +79,8 @@ Public Class clsBDMasterUpdate
             ClassLibrary.mdlCommon.ErrorLog(ex)
             ' The message is empty here; the exception details go only to the error log.
             RaiseEvent ErrorUpdatingMaster("")
+        Finally
+            If oStr IsNot Nothing Then oStr.Close()
         End Try
 
     End Function
@@ -156,8 +158,7 @@ Public Class clsBDMasterUpdate
                     i += 1
                     If (i Mod 100) = 0 Then RaiseEvent IncrementCounter(i)
                 Loop
-                i += 1
-                If (i Mod 100) = 0 Then RaiseEvent IncrementCounter(i)
+                RaiseEvent IncrementCounter(i)
                 If dtBse.Rows.Count > 0 Then
                     RaiseEvent EchoMsg("Updating Scripmaster to database")
                     Dim oCsh As New ClassLibrary.clsADO
@@ -175,6 +176,8 @@ Public Class clsBDMasterUpdate
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
             RaiseEvent ErrorUpdatingMaster("")
+        Finally
+            If oStr IsNot Nothing Then oStr.Close()
         End Try
     End Function
 
