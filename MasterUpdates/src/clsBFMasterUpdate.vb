@@ -18,11 +18,11 @@ Public Class clsBFMasterUpdate
     '' @param sFilePath string 
     '' returns Boolean 
     Public Function ReadBFMaster(ByVal sFilePath As String, ByVal sConnStr As String) As Boolean
+        Dim oFile As IO.FileStream = Nothing
         Try
             If IO.File.Exists(sFilePath) Then
 
                 Dim bseBFrDETStru As BSESERIES
-                Dim oFile As IO.FileStream
 
                 oFile = IO.File.OpenRead(sFilePath)
 
@@ -42,11 +42,11 @@ Public Class clsBFMasterUpdate
                 Dim oDT As DataTable
 
                 oDT = oADO.GetDataTable(sSQL, sConnStr)
-                oDT.TableName = "ScripMasterBF"
                 If oDT Is Nothing Then
                     RaiseEvent ErrorUpdatingMaster("Unable to create datatable")
                     Exit Try
                 End If
+                oDT.TableName = "ScripMasterBF"
 
                 Dim lngBytesFetched As Long = 0
                 Dim nCnt As Integer = 0
@@ -138,6 +138,8 @@ Public Class clsBFMasterUpdate
             ' The error event carries an empty message, and the exception details go only to
             ' ErrorLog.
             RaiseEvent ErrorUpdatingMaster("")
+        Finally
+            If oFile IsNot Nothing Then oFile.Close()
         End Try
 
     End Function
@@ -185,11 +187,11 @@ Public Class clsBFMasterUpdate
     ''' only when the whole load finishes.
     ''' </summary>
     Public Function ReadBCISIN(ByVal sFilePath As String, ByVal sConnStr As String) As Boolean
+        Dim oFile As IO.FileStream = Nothing
         Try
             If IO.File.Exists(sFilePath) Then
 
                 Dim bseISINStru As BSEISINScrip
-                Dim oFile As IO.FileStream
 
                 oFile = IO.File.OpenRead(sFilePath)
 
@@ -230,8 +232,7 @@ Public Class clsBFMasterUpdate
                     End If
                 Loop
 
-                nCnt += 1
-                If nCnt Mod 100 = 0 Then
+                If nCnt Mod 100 <> 0 Then
                     RaiseEvent IncrementCounter(nCnt)
                 End If
 
@@ -257,6 +258,8 @@ Public Class clsBFMasterUpdate
 
             ErrorLog(ex)
             RaiseEvent ErrorUpdatingMaster("")
+        Finally
+            If oFile IsNot Nothing Then oFile.Close()
         End Try
     End Function
 
@@ -306,7 +309,10 @@ Public Class clsBFMasterUpdate
                             RaiseEvent IncrementCounter(iCounter)
                         End If
 
-                        Array.Copy(fileContents, 0, BSEDiffArrData, 0, BSEDiffArrData.Length - 1)
+                        If fileContents.Length < BSEDiffArrData.Length Then
+                            ReDim Preserve fileContents(BSEDiffArrData.Length - 1)
+                        End If
+                        Array.Copy(fileContents, 0, BSEDiffArrData, 0, BSEDiffArrData.Length)
 
                         bseDETStru = CType(BuildStru(BSEDiffArrData, bseDETStru.GetType()), BSEScripmasterDet)
                         Dim oDR As DataRow = oDT.NewRow
