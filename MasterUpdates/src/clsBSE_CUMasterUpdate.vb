@@ -215,7 +215,7 @@ Public Class clsBSE_CUMasterUpdate
                                 .Item("Filler18") = aryFldAsPerGrp(cFiller18)
                                 .Item("Filler19") = aryFldAsPerGrp(cFiller19)
                                 .Item("Filler20") = aryFldAsPerGrp(cFiller20)
-                                .Item("InstruID") = aryFldAsPerGrp(cInstruID)
+                                If aryFldAsPerGrp(cInstruID) <> "" Then .Item("InstruID") = aryFldAsPerGrp(cInstruID)
                                 .Item("Filler21") = aryFldAsPerGrp(cFiller21)
                                 .Item("Filler22") = aryFldAsPerGrp(cFiller22)
                                 .Item("Filler23") = aryFldAsPerGrp(cFiller23)
