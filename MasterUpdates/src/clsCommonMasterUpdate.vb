@@ -84,6 +84,7 @@ Public Class clsCommonMasterUpdate
                     ' ends in the Catch.
                     If sDetails.Substring(m_iStartPosn, m_iEndPosn) <> m_sTxt2Compare Then
                         MsgBox("Does not appear to be contract.txt file")
+                        Return False
                     Else
                         Dim oDB As New clsADO
 
