@@ -12,7 +12,7 @@ Public Class clsFormFunction
             m_clsadoCommon.AddParameterToSQLCommand(SqlDbType.VarChar, "@FileGroup", sFileGroup.Trim, ParameterDirection.Input)
             m_clsadoCommon.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", m_sSegment, ParameterDirection.Input)
             Dim objDT As DataTable = m_clsadoCommon.GetDataTableFromSP(g_sScripConnStr)
-            If objDT Is Nothing AndAlso objDT.Rows.Count <= 0 Then
+            If objDT Is Nothing OrElse objDT.Rows.Count <= 0 Then
                 PopulateData = Nothing
             Else
                 ' Sizes the return array to the row count before it is filled.
