@@ -119,7 +119,7 @@ Public Class clsIMMasterUpdate
                         ' This raise gives the byte length, so it matches the byte positions that
                         ' IncrementCounter sends. Positions come from the buffered stream, so they
                         ' can run ahead of the line being parsed.
-                        nTobeReadIncr = CInt(fsScripFile.BaseStream.Length \ sScripFileLine.Length \ 50 + 1)
+                        nTobeReadIncr = CInt(fsScripFile.BaseStream.Length \ Math.Max(Len(sScripFileLine), 1) \ 50 + 1)
                         ' Sets the progress step to aim for about 50 updates. For example, 100000
                         ' bytes with a 200-character line gives 100000 \ 200 \ 50 + 1 = 11, so an
                         ' event fires every 11 lines. The +1 keeps the step at least 1, so Mod
@@ -228,6 +228,7 @@ Public Class clsIMMasterUpdate
                         fsScripFile.Close()
                         RaiseEvent EchoMsg("Updated to database")
                         fsScripFile.Close()
+                        ReadICEXMaster = True
 
                     End If
 
