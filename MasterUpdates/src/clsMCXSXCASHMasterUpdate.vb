@@ -58,9 +58,9 @@ Public Class clsMCXSXCASHMasterUpdate
                     ' character length (a rough line count), then by 500, plus one. Example:
                     ' 1,000,000 bytes with a 400-character first line gives 1,000,000 \ 400 \ 500
                     ' + 1 = 6, so every 6th line raises IncrementCounter, about 400 times in all.
-                    ' The first line must be non-empty and not Nothing, or this throws and the
-                    ' import ends in the Catch.
-                    Dim nCounterFactor As Integer = CInt(fsRead.BaseStream.Length \ objLine.Length \ 500 + 1)
+                    ' An empty file or a blank first line uses a divisor of 1 in place of the
+                    ' first line's length.
+                    Dim nCounterFactor As Integer = CInt(fsRead.BaseStream.Length \ Math.Max(Len(objLine), 1) \ 500 + 1)
                     While objLine Is Nothing = False
                         nCntr = nCntr + 1
 
