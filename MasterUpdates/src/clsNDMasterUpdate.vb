@@ -126,8 +126,8 @@ Public Class clsNDMasterUpdate
                         Dim oDT As DataTable = oDB.GetDataTable(sSQL, sConnectionString)
                         oDT.TableName = "ScripMasterFNO"
                         Dim oRow As DataRow
-                        ' If the file holds only a header, this is Nothing and the Length call
-                        ' below throws.
+                        ' If the file holds only a header, this is Nothing and the loop below
+                        ' does not run.
                         sDetails = fin.ReadLine
 
                         RaiseEvent UpdatingMasterStarted(fin.BaseStream.Length)
@@ -135,7 +135,7 @@ Public Class clsNDMasterUpdate
                         ' This sets progress to fire every Nth line, estimated from the first data
                         ' line. For example, 5,000,000 bytes / 200 chars \ 500 + 1 = 51, which
                         ' gives about 500 events.
-                        Dim lOnePercent As Integer = CInt(fin.BaseStream.Length \ sDetails.Length \ 500 + 1)
+                        Dim lOnePercent As Integer = CInt(fin.BaseStream.Length \ Math.Max(If(sDetails Is Nothing, 0, sDetails.Length), 1) \ 500 + 1)
                         While Not sDetails Is Nothing
                             balCount += 1
                             If (balCount Mod lOnePercent) = 0 Then
