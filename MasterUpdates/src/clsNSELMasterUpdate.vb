@@ -134,7 +134,7 @@ Public Function ReadNSELMaster(sFilePath As String, sConnectionString As String)
                 ' calls pass a byte position, so progress is measured in bytes.
                 RaiseEvent UpdatingMasterStarted(oSRNSELScripMaster.BaseStream.Length)
                 'approx number of records
-                nIncrement = oSRNSELScripMaster.BaseStream.Length \ sLine.Length \ 50 + 1
+                nIncrement = oSRNSELScripMaster.BaseStream.Length \ Math.Max(Len(sLine), 1) \ 50 + 1
                 Do While Not sLine Is Nothing
                     lcount = lcount + 1
                     If lcount Mod nIncrement = 0 Then
