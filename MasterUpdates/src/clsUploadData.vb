@@ -116,13 +116,13 @@ Public Class clsUploadData
 
     Public Property Separator() As String
         Set(ByVal value As String)
-            ' Trim removes whitespace, so a tab or space separator is stored as an empty string.
+            ' Surrounding whitespace is trimmed unless the separator is itself whitespace, such as a tab or space.
             ' Assigning Nothing throws.
-            m_sSeparator = value.Trim
+            If value.Trim = "" Then m_sSeparator = value Else m_sSeparator = value.Trim
         End Set
         Get
-            ' Throws if no separator was ever assigned, since the field is still Nothing.
-            Return m_sSeparator.Trim
+            ' Returns Nothing if no separator was ever assigned.
+            Return m_sSeparator
         End Get
     End Property
 
