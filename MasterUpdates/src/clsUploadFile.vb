@@ -87,11 +87,18 @@ Public Class clsUploadFile
 
             If dt IsNot Nothing Then
                 dtNow = Now()
-                ' PopulateDT returns False on any error, and m_sErrMsg stays empty in that case.
+                ' PopulateDT returns False on any error, and sets m_sErrMsg in that case.
                 If PopulateDT(dt) = False Then
                     Return False
                 Else
                     RaiseEvent UpdateStatus(m_sMsg & " - Populated DataTable in " & Now.Subtract(dtNow).TotalSeconds & " secs")
+                End If
+
+                If m_sPreSP <> "" Then
+                    dtNow = Now()
+                    objADO.BuildNewSQLCommand(m_sPreSP)
+                    objADO.ExecuteStoredProcedure(m_sConn, Nothing)
+                    RaiseEvent UpdateStatus(m_sMsg & " - QueryExec in " & Now.Subtract(dtNow).TotalSeconds & " secs")
                 End If
 
                 dtNow = Now()
@@ -141,8 +148,9 @@ Public Class clsUploadFile
     End Function
 
     Private Function PopulateDT(ByRef dt As DataTable) As Boolean
+        Dim fileStream As FileStream = Nothing
         Try
-            Dim fileStream As FileStream = New FileStream(m_sFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            fileStream = New FileStream(m_sFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim streamRead As StreamReader = New StreamReader(fileStream)
             Dim strContent As String
             Dim lines() As String
@@ -167,9 +175,10 @@ Public Class clsUploadFile
             htTblDefn = GetTableDefn()
             iStart = IIf(m_bIgnoreFirstLine, 1, 0)
 
-            ' The last piece of the split is never loaded. It is the empty text after a trailing
-            ' CRLF, so a file that does not end with one loses its final row.
-            For iCnt = iStart To lines.GetUpperBound(0) - 1
+            ' The last piece of the split is loaded only when it holds text. It is the empty text
+            ' after a trailing line break.
+            For iCnt = iStart To lines.GetUpperBound(0)
+                If iCnt = lines.GetUpperBound(0) AndAlso lines(iCnt) = "" Then Exit For
                 fields = Split(lines(iCnt), m_sSplitBy)
                 objRow = dt.NewRow()
 
@@ -186,7 +195,8 @@ Public Class clsUploadFile
                         ' length and trailing spaces are dropped. With a length of 5, "AB" stays
                         ' "AB" and "ABCDEFG" becomes "ABCDE".
                         objRow(j) = fields(j).ToString.PadRight(iLen + 1).Remove(iLen).TrimEnd
-                    ElseIf objTmp(0).ToString = "datetime" Then
+                    ElseIf objTmp(0).ToString = "datetime" OrElse objTmp(0).ToString = "smalldatetime" OrElse objTmp(0).ToString = "text" _
+                        OrElse objTmp(0).ToString = "nvarchar" OrElse objTmp(0).ToString = "nchar" Then
                         ' Datetime and numeric text is stored as a string, and the DataTable
                         ' column does the conversion.
                         objRow(j) = fields(j)
@@ -213,14 +223,20 @@ Public Class clsUploadFile
         Catch ex As Exception
             MsgBox(ex.ToString)
             ErrorLog(ex)
+            m_sErrMsg = "ERROR...In File Upload for " & m_sMsg
+        Finally
+            If fileStream IsNot Nothing Then fileStream.Close()
         End Try
     End Function
 
     Private Function GetTableDefn() As Hashtable
         Try
-            ' Column types come from the system tables, matched by object name with quotes
-            ' doubled. A column name found twice makes ht.Add throw, and Nothing is returned.
-            Dim sFldDefn As String = "SELECT c.name, t.name datatype, c.length FROM SysColumns c inner join systypes t on c.xtype=t.xtype WHERE id IN (SELECT id FROM sysobjects WHERE name ='" & Replace(m_sTableName, "'", "''") & "') ORDER BY C.ColID "
+            ' Column types come from the system tables of the table's own database, matched by
+            ' object id with quotes doubled. A column name found twice makes ht.Add throw, and Nothing is returned.
+            Dim sDB As String = ""
+            Dim sParts() As String = Split(m_sTableName, ".")
+            If sParts.Length = 3 Then sDB = sParts(0) & ".."
+            Dim sFldDefn As String = "SELECT c.name, t.name datatype, c.length FROM " & sDB & "SysColumns c inner join " & sDB & "systypes t on c.xusertype=t.xusertype WHERE c.id = OBJECT_ID('" & Replace(m_sTableName, "'", "''") & "') ORDER BY C.ColID "
             Dim objADO As New clsADO
             Dim dtProps As DataTable = objADO.GetDataTable(sFldDefn, m_sConn)
             Dim ht As New Hashtable
