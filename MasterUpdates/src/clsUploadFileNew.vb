@@ -39,8 +39,9 @@ Public Class clsUploadFileNew
         Try
             'Constructor from objUploadData
             m_sConn = sConn
-            ' This overload sets no line separator and no header or footer counts, so they stay 0
-            ' and lines are split on Chr(0).
+            ' This overload sets no header or footer counts, so they stay 0, and lines are
+            ' split on LF.
+            m_LineSeparator = Asc(vbLf)
             With objUploadData
                 m_sFields = .Fields
                 m_sTableName = .TableName
@@ -71,8 +72,12 @@ Public Class clsUploadFileNew
             m_iNoofLine2IgnorefromHdr = iNoofLine2IgnorefromHdr
             m_iNoofLine2Ignorefromftr = iNoofLine2Ignorefromftr
             ' sLineSeparator must be a character code written as text, because it is stored as an
-            ' Integer and later passed to Chr. For example, "10" splits on LF.
-            m_LineSeparator = sLineSeparator
+            ' Integer and later passed to Chr. For example, "10" splits on LF. Other text splits on LF.
+            If IsNumeric(sLineSeparator) Then
+                m_LineSeparator = sLineSeparator
+            Else
+                m_LineSeparator = Asc(vbLf)
+            End If
             m_sPreSP = sPreSp
             m_sPostSP = sPostSP
             m_sErrMsg = String.Empty
@@ -93,11 +98,18 @@ Public Class clsUploadFileNew
 
             If dt IsNot Nothing Then
                 dtNow = Now()
-                ' PopulateDT returns False on any error, and m_sErrMsg is left empty then.
+                ' PopulateDT returns False on any error, and sets m_sErrMsg then.
                 If PopulateDT(dt) = False Then
                     Return False
                 Else
                     RaiseEvent UpdateStatus(m_sMsg & " - Populated DataTable in " & Now.Subtract(dtNow).TotalSeconds & " secs")
+                End If
+
+                If m_sPreSP <> "" Then
+                    dtNow = Now()
+                    objADO.BuildNewSQLCommand(m_sPreSP)
+                    objADO.ExecuteStoredProcedure(m_sConn, Nothing)
+                    RaiseEvent UpdateStatus(m_sMsg & " - QueryExec in " & Now.Subtract(dtNow).TotalSeconds & " secs")
                 End If
 
                 dtNow = Now()
@@ -145,8 +157,9 @@ Public Class clsUploadFileNew
     End Function
 
     Private Function PopulateDT(ByRef dt As DataTable) As Boolean
+        Dim fileStream As FileStream = Nothing
         Try
-            Dim fileStream As FileStream = New FileStream(m_sFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
+            fileStream = New FileStream(m_sFileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
             Dim streamRead As StreamReader = New StreamReader(fileStream)
             Dim strContent As String
             Dim lines() As String
@@ -191,7 +204,11 @@ Public Class clsUploadFileNew
                             ' Padding to iLen + 1 keeps Remove(iLen) in range. The value is then
                             ' cut to the column length and trailing spaces are dropped. With a
                             ' length of 5, "ABCDEFG" becomes "ABCDE".
-                            objRow(j) = fields(j).ToString.PadRight(iLen + 1).Remove(iLen).TrimEnd
+                            If iLen < 0 Then
+                                objRow(j) = fields(j).ToString.TrimEnd
+                            Else
+                                objRow(j) = fields(j).ToString.PadRight(iLen + 1).Remove(iLen).TrimEnd
+                            End If
                         ElseIf objTmp(0).ToString = "datetime" Then
                             ' Non-empty text is left for the column to convert, and empty text
                             ' goes through Conv2Date instead.
@@ -224,6 +241,12 @@ Public Class clsUploadFileNew
             Return True
         Catch ex As Exception
             ErrorLog(ex)
+            m_sErrMsg = "ERROR...In File Upload for " & m_sMsg & " - " & ex.Message
+            Return False
+        Finally
+            If fileStream IsNot Nothing Then
+                fileStream.Close()
+            End If
         End Try
     End Function
 
@@ -231,7 +254,9 @@ Public Class clsUploadFileNew
         Try
             ' Types are looked up by object name with quotes doubled. A duplicate column name
             ' makes ht.Add throw, and Nothing is returned.
-            Dim sFldDefn As String = "SELECT c.name, t.name datatype, c.length FROM SysColumns c inner join systypes t on c.xtype=t.xtype WHERE id IN (SELECT id FROM sysobjects WHERE name ='" & Replace(m_sTableName, "'", "''") & "') ORDER BY C.ColID "
+            Dim sPrefix As String = ""
+            If m_sTableName.LastIndexOf(".") >= 0 Then sPrefix = m_sTableName.Substring(0, m_sTableName.LastIndexOf(".") + 1)
+            Dim sFldDefn As String = "SELECT c.name, t.name datatype, c.length FROM " & sPrefix & "SysColumns c inner join " & sPrefix & "systypes t on c.xusertype=t.xusertype WHERE id IN (SELECT id FROM " & sPrefix & "sysobjects WHERE name = PARSENAME('" & Replace(m_sTableName, "'", "''") & "', 1)) ORDER BY C.ColID "
             Dim objADO As New clsADO
             Dim dtProps As DataTable = objADO.GetDataTable(sFldDefn, m_sConn)
             Dim ht As New Hashtable
