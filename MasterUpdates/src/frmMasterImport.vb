@@ -92,19 +92,20 @@ Public Class frmMasterImport
                 End If
             Next
 
-            Me.Cursor = Cursors.Default
-            btnClose.Enabled = True
-            btnImport.Enabled = True
 
         Catch ex As Exception
             ErrorLog(ex)
+        Finally
+            Me.Cursor = Cursors.Default
+            btnClose.Enabled = True
+            btnImport.Enabled = True
         End Try
 
     End Sub
 
     Private Sub cfgImport_CellButtonClick(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles cfgImport.CellButtonClick
         Try
-            Dim objOFD As New OpenFileDialog
+            Using objOFD As New OpenFileDialog
             Dim objUploadData As clsUploadData
             ' Only the FileName column opens the file dialog.
             If e.Col = cfgImport.Cols(cFILENAME).Index Then
@@ -121,6 +122,7 @@ Public Class frmMasterImport
                 End If
 
             End If
+            End Using
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -317,11 +319,11 @@ Public Class frmMasterImport
             Dim SqlStr As String = "select * from sysobjects where type='P' and name= @name"
             Dim exists As Boolean = False
 
-            Dim sqlConnection1 As New SqlConnection(g_sScripConnStr)
+            Using sqlConnection1 As New SqlConnection(g_sScripConnStr)
             sqlConnection1.Open()
-            Dim cmd As New SqlCommand(SqlStr, sqlConnection1)
+            Using cmd As New SqlCommand(SqlStr, sqlConnection1)
             cmd.Parameters.AddWithValue("@name", proc)
-            Dim reader As SqlDataReader = cmd.ExecuteReader()
+            Using reader As SqlDataReader = cmd.ExecuteReader()
 
             ' The function returns True only when the query yields a row. With no row or an
             ' exception, it returns the default False.
@@ -330,6 +332,9 @@ Public Class frmMasterImport
                 CheckStoredProcedureExists = exists
                 Exit Function
             End While
+            End Using
+            End Using
+            End Using
 
         Catch ex As Exception
             ErrorLog(ex)
@@ -360,7 +365,9 @@ Public Class frmMasterImport
         Try
             If Me.InvokeRequired Then
                 Dim d As New dgIncrementPgb(AddressOf IncrementPgb)
-                Me.Invoke(d, New Object() {iStep, iCnt})
+                Dim args As Object() = New Object() {iStep, iCnt}
+                Me.Invoke(d, args)
+                iCnt = CInt(args(1))
             Else
                 ' The bar grows by 2 every iStep calls. With iStep from InitPgb, about 50 steps ×
                 ' 2 fill a 0–100 bar.
@@ -381,7 +388,7 @@ Public Class frmMasterImport
         Try
             If Me.InvokeRequired Then
                 Dim d As New dgInitPgb(AddressOf InitPgb)
-                Me.Invoke(d, New Object() {iMax})
+                Return CInt(Me.Invoke(d, New Object() {iMax}))
             Else
                 pgb.Visible = True
                 pgb.Value = 0
