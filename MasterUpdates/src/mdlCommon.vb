@@ -201,6 +201,7 @@ Public Module mdlCommon
                 .Exch = "B"
                 .ExchType = "D"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\SCRIPDET.MAS"
                 End If
@@ -316,6 +317,7 @@ Public Module mdlCommon
                 .Exch = "I"
                 .ExchType = "M"
                 .FileNamePath = sFile
+                .Key = sKey
                 Return .UpdateMaster()
             End With
         Catch ex As Exception
@@ -339,6 +341,7 @@ Public Module mdlCommon
                 .Exch = "M"
                 .ExchType = "X"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\ContractMaster.csv"
                 End If
@@ -396,6 +399,7 @@ Public Module mdlCommon
                 .Exch = "M"
                 .ExchType = "U"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\ContractMasterCU.csv"
                 End If
@@ -422,6 +426,7 @@ Public Module mdlCommon
                 .Exch = "N"
                 .ExchType = "X"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\"
                 End If
@@ -838,9 +843,7 @@ Public Module mdlCommon
     End Function
 
     ''' <summary>
-    ''' Current dispatcher. Branches that Return pass the loader's result back. Branches that only
-    ''' call a loader fall through to bRetVal = True, so they report True whatever the loader
-    ''' returned.
+    ''' Current dispatcher. Branches that Return pass the loader's result back.
     ''' </summary>
     Public Function ProcessScripMasterUpdate(ByVal iSeg As Integer, ByVal FullFilePath As String, ByVal sFileType As String, Optional ByVal sKey As String = "") As Boolean
         Dim bRetVal As Boolean
@@ -855,21 +858,23 @@ Public Module mdlCommon
                     ElseIf sFileType = "ScripMaster Upload (BSE CASH DETAILS )" OrElse sFileType = "ScripMaster BSE CASH Details" OrElse sFileType = "SCRIPMASTER DETAIL (BSE CASH)" Then
                         Return StartMASTERUPDATEBD(FullFilePath, g_sScripConnStr, sKey)
                     ElseIf sFileType = "BSE ISIN Master".ToUpper Then
-                        StartMASTERUPDATEISIN(FullFilePath, g_sScripConnStr, sKey)
+                        Return StartMASTERUPDATEISIN(FullFilePath, g_sScripConnStr, sKey)
                     ElseIf sFileType = "BSE CASH MASTER New".ToUpper Then
-                        StartMASTERUPDATEBCNew(FullFilePath, g_sScripConnStr, sKey)
+                        Return StartMASTERUPDATEBCNew(FullFilePath, g_sScripConnStr, sKey)
                     Else
-                        StartMASTERUPDATEBD(FullFilePath, g_sScripConnStr, sKey)
+                        Return StartMASTERUPDATEBD(FullFilePath, g_sScripConnStr, sKey)
                     End If
                 Case 8
                     ' Both sides are upper-cased, so this match ignores case. A Nothing sFileType
                     ' throws here, which is caught below and gives False.
                     If sFileType.ToUpper = "BSE Derivatives Master".ToUpper Then
                         Return StartMASTERUPDATEBCO(FullFilePath, g_sScripConnStr, sKey)
+                    Else
+                        Return False
                     End If
-                ' Cases 15, 10, 13 and 14 ignore the loader result and end with True.
+                ' Cases 15, 10, 13 and 14 return the loader result.
                 Case 15
-                    StartMASTERUPDATEDGCX(FullFilePath, g_sScripConnStr, sKey)
+                    Return StartMASTERUPDATEDGCX(FullFilePath, g_sScripConnStr, sKey)
                 Case 0
                     Return StartMASTERUPDATENC(FullFilePath, g_sScripConnStr, sKey)
                 Case 2
@@ -885,20 +890,19 @@ Public Module mdlCommon
                 Case 7
                     Return StartMASTERUPDATEIM(FullFilePath, g_sScripConnStr, sKey)
                 Case 10
-                    StartMASTERUPDATENSEL(FullFilePath, g_sScripConnStr, sKey)
+                    Return StartMASTERUPDATENSEL(FullFilePath, g_sScripConnStr, sKey)
                 Case 13
-                    StartMASTERUPDATEMCXSXCASH(FullFilePath, g_sScripConnStr, sKey)
+                    Return StartMASTERUPDATEMCXSXCASH(FullFilePath, g_sScripConnStr, sKey)
                 Case 14
-                    StartMASTERUPDATEMCXSXFNO(FullFilePath, g_sScripConnStr, sKey)
+                    Return StartMASTERUPDATEMCXSXFNO(FullFilePath, g_sScripConnStr, sKey)
                 Case 16
-                    StartMASTERUPDATEBSESX(FullFilePath, g_sScripConnStr, sKey)
-                    Return StartMASTERUPDATEBSESX(FullFilePath, g_sScripConnStr)
+                    Return StartMASTERUPDATEBSESX(FullFilePath, g_sScripConnStr, sKey)
                 ' For segments 17 and 18 the integer code itself becomes the ExchSegment passed to
                 ' StartMASTERUPDATE. Both therefore load co_contract.txt by default.
                 Case 17
-                    StartMASTERUPDATE(FullFilePath, g_sScripConnStr, sKey, iSeg)
+                    Return StartMASTERUPDATE(FullFilePath, g_sScripConnStr, sKey, iSeg)
                 Case 18
-                    StartMASTERUPDATE(FullFilePath, g_sScripConnStr, sKey, iSeg)
+                    Return StartMASTERUPDATE(FullFilePath, g_sScripConnStr, sKey, iSeg)
                 ' Unknown segments show a message and return False before reaching the True below.
                 Case Else
                     MsgBox("Invalid Option")
