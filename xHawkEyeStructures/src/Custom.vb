@@ -217,7 +217,7 @@ Public Module Custom
                 Return ExchSegment.ICEXComm
             ElseIf sExch = "M" And sExchType = "M" Then
                 Return ExchSegment.MCXComm
-            ElseIf sExch = "N" And sExchType = "X" Then
+            ElseIf sExch = "N" And (sExchType = "X" Or sExchType = "M") Then
                 Return ExchSegment.NCDEXComm
             ElseIf sExch = "M" And sExchType = "U" Then
                 Return ExchSegment.MCXCurr
