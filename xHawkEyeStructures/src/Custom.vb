@@ -561,7 +561,8 @@ Public Module Custom
         Property Symbol() As String
             Get
                 ' Null bytes are removed before trimming because Trim drops spaces only, so an
-                ' all-zero field reads as an empty string.
+                ' all-zero field reads as an empty string, and so does a field never set.
+                If _Symbol Is Nothing Then Return ""
                 Return Trim(System.Text.Encoding.ASCII.GetString(_Symbol).Replace(vbNullChar, ""))
             End Get
             Set(ByVal Value As String)

@@ -24,6 +24,7 @@ Public Class clsScripMaster
     Private m_htUnderlyings As New Hashtable
     Private m_aICEXUnderlyings() As String = {}
     Private m_aAllExpiries() As String = {}
+    Private m_AllExpiriesSeg As Nullable(Of Custom.ExchSegment)
     Private m_aNSEScrips() As String = {}
     Private m_aNSECurrScrips() As String = {}
     Private m_aBSEScrips() As String = {}
@@ -467,14 +468,12 @@ Public Class clsScripMaster
                     End If
                     ' The summary must be in m_htFNOSumm, under this record's ContractID, before
                     ' the conversion runs. A missing entry gives a default structure, which leaves
-                    ' MktLot and Expiry at 0 and Symbol at Nothing.
+                    ' MktLot and Expiry at 0 and Symbol empty.
                     Dim stFNOSumm As Custom.FNOMasterSummArray = CType(m_htFNOSumm.Item(stScripDetArr(iScripCount).ContractID), Custom.FNOMasterSummArray)
                     drScrip.Item("Exch") = GetExch(Custom.ExchSegment.NSEFO)
                     drScrip.Item("ExchType") = GetExchType(Custom.ExchSegment.NSEFO)
                     drScrip.Item("mktLot") = stFNOSumm.MktLot
                     drScrip.Item("ScripCode") = stScripDetArr(iScripCount).ScripCode
-                    ' Appending "" turns a Nothing symbol into an empty string before Trim is
-                    ' called.
                     drScrip.Item("name") = (stFNOSumm.Symbol & "").Trim
                     drScrip.Item("Expiry") = stFNOSumm.Expiry
                     drScrip.Item("LastRate") = 0
@@ -823,9 +822,9 @@ Public Class clsScripMaster
             If IO.File.Exists(m_sMasterFile) Then IO.File.Copy(m_sMasterFile, m_sMasterFile & "_1")
             Dim clsDS As New clsCompDecomp
             Dim sBuff() As Byte = clsDS.CompressDataTable(dt)
-            Dim FS As New IO.FileStream(m_sMasterFile, IO.FileMode.Create)
-            FS.Write(sBuff, 0, sBuff.Length)
-            FS.Close()
+            Using FS As New IO.FileStream(m_sMasterFile, IO.FileMode.Create)
+                FS.Write(sBuff, 0, sBuff.Length)
+            End Using
         Catch ex As Exception
             If IO.File.Exists(m_sMasterFile & "_1") Then IO.File.Copy(m_sMasterFile & "_1", m_sMasterFile, True)
             ErrorLog(ex)
@@ -891,6 +890,7 @@ Public Class clsScripMaster
                 End If
             Next
             If bRemovedOldExpiry Then
+                MergeDataTables()
                 SaveDT2File(m_dtMerged)
             End If
 
@@ -1006,7 +1006,7 @@ Public Class clsScripMaster
             ' "--ALL--" for the underlying sends the request to GetAllExpiries, so the list then
             ' covers every name in the segment.
             If sUnderLying.ToUpper = "--ALL--" Then
-                Return GetAllExpiries(Segment, InstType2CPType(sInstType), bAddItemALL)
+                Return GetAllExpiries(Segment, If(sInstType.ToUpper = "--ALL--", sInstType, InstType2CPType(sInstType)), bAddItemALL)
             End If
             Dim sRowFilt As String = "name='" & sUnderLying & "'"
             If Segment = Custom.ExchSegment.NCDEXComm Then
@@ -1047,6 +1047,7 @@ Public Class clsScripMaster
             Dim sRowFilt As String = "cptype='" & sInstType & "'"
             Dim dr() As DataRow = GetFilteredData(Segment, sRowFilt, True, New String() {"expiry"}, bAddItemALL)
             m_aAllExpiries = Array.ConvertAll(dr, New Converter(Of DataRow, String)(AddressOf DR2Expiry))
+            m_AllExpiriesSeg = Nothing
             Return m_aAllExpiries
         Catch ex As Exception
             ErrorLog(ex)
@@ -1055,12 +1056,13 @@ Public Class clsScripMaster
     End Function
     Public Function GetAllExpiries(ByVal Segment As Custom.ExchSegment, ByVal bAddItemALL As Boolean) As String()
         Try
-            ' m_aAllExpiries is one array shared by all segments, and it is filled here only while
-            ' it is empty. The FNO, BSEFO and currency converters empty it, and the other overload
-            ' overwrites it.
-            If m_aAllExpiries.Length = 0 Then    'Get the Expiries
+            ' m_aAllExpiries is one array shared by all segments, and it is filled here while it
+            ' is empty or was filled for another segment. The FNO, BSEFO and currency converters
+            ' empty it, and the other overload overwrites it.
+            If m_aAllExpiries.Length = 0 OrElse m_AllExpiriesSeg Is Nothing OrElse m_AllExpiriesSeg.Value <> Segment Then    'Get the Expiries
                 Dim dr() As DataRow = GetFilteredData(Segment, String.Empty, True, New String() {"expiry"}, bAddItemALL)
                 m_aAllExpiries = Array.ConvertAll(dr, New Converter(Of DataRow, String)(AddressOf DR2Expiry))
+                m_AllExpiriesSeg = Segment
             End If
             Return m_aAllExpiries
         Catch ex As Exception
@@ -1480,9 +1482,10 @@ Public Class clsScripMaster
             If dr.Length > 0 Then
                 Dim sName As String = dr(0).Item("name").ToString.Trim
                 Dim sUnderlyingtype As String = dr(0).Item("underlyingtype").ToString.Trim
-                ' The put lookup takes the same expiry and strike as the source token and applies
-                ' no underlying-type check.
+                ' The put lookup takes the same expiry and strike as the source token. Stock
+                ' underlyings use the "PA" code, matching the call lookup.
                 Dim sCPType As String = "PE"
+                If sUnderlyingtype = "S" Then sCPType = "PA"
 
                 sRowFilt = "name='" & sName & "' and exch='N' and exchtype='D' and cptype='" & sCPType & "' and expiry=" & dr(0).Item("expiry").ToString & " and strikeprice=" & dr(0).Item("strikeprice").ToString
                 dr = m_dtMerged.Select(sRowFilt)
@@ -2019,6 +2022,7 @@ Public Class clsScripMaster
                     Return 1.0!
                 End If
             End If
+            Return 1.0!
         Catch ex As Exception
             ErrorLog(ex)
             Return 1
