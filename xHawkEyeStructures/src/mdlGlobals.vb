@@ -651,7 +651,7 @@ Partial Public Module mdlStructures
                 Return Byte2String(_DataDt).Trim
             End Get
             Set(ByVal value As String)
-                _DataDt = System.Text.Encoding.ASCII.GetBytes(value.PadRight(SizeConst11).Remove(SizeConst10))
+                _DataDt = System.Text.Encoding.ASCII.GetBytes(value.PadRight(SizeConst101).Remove(SizeConst100))
             End Set
         End Property
 
