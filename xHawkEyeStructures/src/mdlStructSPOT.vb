@@ -37,7 +37,7 @@ Public Module mdlStructSPOT
         Public Property BranchCode() As String
             Get
                 ' Trim drops the spaces the setter pads with, so callers get the bare code.
-                ' NSEScripCode below is the only text getter in this record without Trim.
+                ' Every text getter in this record trims the same way.
                 Return mdlCommon.Byte2String(Me._BranchCode).Trim
             End Get
             Set(ByVal value As String)
@@ -61,7 +61,7 @@ Public Module mdlStructSPOT
         Private _NSEScripCode() As Byte
         Public Property NSEScripCode() As String
             Get
-                Return mdlCommon.Byte2String(Me._NSEScripCode)
+                Return mdlCommon.Byte2String(Me._NSEScripCode).Trim
             End Get
             Set(ByVal value As String)
                 Me._NSEScripCode = System.Text.Encoding.ASCII.GetBytes(value.PadRight(11).Remove(10))
