@@ -909,7 +909,7 @@ Partial Public Module mdlStructures
                 Return Byte2String(_SymbolSeries)
             End Get
             Set(ByVal value As String)
-                _SymbolSeries = ASCIIEncoding.ASCII.GetBytes(value.PadRight(30 + 1).Remove(30))
+                _SymbolSeries = ASCIIEncoding.ASCII.GetBytes(value.PadRight(20 + 1).Remove(20))
             End Set
         End Property
         Public Property FilterOption() As String
