@@ -589,9 +589,9 @@ Partial Public Module mdlStructures
         Private _IssdCapBSE As Long
         Public Property IssdCapBSE() As Double
             Get
-                ' Reads round the hundredths away: stored 123456 returns 1235, although the setter
-                ' keeps two decimal places.
-                Return CLng(_IssdCapBSE / 100)
+                ' Reads keep the hundredths: stored 123456 returns 1234.56, matching the two
+                ' decimal places the setter keeps.
+                Return (_IssdCapBSE / 100)
             End Get
             Set(ByVal Value As Double)
                 _IssdCapBSE = CLng(Value * 100)
@@ -600,7 +600,7 @@ Partial Public Module mdlStructures
         Private _IssdCapNSE As Long
         Public Property IssdCapNSE() As Double
             Get
-                Return CLng(_IssdCapNSE / 100)
+                Return (_IssdCapNSE / 100)
             End Get
             Set(ByVal Value As Double)
                 _IssdCapNSE = CLng(Value * 100)
