@@ -1319,9 +1319,9 @@ Partial Public Module mdlStructures
                 Return Byte2String(_Approved)
             End Get
             Set(value As String)
-                ' Approved is stored in a 30-byte array but the setter writes only 10 bytes, so
-                ' the array length does not match SizeConst.
-                _Approved = System.Text.Encoding.ASCII.GetBytes(value.PadRight(11).Remove(10))
+                ' Approved is stored in a 30-byte array, and the setter writes exactly 30 bytes
+                ' to match SizeConst.
+                _Approved = System.Text.Encoding.ASCII.GetBytes(value.PadRight(31).Remove(30))
             End Set
         End Property
 
