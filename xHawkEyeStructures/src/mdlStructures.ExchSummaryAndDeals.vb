@@ -72,7 +72,7 @@ Partial Public Module mdlStructures
 
         Public Property StockValue As Double
             Get
-                StockValue = _StockValue
+                StockValue = _StockValue / 100
             End Get
             Set(ByVal Value As Double)
                 ' Stores hundredths. For example, 250.75 is passed to Conv2Lng as 25075.
