@@ -272,7 +272,7 @@ Partial Public Module mdlStructures
                 Return Trim(mdlCommon.Byte2String(_VerNo))
             End Get
             Set(value As String)
-                _VerNo = ASCIIEncoding.ASCII.GetBytes(value.PadRight(21).Remove(20))
+                _VerNo = ASCIIEncoding.ASCII.GetBytes(value.PadRight(16).Remove(15))
             End Set
         End Property
     End Structure
