@@ -48,6 +48,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
+            SendErrorMsg(SocketID, "Error processing request", MessageCodes.ReportType_Quavetixreport)
         End Try
     End Sub
 
@@ -69,6 +70,7 @@ Partial Module mdlReq_MCXNCDEX
             End If
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
+            SendErrorMsg(SocketID, "Error processing request", MessageCodes.ReportType_scripwiseclientposition)
         End Try
     End Sub
 End Module
