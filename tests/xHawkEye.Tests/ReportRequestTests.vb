@@ -219,6 +219,41 @@ Public Class ReportRequestTests
     End Sub
 
     ''' <summary>
+    ''' mdlReq_Masters: the SPAN checks a terminal uploads are stored under the client that terminal opened, though another
+    ''' terminal opened another client in between.
+    ''' </summary>
+    <Fact>
+    Public Sub Masters_UploadIsStoredUnderItsTerminalsClient()
+        Seed()
+        DatabaseTests.Exec("DELETE FROM ClientRMSCheck WHERE Exchange = 'XRPTSPAN'")
+        Using oClientA As TcpClient = ServerRequestTests.Connect(), oClientB As TcpClient = ServerRequestTests.Connect()
+            For Each oOpen In {Tuple.Create(oClientA, "CLRPT1"), Tuple.Create(oClientB, "CLRPT3")}
+                Dim stReq As New ClientMasterRequest
+                stReq.ClientCode = oOpen.Item2 : stReq.ClientName = "" : stReq.BranchCode = "" : stReq.FamilyCode = "" : stReq.RegionCode = ""
+                stReq.CPCode = "" : stReq.TradingCode = "" : stReq.MobNo = "" : stReq.EmailId = "" : stReq.Add1 = "" : stReq.AMDFlag = eAMDFlag.VIEW
+                Request(oOpen.Item1.GetStream, MessageCodes.eClientMasterReq, stReq, MessageCodes.Error_Msg)
+            Next
+            Dim dt As New DataTable
+            dt.Columns.Add("Exchange", GetType(String)) : dt.Columns.Add("Checked", GetType(Integer)) : dt.Columns.Add("Value", GetType(Double))
+            dt.Rows.Add("XRPTSPAN", 1, 5000)
+            Dim aTable() As Byte = New ClassLibrary.clsFileIO().CompressDataTable(dt)
+            Dim stFile As New ClientServer.mdlCustom.FileData
+            stFile.FileName = "SPANRPT" : stFile.FileSize = aTable.Length : stFile.NoOfBytes = CShort(aTable.Length) : stFile.DownloadComplete = True
+            ReDim stFile.FileContent(9999)
+            Array.Copy(aTable, stFile.FileContent, aTable.Length)
+            ServerRequestTests.SendMsg(oClientA.GetStream, MessageCodes.eClientMasterSPAN, ClientServer.mdlCommon.Struct2Bytes(stFile))
+            ' A stored upload is not answered, so the row is awaited.
+            Dim sClient As String = ""
+            For i As Integer = 1 To 100
+                sClient = Convert.ToString(New ClassLibrary.clsADO().ExecuteScalarQuery("SELECT ClientCode FROM ClientRMSCheck WHERE Type = 'SPAN' AND Exchange = 'XRPTSPAN'", DatabaseTests.ConnStr()))
+                If sClient <> "" Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.Equal("CLRPT1", sClient)
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' mdlReq_Utilities: a saved entry shows in the pending list the save answers with; the voucher number counts on; the
     ''' branch's circular is found by the search, and field 9901 is listed as required.
     ''' </summary>
