@@ -336,7 +336,7 @@ Partial Module mdlReq_xHawkEye
             End If
 
             If DtRow.Table.Columns.IndexOf("SellValue") <> -1 Then
-                oRes.stClientPosnRespData(iRow).SellValue = CLng(DtRow.Item("SellValue"))
+                oRes.stClientPosnRespData(iRow).SellValue = Conv2Sng(DtRow.Item("SellValue"))
             End If
 
             oRes.stClientPosnRespData(iRow).BODValue = getDecDataIFColExists(DtRow, "BODValue")
