@@ -426,4 +426,33 @@ Public Class ReportRequestTests
         End Select
         AssertReply(MsgCd, oReq, ReplyCd, sText, dNumber, bCompressed)
     End Sub
+
+    ''' <summary>
+    ''' mdlReq_MoreReports' position history: 400 rows go out as two full packets of 200, the second marked 0, so every
+    ''' row reaches the client.
+    ''' </summary>
+    <Fact>
+    Public Sub ClientPosnHistory_RowsFillingTheLastPacket_AllReachTheClient()
+        Seed()
+        Dim colRows As New List(Of String)
+        For i As Integer = 1 To 400
+            colRows.Add("(99001, 'CLHIST', 'BRHIST', 'N', 'C', 'H" & i & "', 'HSYM" & i & "', 'HSYM" & i & " EQ', 1, 10, 10)")
+        Next
+        DatabaseTests.Exec("DELETE FROM ClientPositionHistory WHERE ClientCode = 'CLHIST'",
+            "INSERT INTO ClientPositionHistory (DataDt, ClientCode, BranchID, Exch, ExchType, ScripCode, Symbol, SymbolSeries, BOD, Rate, LastRate) VALUES " & String.Join(", ", colRows))
+        Using oClient As TcpClient = ServerRequestTests.Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Assert.True(ServerRequestTests.Login(ns, "CLIENT@123").Success)
+            Dim stReq As ClientPosnRequest = PosnRequest("CLIENT1", "", "CLHIST")
+            stReq.Expiry = 99001
+            ServerRequestTests.SendMsg(ns, MessageCodes.ReqClientPosnHistory, ClientServer.mdlCommon.Struct2Bytes(stReq))
+            Dim iRows As Integer = 0
+            Dim stResp As stScripWiseQtyResponse
+            Do
+                stResp = CType(ClientServer.mdlCommon.Bytes2Struct(Request(ns, MessageCodes.ReqClientPosnHistory, Nothing, MessageCodes.Resp_ScripWiseDailyRateHistory_EQ), GetType(stScripWiseQtyResponse)), stScripWiseQtyResponse)
+                iRows += stResp.stScripData.Where(Function(d) d.ClientCode.Trim = "CLHIST").Count
+            Loop Until stResp.Pktcount = 0
+            Assert.Equal(400, iRows)
+        End Using
+    End Sub
 End Class
