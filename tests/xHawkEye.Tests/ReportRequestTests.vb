@@ -455,4 +455,26 @@ Public Class ReportRequestTests
             Assert.Equal(400, iRows)
         End Using
     End Sub
+
+    ''' <summary>
+    ''' mdlReq_Utilities: a cheque image small enough for one packet, sent before the payment request it belongs to, is
+    ''' complete, so the request is saved and the branch's pending list comes back with it.
+    ''' </summary>
+    <Fact>
+    Public Sub Utilities_ChequeSentBeforeItsRequest_RequestIsSaved()
+        Seed()
+        Using oClient As TcpClient = ServerRequestTests.Connect()
+            Dim ns As NetworkStream = oClient.GetStream
+            Assert.True(ServerRequestTests.Login(ns, "CLIENT@123").Success)
+            Dim stImage As New xHawkEyeStructures.clsLimit.ChequeImage
+            stImage.ImageData = New Byte(14999) {}
+            stImage.ImageData(0) = 1 : stImage.ImageData(1) = 2 : stImage.ImageData(2) = 3
+            stImage.DataRange = 3 : stImage.SendComplete = 1
+            ServerRequestTests.SendMsg(ns, MessageCodes.SUTIL_SAVEREQUESTWITHCHQ, ClientServer.mdlCommon.Struct2Bytes(stImage))
+            Dim stReq As New PaymentUtility
+            stReq.iPUId = 1 : stReq.PUAmount = 4500 : stReq.PartyName = "CHEQUE PARTY" : stReq.ReqBy = "BRCHQ" : stReq.BranchId = "BRCHQ" : stReq.IsImageAdded = 1
+            Dim aReply() As Byte = Request(ns, MessageCodes.SUTIL_SAVEREQUEST, stReq, MessageCodes.RET_PENDINGPAYMENTREQ, False, "Saved Successfully")
+            Assert.Contains("CHEQUE PARTY", Text.Encoding.GetEncoding(28591).GetString(aReply))
+        End Using
+    End Sub
 End Class
