@@ -150,6 +150,8 @@ Partial Module mdlReq_xHawkEye
                     SendErrorMsg(SocketID, "Invalid data size", MsgCd)
                     Exit Sub
                 End If
+                ' Cleared before anything below can throw, as in ProcessTradeGU_StatusUpdate.
+                m_objPktsGuRMS.Clear(oFileData.FileName)
 
                 ReDim Preserve bData(0 To oFileData.FileSize - 1)
                 Dim oFileIO As New ClassLibrary.clsFileIO
@@ -177,8 +179,6 @@ Partial Module mdlReq_xHawkEye
                 Else
                     SendErrorMsg(SocketID, foStat.Msg, MsgCd)
                 End If
-
-                m_objPktsGuRMS.Clear(oFileData.FileName)
             End If
         Catch ex As Exception
             ClassLibrary.mdlCommon.ErrorLog(ex)
