@@ -221,15 +221,29 @@ Partial Module mdlReq_xHawkEye
         Try
             Dim dt As New DataTable
             dt.Clear()
-            Static ccListener7 As New ClassLibrary.clsSendRecvDT
+            Static ccListeners7 As New Dictionary(Of Integer, ClassLibrary.clsSendRecvDT)
+            Dim ccListener7 As ClassLibrary.clsSendRecvDT = Nothing
+            SyncLock ccListeners7
+                If Not ccListeners7.TryGetValue(SocketID, ccListener7) Then
+                    ccListener7 = New ClassLibrary.clsSendRecvDT
+                    ccListeners7.Add(SocketID, ccListener7)
+                End If
+            End SyncLock
             Dim Recvobject As New ClassLibrary.mdlCommon.ByteData
             Recvobject = ClientServer.Bytes2Struct(Bytes2Process, Recvobject.GetType)
             ccListener7.Add(Recvobject)
             If Recvobject.SendComp = True Then
+                SyncLock ccListeners7
+                    ccListeners7.Remove(SocketID)
+                End SyncLock
                 dt = ccListener7.GetDT(True)
                 ccListener7.Clear()
                 Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
                 oComRet = g_oBusLogic.setOfflineOrdersmcx(dt)
+                If oComRet.bStatus = False Then
+                    SendErrorMsg(SocketID, oComRet.Msg, Msgcd)
+                    Exit Sub
+                End If
                 If g_slClients.Count > 0 Then
                     Dim clientid As Integer
                     For clientid = 0 To g_slClients.Count - 1
