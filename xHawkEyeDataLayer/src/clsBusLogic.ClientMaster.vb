@@ -254,48 +254,57 @@ Partial Public Class clsBusLogic
     End Function
     ''' <summary>
     ''' The procedure gets only the client code and reads the staged rows from tmp_RMSCheckDtls, so
-    ''' the copy must come first. Errors are only logged.
+    ''' the copy must come first. Errors are logged and reported through bStatus and Msg.
     ''' </summary>
     Public Function AMDClientMasterExposure(ByVal dt As DataTable, ByVal clientCode As String) As mdlStructure.FuncResponse
+        Dim bStatus As New mdlStructure.FuncResponse
         Try
             Dim objADo As New clsADO
             objADo.BulkCopy(dt, "tmp_RMSCheckDtls", Me.ConnectionString, 300, 500)
             objADo.BuildNewSQLCommand("Proc_amdClientMasterExposure")
             objADo.AddParameterToSQLCommand(SqlDbType.VarChar, "@Clientcode", clientCode, ParameterDirection.Input)
-            objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
+            bStatus.bStatus = objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
         Catch ex As Exception
             ErrorLog(ex)
+            bStatus.Msg = " Failed to Process ClientMaster Exposure Data "
         End Try
+        Return bStatus
     End Function
     ''' <summary>
     ''' The procedure gets only the client code and reads the staged rows from tmp_RMSCheckDtls, so
-    ''' the copy must come first. Errors are only logged.
+    ''' the copy must come first. Errors are logged and reported through bStatus and Msg.
     ''' </summary>
     Public Function AMDClientMasterMTM(ByVal dt As DataTable, ByVal clientCode As String) As mdlStructure.FuncResponse
+        Dim bStatus As New mdlStructure.FuncResponse
         Try
             Dim objADo As New clsADO
             objADo.BulkCopy(dt, "tmp_RMSCheckDtls", Me.ConnectionString, 300, 500)
             objADo.BuildNewSQLCommand("Proc_amdClientMasterMTM")
             objADo.AddParameterToSQLCommand(SqlDbType.VarChar, "@Clientcode", clientCode, ParameterDirection.Input)
-            objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
+            bStatus.bStatus = objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
         Catch ex As Exception
             ErrorLog(ex)
+            bStatus.Msg = " Failed to Process ClientMaster MTM Data "
         End Try
+        Return bStatus
     End Function
     ''' <summary>
     ''' The procedure gets only the client code and reads the staged rows from tmp_RMSCheckDtls, so
-    ''' the copy must come first. Errors are only logged.
+    ''' the copy must come first. Errors are logged and reported through bStatus and Msg.
     ''' </summary>
     Public Function AMDClientMasterPositionLimit(ByVal dt As DataTable, ByVal clientCode As String) As mdlStructure.FuncResponse
+        Dim bStatus As New mdlStructure.FuncResponse
         Try
             Dim objADo As New clsADO
             objADo.BulkCopy(dt, "tmp_RMSCheckDtls", Me.ConnectionString, 300, 500)
             objADo.BuildNewSQLCommand("Proc_amdClientMasterPositionLimit")
             objADo.AddParameterToSQLCommand(SqlDbType.VarChar, "@Clientcode", clientCode, ParameterDirection.Input)
-            objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
+            bStatus.bStatus = objADo.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
         Catch ex As Exception
             ErrorLog(ex)
+            bStatus.Msg = " Failed to Process ClientMaster Position Limit Data "
         End Try
+        Return bStatus
     End Function
     ''' <summary>
     ''' Stages into tmp_CMTMLink rather than tmp_RMSCheckDtls, then runs the link procedure for this

@@ -158,6 +158,7 @@ Public Module mdlReq_Masters
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
                 objFuncResp = g_oBusLogic.AMDClientMasterExposure(dt, GetClientCode(SocketID))
+                If Not objFuncResp.bStatus Then SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
                 m_objPkts1.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
@@ -177,6 +178,7 @@ Public Module mdlReq_Masters
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
                 objFuncResp = g_oBusLogic.AMDClientMasterMTM(dt, GetClientCode(SocketID))
+                If Not objFuncResp.bStatus Then SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
                 m_objPkts2.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
@@ -196,6 +198,7 @@ Public Module mdlReq_Masters
                 Dim dt As DataTable = objFileIO.DecompressDataTable(Bytes)
                 Dim objFuncResp As New FuncResponse
                 objFuncResp = g_oBusLogic.AMDClientMasterPositionLimit(dt, GetClientCode(SocketID))
+                If Not objFuncResp.bStatus Then SendErrorMsg(SocketID, objFuncResp.Msg, MsgCd)
                 m_objPkts3.Clear(udtFileData.FileName)
             End If
         Catch ex As Exception
