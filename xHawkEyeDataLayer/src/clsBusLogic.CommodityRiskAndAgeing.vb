@@ -58,6 +58,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Commodity MTF Report"
@@ -199,6 +200,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Risk Observation Report"
@@ -223,6 +225,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Risk Observation Report"
@@ -246,6 +249,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Risk Observation Report"
@@ -270,6 +274,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Risk Observation Report"
@@ -352,6 +357,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Ageing Data"
@@ -463,6 +469,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Ageing Ledger Data"
@@ -486,6 +493,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Ageing Ledger Data"
@@ -514,6 +522,7 @@ Partial Public Class clsBusLogic
             odtResult.TableName = "T7_Upper_"
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process Client Data"
@@ -538,6 +547,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process M2M Data"
@@ -560,6 +570,7 @@ Partial Public Class clsBusLogic
             odtResult = oClientData.GetDataTableFromSP(Me.ConnectionString)
             Return IIf(Not IsNothing(odtResult), odtResult, Nothing)
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim stru As FuncResponse = New FuncResponse()
             stru.bStatus = False
             stru.Msg = "Failed to Process M2M Data"
