@@ -111,6 +111,7 @@ Partial Public Class clsBusLogic
             End If
 
         Catch ex As Exception
+            Call ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim respose As New ClassLibrary.mdlStructure.FuncResponse
             respose.bStatus = False
             respose.Msg = "Failed to Process Client Analysis Val1 Data"
