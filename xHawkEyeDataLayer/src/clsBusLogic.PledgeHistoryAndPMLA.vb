@@ -37,6 +37,7 @@ Partial Public Class clsBusLogic
             End If
 
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim oResp As New ClassLibrary.mdlStructure.FuncResponse With {.bStatus = False, .Msg = "Failed to Process Online Risk Report Family"}
 
             Return Nothing
@@ -68,6 +69,7 @@ Partial Public Class clsBusLogic
             End If
 
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim oResp As New ClassLibrary.mdlStructure.FuncResponse With {.bStatus = False, .Msg = "Failed to Process Online Risk Report"}
 
             Return Nothing
@@ -97,6 +99,7 @@ Partial Public Class clsBusLogic
             End If
 
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim oResp As New ClassLibrary.mdlStructure.FuncResponse With {.bStatus = False, .Msg = "Failed to Pledge Historical Dates"}
             Return Nothing
         End Try
@@ -211,6 +214,7 @@ Partial Public Class clsBusLogic
             Return oResp
 
         Catch ex As Exception
+            ClassLibrary.mdlCommon.ErrorLog(ex)
             Dim oRes As New FuncResponse With {.bStatus = False, .Msg = "Failed to Process Report"}
             Return Nothing
         End Try
