@@ -470,7 +470,7 @@ Partial Public Class clsBusLogic
     End Function
 
     ''' <summary>
-    ''' Unlike GetMTFLiveDtData, the Catch does not log. A failure and a missing result both return
+    ''' As in GetMTFLiveDtData, the Catch logs. A failure and a missing result both return
     ''' Nothing.
     ''' </summary>
     Public Function GetTradingWithoutMoneyDtData(ByVal stDtDetails As ClientPosnRequest) As DataTable
@@ -491,6 +491,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process MTF Live Data"}
             Return Nothing
         End Try
@@ -498,7 +499,7 @@ Partial Public Class clsBusLogic
     End Function
 
     ''' <summary>
-    ''' The Catch does not log, and the Nothing check returns DtProc either way.
+    ''' The Catch logs, and the Nothing check returns DtProc either way.
     ''' </summary>
     Public Function GetTwoThreeLegDtData(ByVal stDtDetails As ClientPosnRequest) As DataTable
         Try
@@ -518,6 +519,7 @@ Partial Public Class clsBusLogic
                 Return Nothing
             End If
         Catch ex As Exception
+            ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process MTF Live Data"}
             Return Nothing
         End Try
