@@ -103,15 +103,14 @@ Partial Public Class clsLimit
 
 
                     ' The login is not itself an EntityId here, so it is matched as a segment of
-                    ' BACKOFFICELOGIN. More than one matching entity raises an error that the
-                    ' catch reports as "Failed to Process Request". No match makes the LIKE
-                    ' pattern NULL and selects nothing.
+                    ' BACKOFFICELOGIN. Every matching entity's lineage is searched. No match
+                    ' selects nothing.
                     If branchId = "" Or branchId = "0" Then
                         strQuery = strQuery & " AND BRANCHID IN ( " & vbCrlf _
                                 & " SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER  WITH(NOLOCK) WHERE CLIENTCODE IN (" & vbCrlf _
-                                & " SELECT entityid FROM entitymaster  WITH(NOLOCK) WHERe Lineage LIKE '%\' + ( " & vbCrlf _
-                                & " SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WITH(NOLOCK) " & vbCrlf _
-                                & " WHERE BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim().Replace("'", "''") & "' + '\%' )+ '\%'))  " & vbCrlf _
+                                & " SELECT EM.entityid FROM entitymaster EM  WITH(NOLOCK) INNER JOIN " & vbCrlf _
+                                & " ENTITYMASTER BO  WITH(NOLOCK) ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' " & vbCrlf _
+                                & " WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim().Replace("'", "''") & "' + '\%' ))  " & vbCrlf _
                                 & " AND UpdatedON IN (SELECT MAX(UpdatedON) FROM LimitRequestTransaction LI  WITH(NOLOCK) WHERE LRT.ReqId=LI.ReqId HAVING MAX(Status)<=2) " & vbCrlf
 
 
@@ -244,9 +243,9 @@ Partial Public Class clsLimit
                     If branchId = "" Or branchId = "0" Then
                         strQuery = strQuery & " AND BRANCHID IN ( " & vbCrlf _
                                 & " SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER  WITH(NOLOCK) WHERE CLIENTCODE IN (" & vbCrlf _
-                                & " SELECT entityid FROM entitymaster  WITH(NOLOCK) WHERe Lineage LIKE '%\' + ( " & vbCrlf _
-                                & " SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WITH(NOLOCK) " & vbCrlf _
-                                & " WHERE BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim().Replace("'", "''") & "' + '\%' )+ '\%'))   "
+                                & " SELECT EM.entityid FROM entitymaster EM  WITH(NOLOCK) INNER JOIN " & vbCrlf _
+                                & " ENTITYMASTER BO  WITH(NOLOCK) ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' " & vbCrlf _
+                                & " WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim().Replace("'", "''") & "' + '\%' ))   "
 
                     Else
 
