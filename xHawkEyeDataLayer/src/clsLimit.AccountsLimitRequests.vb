@@ -130,10 +130,9 @@ Partial Public Class clsLimit
 
                 Else
                     If sUserBranch = "" Or sUserBranch = "0" Then
-                        ' The inner SELECT is concatenated as a scalar. If more than one ENTITYID
-                        ' matches, SQL Server raises an error, which is logged and reported as a
-                        ' failed request.
-                        sQuery = sQuery & " WHERE BRANCHID IN (  SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT entityid FROM entitymaster WHERe Lineage LIKE '%\' + (  SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WHERE BACKOFFICELOGIN LIKE '%\' + '" & SqlText(oSearchRequest.LoginID.Trim) & "' + '\%' )+ '\%')) " & vbCrLf
+                        ' Every ENTITYID whose BACKOFFICELOGIN matches is joined, so the lineage of
+                        ' each of them is searched.
+                        sQuery = sQuery & " WHERE BRANCHID IN (  SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT EM.entityid FROM entitymaster EM INNER JOIN ENTITYMASTER BO ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" & SqlText(oSearchRequest.LoginID.Trim) & "' + '\%' )) " & vbCrLf
 
                     Else
                         sQuery = sQuery & " WHERE  BranchId = '" & SqlText(sUserBranch) & "' " & vbCrLf
@@ -212,7 +211,7 @@ Partial Public Class clsLimit
 
                 Else
                     If sUserBranch = "" Or sUserBranch = "0" Then
-                        sQuery = sQuery & " WHERE BRANCHID IN (  SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT entityid FROM entitymaster WHERe Lineage LIKE '%\' + (  SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WHERE BACKOFFICELOGIN LIKE '%\' + '" & SqlText(oSearchRequest.LoginID.Trim) & "' + '\%' )+ '\%'))  " & vbCrLf
+                        sQuery = sQuery & " WHERE BRANCHID IN (  SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER WHERE CLIENTCODE IN ( SELECT EM.entityid FROM entitymaster EM INNER JOIN ENTITYMASTER BO ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" & SqlText(oSearchRequest.LoginID.Trim) & "' + '\%' ))  " & vbCrLf
 
                     Else
                         sQuery = sQuery & " WHERE  BranchId = '" & SqlText(sUserBranch) & "' " & vbCrLf
