@@ -99,13 +99,12 @@ Partial Public Class clsLimit
                     End If
                 Else
                     If sLoginBranchId = "" Or sLoginBranchId = "0" Then
-                        ' If this scalar subquery finds more than one entity, SQL Server raises an
-                        ' error, which lands in the Catch. If it finds none, the pattern becomes
-                        ' NULL and no rows match.
+                        ' Every entity whose BACKOFFICELOGIN matches is joined, so the lineage of
+                        ' each of them is searched. If none matches, no rows match.
                         sQuery += " WHERE BRANCHID IN (  SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER  WITH(NOLOCK) WHERE CLIENTCODE IN (" & vbCrLf _
-                          & " SELECT entityid FROM entitymaster  WITH(NOLOCK) WHERe Lineage LIKE '%\' + ( " & vbCrLf _
-                          & " SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WITH(NOLOCK) " & vbCrLf _
-                          & " WHERE BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim.Replace("'", "''") & "' + '\%' )+ '\%'))  " & vbCrLf _
+                          & " SELECT EM.entityid FROM entitymaster EM  WITH(NOLOCK) INNER JOIN " & vbCrLf _
+                          & " ENTITYMASTER BO  WITH(NOLOCK) ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' " & vbCrLf _
+                          & " WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim.Replace("'", "''") & "' + '\%' ))  " & vbCrLf _
                           & " AND UpdatedOn IN (SELECT MAX(UpdatedON) FROM LimitRequestTransaction LI  WITH(NOLOCK) WHERE LRT.REQID=LI.REQID) " & vbCrLf
                     Else
                         sQuery += " WHERE  BranchId = '" & sLoginBranchId.Replace("'", "''") & "'" & vbCrLf _
@@ -200,9 +199,9 @@ Partial Public Class clsLimit
                 Else
                     If sLoginBranchId = "" Or sLoginBranchId = "0" Then
                         sQuery += " WHERE BRANCHID IN (  SELECT DISTINCT(BRANCHID) FROM CUSTOMERMASTER  WITH(NOLOCK) " _
-                            & "WHERE CLIENTCODE IN ( SELECT entityid FROM entitymaster  WITH(NOLOCK) WHERe Lineage LIKE '%\' + " _
-                            & "(  SELECT DISTINCT ENTITYID FROM ENTITYMASTER  WITH(NOLOCK) " _
-                            & " WHERE BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim.Replace("'", "''") & "' + '\%' )+ '\%')) "
+                            & "WHERE CLIENTCODE IN ( SELECT EM.entityid FROM entitymaster EM  WITH(NOLOCK) INNER JOIN " _
+                            & " ENTITYMASTER BO  WITH(NOLOCK) ON EM.Lineage LIKE '%\' + BO.ENTITYID + '\%' " _
+                            & " WHERE BO.BACKOFFICELOGIN LIKE '%\' + '" & oSearchRequest.LoginID.Trim.Replace("'", "''") & "' + '\%' )) "
                     Else
                         sQuery += " WHERE  BranchId = '" & sLoginBranchId.Replace("'", "''") & "'"
                     End If
