@@ -89,7 +89,7 @@ Partial Public Class clsLimit
             'trades in BSE FNO and MCX value will be considered as 0
             Oclsado.BuildNewSQLCommand("Proc_NetMarginPayout")
             DtToPROCESS = Oclsado.GetDataTableFromSP(LimitConnectionString)
-            If Not IsNothing(DtToPROCESS) And DtToPROCESS.Rows.Count > 0 Then
+            If Not IsNothing(DtToPROCESS) AndAlso DtToPROCESS.Rows.Count > 0 Then
                 ' TempPayouts is emptied only when the procedure returns rows. With nothing to
                 ' process, the previous run's staged rows stay in place.
                 sqlDATA = "TRUNCATE TABLE TempPayouts"
@@ -244,7 +244,7 @@ Partial Public Class clsLimit
             sql = "SELECT DISTINCT * FROM TempPayouts WITH(NOLOCK) WHERE Status NOT IN ('APPROVED','REJECTED')"
             DtProcessTable = Oclsado.GetDataTable(sql, LimitConnectionString)
 
-            If Not IsNothing(DtProcessTable) And DtProcessTable.Rows.Count > 0 Then
+            If Not IsNothing(DtProcessTable) AndAlso DtProcessTable.Rows.Count > 0 Then
                 stResponse.bStatus = True
                 stResponse.oRetObject = DtProcessTable
             Else
@@ -274,7 +274,7 @@ Partial Public Class clsLimit
             sql = "SELECT * FROM WithDrawalRequest WITH(NOLOCK) WHERE isProcessed='True' AND isFetched4Updation='False'"
             DtUpdateTable = Oclsado.GetDataTable(sql, LimitConnectionString)
 
-            If Not IsNothing(DtUpdateTable) And DtUpdateTable.Rows.Count > 0 Then
+            If Not IsNothing(DtUpdateTable) AndAlso DtUpdateTable.Rows.Count > 0 Then
                 ' Success is set before flagging, so the rows are returned even if some updates do
                 ' not apply.
                 stResponse.bStatus = True
@@ -315,7 +315,7 @@ Partial Public Class clsLimit
             Oclsado.AddParameterToSQLCommand(SqlDbType.BigInt, "@StartDate", D2N(sDate), ParameterDirection.Input)
             Oclsado.AddParameterToSQLCommand(SqlDbType.BigInt, "@EndDate", D2N(E_Date), ParameterDirection.Input)
             dtbl = Oclsado.GetDataTableFromSP(LimitConnectionString)
-            If Not IsNothing(dtbl) And dtbl.Rows.Count > 0 Then
+            If Not IsNothing(dtbl) AndAlso dtbl.Rows.Count > 0 Then
                 stResponse.bStatus = True
                 stResponse.oRetObject = dtbl
             Else
@@ -347,7 +347,7 @@ Partial Public Class clsLimit
             Oclsado.AddParameterToSQLCommand(SqlDbType.BigInt, "@StartDate", D2N(sDate), ParameterDirection.Input)
             Oclsado.AddParameterToSQLCommand(SqlDbType.BigInt, "@EndDate", D2N(E_Date), ParameterDirection.Input)
             dtbl = Oclsado.GetDataTableFromSP(LimitConnectionString)
-            If Not IsNothing(dtbl) And dtbl.Rows.Count > 0 Then
+            If Not IsNothing(dtbl) AndAlso dtbl.Rows.Count > 0 Then
                 stResponse.bStatus = True
                 stResponse.oRetObject = dtbl
             Else
@@ -374,7 +374,7 @@ Partial Public Class clsLimit
             ' Returns every BusinessMaster row with no filter.
             Sql = "SELECT * FROM BusinessMaster WITH(NOLOCK)"
             dtSegments = oclsado.GetDataTable(Sql, LimitConnectionString)
-            If Not IsNothing(dtSegments) And dtSegments.Rows.Count > 0 Then
+            If Not IsNothing(dtSegments) AndAlso dtSegments.Rows.Count > 0 Then
                 stResponse.bStatus = True
                 stResponse.oRetObject = dtSegments
             Else
