@@ -90,7 +90,7 @@ Partial Public Class clsLimit
             oADO.AddParameterToSQLCommand(SqlDbType.BigInt, "@FrmPro", D2N(oSearchRequest.FromProDate), ParameterDirection.Input)
             oADO.AddParameterToSQLCommand(SqlDbType.BigInt, "@ToPro", D2N(oSearchRequest.ToProDate), ParameterDirection.Input)
             oTable = oADO.GetDataTableFromSP(LimitConnectionString)
-            If Not IsNothing(oTable) And oTable.Rows.Count > 0 Then
+            If Not IsNothing(oTable) AndAlso oTable.Rows.Count > 0 Then
                 stReturn.bStatus = True
                 stReturn.oRetObject = oTable
             Else
