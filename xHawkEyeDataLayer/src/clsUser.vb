@@ -722,7 +722,7 @@ Public Class clsUser
             Dim sQry As String
             sQry = "SELECT * FROM LimitRequest WITH(NOLOCK) INNER JOIN ChequeImageDetails WITH(NOLOCK) ON LimitRequest.ReqId=ChequeImageDetails.ReqId  WHERE LimitRequest.CustomerId IN (SELECT EntityId FROM EntityMaster WHERE Lineage Like '%\' + (SELECT Distinct(EntityId) FROM EntityMaster WHERE BackOfficeLogin='%\' + @p0 + '\%' OR EntityId=@p0) + '\%') AND LimitRequest.ReqId IN (SELECT ReqId FROM LimitRequestList WHERE Status=1)"
             dtCheques = QuerySql(sQry, stGetCheques.LoginID.Trim)
-            If Not IsNothing(dtCheques) And dtCheques.Rows.Count > 0 Then
+            If Not IsNothing(dtCheques) AndAlso dtCheques.Rows.Count > 0 Then
                 GetCheques4Update.bStatus = True
                 GetCheques4Update.oRetObject = dtCheques
             Else
