@@ -148,6 +148,30 @@ Public Class MainRequestTests
     End Sub
 
     ''' <summary>
+    ''' The trade menu's dealer update (mdlReq_TradeData): each trade a packet names gets the new dealer, and the complete
+    ''' packet comes back to the client; here client MR03's two RELIANCE trades of one packet.
+    ''' </summary>
+    <Fact>
+    Public Sub DealerTradesUpdate_SetsTheDealerOfEveryTradeNamed()
+        DatabaseTests.Exec("DELETE FROM Trades WHERE ClientCode = 'MR03'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'MR03'",
+                           "INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('MR03', 'Dealer Client', 'BR01')",
+                           "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID, DealerID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR03', 'BR01', '2885', 'RELIANCE', 'EQ', 'B', 10, 2400, 24000, '9101', '8101', '333', 'D1')",
+                           "INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID, DealerID) VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'MR03', 'BR01', '2885', 'RELIANCE', 'EQ', 'S', 10, 2460, 24600, '9102', '8102', '333', 'D1')")
+        Dim stReq As New TradeUpdationRes
+        stReq.TradePos = New TradeUpdation(TradeUpdationRes.cNoOfRecs - 1) {}
+        For i As Integer = 0 To 1
+            stReq.TradePos(i).OrdTrdNo = "910" & (i + 1)
+            stReq.TradePos(i).Segment = "NC"
+            stReq.TradePos(i).DealerID = "D9"
+            stReq.TradePos(i).LoginId = "CLIENT1"
+        Next
+        stReq.SendComp = True
+        Ask(MessageCodes.mcReqDealerTradesUpdate, stReq, CType(19115, MessageCodes), GetType(TradeUpdationRes))
+        Dim dt As DataTable = New clsADO().GetDataTable("SELECT DealerID FROM Trades WHERE ClientCode = 'MR03' ORDER BY TradeNo", DatabaseTests.ConnStr())
+        Assert.Equal(New String() {"D9", "D9"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("DealerID").ToString).ToArray)
+    End Sub
+
+    ''' <summary>
     ''' The position menu's intraday positions of a dealer terminal (mdlReq_ClientPosition): the cash (C) and the cash and
     ''' F&O (CF) requests both answer with RELIANCE's day (100 bought at 2400, 40 sold at 2460) from terminal 333.
     ''' </summary>
