@@ -352,7 +352,7 @@ Public Class clsBCMasterUpdate
                             RaiseEvent IncrementCounter(counter)
                         End If
 
-                        Array.Copy(oBytes, 0, aStructure, 0, aStructure.Length - 1)
+                        Array.Copy(oBytes, 0, aStructure, 0, aStructure.Length)
                         oStructure = BuildStru(aStructure, oStructure.GetType())
                         Dim sAllowed As String = isAllowedinMaster(oStructure)
                         Dim oRow As DataRow = oDT.NewRow
@@ -424,7 +424,7 @@ Public Class clsBCMasterUpdate
                         RaiseEvent IncrementCounter(counter)
                     End If
 
-                    Array.Copy(oBytes, 0, aStructure, 0, aStructure.Length - 1)
+                    Array.Copy(oBytes, 0, aStructure, 0, aStructure.Length)
                     oStructure = BuildStru(aStructure, oStructure.GetType())
 
                     Dim oRow As DataRow = oDT.NewRow
