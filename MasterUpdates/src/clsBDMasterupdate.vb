@@ -212,9 +212,7 @@ Public Class clsBDMasterUpdate
                         Dim myNewBuff() As Byte
                         ReDim myNewBuff(0 To Marshal.SizeOf(bseScripmasterDet) - 1)
                         If cnt Mod 100 = 0 Then RaiseEvent IncrementCounter(cnt)
-                        ' Copies one byte less than the record size, so the last byte of each
-                        ' record buffer stays zero.
-                        Array.Copy(myBuff, 0, myNewBuff, 0, myNewBuff.Length - 1)
+                        Array.Copy(myBuff, 0, myNewBuff, 0, myNewBuff.Length)
                         bseScripmasterDet = CType(BuildStru(myNewBuff, bseScripmasterDet.GetType), MdlBSEScripMaster.BSEScripmasterDet)
 
                         Dim drsch As DataRow
