@@ -128,9 +128,9 @@ Public Class clsBCMasterUpdate
                     RaiseEvent UpdatingMasterStarted(oSR.BaseStream.Length)
                     ' Progress step from the first line's length. Example: a 1,000,000-byte file
                     ' with 200-character lines gives 1000000\200\500+1 = 11, so an event fires
-                    ' every 11 rows (about 500 in all). The first line must exist and be
-                    ' non-empty, or this throws into the catch.
-                    Dim nRows As Integer = (oSR.BaseStream.Length \ sLine.Length \ 500) + 1
+                    ' every 11 rows (about 500 in all). An empty file or a blank first line uses
+                    ' a divisor of 1 in place of the first line's length.
+                    Dim nRows As Integer = (oSR.BaseStream.Length \ Math.Max(Len(sLine), 1) \ 500) + 1
 
 
                     Do Until sLine Is Nothing
