@@ -398,9 +398,9 @@ Public Class clsBCMasterUpdateNew
                     ' Progress fires roughly 500 times per file, estimated from the first line's
                     ' length. For example, 1,000,000 bytes with a 200-character first line gives
                     ' 5000 \ 500 + 1 = 11, so the counter is raised every 11th line. An empty file
-                    ' (line is Nothing) or an empty first line (integer division by zero) raises
-                    ' an exception and ends in the Catch before anything is loaded.
-                    Dim iUpdateModBase As Integer = buff.BaseStream.Length \ line.Length \ 500 + 1
+                    ' or an empty first line uses a divisor of 1 in place of the first line's
+                    ' length.
+                    Dim iUpdateModBase As Integer = buff.BaseStream.Length \ Math.Max(Len(line), 1) \ 500 + 1
                     While Not line Is Nothing
                         iLineCount += 1
                         If iLineCount Mod iUpdateModBase = 0 Then
