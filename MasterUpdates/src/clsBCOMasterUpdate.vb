@@ -74,7 +74,7 @@ Public Class clsBCOMasterUpdate
                     ' average row length. Example: a 1,000,000-byte file with a 200-character
                     ' header gives 1,000,000 \ 200 \ 500 + 1 = 11. The + 1 keeps the divisor at
                     ' least 1, so Mod never divides by zero.
-                    iDivBy = (((oSR.BaseStream.Length) \ rec.Length) \ 500) + 1
+                    iDivBy = (((oSR.BaseStream.Length) \ Math.Max(Len(rec), 1)) \ 500) + 1
                     iCtr = iCtr + 1
                     If iCtr Mod iDivBy = 0 Then RaiseEvent IncrementCounter(oSR.BaseStream.Position)
 
