@@ -132,9 +132,9 @@ Public Class clsBSE_CUMasterUpdate
                 ' Estimates the line count from the first data line's length and spaces about 50
                 ' progress events across it; the +1 keeps the divisor above zero. Example:
                 ' 1,000,000 bytes with 400-character lines gives 2500 \ 50 + 1 = 51, one event
-                ' every 51 lines. A file with no data line (sLine is Nothing) or an empty first
-                ' data line throws here and ends in the error path.
-                iTimeReqd = (fStream.BaseStream.Length \ sLine.Length) \ 50 + 1
+                ' every 51 lines. A file with no data line or an empty first data line uses a
+                ' divisor of 1 in place of the line's length.
+                iTimeReqd = (fStream.BaseStream.Length \ Math.Max(Len(sLine), 1)) \ 50 + 1
 
                 Do Until sLine Is Nothing
                     nRecCount += 1
