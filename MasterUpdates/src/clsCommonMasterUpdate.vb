@@ -107,7 +107,7 @@ Public Class clsCommonMasterUpdate
 
                         ' Same estimate as the derivatives loader: roughly 500 progress events per
                         ' file.
-                        Dim lOnePercent As Integer = CInt(fin.BaseStream.Length \ sDetails.Length \ 500 + 1)
+                        Dim lOnePercent As Integer = CInt(fin.BaseStream.Length \ Math.Max(Len(sDetails), 1) \ 500 + 1)
                         While Not sDetails Is Nothing
                             balCount += 1
                             If (balCount Mod lOnePercent) = 0 Then
