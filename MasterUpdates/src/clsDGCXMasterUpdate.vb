@@ -123,7 +123,7 @@ Public Class clsDGCXMasterUpdate
                     ' Estimates the line count from the first line's length, then aims for about
                     ' 500 progress events. For example, 1,000,000 bytes with a 200-character first
                     ' line gives 5000 \ 500 + 1 = 11, so an event fires every 11th line.
-                    nMax = ((objReader.BaseStream.Length \ ScripLine.Length) \ 500) + 1
+                    nMax = ((objReader.BaseStream.Length \ Math.Max(Len(ScripLine), 1)) \ 500) + 1
 
                     'Start adding the data to the data table
                     While Not ScripLine Is Nothing
