@@ -169,10 +169,9 @@ Public Class clsMCXSXFNOMasterUpdate
                     ' divided by the first line's length, then divided by 500, plus 1 so the step
                     ' is never zero. For example, 10,000,000 bytes with a 400-character first line
                     ' gives 25,000 \ 500 + 1 = 51, so an event fires every 51st line. An empty
-                    ' file leaves sMsg as Nothing, and an empty first line makes the divisor zero;
-                    ' either one throws and ends in the Catch block after the table was already
-                    ' emptied.
-                    Dim nFactor As Integer = CInt(((sr.BaseStream.Length) \ sMsg.Length \ 500) + 1)
+                    ' file or an empty first line uses a divisor of 1 in place of the first line's
+                    ' length.
+                    Dim nFactor As Integer = CInt(((sr.BaseStream.Length) \ Math.Max(Len(sMsg), 1) \ 500) + 1)
                     Do While Not sMsg Is Nothing
                         nCtr += 1
                         If nCtr Mod nFactor = 0 Then
