@@ -134,8 +134,9 @@ Public Class clsNXMasterUpdate
                         ' reports about 50 times. Example: a 5,000,000-byte file with
                         ' 200-character lines gives 5,000,000 \ 200 \ 50 + 1 = 501, so every 501st
                         ' line reports. The +1 keeps the Mod divisor at least 1. A file with only
-                        ' a header, or an empty first data line, throws here.
-                        Dim nRatio As Integer = CInt(sr.BaseStream.Length \ str.Length \ 50 + 1)
+                        ' a header, or an empty first data line, uses a divisor of 1 in place of
+                        ' the line's length.
+                        Dim nRatio As Integer = CInt(sr.BaseStream.Length \ Math.Max(Len(str), 1) \ 50 + 1)
                         Do Until str Is Nothing
                             ctr += 1
                             If ctr Mod nRatio = 0 Then
