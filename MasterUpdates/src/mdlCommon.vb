@@ -229,6 +229,7 @@ Public Module mdlCommon
                 .Exch = "B"
                 .ExchType = "I"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\SCRIPDET.MAS"
                 End If
@@ -257,6 +258,7 @@ Public Module mdlCommon
                 .Exch = "B"
                 .ExchType = "F"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\SERIES_D.MAS"
                 End If
@@ -285,6 +287,7 @@ Public Module mdlCommon
                 .Exch = "B"
                 .ExchType = "O"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     ' The default name carries the current date as ddMMyy (day, month, two-digit
                     ' year), so it changes daily. A file from an earlier day is only read if its
@@ -371,6 +374,7 @@ Public Module mdlCommon
                 .Exch = "M"
                 .ExchType = "P"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\ContractMaster.bcp"
                 End If
@@ -454,6 +458,7 @@ Public Module mdlCommon
                 .Exch = "N"
                 .ExchType = "S"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\"
                 End If
@@ -483,6 +488,7 @@ Public Module mdlCommon
                 .Exch = "B"
                 .ExchType = "U"
                 .FileNamePath = sPath
+                .Key = sKey
                 If sPath = "" Then
                     .FileNamePath = Application.StartupPath & "\Masters\ContractMasterCU.csv"
                 End If
