@@ -78,4 +78,30 @@ Public Class MasterUpdatesTests
         Assert.Equal(0.0, CDbl(dt.Rows(1)("LowerCIR")), 3)
         Assert.Equal(50.0, CDbl(dt.Rows(1)("UpperCIR")), 3)
     End Sub
+
+    ''' <summary>An NSE cash line whose band is blank: the file still loads, the band as 0 to 0 (modal boxes answered No).</summary>
+    <Fact>
+    Public Sub NseCashLineWithoutBandStillLoads()
+        Dim sConn As String = DatabaseTests.ConnStr()
+        Dim oADO As New clsADO
+        Assert.True(oADO.ExecuteNonQuery("DELETE FROM ScripMaster WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode >= 990000", sConn))
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "security_" & Guid.NewGuid.ToString("N") & ".txt")
+        File.WriteAllLines(sFile, New String() {"NEATCM|" & Format(Now, "ddMMyyyy"), NseCashLine(990011, "NOBAND", "", "1")})
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+        tmr.Start()
+        Try
+            Dim oScrip As New MasterUpdates.clsScripMasterUpdate
+            oScrip.ConnectionString = sConn
+            Assert.True(MasterUpdates.mdlCommon.ProcessScripMasterUpdate(0, sFile, ""))
+        Finally
+            tmr.Dispose()
+            File.Delete(sFile)
+        End Try
+        Dim dt As DataTable = oADO.GetDataTable("SELECT Name, LowerCIR, UpperCIR FROM ScripMaster WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode = 990011", sConn)
+        Assert.Equal(1, dt.Rows.Count)
+        Assert.Equal("NOBAND", dt.Rows(0)("Name").ToString)
+        Assert.Equal(0.0, CDbl(dt.Rows(0)("LowerCIR")), 3)
+        Assert.Equal(0.0, CDbl(dt.Rows(0)("UpperCIR")), 3)
+    End Sub
 End Class
