@@ -527,7 +527,7 @@ Public Class frmFileImport
     End Sub
     Private Sub cfgImport_CellButtonClick(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles cfgImport.CellButtonClick
         Try
-            Dim objOpenFile As New OpenFileDialog
+            Using objOpenFile As New OpenFileDialog
             ' In the File Name column, picking a file updates the row's data and ticks it for
             ' import. In the File Type column, the table's expected format is shown below the grid
             ' and the Save As menu is attached to it.
@@ -548,6 +548,7 @@ Public Class frmFileImport
 
                 cfgFileFormat.ContextMenuStrip = cmnuCRISP
             End If
+            End Using
         Catch ex As Exception
             Call ErrorLog(ex)
         End Try
