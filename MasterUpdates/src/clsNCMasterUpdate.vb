@@ -101,6 +101,7 @@ Public Class clsNCMasterUpdate
                     ' Nothing, so this call throws and ends in the Catch block.
                     If (tmpStr.Substring(0, 7) <> "NEATCM|") Then
                         MsgBox("Does not appear to be security.txt file")
+                        Return False
                     Else
 
                         Dim objADO As New clsADO
@@ -200,8 +201,7 @@ Public Class clsNCMasterUpdate
                         Reader.Close()
                     End If
                 End Using
-                ' This is also reached after a header mismatch, so True means the file was found,
-                ' not that rows were loaded.
+                ' True means the file was read, not that rows were loaded.
                 RaiseEvent UpdatingMasterComplete()
                 Return True
             Else
