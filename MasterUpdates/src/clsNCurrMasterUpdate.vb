@@ -109,6 +109,7 @@ Public Class clsNCurrMasterUpdate
                     ' Nothing, and this call throws into the Catch block.
                     If (tmpStr.Substring(0, 7) <> "NEATCD|") Then
                         MsgBox("Does not appear to be Currency contract.txt file")
+                        Return False
                     Else
 
                         Dim objADO As New clsADO
@@ -200,8 +201,6 @@ Public Class clsNCurrMasterUpdate
                         Reader.Close()
                     End If
                 End Using
-                ' This is also reached after a header mismatch, so True only means the file
-                ' existed.
                 RaiseEvent UpdatingMasterComplete()
                 Return True
             Else
