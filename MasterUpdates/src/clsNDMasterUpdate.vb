@@ -95,8 +95,8 @@ Public Class clsNDMasterUpdate
     Event EchoMsg(ByVal sMsg As String)
 
     ''' <summary>
-    ''' Returns True once the file has been opened, even when the header check fails. A missing file
-    ''' or an exception returns False.
+    ''' Returns True once the file has been read. A wrong header, a missing file or an exception
+    ''' returns False.
     ''' </summary>
     Function ReadFNOMaster(ByVal sFilePath As String, ByVal sConnectionString As String) As Boolean
         Try
@@ -109,6 +109,7 @@ Public Class clsNDMasterUpdate
                     sDetails = fin.ReadLine()
                     If sDetails.Substring(0, 7) <> "NEATFO|" Then
                         MsgBox("Does not appear to be contract.txt file")
+                        Return False
                     Else
                         Dim oDB As New clsADO
                         ' Delete the expiry instruments
@@ -202,7 +203,6 @@ Public Class clsNDMasterUpdate
                         fin.Close()
                     End If
                 End Using
-                ' Also raised after a failed header check.
                 RaiseEvent UpdatingMasterComplete()
 
                 Return True
