@@ -95,8 +95,8 @@ Public Class clsNXMasterUpdate
     Private Const cDELETEFLAG As Int16 = 74
 
     ''' <summary>
-    ''' Returns True whenever the file exists and no exception is thrown; otherwise it returns
-    ''' False.
+    ''' Returns True whenever the file exists, its header matches and no exception is thrown;
+    ''' otherwise it returns False.
     ''' </summary>
     Public Function ReadNCDEXMaster(ByVal sFilePath As String, ByVal sConnectionString As String) As Boolean
         Try
@@ -110,6 +110,7 @@ Public Class clsNXMasterUpdate
                     ' under 6 characters, throws here and ends in ErrorUpdatingMaster.
                     If str.Substring(0, 6) <> "NCDEX|" Then
                         MsgBox("Does not appear to be ncdex contract.txt file")
+                        Return False
                     Else
                         Dim objData As New clsADO
                         Dim sSql As String
@@ -249,7 +250,6 @@ Public Class clsNXMasterUpdate
                         sr.Close()
                     End If
                 End Using
-                ' Also raised when the header check failed.
                 RaiseEvent UpdatingMasterComplete()
                 ReadNCDEXMaster = True
             Else
