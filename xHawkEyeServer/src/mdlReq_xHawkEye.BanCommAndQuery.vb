@@ -212,7 +212,7 @@ Partial Module mdlReq_xHawkEye
                         .SellQty = CLng(IlliquidScripData.Rows(i)("SellQty"))
                         .SellAvgRate = DBNull2Dbl(IlliquidScripData.Rows(i)("Sellprice")) * 100
                         .NetQty = CLng(IlliquidScripData.Rows(i)("NetQty"))
-                        .NetAmt = CLng(IlliquidScripData.Rows(i)("NetAmt")) * 100
+                        .NetAmt = CLng(CDbl(IlliquidScripData.Rows(i)("NetAmt")) * 100)
                         .ExchQty = CLng(IlliquidScripData.Rows(i)("ExchQty"))
                         .OI = CLng(CLng(IlliquidScripData.Rows(i)("OI")) * 100)
                         .QtyPerC = DBNull2Dbl(IlliquidScripData.Rows(i)("Perc")) * 100
