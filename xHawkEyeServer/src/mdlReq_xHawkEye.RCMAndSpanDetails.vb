@@ -399,7 +399,7 @@ Partial Module mdlReq_xHawkEye
                     dtTemp = DirectCast(oFuncResponse.oRetObject, DataTable)
                     stSPANFileDetails = New mdlStructures.stUploadFileDetails
 
-                    If Not IsNothing(dtTemp) And dtTemp.Rows.Count >= 1 Then
+                    If Not IsNothing(dtTemp) AndAlso dtTemp.Rows.Count >= 1 Then
 
                         ' Only the first row is used. When the table has no rows, nothing is
                         ' cached or sent and no error goes back.
