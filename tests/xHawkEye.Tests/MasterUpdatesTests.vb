@@ -25,6 +25,19 @@ Public Class MasterUpdatesTests
         Return String.Join("|", asField)
     End Function
 
+    ''' <summary>Loads the file through the import dispatcher while the timer answers its message boxes; the file is deleted.</summary>
+    Private Shared Function UploadNseCashFile(ByVal sConn As String, ByVal sFile As String, ByVal tmr As Timer) As Boolean
+        tmr.Start()
+        Try
+            Dim oScrip As New MasterUpdates.clsScripMasterUpdate
+            oScrip.ConnectionString = sConn
+            Return MasterUpdates.mdlCommon.ProcessScripMasterUpdate(0, sFile, "")
+        Finally
+            tmr.Dispose()
+            File.Delete(sFile)
+        End Try
+    End Function
+
     <Fact>
     Public Sub NseCashMasterFileIsStagedAndCarriedIntoScripMaster()
         Dim sConn As String = DatabaseTests.ConnStr()
@@ -48,15 +61,7 @@ Public Class MasterUpdatesTests
                                      End If
                                  Next
                              End Sub
-        tmr.Start()
-        Try
-            Dim oScrip As New MasterUpdates.clsScripMasterUpdate
-            oScrip.ConnectionString = sConn
-            Assert.True(MasterUpdates.mdlCommon.ProcessScripMasterUpdate(0, sFile, ""))
-        Finally
-            tmr.Stop()
-            File.Delete(sFile)
-        End Try
+        Assert.True(UploadNseCashFile(sConn, sFile, tmr))
         Assert.Null(sMsg)
 
         ' The staging table holds the file's rows; the line without a symbol is left out.
@@ -89,15 +94,7 @@ Public Class MasterUpdatesTests
         File.WriteAllLines(sFile, New String() {"NEATCM|" & Format(Now, "ddMMyyyy"), NseCashLine(990011, "NOBAND", "", "1")})
         Dim tmr As New Timer With {.Interval = 200}
         AddHandler tmr.Tick, AddressOf ServerStartTests.AnswerModalBoxes
-        tmr.Start()
-        Try
-            Dim oScrip As New MasterUpdates.clsScripMasterUpdate
-            oScrip.ConnectionString = sConn
-            Assert.True(MasterUpdates.mdlCommon.ProcessScripMasterUpdate(0, sFile, ""))
-        Finally
-            tmr.Dispose()
-            File.Delete(sFile)
-        End Try
+        Assert.True(UploadNseCashFile(sConn, sFile, tmr))
         Dim dt As DataTable = oADO.GetDataTable("SELECT Name, LowerCIR, UpperCIR FROM ScripMaster WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode = 990011", sConn)
         Assert.Equal(1, dt.Rows.Count)
         Assert.Equal("NOBAND", dt.Rows(0)("Name").ToString)
