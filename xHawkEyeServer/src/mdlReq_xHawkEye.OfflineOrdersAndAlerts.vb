@@ -1,7 +1,6 @@
 Imports ClassLibrary
 Imports ClientServer
 Imports System.IO
-Imports System.Collections.Generic
 Imports System.Runtime.Serialization.Formatters.Binary
 Imports xHawkEyeStructures.mdlStructures
 
@@ -72,35 +71,40 @@ Partial Module mdlReq_xHawkEye
             Dim dt As New DataTable
             dt.Clear()
             Static ccListeners5 As New Dictionary(Of Integer, ClassLibrary.clsSendRecvDT)
-            Dim ccListener5 As ClassLibrary.clsSendRecvDT = Nothing
-            SyncLock ccListeners5
-                If Not ccListeners5.TryGetValue(SocketID, ccListener5) Then
-                    ccListener5 = New ClassLibrary.clsSendRecvDT
-                    ccListeners5.Add(SocketID, ccListener5)
-                End If
-            End SyncLock
             Dim Recvobject As New ClassLibrary.mdlCommon.ByteData
             Recvobject = ClientServer.Bytes2Struct(Bytes2Process, Recvobject.GetType)
+            Dim ccListener5 As ClassLibrary.clsSendRecvDT = SocketBuffer(ccListeners5, SocketID, Recvobject.SendComp)
             ccListener5.Add(Recvobject)
             If Recvobject.SendComp = True Then
-                Try
-                    dt = ccListener5.GetDT(True)
-                    Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
-                    oComRet = g_oBusLogic.setOfflineOrders(dt)
-                    If oComRet.bStatus = False Then
-                        SendErrorMsg(SocketID, oComRet.Msg, Msgcd)
-                    End If
-                Finally
-                    ccListener5.Clear()
-                    SyncLock ccListeners5
-                        ccListeners5.Remove(SocketID)
-                    End SyncLock
-                End Try
+                dt = ccListener5.GetDT(True)
+                ccListener5.Clear()
+                Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
+                oComRet = g_oBusLogic.setOfflineOrders(dt)
+                If oComRet.bStatus = False Then
+                    SendErrorMsg(SocketID, oComRet.Msg, Msgcd)
+                End If
             End If
         Catch ex As Exception
             ErrorLog(ex)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The collector of one socket's offline-order upload in dicBuffers, made on its first chunk.
+    ''' With bLast (the chunk with SendComp set) the entry is removed, so the socket's next upload
+    ''' starts a new collector; the caller assembles on the one returned.
+    ''' </summary>
+    Private Function SocketBuffer(ByVal dicBuffers As Dictionary(Of Integer, ClassLibrary.clsSendRecvDT), ByVal SocketID As Integer, ByVal bLast As Boolean) As ClassLibrary.clsSendRecvDT
+        SyncLock dicBuffers
+            Dim oBuffer As ClassLibrary.clsSendRecvDT = Nothing
+            If Not dicBuffers.TryGetValue(SocketID, oBuffer) Then
+                oBuffer = New ClassLibrary.clsSendRecvDT
+                dicBuffers(SocketID) = oBuffer
+            End If
+            If bLast Then dicBuffers.Remove(SocketID)
+            Return oBuffer
+        End SyncLock
+    End Function
 
     Private ReadOnly htdailyalertsLock As New Object
 
@@ -222,20 +226,11 @@ Partial Module mdlReq_xHawkEye
             Dim dt As New DataTable
             dt.Clear()
             Static ccListeners7 As New Dictionary(Of Integer, ClassLibrary.clsSendRecvDT)
-            Dim ccListener7 As ClassLibrary.clsSendRecvDT = Nothing
-            SyncLock ccListeners7
-                If Not ccListeners7.TryGetValue(SocketID, ccListener7) Then
-                    ccListener7 = New ClassLibrary.clsSendRecvDT
-                    ccListeners7.Add(SocketID, ccListener7)
-                End If
-            End SyncLock
             Dim Recvobject As New ClassLibrary.mdlCommon.ByteData
             Recvobject = ClientServer.Bytes2Struct(Bytes2Process, Recvobject.GetType)
+            Dim ccListener7 As ClassLibrary.clsSendRecvDT = SocketBuffer(ccListeners7, SocketID, Recvobject.SendComp)
             ccListener7.Add(Recvobject)
             If Recvobject.SendComp = True Then
-                SyncLock ccListeners7
-                    ccListeners7.Remove(SocketID)
-                End SyncLock
                 dt = ccListener7.GetDT(True)
                 ccListener7.Clear()
                 Dim oComRet As ClassLibrary.mdlStructure.FuncResponse
