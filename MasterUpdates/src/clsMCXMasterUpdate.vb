@@ -125,7 +125,7 @@ Public Class clsMCXMasterUpdate
                     ' by 50, plus one, so progress is raised about 50 times per file. For example,
                     ' a 1,000,000-byte file with 200-character lines estimates 5,000 lines; 5,000
                     ' \ 50 + 1 = 101, so an update is raised every 101 lines.
-                    iIncrementBy = (objMasterFile.BaseStream.Length \ Math.Max(1, Len(sLineData)) \ 50) + 1
+                    iIncrementBy = (objMasterFile.BaseStream.Length \ Math.Max(Len(sLineData), 1) \ 50) + 1
                     Do Until sLineData Is Nothing
                         ' The count covers every line after the header, blank ones included, so
                         ' progress steps are based on physical lines.

@@ -96,7 +96,7 @@ Public Class clsMCX_CUMasterUpdate
                ' length, then spaces progress events about 50 apart. For example, 1,000,000 bytes
                ' with 200-character lines gives 1,000,000 \ 200 \ 50 + 1 = 101. The + 1 keeps nMod
                ' at least 1, so the Mod below never divides by zero.
-               Dim nMod As Integer = CInt((oRdr.BaseStream.Length \ If(sLine Is Nothing OrElse sLine.Length = 0, 1, sLine.Length) \ 50) + 1)
+               Dim nMod As Integer = CInt((oRdr.BaseStream.Length \ Math.Max(Len(sLine), 1) \ 50) + 1)
                Do While Not sLine Is Nothing
                   nCntr += 1
                   If nCntr Mod nMod = 0 Then

@@ -122,7 +122,7 @@ Public Class clsNCMasterUpdate
                         ' Reports about 500 progress steps, estimated from the first data line's
                         ' length. For example, 2,000,000 bytes \ 200 \ 500 = 20, plus 1 = every 21
                         ' lines. The +1 keeps the interval at least 1 for Mod.
-                        Dim nUpdateFreq As Integer = (Reader.BaseStream.Length \ Math.Max(If(tmpStr, "").Length, 1) \ 500) + 1
+                        Dim nUpdateFreq As Integer = (Reader.BaseStream.Length \ Math.Max(Len(tmpStr), 1) \ 500) + 1
                         Do While Not tmpStr Is Nothing
                             lReadCount = lReadCount + 1
                             ' BaseStream.Position moves in buffer-sized jumps, not per line, so

@@ -132,7 +132,7 @@ Public Class clsNCurrMasterUpdate
                         RaiseEvent UpdatingMasterStarted(Reader.BaseStream.Length)
                         ' Reports about 50 progress steps. For example, 1,000,000 bytes \ 250 \ 50
                         ' = 80, plus 1 = every 81 lines. The +1 keeps the Mod divisor at least 1.
-                        Dim nUpdateFreq As Integer = (Reader.BaseStream.Length \ Math.Max(1, If(tmpStr, "").Length) \ 50) + 1
+                        Dim nUpdateFreq As Integer = (Reader.BaseStream.Length \ Math.Max(Len(tmpStr), 1) \ 50) + 1
                         Do While Not tmpStr Is Nothing
                             lReadCount = lReadCount + 1
                             If lReadCount Mod nUpdateFreq = 0 Then RaiseEvent IncrementCounter(Reader.BaseStream.Position)

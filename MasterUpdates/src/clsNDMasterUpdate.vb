@@ -136,7 +136,7 @@ Public Class clsNDMasterUpdate
                         ' This sets progress to fire every Nth line, estimated from the first data
                         ' line. For example, 5,000,000 bytes / 200 chars \ 500 + 1 = 51, which
                         ' gives about 500 events.
-                        Dim lOnePercent As Integer = CInt(fin.BaseStream.Length \ Math.Max(If(sDetails Is Nothing, 0, sDetails.Length), 1) \ 500 + 1)
+                        Dim lOnePercent As Integer = CInt(fin.BaseStream.Length \ Math.Max(Len(sDetails), 1) \ 500 + 1)
                         While Not sDetails Is Nothing
                             balCount += 1
                             If (balCount Mod lOnePercent) = 0 Then
