@@ -247,7 +247,7 @@ Friend Class clsBODProcess
                 ' InStrRev is 1-based, so the folder keeps its trailing backslash: "C:\data\" for
                 ' "C:\data\bod.txt". Removing that text leaves "bod.txt" as the file name.
                 m_sFolder = m_sFullPath.Substring(0, InStrRev(m_sFullPath, "\"))
-                m_sFileName = If(m_sFolder.Length = 0, m_sFullPath, m_sFullPath.Replace(m_sFolder, ""))
+                m_sFileName = m_sFullPath.Substring(m_sFolder.Length)
 
                 Dim iPos As Int32 = InStrRev(sFullPath, ".")
                 Dim sExt As String = sFullPath.Substring(iPos)

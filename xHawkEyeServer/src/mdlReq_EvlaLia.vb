@@ -1,6 +1,5 @@
 Imports ClassLibrary
 Imports ClientServer
-Imports System.Collections.Generic
 
 Public Module mdlReq_EvlaLia
     ''' <summary>
