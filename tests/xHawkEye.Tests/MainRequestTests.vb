@@ -166,7 +166,7 @@ Public Class MainRequestTests
             stReq.TradePos(i).LoginId = "CLIENT1"
         Next
         stReq.SendComp = True
-        Ask(MessageCodes.mcReqDealerTradesUpdate, stReq, CType(19115, MessageCodes), GetType(TradeUpdationRes))
+        Ask(MessageCodes.mcReqDealerTradesUpdate, stReq, MessageCodes.DealerTradeDetailsUpdate, GetType(TradeUpdationRes))
         Dim dt As DataTable = New clsADO().GetDataTable("SELECT DealerID FROM Trades WHERE ClientCode = 'MR03' ORDER BY TradeNo", DatabaseTests.ConnStr())
         Assert.Equal(New String() {"D9", "D9"}, dt.Rows.Cast(Of DataRow).Select(Function(r) r("DealerID").ToString).ToArray)
     End Sub

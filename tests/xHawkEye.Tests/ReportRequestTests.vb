@@ -296,8 +296,8 @@ Public Class ReportRequestTests
     ''' (bought 10 at 100, sold 4 at 110) and the BOD position of 5; mdlReq_xHawkEye's total turnover of the carried trades.
     ''' </summary>
     <Theory>
-    <InlineData(MessageCodes.mcReqTurnOverData_FNO, CType(222, MessageCodes), "RPTSCRIP", 44000)>
-    <InlineData(MessageCodes.mcReqTurnOverData_Cash_Contract, CType(220, MessageCodes), "RPTSCRIP", 144000)>
+    <InlineData(MessageCodes.mcReqTurnOverData_FNO, MessageCodes.TotalNSECashTO, "RPTSCRIP", 44000)>
+    <InlineData(MessageCodes.mcReqTurnOverData_Cash_Contract, MessageCodes.ScripWiseCombinedTO, "RPTSCRIP", 144000)>
     <InlineData(MessageCodes.mcReqTotalTOData, MessageCodes.TotalTurnover, "NSE Cash", 0)>
     <InlineData(MessageCodes.TotalTurnover, MessageCodes.TotalTurnover, "BSE CASH", 0)>
     <InlineData(MessageCodes.mcReqPosnLimitMarketWide_CombQty, MessageCodes.MarketWidePosnLimit, "RPTSCRIP", 500)>
