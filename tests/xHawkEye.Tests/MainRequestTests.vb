@@ -108,11 +108,11 @@ Public Class MainRequestTests
     ''' 20% VaR of RELIANCE's 60 shares at 2450.5), in paise.
     ''' </summary>
     <Theory>
-    <InlineData(204)>
-    <InlineData(206)>
-    Public Sub NetMarginRequest_NetsLedgerM2MAndMargin(ByVal iMsgCd As Integer)
+    <InlineData(MessageCodes.NetMarginBranchWise)>
+    <InlineData(MessageCodes.NetMarginAllBranchWise)>
+    Public Sub NetMarginRequest_NetsLedgerM2MAndMargin(ByVal MsgCd As MessageCodes)
         Dim oReq As Object
-        If iMsgCd = 204 Then
+        If MsgCd = MessageCodes.NetMarginBranchWise Then
             Dim stBr As New NetMarginBrWiseRequest
             stBr.CLCode = ""
             stBr.BrCode = "BR01"
@@ -123,8 +123,8 @@ Public Class MainRequestTests
             stAll.Loginid = "CLIENT1"
             oReq = stAll
         End If
-        Dim oType As Type = If(iMsgCd = 204, GetType(NetMarginBrWiseResponse), GetType(NetMarginAllBrResponse))
-        Dim oRes As Object = Ask(CType(iMsgCd, MessageCodes), oReq, CType(iMsgCd, MessageCodes), oType)
+        Dim oType As Type = If(MsgCd = MessageCodes.NetMarginBranchWise, GetType(NetMarginBrWiseResponse), GetType(NetMarginAllBrResponse))
+        Dim oRes As Object = Ask(MsgCd, oReq, MsgCd, oType)
         Dim aData() As NetMarginBrWiseData = CType(oType.GetField("NetMarginBrWiseData").GetValue(oRes), NetMarginBrWiseData())
         Dim stRow As NetMarginBrWiseData = aData.First(Function(x) x.ClientCode = cClient)
         Assert.Equal(5000000L, stRow.LedgerBal)
@@ -194,16 +194,16 @@ Public Class MainRequestTests
     ''' money against the cash scrip's 2450.5, by 50.5; both answer in the 50 rows their reply holds.
     ''' </summary>
     <Theory>
-    <InlineData(535, MessageCodes.MSG_CODE_INMONEY_DATA_I)>
-    <InlineData(536, MessageCodes.MSG_CODE_INMONEY_DATA_II)>
-    Public Sub InTheMoneyRequest_ComparesTheStrikeWithTheSpot(ByVal iMsgCd As Integer, ByVal ReplyCd As MessageCodes)
+    <InlineData(MessageCodes.IntheMoneyOuttheMoneyI, MessageCodes.MSG_CODE_INMONEY_DATA_I)>
+    <InlineData(MessageCodes.IntheMoneyOuttheMoneyII, MessageCodes.MSG_CODE_INMONEY_DATA_II)>
+    Public Sub InTheMoneyRequest_ComparesTheStrikeWithTheSpot(ByVal MsgCd As MessageCodes, ByVal ReplyCd As MessageCodes)
         Dim stReq As New ClientPosnRequest
         stReq.LoginID = "CLIENT1"
         stReq.DataWithZero = 1
-        Dim stRes As stIntheMoneyOuttheMoneyResponse = CType(Ask(CType(iMsgCd, MessageCodes), stReq, ReplyCd, GetType(stIntheMoneyOuttheMoneyResponse)), stIntheMoneyOuttheMoneyResponse)
+        Dim stRes As stIntheMoneyOuttheMoneyResponse = CType(Ask(MsgCd, stReq, ReplyCd, GetType(stIntheMoneyOuttheMoneyResponse)), stIntheMoneyOuttheMoneyResponse)
         Dim stCall As stIntheMoneyOuttheMoneyData = stRes.stIntheMoneyOuttheMoneyDt.First(Function(x) x.ClientCode = cClient)
         Assert.Equal(2450.5F, stCall.SpotPrice)
-        If iMsgCd = 535 Then Assert.Equal(250L, stCall.BuyQty) Else Assert.Equal("ITM", stCall.OutOrIn)
+        If MsgCd = MessageCodes.IntheMoneyOuttheMoneyI Then Assert.Equal(250L, stCall.BuyQty) Else Assert.Equal("ITM", stCall.OutOrIn)
     End Sub
 
     ''' <summary>
