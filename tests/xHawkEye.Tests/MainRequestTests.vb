@@ -99,7 +99,7 @@ Public Class MainRequestTests
         Dim aTrades() As TradePosition = stRes.TradePos.Where(Function(x) x.ScripCodeNse = "RELIANCE" AndAlso x.Series = "EQ").ToArray
         Assert.Equal(iTrades, aTrades.Length)
         Assert.Equal(iFirstSide, CInt(aTrades(0).Buysell))
-        Assert.Equal(lFirstQty, CLng(aTrades(0).TradedQty))
+        Assert.Equal(lFirstQty, aTrades(0).TradedQty)
     End Sub
 
     ''' <summary>
@@ -144,7 +144,7 @@ Public Class MainRequestTests
         Dim stRes As TradePositionRes = CType(Ask(MsgCd, stReq, ReplyCd, GetType(TradePositionRes)), TradePositionRes)
         Dim stTrade As TradePosition = stRes.TradePos.Single(Function(x) x.ClientCode = cClient AndAlso x.Series = "EQ")
         Assert.Equal(iSide, CInt(stTrade.Buysell))
-        Assert.Equal(lQty, CLng(stTrade.TradedQty))
+        Assert.Equal(lQty, stTrade.TradedQty)
     End Sub
 
     ''' <summary>
@@ -185,8 +185,8 @@ Public Class MainRequestTests
         stReq.BranchCode = "HO"
         Dim stRes As stClientPositionResponse = CType(Ask(MsgCd, stReq, ReplyCd, GetType(stClientPositionResponse)), stClientPositionResponse)
         Dim stRel As stClientPosnData = stRes.stClientPosnRespData.First(Function(x) x.NSEScripCode = "RELIANCE")
-        Assert.Equal(100L, CLng(stRel.BuyQty))
-        Assert.Equal(40L, CLng(stRel.SellQty))
+        Assert.Equal(100L, stRel.BuyQty)
+        Assert.Equal(40L, stRel.SellQty)
     End Sub
 
     ''' <summary>

@@ -62,7 +62,7 @@ Public Class ServerMenuTests
             AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
             tmrAnswer.Start()
             If Not frm.Visible Then frm.Show()
-            CType(frm.Controls.Find(sButton, True)(0), Control).GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.Controls.Find(sButton, True)(0), New Object() {EventArgs.Empty})
+            frm.Controls.Find(sButton, True)(0).GetType.GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(frm.Controls.Find(sButton, True)(0), New Object() {EventArgs.Empty})
         End Using
     End Sub
 
