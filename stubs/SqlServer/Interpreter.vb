@@ -106,7 +106,7 @@ Partial Public Class Engine
                     c.RowCount = rs.Rows.Count
                     WriteResult(rs, c, &HC1)
                 Else
-                    Dim n = NonQuery(Translate(toks, c, Nothing), c)
+                    Dim n = NonQuery(Translate(toks, c), c)
                     c.RowCount = n
                     c.W.Done(If(c.InProc, &HFF, &HFD), TdsWriter.DONE_MORE Or If(c.NoCount, 0, TdsWriter.DONE_COUNT), &HC3, n)
                 End If
@@ -178,7 +178,7 @@ Partial Public Class Engine
             Dim iAfter = ReadName(rest, 1, sName)
             Dim create As New List(Of Tok) From {New Tok("w"c, "CREATE"), New Tok("w"c, "TABLE"), NameTok(sName), New Tok("w"c, "AS")}
             create.AddRange(q2) : create.AddRange(rest.Skip(iAfter))
-            c.RowCount = NonQuery(Translate(create, c, Nothing), c)
+            c.RowCount = NonQuery(Translate(create, c), c)
             NoteTemp(sName, c)
             m_dDecl.Clear()
             Return
@@ -208,7 +208,7 @@ Partial Public Class Engine
 
     Private Sub Dml(ByVal toks As List(Of Tok), ByVal c As Ctx, ByVal iCmd As Integer)
         toks = DmlForm(Rewrite(toks))
-        Dim n = NonQuery(Translate(toks, c, Nothing), c)
+        Dim n = NonQuery(Translate(toks, c), c)
         c.RowCount = n
         c.W.Done(If(c.InProc, &HFF, &HFD), TdsWriter.DONE_MORE Or If(c.NoCount, 0, TdsWriter.DONE_COUNT), iCmd, n)
     End Sub
@@ -314,7 +314,7 @@ Partial Public Class Engine
                 c.Vars("@__v" & i) = New VarSlot With {.Value = If(row(i), DBNull.Value)}
             Next
             q.Add(New Tok("p"c, ")"))
-            n += NonQuery(Translate(q, c, Nothing), c)
+            n += NonQuery(Translate(q, c), c)
         Next
         c.RowCount = n
         c.W.Done(If(c.InProc, &HFF, &HFD), TdsWriter.DONE_MORE Or If(c.NoCount, 0, TdsWriter.DONE_COUNT), &HC3, n)
@@ -331,7 +331,7 @@ Partial Public Class Engine
                 Dim ct As New List(Of Tok) From {New Tok("w"c, "CREATE"), New Tok("w"c, "TABLE"), New Tok("w"c, sTab)}
                 ct.AddRange(d.Skip(k + 1))
                 NonQuery("DROP TABLE IF EXISTS """ & TempName(sTab, c) & """", c)
-                NonQuery(Translate(CreateTableToks(ct), c, Nothing), c)
+                NonQuery(Translate(CreateTableToks(ct), c), c)
                 NoteTemp(sTab, c)
                 c.Vars(d(0).Text) = New VarSlot With {.Decl = "TABLE", .Value = sTab}
                 Continue For
@@ -467,7 +467,7 @@ Partial Public Class Engine
             Throw New TsqlError(50000, sVerb & " " & sWhat & " is not handled by the stand-in.")
         End If
         If sVerb = "CREATE" AndAlso sWhat = "TABLE" Then
-            NonQuery(Translate(CreateTableToks(toks), c, Nothing), c)
+            NonQuery(Translate(CreateTableToks(toks), c), c)
             Dim sName As String = ""
             ReadName(toks, k + 1, sName)
             NoteTemp(sName, c)
@@ -479,7 +479,7 @@ Partial Public Class Engine
             Dim iClose = MatchParen(toks, j)
             Dim cols = Text(toks.Skip(j).Take(iClose - j + 1))
             NonQuery("CREATE " & If(toks.Any(Function(x) x.Up = "UNIQUE"), "UNIQUE ", "") & "INDEX IF NOT EXISTS ""ix_" & sTab & "_" & sIx & """ ON """ & sTab & """ " &
-                     Translate(toks.Skip(j).Take(iClose - j + 1).ToList(), c, Nothing), c)
+                     Translate(toks.Skip(j).Take(iClose - j + 1).ToList(), c), c)
         ElseIf sVerb = "ALTER" AndAlso sWhat = "TABLE" Then
             Dim sTab As String = ""
             Dim j = ReadName(toks, k + 1, sTab)
@@ -488,10 +488,10 @@ Partial Public Class Engine
                     Dim ct As New List(Of Tok) From {New Tok("w"c, "CREATE"), New Tok("w"c, "TABLE"), New Tok("q"c, "x"), New Tok("p"c, "(")}
                     ct.AddRange(col) : ct.Add(New Tok("p"c, ")"))
                     Dim def = CreateTableToks(ct)
-                    NonQuery("ALTER TABLE """ & sTab & """ ADD COLUMN " & Translate(def.Skip(4).Take(def.Count - 5).ToList(), c, Nothing), c)
+                    NonQuery("ALTER TABLE """ & sTab & """ ADD COLUMN " & Translate(def.Skip(4).Take(def.Count - 5).ToList(), c), c)
                 Next
             ElseIf j < toks.Count AndAlso toks(j).Up = "DROP" AndAlso j + 1 < toks.Count AndAlso toks(j + 1).Up = "COLUMN" Then
-                NonQuery("ALTER TABLE """ & sTab & """ " & Translate(toks.Skip(j).ToList(), c, Nothing), c)
+                NonQuery("ALTER TABLE """ & sTab & """ " & Translate(toks.Skip(j).ToList(), c), c)
             Else
                 Throw New TsqlError(50000, "ALTER TABLE " & Text(toks.Skip(j)) & " is not handled by the stand-in.", 10)
             End If
@@ -505,7 +505,7 @@ Partial Public Class Engine
                 toks = New List(Of Tok)(toks)
                 toks(0) = New Tok("w"c, "CREATE")
             End If
-            NonQuery(Translate(toks, c, Nothing), c)
+            NonQuery(Translate(toks, c), c)
         End If
     End Sub
 
@@ -759,7 +759,7 @@ Partial Public Class Engine
     Public Function Query(ByVal toks As List(Of Tok), ByVal c As Ctx) As ResultSet
         Dim rs As New ResultSet
         Using cmd = Conn.CreateCommand()
-            cmd.CommandText = Translate(toks, c, Nothing)
+            cmd.CommandText = Translate(toks, c)
             Bind(cmd, c)
             Try
                 Using rd = cmd.ExecuteReader()

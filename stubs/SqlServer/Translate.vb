@@ -99,7 +99,7 @@ Partial Public Class Engine
         Return t
     End Function
 
-    Public Function Translate(ByVal toks0 As List(Of Tok), ByVal c As Ctx, ByVal unused As Object) As String
+    Public Function Translate(ByVal toks0 As List(Of Tok), ByVal c As Ctx) As String
         Dim t = Rewrite(toks0)
         Dim sb As New StringBuilder
         Dim bNoSpace = True
