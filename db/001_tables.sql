@@ -79,7 +79,7 @@ GO
 -- imports: the core tables (see the list at the top).
 IF OBJECT_ID('dbo.CreateTables') IS NOT NULL DROP PROCEDURE dbo.CreateTables
 GO
--- The schema scripts' helper: creates afresh each table of the comma-separated @Names with the same columns: @Cols,
+-- Used by the schema scripts: creates afresh each table of the comma-separated @Names with the same columns: @Cols,
 -- or Col0..Col(@ColCount - 1) varchar(100) (the trade readers' DataTable columns, bulk copied by position), or each
 -- name of the comma-separated @ColNames as a varchar(100) column (the scrip master readers' staging tables).
 CREATE PROCEDURE dbo.CreateTables

@@ -3,7 +3,7 @@ Imports System.IO.Compression
 Imports System.Runtime.Serialization.Formatters.Binary
 
 ''' <summary>
-''' File and compression helpers. Tables travel as XML with their schema, shrunk with Deflate.
+''' Files and compression. Tables travel as XML with their schema, shrunk with Deflate.
 ''' </summary>
 Public Class clsFileIO
 

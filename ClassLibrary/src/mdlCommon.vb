@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Helpers every part of the product shares: the error log, the safe conversions and the date
+''' What every part of the product shares: the error log, the safe conversions and the date
 ''' numbers sent to clients and kept in the database.
 ''' </summary>
 Public Module mdlCommon

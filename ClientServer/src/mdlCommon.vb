@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Byte helpers shared by the server and its clients: structures to and from wire bytes, and
+''' The byte routines shared by the server and its clients: structures to and from wire bytes, and
 ''' joining and cutting byte arrays.
 ''' </summary>
 Public Module mdlCommon

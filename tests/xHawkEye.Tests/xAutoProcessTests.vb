@@ -1,6 +1,6 @@
 ' Test of xAutoProcess: the timed SPAN download fetches the file the database names next from an HTTP server on
 ' 127.0.0.1 (an HttpListener in the test) into SPAN\. Needs the SQL Server stand-in that ./test.sh starts; the
-' helpers (AutoDownloadTestDb, LocalHttpServer) stand in AutoDownloadTests.vb.
+' test database and HTTP server (AutoDownloadTestDb, LocalHttpServer) stand in AutoDownloadTests.vb.
 Imports System.Threading
 Imports System.Windows.Forms
 
