@@ -39,9 +39,9 @@ Public Class DashboardRequestTests
             "INSERT INTO EntityMaster (EntityId, ParentId, BackOfficeLogin) VALUES ('DSHE2', 'HO', '\OTHERRM\')",
             "INSERT INTO EntityMaster (EntityId, ParentId) VALUES ('DSH01', 'DSHE1')", "INSERT INTO EntityMaster (EntityId, ParentId) VALUES ('DSH02', 'DSHE2')")
         ' The day's trades come in through the trade import (clsReadTrdFile): NSE cash, then NSE F&O (NIFTY future).
-        ImportTrades(0, {"1,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,1,10,2400,1,DSH01,P1,,,,{T},{T},11,0,{T},D01",
+        ImportTrades(xHawkEyeServer.eUploadType.NSE, {"1,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,1,10,2400,1,DSH01,P1,,,,{T},{T},11,0,{T},D01",
                          "2,11,RELIANCE,EQ,RELIANCE IND,0,1,1,101,1,2,10,2500,1,DSH01,P1,,,,{T},{T},12,0,{T},D01"})
-        ImportTrades(1, {"3,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,1,100,20100,1,DSH01,P1,OPEN,UNCOVER,{T},{T},13,0,{T},D01",
+        ImportTrades(xHawkEyeServer.eUploadType.NSEFNO, {"3,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,1,100,20100,1,DSH01,P1,OPEN,UNCOVER,{T},{T},13,0,{T},D01",
                          "4,11,FUTIDX,NIFTY,{E},0,XX,NIFTY FUT,1,RL,1,102,1,2,50,20000,1,DSH02,P1,OPEN,UNCOVER,{T},{T},14,0,{T},D01"})
         ' The clients' margins as xSPAN leaves them (the F&O import clears those of the clients it read).
         DatabaseTests.Exec("DELETE FROM SPANExposureMgn")
@@ -55,7 +55,7 @@ Public Class DashboardRequestTests
     ''' Reads trade lines of an eUploadType layout from a file, as the server's trade import does; {T} is today's trade time,
     ''' {E} the NIFTY expiry (the 25th of next month). The console's SPAN run that the F&amp;O pass would start is held off.
     ''' </summary>
-    Private Shared Sub ImportTrades(ByVal iType As Integer, ByVal asLines() As String)
+    Private Shared Sub ImportTrades(ByVal eType As xHawkEyeServer.eUploadType, ByVal asLines() As String)
         xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
         xSPAN.mdlCommon.g_sSpanConnStr = xHawkEyeServer.mdlCommon.g_sConnStr
         If xHawkEyeServer.mdlCommon.gblVar.ClientType Is Nothing Then xHawkEyeServer.mdlCommon.gblVar.ClientType = "STD"
@@ -66,7 +66,7 @@ Public Class DashboardRequestTests
         Dim bSpanRunning As Boolean = xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning
         xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning = True
         Try
-            Dim oReader As New xHawkEyeServer.clsReadTrdFile("", 0) With {.UploadType = CType(iType, xHawkEyeServer.eUploadType), .FileName = sFile}
+            Dim oReader As New xHawkEyeServer.clsReadTrdFile("", 0) With {.UploadType = eType, .FileName = sFile}
             oReader.ReadTrdFile(Nothing)
         Finally
             xHawkEyeServer.mdlCommon.g_bisAutoSpanRunning = bSpanRunning

@@ -68,15 +68,15 @@ Public Class ImportTests
     ''' moved into Trades by the type's upload procedure. {T} is today's trade time, {E} the expiry (25th of next month).
     ''' </summary>
     <Theory>
-    <InlineData(0, "1001,11,RELIANCE,EQ,RELIANCE IND,0,1,1,12345,1,1,10,2500.50,1,IMPC01,PART1,,,,{T},{T},1000000001,0,{T},CTCL1",
+    <InlineData(eUploadType.NSE, "1001,11,RELIANCE,EQ,RELIANCE IND,0,1,1,12345,1,1,10,2500.50,1,IMPC01,PART1,,,,{T},{T},1000000001,0,{T},CTCL1",
                 "IMPC01", 0, "RELIANCE", "B", 10, 25005.0, "", 0.0)>
-    <InlineData(1, "2001,11,OPTIDX,NIFTY,{E},24000.00,CE,NIFTY OPT,1,RL,1,12345,1,2,50,120.25,1,IMPC02,PART1,OPEN,UNCOVER,{T},{T},2000000001,0,{T},CTCL2",
+    <InlineData(eUploadType.NSEFNO, "2001,11,OPTIDX,NIFTY,{E},24000.00,CE,NIFTY OPT,1,RL,1,12345,1,2,50,120.25,1,IMPC02,PART1,OPEN,UNCOVER,{T},{T},2000000001,0,{T},CTCL2",
                 "IMPC02", 2, "NIFTY", "S", 50, 6012.5, "CE", 24000.0)>
-    <InlineData(2, "3001,11,FUTCUR,USDINR,{E},0,XX,USDINR FUT,1,RL,1,12345,1,1,1000,83.5,1,IMPC03,PART1,OPEN,UNCOVER,{T},{T},3000000001,0,{T},CTCL3",
+    <InlineData(eUploadType.NSECurr, "3001,11,FUTCUR,USDINR,{E},0,XX,USDINR FUT,1,RL,1,12345,1,1,1000,83.5,1,IMPC03,PART1,OPEN,UNCOVER,{T},{T},3000000001,0,{T},CTCL3",
                 "IMPC03", 3, "USDINR", "B", 1000, 83500.0, "", 0.0)>
-    <InlineData(8, "4001,11,,FUTCOM,GOLD,{E},,0,XX,GOLD FUT,1,,,U1,,1,2,70000,,IMPC04,,,,,{T}",
+    <InlineData(eUploadType.MCX, "4001,11,,FUTCOM,GOLD,{E},,0,XX,GOLD FUT,1,,,U1,,1,2,70000,,IMPC04,,,,,{T}",
                 "IMPC04", 4, "GOLD", "B", 2, 140000.0, "", 0.0)>
-    Public Sub TradeFileLineBecomesATrade(ByVal iType As Integer, ByVal sLine As String, ByVal sClient As String, ByVal iSeg As Integer,
+    Public Sub TradeFileLineBecomesATrade(ByVal eType As eUploadType, ByVal sLine As String, ByVal sClient As String, ByVal iSeg As Integer,
                                           ByVal sSymbol As String, ByVal sBuySell As String, ByVal iQty As Integer, ByVal dValue As Double,
                                           ByVal sOptType As String, ByVal dStrike As Double)
         ' What the server's start sets: the database of the program and of its SPAN library, the installation's client type.
@@ -92,7 +92,7 @@ Public Class ImportTests
             ' The F&O pass would start the console's SPAN process, which runs on its own once a day.
             g_bisAutoSpanRunning = True
             Dim oRead As New clsReadTrdFile("", 0)
-            oRead.UploadType = CType(iType, eUploadType)
+            oRead.UploadType = eType
             oRead.FileName = sFile
             oRead.ReadTrdFile(Nothing)
         Finally
