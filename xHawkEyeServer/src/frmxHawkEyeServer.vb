@@ -946,7 +946,7 @@ Public Class frmxHawkEyeServer
         Try
             Dim bFlg As Boolean = False
             For iSock As Integer = 0 To g_slClients.Count - 1
-                If SendData2Clients(stMsgAll, 9999, CInt(g_slClients.GetByIndex(iSock))) Then
+                If SendData2Clients(stMsgAll, MessageCodes.MSGALL, CInt(g_slClients.GetByIndex(iSock))) Then
                     bFlg = True
                 End If
             Next
@@ -1289,7 +1289,7 @@ Public Class frmxHawkEyeServer
     ''' message, with an empty Msg, SendComp True and Recs left at 50.
     ''' </summary>
     Public Sub ProcessMsg(ByVal iSocketID As Integer, ByVal oFR As FuncResponse, ByVal dt As DataTable)
-        Dim enMsgCode As MessageCodes = 11111
+        Dim enMsgCode As MessageCodes = MessageCodes.SendAlertMsg
 
         Try
             Dim nStep As Short = 50

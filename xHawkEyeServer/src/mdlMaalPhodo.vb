@@ -2123,7 +2123,7 @@ Module mdlMaalPhodo
     ''' keeps (the staged ones in debit), and CreateMaalPhodo writes their square-off files under the login's name. When
     ''' none remain, an error message goes to socket iSocketID with MsgCd.
     ''' </summary>
-    Public Function GetMaalPhodo4ReqClients(ByVal oalMaalPhodoClients As ArrayList, Optional ByVal iSocketID As Int32 = -1, Optional ByVal sOrderPlacedby As String = "", Optional ByVal iMaalFodoType As Integer = eMaalPhodoType.Normal, Optional ByVal MsgCd As xHawkEyeStructures.mdlStructures.MessageCodes = 131) As Boolean
+    Public Function GetMaalPhodo4ReqClients(ByVal oalMaalPhodoClients As ArrayList, Optional ByVal iSocketID As Int32 = -1, Optional ByVal sOrderPlacedby As String = "", Optional ByVal iMaalFodoType As Integer = eMaalPhodoType.Normal, Optional ByVal MsgCd As xHawkEyeStructures.mdlStructures.MessageCodes = xHawkEyeStructures.mdlStructures.MessageCodes.MaalFodoReq) As Boolean
         Try
             Dim sSQL As String
             Dim sClntLst As String
