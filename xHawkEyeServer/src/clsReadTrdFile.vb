@@ -488,7 +488,7 @@ Public Class clsReadTrdFile
                                             ' becomes "ABCDE" and "AB" stays "AB". A width of 0
                                             ' stores an empty string. A field that fails is logged
                                             ' and left DBNull, and the row is still added.
-                                            newrow(i) = CStr(sExch(i).ToString.PadRight(sColLen(i) + 1).Remove(sColLen(i)).TrimEnd)
+                                            newrow(i) = sExch(i).ToString.PadRight(sColLen(i) + 1).Remove(sColLen(i)).TrimEnd
                                         Catch ex As Exception
                                             ErrorLog(ex)
                                             Dim ErrorMsg As String = ""
@@ -519,7 +519,7 @@ Public Class clsReadTrdFile
                                             ' Same width rule as the BSE branch. "Lines accessed"
                                             ' in the log is the starting byte offset of the pass,
                                             ' not a line count.
-                                            newrow(i) = CStr(sExch(i).ToString.PadRight(sColLen(i) + 1).Remove(sColLen(i)).TrimEnd)
+                                            newrow(i) = sExch(i).ToString.PadRight(sColLen(i) + 1).Remove(sColLen(i)).TrimEnd
                                         Catch ex As Exception
                                             ErrorLog(ex)
                                             Dim ErrorMsg As String = ""

@@ -574,7 +574,7 @@ Public Class ClsTrades
 
 			' Answering No, or any exception above, falls through and returns False, which puts
 			' the reader into state 2.
-			If CStr(FormatDateTime(Now, DateFormat.ShortDate)) <> CStr(FormatDateTime(CDate(dt.Rows(0).Item(iExpiryCol)), DateFormat.ShortDate)) Then
+			If FormatDateTime(Now, DateFormat.ShortDate) <> FormatDateTime(CDate(dt.Rows(0).Item(iExpiryCol)), DateFormat.ShortDate) Then
 				If MsgBox("You Have Not Selected Today's Trade File, do you want to continue?Y/N", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
 					Return True
 				End If

@@ -234,9 +234,9 @@ Public Class frmBaseCapitalUpdate
 
                     ' Rows with an empty base capital are neither updated nor put back into the
                     ' table.
-                    If (CType(.Rows(nRowCount)(1), Object)).ToString <> "" Then
+                    If .Rows(nRowCount)(1).ToString <> "" Then
 
-                        If Not Double.TryParse(CType(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(1), Object).ToString, dBaseCapital) Then
+                        If Not Double.TryParse(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(1).ToString, dBaseCapital) Then
                             MsgBox("Please Enter Numbers Only")
                             ' Rows above this one have already been written to the database and
                             ' the table has already been cleared, so leaving here keeps only those
@@ -246,10 +246,10 @@ Public Class frmBaseCapitalUpdate
 
                         dRow = dt.NewRow
                         sExch = ""
-                        dRow("Exch") = CType(.Rows(nRowCount)(0), Object)
-                        sExch = CType(.Rows(nRowCount)(0), Object)
-                        dRow("BaseCapital") = CType(.Rows(nRowCount)(1), Object)
-                        dBaseCapital = CType(.Rows(nRowCount)(1), Object)
+                        dRow("Exch") = .Rows(nRowCount)(0)
+                        sExch = .Rows(nRowCount)(0)
+                        dRow("BaseCapital") = .Rows(nRowCount)(1)
+                        dBaseCapital = .Rows(nRowCount)(1)
                         If Convert.ToString(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(3)) = "" Then
                             dMargin = 0
                         ElseIf Not Double.TryParse(Convert.ToString(Me.c1fgBaseCapitalUpdate.Rows(nRowCount)(3)), dMargin) Then
