@@ -35,7 +35,7 @@ Friend Class HostedButton
             m_row = flex.Rows(row)
             m_col = flex.Cols(col)
             m_seg = Seg
-            ' Tag points back to this helper, so a click handler can reach Row, Col and Segment
+            ' Tag points back to this HostedButton, so a click handler can reach Row, Col and Segment
             ' from the sender.
             m_btn.Tag = Me
             m_btn.Enabled = bState
