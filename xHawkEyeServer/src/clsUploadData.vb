@@ -49,7 +49,7 @@ Public Class clsUploadData
     ''' <summary>
     ''' Sets the file group, the same as the FileGroup setter.
     ''' </summary>
-    Public Sub b(ByVal sFileGroup As String)
+    Public Sub SetFileGroup(ByVal sFileGroup As String)
         Try
             m_sFileGroup = sFileGroup
         Catch ex As Exception

@@ -384,11 +384,11 @@ Public Class frmFileImport
                 MsgBox(lblStatus.Text.Trim)
             End If
 
-            ' Called on the worker thread; abc marshals itself to the UI thread before opening the
+            ' Called on the worker thread; ShowDisplayData marshals itself to the UI thread before opening the
             ' form.
             If bMG13 = "True" Then
                 Dim st As String = "abc"
-                abc(st)
+                ShowDisplayData(st)
             End If
         Catch ex As Exception
             Call ErrorLog(ex)
@@ -400,12 +400,12 @@ Public Class frmFileImport
     ''' Opens frmDisplayData as a child of the same MDI parent and sets mg13status. When called off
     ''' the UI thread it re-invokes itself through Invoke. Any exception is logged.
     ''' </summary>
-    Public Sub abc(ByVal state As Object)
+    Public Sub ShowDisplayData(ByVal state As Object)
         Try
 
 
             If Me.InvokeRequired Then
-                Me.Invoke(New dgabc(AddressOf abc), state)
+                Me.Invoke(New dgShowDisplayData(AddressOf ShowDisplayData), state)
             Else
                 Dim obj_frmDisplayData As New frmDisplayData
                 obj_frmDisplayData.MdiParent = Me.MdiParent
@@ -416,7 +416,7 @@ Public Class frmFileImport
             Call ErrorLog(ex)
         End Try
     End Sub
-    Delegate Sub dgabc(ByVal state As Object)
+    Delegate Sub dgShowDisplayData(ByVal state As Object)
 
     ''' <summary>
     ''' Invoke blocks the worker until the UI thread has set the label, so status messages appear in
