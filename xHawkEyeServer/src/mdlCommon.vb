@@ -2192,8 +2192,7 @@ Public Module mdlCommon
         Try
             Dim MyFile As New System.IO.FileInfo(MyFilePath)
             ' The size is in megabytes. For example, 1,572,864 bytes gives 1.5.
-            Dim FileSizeInMB As Double = MyFile.Length / 1024 / 1024
-            Return FileSizeInMB
+            Return MyFile.Length / 1024 / 1024
         Catch ex As Exception
             ErrorLog(ex)
             Exit Function
