@@ -1086,7 +1086,7 @@ Module SPAN
     ''' Reads one option portfolio tag. Each option updates the strike list, the risk-array table
     ''' and, when enabled, the risk-row buffer. Any failure ends the read for this tag.
     ''' </summary>
-    Private Sub ReadOptionsInfo(ByVal sText As String, ByVal frmScripMast As frmScripMastImport, ByVal sType As String, Optional ByVal sTag As String = "oopPf", Optional ByVal seg As Custom.ExchSegment = 2, Optional ByVal sFileName As String = "")
+    Private Sub ReadOptionsInfo(ByVal sText As String, ByVal frmScripMast As frmScripMastImport, ByVal sType As String, Optional ByVal sTag As String = "oopPf", Optional ByVal seg As Custom.ExchSegment = Custom.ExchSegment.NSEFO, Optional ByVal sFileName As String = "")
         Try
             Dim matches As MatchCollection = GetMatchColl(sText, sTag)
             Dim intTotalMatches As Integer = 0
@@ -1589,7 +1589,7 @@ Module SPAN
     ''' IntraSpreads and SOM. -1 for price or IM value means "not supplied", so -1 itself can never
     ''' be stored.
     ''' </summary>
-    Private Sub UpdateDtSpreads(ByVal sUnderLying As String, ByVal sngInterMonSpread As Single, ByVal sngSOM As Single, Optional ByVal dblPrice As Double = -1, Optional ByVal dblIMVal As Double = -1, Optional ByVal Leg1Exp As String = "", Optional ByVal Leg2Exp As String = "", Optional ByVal Seg As Custom.ExchSegment = 2)
+    Private Sub UpdateDtSpreads(ByVal sUnderLying As String, ByVal sngInterMonSpread As Single, ByVal sngSOM As Single, Optional ByVal dblPrice As Double = -1, Optional ByVal dblIMVal As Double = -1, Optional ByVal Leg1Exp As String = "", Optional ByVal Leg2Exp As String = "", Optional ByVal Seg As Custom.ExchSegment = Custom.ExchSegment.NSEFO)
         Try
             Dim row As DataRow()
             row = m_dtSpreads.Select("UnderLying='" & sUnderLying & "' and Leg1Exp='" & Leg1Exp & "' and Leg2Exp='" & Leg2Exp & "'")
@@ -1661,7 +1661,7 @@ Module SPAN
             ErrorLog(ex)
         End Try
     End Sub
-    Private Sub UpdateSPANData(Optional ByVal iTbl As Integer = 0, Optional ByVal sFileName As String = "", Optional ByVal sType As String = "", Optional ByVal seg As Custom.ExchSegment = -1)
+    Private Sub UpdateSPANData(Optional ByVal iTbl As Integer = 0, Optional ByVal sFileName As String = "", Optional ByVal sType As String = "", Optional ByVal seg As Custom.ExchSegment = Custom.ExchSegment.None)
         Try
             Dim clsADO As New ClassLibrary.clsADO
             If iTbl = 0 Then
