@@ -118,7 +118,7 @@ Public Class clsReadTrdFile
             Dim sColLen() As Int16 = Nothing
             Select Case m_UploadType
                 Case eUploadType.NSE
-                    m_seg = 0
+                    m_seg = ExchSegment.NSECash
                     ' Each case takes its start from a per-type offset global. The matching case
                     ' after the loading step writes the end offset back, which is how the next
                     ' pass resumes.
@@ -130,7 +130,7 @@ Public Class clsReadTrdFile
                                20, 20, 16, 5, _
                                20, 15}
                 Case eUploadType.NFO, eUploadType.NSECDSBC
-                    m_seg = 2
+                    m_seg = ExchSegment.NSEFO
                     iStartPosn = g_iNDLinesRead
                     If m_UploadType = eUploadType.NSECDSBC Then iStartPosn = g_iNDPLinesRead
                     sColLen = {8, 2, 6, 10, 9, 10, 2, 25, 2, 3, 2, _
@@ -141,7 +141,7 @@ Public Class clsReadTrdFile
                                20, 20, 16, 5, _
                                20, 15}
                 Case eUploadType.MCX
-                    m_seg = 4
+                    m_seg = ExchSegment.MCXComm
                     iStartPosn = g_iMXLinesRead
                     sColLen = {10, 2, 2, 6, 10, 9, 2, 10, 2, 25, 2, 3, 2, 10, 2, _
                                1, 9, 12, _
@@ -152,7 +152,7 @@ Public Class clsReadTrdFile
                                12, 20, _
                                20, 10, 1}
                 Case eUploadType.NCDEX
-                    m_seg = 6
+                    m_seg = ExchSegment.NCDEXComm
                     iStartPosn = g_iDXLinesRead
                     sColLen = {10, 2, 6, 10, 25, 10, 2, 25, 2, 3, 2, 10, 10, _
                                5, 9, 15, 10, 20, _
@@ -160,7 +160,7 @@ Public Class clsReadTrdFile
                                10, 25, 25, 20, _
                                10, 20}
                 Case eUploadType.MCXScrip
-                    m_seg = 4
+                    m_seg = ExchSegment.MCXComm
                     iStartPosn = g_iMXScripLinesRead
                     sColLen = {10, 12, 10, 10, 2, 10, 20, 5, 10, 10, _
                                10, 10, 10, 10, 10, 10, 10, 12, 10, 12, _
@@ -173,13 +173,13 @@ Public Class clsReadTrdFile
                                10, 10, 10, 10, 10, 10, 10, 10, 10, 10, _
                                10, 10, 10, 10, 10, 10, 10, 10, 10}
                 Case eUploadType.MCXSXOTCCurr
-                    m_seg = 5
+                    m_seg = ExchSegment.MCXCurr
                     iStartPosn = g_iTXlinesRead
                     sColLen = {8, 2, 2, 6, 10, 12, 10, 10, 10, 25, 2, 3, 2, 10, 10, 5, 6, 12, 12, _
                                20, 12, 5, 10, _
                                20, 20, 20, 20, 5, 50, 20, 20, 20, 20, 20, 20, 10, 1}
                 Case eUploadType.CurrNSE
-                    m_seg = 3
+                    m_seg = ExchSegment.NSECurr
                     iStartPosn = g_iCULinesRead
                     sColLen = {8, 2, 6, 10, 9, 10, 2, 25, 2, 3, 2, 5, 3, _
                                1, 9, 12, _
@@ -188,20 +188,20 @@ Public Class clsReadTrdFile
                                20, 20, 16, 5, _
                                20, 15}
                 Case eUploadType.OrderData
-                    m_seg = 0
+                    m_seg = ExchSegment.NSECash
                     iStartPosn = g_iOrderRecds
                     sColLen = {16, 1, 6, 9, 5, 0, 0, 17, 1, 2, 1, 5, _
                                1, 1, 1, 1, 4, 4, 1, 1, 1, 5, 5, _
                                1, 0, 1, 1, 5, 0, 4, 5, 16, 2, 16, 5}
                 Case eUploadType.BSE
-                    m_seg = 1
+                    m_seg = ExchSegment.BSECash
                     iStartPosn = g_iBCLinesRead
                     sColLen = {5, 5, 8, 16, 10, 8, 2, 2, 13, 15, 13, _
                                20, _
                                1, 1, 8, 7, 15, _
                                1, 25, 20, 4, 20, 10}
                 Case eUploadType.BSEFO
-                    m_seg = 8
+                    m_seg = ExchSegment.BSEFO
                     iStartPosn = g_iBFLinesRead
                     sColLen = {4, 20, 4, 1, 1, 2, 7, 7, 20, 8, 2, 11, 6, 6, 9, 9, _
                                4, 20, _
@@ -209,7 +209,7 @@ Public Class clsReadTrdFile
                                12, 1, 12, 1, 1, 1, 12, 6, 12, 6, 6, 6, 20, 20, _
                                11, 11, 1, 1, 1, 1, 1, 1, 20, 20, 1, 1}
                 Case eUploadType.BSECD
-                    m_seg = 16
+                    m_seg = ExchSegment.BSECURR
                     iStartPosn = g_iBXLinesRead
                     sColLen = {4, 20, 4, 1, 2, 8, 20, 8, 2, 9, _
                                6, 6, 9, _
@@ -228,7 +228,7 @@ Public Class clsReadTrdFile
                                50, 50, 50, _
                                50, 50}
                 Case (eUploadType.NSELSPOT)
-                    m_seg = 10
+                    m_seg = ExchSegment.NSEL
                     iStartPosn = g_iNSLinesRead
                     sColLen = {8, 2, 2, 6, 10, 20, 2, 10, 2, 25, 2, 4, 2, 10, 2, 4, _
                                8, 12, _
@@ -238,14 +238,14 @@ Public Class clsReadTrdFile
                                50, 20, 20, 50, 5, _
                                8, 20, 7, 1}
                 Case (eUploadType.NCME)
-                    m_seg = 11
+                    m_seg = ExchSegment.NCME
                     iStartPosn = g_iNCMELinesRead
                     sColLen = {20, 20, 20, 20, 20, _
                                20, 20, 20, 20, 20, _
                                   20, 20, 20, 20, 20, 20, _
                                20, 20, 20}
                 Case (eUploadType.MCXORDER)
-                    m_seg = 4
+                    m_seg = ExchSegment.MCXComm
                     iStartPosn = g_iMCXOrderLinesRead
                     sColLen = {15, 10, 10, 10, 10, _
                                10, 10, 10, 10, 25, _
@@ -256,14 +256,14 @@ Public Class clsReadTrdFile
                                12, 10, 10, 50, 20, 20, _
                                20, 20, 20, 12}
                 Case (eUploadType.ODINBSE)
-                    m_seg = 1
+                    m_seg = ExchSegment.BSECash
                     iStartPosn = g_iODINBSELinesRead
                     sColLen = {2, 10, 6, 20, 10, 10, 10, 10, 10, 10, 10, _
                                14, 1, 1, 10, 3, 12, _
                                1, 10, 10, _
                                1, 30, 30, 10}
                 Case (eUploadType.MCXSXTN)
-                    m_seg = 13
+                    m_seg = ExchSegment.MCXSXCASH
                     iStartPosn = g_iMCXSXTNLinesRead
                     sColLen = {7, 2, 2, 6, 10, 9, 2, 10, 2, 25, 2, 3, 2, 10, 2, _
                                1, 9, 12, _
@@ -274,7 +274,7 @@ Public Class clsReadTrdFile
                                12, 20, _
                                20, 10, 10}
                 Case (eUploadType.MCXSXTD)
-                    m_seg = 14
+                    m_seg = ExchSegment.MCXSXFNO
                     iStartPosn = g_iMCXSXTDLinesRead
                     sColLen = {7, 2, 2, 6, 10, 9, 2, 10, 2, 25, 2, 3, 2, 10, 2, _
                                1, 9, 12, _
@@ -285,7 +285,7 @@ Public Class clsReadTrdFile
                                12, 20, _
                                20, 10, 10}
                 Case (eUploadType.DGCX)
-                    m_seg = 15
+                    m_seg = ExchSegment.DGCEX
                     iStartPosn = g_iDGCXLinesReads
                     sColLen = {50, 50, 50, 50, 50, _
                                50, 50, 50, 50, 50, _
@@ -295,7 +295,7 @@ Public Class clsReadTrdFile
                                50, 50, 50, 50, _
                                50, 50, 50, 50, 50}
                 Case (eUploadType.IPSTA)
-                    m_seg = 20
+                    m_seg = ExchSegment.IPSTA
                     iStartPosn = g_iIPSTALinesReads
                     sColLen = {50, 50, 50, 50, 50, _
                                50, 50, 50, 50, 50, _
@@ -304,7 +304,7 @@ Public Class clsReadTrdFile
                                50, 50, 50, 50, _
                                50, 50}
                 Case (eUploadType.SLBM)
-                    m_seg = 0
+                    m_seg = ExchSegment.NSECash
                     iStartPosn = g_iSLBMLinesReads
                     sColLen = {50, 50, 50, 50, 50, _
                                50, 50, 50, 50, 50, _
@@ -313,14 +313,14 @@ Public Class clsReadTrdFile
                                50, 50, 50, 50, _
                                50}
                 Case (eUploadType.MCXGURU)
-                    m_seg = 4
+                    m_seg = ExchSegment.MCXComm
                     iStartPosn = g_iMXGULinesRead
                     sColLen = {15, 2, 10, 12, 6, 10, 20, 2, 12, 2, 2, _
                                10, 2, 2, 2, 20, _
                                30, 10, 1, _
                                10}
                 Case (eUploadType.MCXOIALerts)
-                    m_seg = 4
+                    m_seg = ExchSegment.MCXComm
                     iStartPosn = g_iMCXOIAlertLinesRead
                     sColLen = {16, 15, 50, 13, 7, 60, _
                                25, 10, _
@@ -328,12 +328,12 @@ Public Class clsReadTrdFile
                                5, 6, 10, _
                                256, 100}
                 Case (eUploadType.MCXMAAlerts)
-                    m_seg = 4
+                    m_seg = ExchSegment.MCXComm
                     iStartPosn = g_iMCXMAAlertLinesRead
                     sColLen = {16, 15, 40, _
                                15, 7, 20, 20, 7}
                 Case (eUploadType.NseComm)
-                    m_seg = 17
+                    m_seg = ExchSegment.NSEComm
                     iStartPosn = g_iNseCommLinesRead
                     sColLen = {8, 2, 6, 10, 9, 10, 2, 25, 2, 3, 2, 5, 3, _
                                1, 9, 12, _
@@ -342,7 +342,7 @@ Public Class clsReadTrdFile
                                20, 20, 16, 5, _
                                20, 15}
                 Case (eUploadType.BseComm)
-                    m_seg = 18
+                    m_seg = ExchSegment.BSEComm
                     iStartPosn = g_iBseCommLinesRead
                     sColLen = {8, 2, 2, 6, 12, 11, 2, 10, 2, 25, 2, 3, 2, 10, 2, _
                                1, 10, 11, _
