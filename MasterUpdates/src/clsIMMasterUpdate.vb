@@ -136,7 +136,7 @@ Public Class clsIMMasterUpdate
                                 ' shifts every later column. Indexes reach 50, so a line with
                                 ' fewer than 51 fields throws. That aborts the whole import, and
                                 ' nothing gets bulk-copied.
-                                If sDegree(5).Trim.Length > 0 Then
+                                If sDegree(cEXPIRY_IM).Trim.Length > 0 Then
                                     ' Lines with a blank value at position 5, the expiry column,
                                     ' are skipped without any message.
                                     oDRDest = DTICEXScripmaster.Rows.Add

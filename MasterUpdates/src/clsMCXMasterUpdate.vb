@@ -139,9 +139,8 @@ Public Class clsMCXMasterUpdate
                             ' 0 to 65). A shorter line raises an exception, and the Catch block
                             ' ends the whole load.
                             aData = Split(sLineData, ",")
-                            ' Lines with a blank contract code are skipped. Index 4 is the same
-                            ' position as cContract_Code.
-                            If aData(4).Trim <> "" Then
+                            ' Lines with a blank contract code are skipped.
+                            If aData(cContract_Code).Trim <> "" Then
                                 objdr = dt.NewRow
 
                                 objdr("Record_Type") = aData(cRecord_Type)

@@ -74,11 +74,11 @@ Public Class clsMCXSXCASHMasterUpdate
                             ' Plain comma split with no quote handling, so a comma inside a field
                             ' shifts every later column out of place.
                             sText = Split(objLine, ",")
-                            ' Field 5 is cTOKEN; lines with a blank token are skipped. Every
+                            ' Lines with a blank token are skipped. Every
                             ' accepted line must split into at least 116 fields (indexes 0 to
                             ' 115), or the index throws and the whole import stops with the
                             ' staging table left empty.
-                            If sText(5).Trim() <> "" Then 'Check No Token
+                            If sText(cTOKEN).Trim() <> "" Then 'Check No Token
 
                                 Dim dsRow As DataRow = dtMCXSXCASHMaster.NewRow
                                 ' Values are assigned as strings, and the DataRow converts them to

@@ -185,9 +185,8 @@ Public Class clsMCXSXFNOMasterUpdate
                             ' least 116 fields (index 0 to 115). A shorter one throws
                             ' IndexOutOfRangeException and aborts the whole load.
                             ArrMessage = Split(sMsg, ",")
-                            ' Index 5 is the token field (same as cTOKEN_MD). Lines whose token is
-                            ' blank are skipped without error.
-                            If Not ArrMessage(5).Trim = "" Then
+                            ' Lines whose token is blank are skipped without error.
+                            If Not ArrMessage(cTOKEN_MD).Trim = "" Then
                                 Row = mdt.NewRow
                                 ' Every field is assigned as a string, and the DataRow converts it
                                 ' to the column's type. A value that cannot be converted throws

@@ -13,8 +13,7 @@ Public Class clsNCMasterUpdate
     Public Event EchoMsg(sMsg As String)
 
     ''' <summary>
-    ''' Zero-based field positions in each '|'-separated line. The parser indexes asLineParts with
-    ''' literal numbers that match these, so changing a constant here does not change what is read.
+    ''' Zero-based field positions in each '|'-separated line.
     ''' </summary>
     Private Const cTOKEN_NC As Short = 0
     Private Const cSYMBOL_NC As Short = 1
@@ -136,29 +135,29 @@ Public Class clsNCMasterUpdate
                                 ' The row is tradable if either normal-market eligibility (field
                                 ' 8) or PD-market eligibility (field 18) is "1". Both
                                 ' allowedtotrade and allowedinmaster take the same Y/N.
-                                If asLineParts(8) = "1" OrElse asLineParts(18) = "1" Then
+                                If asLineParts(cELIGIBILITYNORMKT_NC) = "1" OrElse asLineParts(cELIGIBILITYPDMKT_NC) = "1" Then
                                     l = 1
                                 Else
                                     l = 0
                                 End If
                                 temp = IIf(l = 1, "Y", "N").ToString
                                 ' Lines with a blank field 1 are skipped and produce no row.
-                                If asLineParts(1).Trim <> "" Then
+                                If asLineParts(cSYMBOL_NC).Trim <> "" Then
                                     Dim objRow As DataRow = MatchTokenTbl.NewRow()
                                     objRow("exch") = "N"
                                     objRow("exchtype") = "C"
 
-                                    objRow("scripcode") = asLineParts(0)
-                                    objRow("name") = asLineParts(1)
-                                    objRow("series") = asLineParts(2)
+                                    objRow("scripcode") = asLineParts(cTOKEN_NC)
+                                    objRow("name") = asLineParts(cSYMBOL_NC)
+                                    objRow("series") = asLineParts(cSERIES_NC)
                                     objRow("allowedtotrade") = temp
                                     objRow("allowedinmaster") = temp
-                                    objRow("mktlot") = asLineParts(19)
-                                    objRow("ISIN") = asLineParts(53)
+                                    objRow("mktlot") = asLineParts(cBOARDLOTQTY_NC)
+                                    objRow("ISIN") = asLineParts(cISIN_NC)
 
                                     ' Field 6 holds a "lower-upper" band. For "10-20", LowerCIR is
                                     ' 10 and UpperCIR is 20, and a blank side is stored as 0.
-                                    Dim arr = asLineParts(6).Split("-"c)
+                                    Dim arr = asLineParts(cCREDITRATING_NC).Split("-"c)
                                     If arr(0).Trim() = "" Then
                                         objRow("LowerCIR") = 0
                                     Else
@@ -172,8 +171,8 @@ Public Class clsNCMasterUpdate
 
 
                                     ' Field 20 is scaled down by 100, so 5 becomes 0.05.
-                                    objRow("ticksize") = CSng(asLineParts(20)) / 100
-                                    objRow("BrokerCirFilt") = asLineParts(22)
+                                    objRow("ticksize") = CSng(asLineParts(cMINSPREAD_NC)) / 100
+                                    objRow("BrokerCirFilt") = asLineParts(cRATE_NC)
 
                                     MatchTokenTbl.Rows.Add(objRow)
                                 End If

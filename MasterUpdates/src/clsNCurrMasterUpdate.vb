@@ -13,8 +13,7 @@ Public Class clsNCurrMasterUpdate
     Public Event EchoMsg(sMsg As String)
 
     ''' <summary>
-    ''' Zero-based field positions in each '|'-separated line. The parser uses matching literal
-    ''' numbers rather than these names.
+    ''' Zero-based field positions in each '|'-separated line.
     ''' </summary>
     Private Const cTOKEN As Short = 0
     Private Const cASSETTOKEN As Short = 1
@@ -139,7 +138,7 @@ Public Class clsNCurrMasterUpdate
                             If tmpStr <> "" Then
                                 asLineParts = Split(tmpStr, "|")
                                 ' Lines with a blank symbol (field 3) are skipped.
-                                If asLineParts(3).Trim <> "" Then
+                                If asLineParts(cSYMBOL).Trim <> "" Then
                                     ' Rows.Add() appends an empty row at once; its columns are
                                     ' then filled in place.
                                     Dim objRow As DataRow = MatchTokenTbl.Rows.Add()
@@ -147,34 +146,34 @@ Public Class clsNCurrMasterUpdate
                                     objRow("exchtype") = "U"
                                     ' The token is offset by 10,000,000, so token 1234 is stored
                                     ' as 10001234.
-                                    objRow("scripcode") = CDbl(asLineParts(0)) + 10000000
-                                    objRow("name") = asLineParts(3)
-                                    objRow("series") = asLineParts(4)
-                                    objRow("expiry") = asLineParts(6)
-                                    objRow("cptype") = asLineParts(8)
+                                    objRow("scripcode") = CDbl(asLineParts(cTOKEN)) + 10000000
+                                    objRow("name") = asLineParts(cSYMBOL)
+                                    objRow("series") = asLineParts(cSERIES)
+                                    objRow("expiry") = asLineParts(cEXPIRYDATE)
+                                    objRow("cptype") = asLineParts(cOPTIONTYPE)
                                     ' Option type "XX" gets strike 0. Otherwise field 7 is divided
                                     ' by 10,000,000, so 750000000 becomes 75.
-                                    If asLineParts(8).Trim = "XX" Then
+                                    If asLineParts(cOPTIONTYPE).Trim = "XX" Then
                                         objRow("strikerate") = 0
                                     Else
-                                        objRow("strikerate") = Conv2Dbl(asLineParts(7)) / 10000000
+                                        objRow("strikerate") = Conv2Dbl(asLineParts(cSTRIKEPRICE)) / 10000000
                                     End If
-                                    If asLineParts(12) = "1" Then
+                                    If asLineParts(cPERMITTEDTOTRADE) = "1" Then
                                         objRow("AllowedToTrade") = "Y"
                                     Else
                                         objRow("AllowedToTrade") = "N"
                                     End If
-                                    objRow("mktlot") = asLineParts(31)
+                                    objRow("mktlot") = asLineParts(cBOARDLOTQUANTITY)
                                     ' Field 15 decides both allowedtotrade and allowedinmaster as
                                     ' Y or N.
-                                    Dim temp = IIf(asLineParts(15) = "1", "Y", "N").ToString
+                                    Dim temp = IIf(asLineParts(cELIGIBILITY) = "1", "Y", "N").ToString
                                     objRow("allowedtotrade") = temp
                                     objRow("allowedinmaster") = temp
-                                    objRow("InstrumentName") = asLineParts(2)
+                                    objRow("InstrumentName") = asLineParts(cINSTRNAME)
 
                                     ' Field 32 is scaled down by 100,000, so 2500 becomes 0.025.
-                                    objRow("ticksize") = CSng(asLineParts(32)) / 100000
-                                    objRow("Multiplier") = CSng(asLineParts(51))
+                                    objRow("ticksize") = CSng(asLineParts(cTICKSIZE)) / 100000
+                                    objRow("Multiplier") = CSng(asLineParts(cIMULTIPLIER))
 
                                     MatchTokenTbl.AcceptChanges()
                                 Else

@@ -11,8 +11,7 @@ Imports System.Data.SqlDbType
 Public Class clsNDMasterUpdate
 
     ''' <summary>
-    ''' These are field positions in a split row. ReadFNOMaster uses the same numbers as literals,
-    ''' so a layout change must be made in both places.
+    ''' These are field positions in a split row.
     ''' </summary>
     Const cTOKEN As Short = 0
     Const cASSETTOKEN As Short = 1
@@ -151,36 +150,36 @@ Public Class clsNDMasterUpdate
                                 ' Rows with a blank field 3 are skipped. Any row must split into
                                 ' at least 64 fields, or the whole load aborts before the bulk
                                 ' copy.
-                                If sArr(3).Trim <> "" Then ' options or futures
+                                If sArr(cSYMBOL).Trim <> "" Then ' options or futures
                                     oRow = oDT.NewRow()
                                     oRow.Item("exch") = "N"
                                     oRow.Item("exchtype") = "D"
-                                    oRow.Item("scripcode") = sArr(0)
-                                    oRow.Item("name") = sArr(3)
-                                    oRow.Item("series") = sArr(4)
-                                    oRow.Item("expiry") = sArr(6)
-                                    oRow.Item("cptype") = sArr(8)
+                                    oRow.Item("scripcode") = sArr(cTOKEN)
+                                    oRow.Item("name") = sArr(cSYMBOL)
+                                    oRow.Item("series") = sArr(cSERIES)
+                                    oRow.Item("expiry") = sArr(cEXPIRYDATE)
+                                    oRow.Item("cptype") = sArr(cOPTIONTYPE)
                                     ' The file carries the strike scaled by 100, so 1825000
                                     ' becomes 18250.
-                                    oRow.Item("strikerate") = CDbl(sArr(7)) / 100
+                                    oRow.Item("strikerate") = CDbl(sArr(cSTRIKEPRICE)) / 100
                                     ' Instrument types ending in other suffixes leave
                                     ' underlyingtype unset.
-                                    If sArr(2).EndsWith("IDX") Then
+                                    If sArr(cINSTRTYPE).EndsWith("IDX") Then
                                         oRow.Item("underlyingtype") = "I"
-                                    ElseIf sArr(2).EndsWith("STK") OrElse sArr(2).EndsWith("IVX") Then
+                                    ElseIf sArr(cINSTRTYPE).EndsWith("STK") OrElse sArr(cINSTRTYPE).EndsWith("IVX") Then
                                         oRow.Item("underlyingtype") = "S"
                                     End If
 
                                     'PERMITTED TO TRADE
-                                    Dim sExistsInMaster As String = IIf(sArr(14) = "1", "Y", "N").ToString
+                                    Dim sExistsInMaster As String = IIf(sArr(cPERMITTEDTOTRADE) = "1", "Y", "N").ToString
 
-                                    oRow.Item("mktlot") = sArr(31)
+                                    oRow.Item("mktlot") = sArr(cBOARDLOTQUANTITY)
                                     oRow.Item("allowedtotrade") = sExistsInMaster
                                     oRow.Item("allowedinmaster") = sExistsInMaster
-                                    oRow.Item("InstrumentName") = sArr(2)
+                                    oRow.Item("InstrumentName") = sArr(cINSTRTYPE)
                                     ' The file carries tick size scaled by 100, so 5 becomes 0.05.
-                                    oRow.Item("ticksize") = CSng(sArr(32)) / 100
-                                    oRow.Item("CHECKSUM") = sArr(63)
+                                    oRow.Item("ticksize") = CSng(sArr(cTICKSIZE)) / 100
+                                    oRow.Item("CHECKSUM") = sArr(cCHECKSUM)
                                     oDT.Rows.Add(oRow)
                                 End If
                             End If

@@ -147,8 +147,8 @@ Public Class clsNXMasterUpdate
                             End If
                             If str <> "" Then
                                 fields = Split(str, "|")
-                                ' Lines with a blank Symbol (index 3) are skipped.
-                                If fields(3).Trim <> "" Then
+                                ' Lines with a blank Symbol are skipped.
+                                If fields(cSYMBOL).Trim <> "" Then
                                     oRow = oDataTable.NewRow()
                                     ' The DataTable converts each string to its column's type. A
                                     ' value that does not convert throws and aborts the whole
