@@ -116,7 +116,7 @@ Public Module mdlCommon
             ' segments 0 and 2.
             For intIndex = 0 To 18
                 oDR = odt.NewRow
-                If gblVar1.Permit1(0, CType(intIndex, Custom.ExchSegment)) Then
+                If gblVar1.Permit1(GlobalVars1.cVIEWING, CType(intIndex, Custom.ExchSegment)) Then
                     oDR("CSName") = CType(intIndex, Custom.ExchSegment)
                     oDR("Seg") = intIndex
                     odt.Rows.Add(oDR)
@@ -126,7 +126,7 @@ Public Module mdlCommon
 
             For intIndex = 19 To 28
                 oDR = odt.NewRow
-                If gblVar1.Permit1(0, CType(intIndex, Custom.ExchSegment)) Then
+                If gblVar1.Permit1(GlobalVars1.cVIEWING, CType(intIndex, Custom.ExchSegment)) Then
                     oDR("CSName") = CType(intIndex, Custom.ExchSegment)
                     oDR("Seg") = intIndex
                     odt.Rows.Add(oDR)
