@@ -448,7 +448,7 @@ Public Class frmGridSettings
                 ' Needs columns named colPrice and colIndicator in the grid's ColumnInfo. Both
                 ' lookups below assume they exist.
                 Dim crsUpDn As C1.Win.C1FlexGrid.CellStyle = c1fgGrid.Styles.Add("Green")
-                crsUpDn.BackColor = Drawing.Color.FromArgb((Convert.ToInt32((UpDnColor.ToArgb).ToString())))
+                crsUpDn.BackColor = Drawing.Color.FromArgb(UpDnColor.ToArgb)
 
                 Dim intPriceIndex As Integer = c1fgGrid.Cols("colPrice").Index
                 Dim intUpDnIndex As Integer = c1fgGrid.Cols("colIndicator").Index

@@ -194,7 +194,7 @@ Public Class clsUploadFile
                         ' always has a position to start from. The value is then cut to the column
                         ' length and trailing spaces are dropped. With a length of 5, "AB" stays
                         ' "AB" and "ABCDEFG" becomes "ABCDE".
-                        objRow(j) = fields(j).ToString.PadRight(iLen + 1).Remove(iLen).TrimEnd
+                        objRow(j) = fields(j).PadRight(iLen + 1).Remove(iLen).TrimEnd
                     ElseIf objTmp(0).ToString = "datetime" OrElse objTmp(0).ToString = "smalldatetime" OrElse objTmp(0).ToString = "text" _
                         OrElse objTmp(0).ToString = "nvarchar" OrElse objTmp(0).ToString = "nchar" Then
                         ' Datetime and numeric text is stored as a string, and the DataTable

@@ -205,9 +205,9 @@ Public Class clsUploadFileNew
                             ' cut to the column length and trailing spaces are dropped. With a
                             ' length of 5, "ABCDEFG" becomes "ABCDE".
                             If iLen < 0 Then
-                                objRow(j) = fields(j).ToString.TrimEnd
+                                objRow(j) = fields(j).TrimEnd
                             Else
-                                objRow(j) = fields(j).ToString.PadRight(iLen + 1).Remove(iLen).TrimEnd
+                                objRow(j) = fields(j).PadRight(iLen + 1).Remove(iLen).TrimEnd
                             End If
                         ElseIf objTmp(0).ToString = "datetime" Then
                             ' Non-empty text is left for the column to convert, and empty text

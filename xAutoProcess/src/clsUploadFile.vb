@@ -236,7 +236,7 @@ Public Class clsUploadFile
                         ' cut to the column length. With size 5, "ABCDEFG" becomes "ABCDE" and
                         ' "AB" stays "AB".
                         Dim size As Integer = CInt(oField(1))
-                        drNew(nCol) = sText(nCol).ToString().PadRight(size + 1).Remove(size).TrimEnd()
+                        drNew(nCol) = sText(nCol).PadRight(size + 1).Remove(size).TrimEnd()
                     ElseIf oField(0).ToString() = "datetime" Then
                         ' Passed as text; the DataTable column converts it.
                         drNew(nCol) = sText(nCol)
