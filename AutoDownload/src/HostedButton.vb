@@ -117,8 +117,7 @@ Public Class HostedProgBar
                 ' in from each side and centred as 30+(20-10)\2.
                 rc.Inflate(-1, 0)
                 rc.Height = 10
-                Dim p As New Point(rc.Left, rc.Top + ((h - rc.Height) \ 2))
-                rc.Location = p
+                rc.Location = New Point(rc.Left, rc.Top + ((h - rc.Height) \ 2))
                 m_ProgBar.Bounds = rc
                 m_ProgBar.Visible = True
             End If

@@ -446,8 +446,7 @@ Public Class clsFTPDownload
         ' m_sFileName is the name GetDownloadSize last probed successfully, so a wildcard URL
         ' saves under the variant that answered, inside the folder of the save-to path.
         If Not m_sFileName = "" Then
-          Dim sPath As String = getPath(m_sSaveTo)
-          m_sSaveTo = sPath & m_sFileName
+          m_sSaveTo = getPath(m_sSaveTo) & m_sFileName
         End If
 
         If m_sRawSaveTo.Contains("<<ddMM>>0000.md") Then

@@ -246,9 +246,7 @@ Public Class clsWinScp
                 If m_sProperPath <> "" Then
                     sPath = m_sProperPath
                 ElseIf m_sFileName <> "" Then
-                    Dim sDirectoryName As String
-                    sDirectoryName = getPath(sPath)
-                    sPath = sDirectoryName + m_sFileName
+                    sPath = getPath(sPath) + m_sFileName
                 End If
                 ' An exact-name hit clears m_sSaveTo, so the local path comes from the template
                 ' with the found date. A wildcard hit has already set it to the matched name.

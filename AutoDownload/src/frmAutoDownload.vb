@@ -821,8 +821,7 @@ Public Class frmAutoDownload
             Dim sNewExt As String = ".txt"
             If iPos <> -1 Then
                 sNewExt = sBaseName.Substring(iPos)
-                Dim sTemp As String = sBaseName.Replace(sNewExt, "")
-                sBaseName = sTemp
+                sBaseName = sBaseName.Replace(sNewExt, "")
             End If
             Dim sOutFile As String = objFileInfo.Directory.ToString() & "\" & sBaseName & sNewExt
             Dim sDir As String = Mid(sFileName, 1, sFileName.LastIndexOf("\"))
@@ -1157,8 +1156,7 @@ Public Class frmAutoDownload
                     gblVar.ConnStr = ConnStr
                 End If
             End If
-            Dim lst As New ClassLibrary.clsADO
-            Return lst.CheckConnection(gblVar.ConnStr)
+            Return New ClassLibrary.clsADO().CheckConnection(gblVar.ConnStr)
         Catch ex As Exception
             ErrorLog(ex)
         End Try

@@ -70,8 +70,7 @@ Public Module mdlCommon
     Public Function getFileName(ByVal sFullFilePath As String) As String
         Try
             Dim sLastIndexOfSlash As Integer = sFullFilePath.Replace("/", "\").LastIndexOf("\")
-            Dim sGetFileName As String = sFullFilePath.Substring(sLastIndexOfSlash + 1)
-            Return sGetFileName
+            Return sFullFilePath.Substring(sLastIndexOfSlash + 1)
         Catch ex As Exception
             ErrorLog(ex)
             Return sFullFilePath

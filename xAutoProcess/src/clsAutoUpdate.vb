@@ -184,8 +184,7 @@ Public Class clsAutoUpdate
         Dim sFileName As String = String.Empty
         Try
             For i As Integer = 0 To sFileNFrmt.Length - 1
-                Dim sTemp As String = sFileNFrmt(i)
-                sFileName = sFileName + Now.ToString(sTemp)
+                sFileName = sFileName + Now.ToString(sFileNFrmt(i))
             Next
         Catch ex As Exception
             ' On failure the text built so far is returned, which is empty when the array is

@@ -197,8 +197,7 @@ Public Module mdlCommon1
             If Not IsNothing(dtb) AndAlso dtb.Rows.Count >= 1 Then
                 sLastSpanFlNm = dtb.Rows(0)("FName")
                 Dim dt As Date = dtb.Rows(0)(2)
-                Dim sDate As String = dt.ToString("dd-MMM-yyyy hh:mm:ss tt")
-                sRetMsg = "LastSPAN :" & dtb.Rows(0)(1).ToString & " Date :" & sDate.Trim & ""
+                sRetMsg = "LastSPAN :" & dtb.Rows(0)(1).ToString & " Date :" & dt.ToString("dd-MMM-yyyy hh:mm:ss tt").Trim & ""
             End If
         Catch ex As Exception
             ErrorLog(ex)

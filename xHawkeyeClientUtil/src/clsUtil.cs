@@ -37,8 +37,7 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                string strData = filt;
-                string[] splData = strData.Split('~');
+                string[] splData = filt.Split('~');
                 int ileft = 10;
                 foreach (string eachctrl in splData)
                 {

@@ -1307,9 +1307,7 @@ namespace xHawkeyeClientUtil
         {
             try
             {
-                ClientDataNEW argumentStructure = new ClientDataNEW();
-                argumentStructure = ReqStru;
-                this.ReportReq(argumentStructure, this.m_MsgCode);
+                this.ReportReq(ReqStru, this.m_MsgCode);
                 this.ShowActivity(DateTime.Now.TimeOfDay.ToString() + ":  Report Request");
             }
             catch (Exception ex)
