@@ -108,7 +108,7 @@ Public Class frmGridSettings
         End Try
     End Sub
 
-    Private Sub KeyPress1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles btnOk.KeyPress, btnCancel.KeyPress, MyBase.KeyPress, btnApply.KeyPress, btnBodyBackColor.KeyPress, btnBodyFont.KeyPress, btnBodyForeColor.KeyPress, btnDnColor.KeyPress, btnHeaderBackColor.KeyPress, btnHeaderForeColor.KeyPress, btnLineColor.KeyPress, btnUpColor.KeyPress, c1fgGrid.KeyPress, cmbResizing.KeyPress, btnBodyBackColor_Alt.KeyPress, btnReset.KeyPress, chkPreview.KeyPress, chkColLines.KeyPress, chkRowLines.KeyPress
+    Private Sub Escape_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles btnOk.KeyPress, btnCancel.KeyPress, MyBase.KeyPress, btnApply.KeyPress, btnBodyBackColor.KeyPress, btnBodyFont.KeyPress, btnBodyForeColor.KeyPress, btnDnColor.KeyPress, btnHeaderBackColor.KeyPress, btnHeaderForeColor.KeyPress, btnLineColor.KeyPress, btnUpColor.KeyPress, c1fgGrid.KeyPress, cmbResizing.KeyPress, btnBodyBackColor_Alt.KeyPress, btnReset.KeyPress, chkPreview.KeyPress, chkColLines.KeyPress, chkRowLines.KeyPress
         Try
             ' KeyPreview is on, so Escape closes the form from any of these controls. Closing a
             ' modal form this way reports Cancel.
@@ -406,7 +406,7 @@ Public Class frmGridSettings
         End Try
     End Sub
 
-    Private Sub txtLowColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDnColor.Click
+    Private Sub txtDnColor_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDnColor.Click
         Try
             Color_Click(btnDnColor, e)
             btnDnColor.Focus()
@@ -590,13 +590,13 @@ Public Class frmGridSettings
     ''' Returns the combo index for the stored flags: 3 both, 2 rows only, 1 columns only, 0 none.
     ''' If an exception is caught, the function ends without a Return and yields 0.
     ''' </summary>
-    Private Function GetResizingIndex(ByVal p_MWSetting As clsGridSettings) As Int16
+    Private Function GetResizingIndex(ByVal objSettings As clsGridSettings) As Int16
         Try
-            If p_MWSetting.AllowColResize And p_MWSetting.AllowRowResize Then
+            If objSettings.AllowColResize And objSettings.AllowRowResize Then
                 Return 3
-            ElseIf p_MWSetting.AllowRowResize Then
+            ElseIf objSettings.AllowRowResize Then
                 Return 2
-            ElseIf p_MWSetting.AllowColResize Then
+            ElseIf objSettings.AllowColResize Then
                 Return 1
             Else
                 Return 0
