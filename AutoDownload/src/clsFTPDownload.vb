@@ -378,16 +378,16 @@ Public Class clsFTPDownload
   ''' Lists the dated URL with the FTP LIST command and walks back one day at a time, updating
   ''' nsecurrurl with the date tried.
   ''' </summary>
-  Private Function bhavcopynsecurr(ByVal byvalue As Date, ByVal m_sRawURL As String) As String
+  Private Function bhavcopynsecurr(ByVal dtStart As Date, ByVal sRawURL As String) As String
     Try
-      Dim sDateNsecurr As Date
+      Dim dtNsecurr As Date
       Dim sFinalURL As String
 
-      sDateNsecurr = byvalue
+      dtNsecurr = dtStart
 
-      nsecurrurl = byvalue
+      nsecurrurl = dtStart
 
-      sFinalURL = AssignDt(m_sRawURL, sDateNsecurr)
+      sFinalURL = AssignDt(sRawURL, dtNsecurr)
 
       Do While True
 
@@ -421,11 +421,11 @@ Public Class clsFTPDownload
           bhavresponse.Close()
         End Try
 
-        sDateNsecurr = sDateNsecurr.AddDays(-1)
+        dtNsecurr = dtNsecurr.AddDays(-1)
 
-        nsecurrurl = sDateNsecurr
+        nsecurrurl = dtNsecurr
 
-        sFinalURL = AssignDt(m_sRawURL, sDateNsecurr)
+        sFinalURL = AssignDt(sRawURL, dtNsecurr)
       Loop
     Catch ex As Exception
       ErrorLog(ex)

@@ -380,10 +380,10 @@ Public Class clsWinScp
 
     Private Function FileExistsOnServer(ByVal sURL As String) As Boolean
         Try
-            Dim box As New WinSCP.SessionOptions
+            Dim sessionOptions As New WinSCP.SessionOptions
             Dim sHostName As String = String.Empty
             Dim sFilePath As String = String.Empty
-            With box
+            With sessionOptions
                 .Protocol = WinSCP.Protocol.Ftp
                 ' Without a "~" past position 0 the whole URL is the host name and the file path
                 ' stays empty.
@@ -403,7 +403,7 @@ Public Class clsWinScp
             ' Assigning the WithEvents field hooks the Failed, progress, transferred and output
             ' handlers to this session.
             m_session = New WinSCP.Session
-            m_session.Open(box)
+            m_session.Open(sessionOptions)
 
             Dim options As New WinSCP.TransferOptions
             options.TransferMode = WinSCP.TransferMode.Binary

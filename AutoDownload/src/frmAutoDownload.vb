@@ -99,19 +99,19 @@ Public Class frmAutoDownload
                         ElseIf TypeOf (m_Dwnlds.Item(sKey)) Is clsFTPDownload Then
                             Dim objDwnld As clsFTPDownload = CType(m_Dwnlds.Item(sKey), clsFTPDownload)
                             objDwnld.Date = Now()
-                            Dim dt As Threading.Thread
-                            dt = New Threading.Thread(AddressOf objDwnld.StartDownload)
+                            Dim thDownload As Threading.Thread
+                            thDownload = New Threading.Thread(AddressOf objDwnld.StartDownload)
                             ' Background threads do not keep the process alive once the form
                             ' closes.
-                            dt.IsBackground = True
-                            dt.Start()
+                            thDownload.IsBackground = True
+                            thDownload.Start()
                         ElseIf TypeOf (m_Dwnlds.Item(sKey)) Is clsWinScp Then
                             Dim objDwnld As clsWinScp = CType(m_Dwnlds.Item(sKey), clsWinScp)
                             objDwnld.Date = Now()
-                            Dim dt As Threading.Thread
-                            dt = New Threading.Thread(AddressOf objDwnld.StartDownload)
-                            dt.IsBackground = True
-                            dt.Start()
+                            Dim thDownload As Threading.Thread
+                            thDownload = New Threading.Thread(AddressOf objDwnld.StartDownload)
+                            thDownload.IsBackground = True
+                            thDownload.Start()
                         End If
                         Application.DoEvents()
                     Else
@@ -316,7 +316,7 @@ Public Class frmAutoDownload
     ''' Any existing data rows are dropped, and columns are set up before a segment is chosen; rows
     ''' arrive from ccbSegment_TextChanged. Without a working connection the application exits.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+    Private Sub frmAutoDownload_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
 
         Try
             cfgDownload.Rows.Count = cfgDownload.Rows.Fixed
@@ -547,7 +547,7 @@ Public Class frmAutoDownload
             Dim ictr As Integer = 0
             Dim sTableName As String = ""
             dtSchema = con.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, Nothing)
-            Dim m_ActulaTable As String = ""
+            Dim sActualTable As String = ""
             If Not IsNothing(dtSchema) AndAlso dtSchema.Rows.Count > 0 Then
                 ' Preferred sheets are tried in order: Sheet1, RESULTS_BOD, then the file name
                 ' without its extension. If none is listed, the second schema table is used, and
@@ -555,7 +555,7 @@ Public Class frmAutoDownload
                 For ii As Integer = 0 To sSheetNames.GetUpperBound(0)
                     For icount As Integer = 0 To dtSchema.Rows.Count - 1
                         If icount = 1 Then
-                            m_ActulaTable = dtSchema.Rows(icount)("table_name").ToString
+                            sActualTable = dtSchema.Rows(icount)("table_name").ToString
                         End If
                         If sSheetNames(ii) = dtSchema.Rows(icount)("table_name").ToString Then
                             sTableName = sSheetNames(ii)
@@ -565,7 +565,7 @@ Public Class frmAutoDownload
                     If sTableName <> "" Then Exit For
                 Next
             End If
-            If sTableName = "" Then sTableName = m_ActulaTable
+            If sTableName = "" Then sTableName = sActualTable
             If sTableName = "" Then sTableName = "Sheet1"
             ' Schema names can carry a trailing "$" and quotes, and the query adds its own "$" and
             ' brackets. So "'My Sheet$'" is reduced to "My Sheet" first.
@@ -1686,7 +1686,7 @@ Public Class frmAutoDownload
     End Sub
 
     ''' <summary>
-    ''' Opens the same Downloads folder that Form1_Load sets as gblVar.DwnldPath.
+    ''' Opens the same Downloads folder that frmAutoDownload_Load sets as gblVar.DwnldPath.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Try

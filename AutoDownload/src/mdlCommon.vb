@@ -69,8 +69,8 @@ Public Module mdlCommon
     ''' </summary>
     Public Function getFileName(ByVal sFullFilePath As String) As String
         Try
-            Dim sLastIndexOfSlash As Integer = sFullFilePath.Replace("/", "\").LastIndexOf("\")
-            Return sFullFilePath.Substring(sLastIndexOfSlash + 1)
+            Dim iLastIndexOfSlash As Integer = sFullFilePath.Replace("/", "\").LastIndexOf("\")
+            Return sFullFilePath.Substring(iLastIndexOfSlash + 1)
         Catch ex As Exception
             ErrorLog(ex)
             Return sFullFilePath

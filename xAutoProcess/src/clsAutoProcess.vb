@@ -172,7 +172,7 @@ Public Class clsAutoProcess
         End Try
 
     End Sub
-    Private Sub g_ofrmAutoPRocess_evAutoDownloadndUpload() Handles m_ofrmAutoPRocess.evAutoDownloadndUpload
+    Private Sub m_ofrmAutoPRocess_evAutoDownloadndUpload() Handles m_ofrmAutoPRocess.evAutoDownloadndUpload
         Try
             ' The sender and event arguments are not used, so passing Nothing is enough.
             AutoDownloadndUpload(Nothing, Nothing)

@@ -499,9 +499,9 @@ Public Class clsAutoUpdate
 
     ''' <summary>
     ''' Only the exception message is passed on, through the same status event as ordinary messages,
-    ''' and sMsg is dropped.
+    ''' and the downloader's Key is dropped.
     ''' </summary>
-    Private Sub objDwnld_EchoError(ByVal ex1 As Exception, ByVal sMsg As String)
+    Private Sub objDwnld_EchoError(ByVal ex1 As Exception, ByVal Key As String)
         Try
             RaiseEvent EchoStatusFTP(_Key, ex1.Message)
         Catch ex As Exception

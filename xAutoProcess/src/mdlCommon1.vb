@@ -136,16 +136,16 @@ Public Module mdlCommon1
     Private Function CreateSpanFlNm(ByVal iNxtSeq As Integer) As String
         Dim sRet As String = ""
         Try
-            Dim sDDMMYYY As String
+            Dim sYYYYMMDD As String
             If iNxtSeq = -1 Then
-                sDDMMYYY = getPreviousDay(Now)
-                sRet = "nsccl." & sDDMMYYY & ".s.zip"
+                sYYYYMMDD = getPreviousDay(Now)
+                sRet = "nsccl." & sYYYYMMDD & ".s.zip"
             ElseIf iNxtSeq = -2 Then
-                sDDMMYYY = Now.ToString("yyyyMMdd")
-                sRet = "nsccl." & sDDMMYYY & ".s.zip"
+                sYYYYMMDD = Now.ToString("yyyyMMdd")
+                sRet = "nsccl." & sYYYYMMDD & ".s.zip"
             Else
-                sDDMMYYY = Now.ToString("yyyyMMdd")
-                sRet = "nsccl." & sDDMMYYY & ".i" & iNxtSeq & ".zip"
+                sYYYYMMDD = Now.ToString("yyyyMMdd")
+                sRet = "nsccl." & sYYYYMMDD & ".i" & iNxtSeq & ".zip"
             End If
         Catch ex As Exception
             ErrorLog(ex)
