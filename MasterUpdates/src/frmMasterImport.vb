@@ -163,7 +163,7 @@ Public Class frmMasterImport
         End Try
     End Sub
 
-    Private Sub frmFileImport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+    Private Sub frmMasterImport_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Try
             Dim objUploadData As clsUploadData
             For iRow As Integer = 1 To cfgImport.Rows.Count - 1
@@ -179,7 +179,7 @@ Public Class frmMasterImport
         End Try
     End Sub
 
-    Private Sub frmFileImport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMasterImport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             m_sTitle = Me.Text
 
@@ -314,12 +314,12 @@ Public Class frmMasterImport
         End Try
     End Function
 
-    Private Function CheckStoredProcedureExists(ByVal proc As String, ByVal g_sScripConnStr As String) As Boolean
+    Private Function CheckStoredProcedureExists(ByVal proc As String, ByVal sConnStr As String) As Boolean
         Try
             Dim SqlStr As String = "select * from sysobjects where type='P' and name= @name"
             Dim exists As Boolean = False
 
-            Using sqlConnection1 As New SqlConnection(g_sScripConnStr)
+            Using sqlConnection1 As New SqlConnection(sConnStr)
             sqlConnection1.Open()
             Using cmd As New SqlCommand(SqlStr, sqlConnection1)
             cmd.Parameters.AddWithValue("@name", proc)
