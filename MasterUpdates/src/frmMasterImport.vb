@@ -270,7 +270,7 @@ Public Class frmMasterImport
                     cfgImport.Rows.Add()
 
                     cfgImport.Rows(iCnt + 1).Item(cIMPORT) = True
-                    cfgImport.Rows(iCnt + 1).Item(cFILETYPE) = arrUploadData(iCnt).FileType.ToString
+                    cfgImport.Rows(iCnt + 1).Item(cFILETYPE) = arrUploadData(iCnt).FileType
                     cfgImport.Rows(iCnt + 1).Item(cFILENAME) = arrUploadData(iCnt).ShortPath
 
                     ' Every row must carry its clsUploadData here. Import, the file button, the
