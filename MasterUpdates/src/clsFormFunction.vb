@@ -5,13 +5,13 @@ Public Class clsFormFunction
     ''' Returns one clsUploadData per definition row, or Nothing if any step fails. Only the file
     ''' group is trimmed.
     ''' </summary>
-    Function PopulateData(ByVal sFileGroup As String, ByVal m_sSegment As String) As clsUploadData()
+    Function PopulateData(ByVal sFileGroup As String, ByVal sSegment As String) As clsUploadData()
         Try
-            Dim m_clsadoCommon As New ClassLibrary.clsADO
-            m_clsadoCommon.BuildNewSQLCommand("PROC_GetAllScripMasters")
-            m_clsadoCommon.AddParameterToSQLCommand(SqlDbType.VarChar, "@FileGroup", sFileGroup.Trim, ParameterDirection.Input)
-            m_clsadoCommon.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", m_sSegment, ParameterDirection.Input)
-            Dim objDT As DataTable = m_clsadoCommon.GetDataTableFromSP(g_sScripConnStr)
+            Dim objADO As New ClassLibrary.clsADO
+            objADO.BuildNewSQLCommand("PROC_GetAllScripMasters")
+            objADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@FileGroup", sFileGroup.Trim, ParameterDirection.Input)
+            objADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", sSegment, ParameterDirection.Input)
+            Dim objDT As DataTable = objADO.GetDataTableFromSP(g_sScripConnStr)
             If objDT Is Nothing OrElse objDT.Rows.Count <= 0 Then
                 PopulateData = Nothing
             Else
