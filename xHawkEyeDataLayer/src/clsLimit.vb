@@ -205,8 +205,8 @@ Partial Public Class clsLimit
             Approved = False
             ' A negative cash figure rejects the request outright, whatever the margin figure is.
             ' Otherwise it is approved only when cash plus margin is zero or more. Both figures
-            ' are rounded to 2 places first, so a cash result of -0.xHawkEyeServer rounds to zero and is not
-            ' treated as negative. Example: cash 500.xHawkEyeServer rounds to 500.00; with margin -600.00 the
+            ' are rounded to 2 places first, so a cash result of -0.004 rounds to zero and is not
+            ' treated as negative. Example: cash 500.004 rounds to 500.00; with margin -600.00 the
             ' sum is -100.00, so the request is rejected.
             If Math.Round(NetMargin, 2) < 0 Then
                 Approved = False
