@@ -242,7 +242,7 @@ Partial Public Class clsBusLogic
                     '' Payment
                     sqlQuery = " SELECT PT.PUSrNo,PM.PUtype,PT.PartyName,PT.PUAmount,PT.DtOfPayment,PT.ReqBy " & _
                                " FROM PaymentUtilityTransaction PT WITH (NOLOCK) INNER JOIN PaymentUtilityMaster PM WITH (NOLOCK) ON PT.PUId=PM.PUId WHERE PT.StatusId="
-                    sqlQuery = sqlQuery & CType(stReportReq.iStatus, Integer)
+                    sqlQuery = sqlQuery & stReportReq.iStatus
 
                     ' Search with Valid logic Id with Login id
                     If Not stReportReq.LoginId.Trim = "" AndAlso Not stReportReq.LoginId.Trim = "" Then
@@ -276,7 +276,7 @@ Partial Public Class clsBusLogic
 
                     sqlQuery = "SELECT JT.JVSrNo,JT.ClientCode,JT.DtOfPayment,JT.JVAmount ,JT.JVRemarks,RM.ReasonDesc,JT.CreditFrom,JT.CreditTo " & _
                                "FROM Util_JVTransaction JT WITH (NOLOCK) LEFT JOIN Util_ReasonMaster RM WITH (NOLOCK) ON RM.ReasonId=JT.ReasonId WHERE JT.StatusId="
-                    sqlQuery = sqlQuery & CType(stReportReq.iStatus, Integer)
+                    sqlQuery = sqlQuery & stReportReq.iStatus
 
                     ' Search with Valid logic Id with Login id
                     If Not stReportReq.LoginId.Trim = "" AndAlso Not stReportReq.LoginId.Trim = "" Then
@@ -293,7 +293,7 @@ Partial Public Class clsBusLogic
                 Case eUtilReportType.J
                     '' Journal
                     sqlQuery = "SELECT JSrNo,CrClient,DbClient,DtJournal,JAmount,JRemarks FROM Util_JournalTransaction WITH (NOLOCK) WHERE StatusId="
-                    sqlQuery = sqlQuery & CType(stReportReq.iStatus, Integer)
+                    sqlQuery = sqlQuery & stReportReq.iStatus
                     If Not stReportReq.LoginId.Trim = "" AndAlso Not stReportReq.LoginId.Trim = "" Then
                         sqlQuery &= " AND ReqBy='" & Replace(stReportReq.LoginId.Trim, "'", "''") & "' "
                     End If
@@ -311,7 +311,7 @@ Partial Public Class clsBusLogic
                                             "CM.Condition,AT.Location,AT.PurchasedOn,AT.BillNo,AT.Notes,AT.WarrDesc,AT.WarrExp,AT.Branch " & _
                                             "FROM Util_AssetTransaction AT WITH (NOLOCK) INNER JOIN Util_GroupMaster GM ON GM.GrpId=AT.GrpId INNER JOIN Util_ConditionMaster CM WITH (NOLOCK) ON CM.CondId=AT.CondId " & _
                                             "INNER JOIN Util_GroupMaster GM1 WITH (NOLOCK) ON GM1.GrpId=AT.subGrpId WHERE StatusId="
-                    sqlQuery = sqlQuery & CType(stReportReq.iStatus, Integer)
+                    sqlQuery = sqlQuery & stReportReq.iStatus
 
                     '' Search with Valid logic Id with Login id
                     If Not stReportReq.LoginId.Trim = "" AndAlso Not stReportReq.LoginId.Trim = "" Then
@@ -327,7 +327,7 @@ Partial Public Class clsBusLogic
                 Case eUtilReportType.CMS
                     ' CMS
                     sqlQuery = "SELECT CMSSrNo,CMSBal,CMSAmount,BranchId FROM Util_CMStransaction WITH (NOLOCK) WHERE StatusId="
-                    sqlQuery = sqlQuery & CType(stReportReq.iStatus, Integer)
+                    sqlQuery = sqlQuery & stReportReq.iStatus
 
                     If Not stReportReq.LoginId.Trim = "" AndAlso Not stReportReq.LoginId.Trim = "" Then
                         sqlQuery &= " AND ReqBy='" & Replace(stReportReq.LoginId.Trim, "'", "''") & "' "
@@ -345,7 +345,7 @@ Partial Public Class clsBusLogic
                     sqlQuery = "SELECT ISNULL(VoucherNo,'') VoucherNo,ISNULL(DebitAmt,0) DebitAmt,ISNULL(Expenditure,0) Expenditure " & _
                                ",ISNULL(AccType,0) AccType,ISNULL(Remarks,'') Remarks,ISNULL(EmpCode,'') EmpCode " & _
                                ",ISNULL(Enteredby,'') Enteredby,ISNULL(EnteredOn,0) EnteredOn,ISNULL(BranchId,'') BranchId FROM Util_VoucherTransaction VT WITH (NOLOCK) WHERE StatusId ="
-                    sqlQuery = sqlQuery & CType(stReportReq.iStatus, Integer)
+                    sqlQuery = sqlQuery & stReportReq.iStatus
 
                     If Not stReportReq.LoginId.Trim = "" AndAlso Not stReportReq.LoginId.Trim = "" Then
                         sqlQuery &= " AND BranchId='" & Replace(stReportReq.LoginId.Trim, "'", "''") & "' "

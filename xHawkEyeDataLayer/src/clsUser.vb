@@ -1083,8 +1083,8 @@ Public Class clsUser
                                  "Values(@p0,@p1,@p2," & _
                                  "@p3,@p4," & _
                                  "@p5,@p6," & _
-                                 SecondsFrom1980(CDate(Now)) & ",@p7,'IN PROCESS" & "',@p8," & _
-                                "@p9," & SecondsFrom1980(CDate(dProcessDate)) & ",@p10,@p11)"
+                                 SecondsFrom1980(Now) & ",@p7,'IN PROCESS" & "',@p8," & _
+                                "@p9," & SecondsFrom1980(dProcessDate) & ",@p10,@p11)"
 
 
             SaveWithDrawal.bStatus = RunSql(sSql, stSaveWithDrawal.LedBal, stSaveWithDrawal.WithDrawalAmount, stSaveWithDrawal.BranchID.Trim, _
