@@ -157,8 +157,7 @@ Partial Public Class clsBusLogic
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = " Error to Client data"}
-            Return FuncResponse
+            Return New FuncResponse() With {.bStatus = False, .Msg = " Error to Client data"}
         End Try
     End Function
 
@@ -196,8 +195,7 @@ Partial Public Class clsBusLogic
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = " Error to Client data"}
-            Return FuncResponse
+            Return New FuncResponse() With {.bStatus = False, .Msg = " Error to Client data"}
         End Try
     End Function
     Public Function GetBranchWiseSummary(ByVal stReq As ClientPosnRequest, ByVal sSegment As String) As FuncResponse
@@ -309,8 +307,7 @@ Partial Public Class clsBusLogic
             oClsDB.BuildNewSQLCommand(sProcName)
             oClsDB.AddParameterToSQLCommand(SqlDbType.VarChar, "@LoginID", stDtDetails.LoginID.Trim, ParameterDirection.Input)
 
-            Dim DtProc As DataTable = oClsDB.GetDataTableFromSP(ConnectionString)
-            Return DtProc
+            Return oClsDB.GetDataTableFromSP(ConnectionString)
         Catch ex As Exception
             ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process Client Display Data"}
@@ -336,8 +333,7 @@ Partial Public Class clsBusLogic
             oClsDB.AddParameterToSQLCommand(SqlDbType.VarChar, "@Segment", stDtDetails.Segment.Trim, ParameterDirection.Input)
             oClsDB.AddParameterToSQLCommand(SqlDbType.VarChar, "@LoginID", stDtDetails.LoginID.Trim, ParameterDirection.Input)
 
-            Dim DtProc As DataTable = oClsDB.GetDataTableFromSP(ConnectionString)
-            Return DtProc
+            Return oClsDB.GetDataTableFromSP(ConnectionString)
         Catch ex As Exception
             ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process Client Display Data"}
@@ -359,8 +355,7 @@ Partial Public Class clsBusLogic
             ' The request's Segment value is what fills the @Filter parameter.
             oClsDB.AddParameterToSQLCommand(SqlDbType.VarChar, "@Filter", stDtDetails.Segment.Trim, ParameterDirection.Input)
 
-            Dim DtProc As DataTable = oClsDB.GetDataTableFromSP(ConnectionString)
-            Return DtProc
+            Return oClsDB.GetDataTableFromSP(ConnectionString)
         Catch ex As Exception
             ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process MaalPhodo Reverse Data"}
@@ -377,8 +372,7 @@ Partial Public Class clsBusLogic
 
             oClsDB.AddParameterToSQLCommand(SqlDbType.VarChar, "@LoginID", stDtDetails.LoginID.Trim, ParameterDirection.Input)
 
-            Dim DtProc As DataTable = oClsDB.GetDataTableFromSP(ConnectionString)
-            Return DtProc
+            Return oClsDB.GetDataTableFromSP(ConnectionString)
         Catch ex As Exception
             ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process MaalPhodo Reverse Data"}
@@ -404,9 +398,7 @@ Partial Public Class clsBusLogic
             sProcName = Dt.Rows(0)("DisplayProcName").ToString
             oClsDB.BuildNewSQLCommand(sProcName)
             oClsDB.AddParameterToSQLCommand(SqlDbType.VarChar, "@LoginID", stDtDetails.LoginID.Trim, ParameterDirection.Input)
-            Dim DtProc As DataTable = oClsDB.GetDataTableFromSP(ConnectionString)
-
-            Return DtProc
+            Return oClsDB.GetDataTableFromSP(ConnectionString)
         Catch ex As Exception
             ErrorLog(ex)
             Dim FuncResponse = New FuncResponse() With {.bStatus = False, .Msg = "Failed to Process Client Display Data"}
