@@ -267,13 +267,13 @@ Public Class ClsDashBoard
 
             Dim sTemp As String = ""
             Select Case Reqstru.iReport
-                Case 2
+                Case clsDashBoardStructures.frmDashBoard.eDBClientReport.HL
                     sTemp = "HL"
-                Case 3
+                Case clsDashBoardStructures.frmDashBoard.eDBClientReport.CO
                     sTemp = "CO"
-                Case 4
+                Case clsDashBoardStructures.frmDashBoard.eDBClientReport.BN
                     sTemp = "BN"
-                Case 5
+                Case clsDashBoardStructures.frmDashBoard.eDBClientReport.PL
                     sTemp = "PL"
             End Select
             oClsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@ReportType", sTemp, ParameterDirection.Input)
