@@ -174,9 +174,7 @@ Public Class clsScripMaster
     End Sub
     Public Sub AddBSEFOScrips2AL(ByVal stFNOScripDetArray() As Custom.FNOMasterDetArray)
         Try
-            ' The literal index 8 here must name the same slot as m_alMasters(8) and m_dt(8) in
-            ' ConvertAL2DTBSEFNO.
-            m_alMasters(8).Add(stFNOScripDetArray)
+            m_alMasters(Custom.ExchSegment.BSEFO).Add(stFNOScripDetArray)
         Catch ex As Exception
             ErrorLog(ex)
         End Try
@@ -502,9 +500,7 @@ Public Class clsScripMaster
         Dim bRowPresent As Boolean
 
         Try
-            ' Index 8 must stay the same slot that AddBSEFOScrips2AL fills and that ClearMasterAL
-            ' clears for BSEFO.
-            If bFull = False AndAlso m_alMasters(8).Count > 1 Then
+            If bFull = False AndAlso m_alMasters(Custom.ExchSegment.BSEFO).Count > 1 Then
                 RaiseEvent ReqMasterFullDwnld(Custom.ExchSegment.BSEFO)
                 Exit Sub
             End If
@@ -515,22 +511,22 @@ Public Class clsScripMaster
             If m_htUnderlyings.Contains(Custom.ExchSegment.BSEFO) Then m_htUnderlyings.Remove(Custom.ExchSegment.BSEFO)
             Dim iScripGrpCount As Integer
             Dim iScripCount As Integer
-            For iScripGrpCount = 0 To m_alMasters(8).Count - 1
-                Dim stScripDetArr() As Custom.FNOMasterDetArray = CType(m_alMasters(8).Item(iScripGrpCount), Custom.FNOMasterDetArray())
+            For iScripGrpCount = 0 To m_alMasters(Custom.ExchSegment.BSEFO).Count - 1
+                Dim stScripDetArr() As Custom.FNOMasterDetArray = CType(m_alMasters(Custom.ExchSegment.BSEFO).Item(iScripGrpCount), Custom.FNOMasterDetArray())
                 For iScripCount = 0 To stScripDetArr.GetUpperBound(0)
                     Dim drScrip As DataRow
                     If stScripDetArr(iScripCount).ScripCode = 0 Then Continue For
                     Dim dr() As DataRow
                     If bFull = False Then
-                        dr = m_dt(8).Select("scripcode=" & stScripDetArr(iScripCount).ScripCode)
+                        dr = m_dt(Custom.ExchSegment.BSEFO).Select("scripcode=" & stScripDetArr(iScripCount).ScripCode)
                         If dr.Length = 0 Then
-                            drScrip = m_dt(8).NewRow
+                            drScrip = m_dt(Custom.ExchSegment.BSEFO).NewRow
                         Else
                             drScrip = dr(0)
                             bRowPresent = True
                         End If
                     Else
-                        drScrip = m_dt(8).NewRow
+                        drScrip = m_dt(Custom.ExchSegment.BSEFO).NewRow
                     End If
                     Dim stFNOSumm As Custom.FNOMasterSummArray = CType(m_htBSEFOSumm.Item(stScripDetArr(iScripCount).ContractID), Custom.FNOMasterSummArray)
                     drScrip.Item("Exch") = GetExch(Custom.ExchSegment.BSEFO)
@@ -549,11 +545,11 @@ Public Class clsScripMaster
                     If bRowPresent Then
                         bRowPresent = False
                     Else
-                        m_dt(8).Rows.Add(drScrip)
+                        m_dt(Custom.ExchSegment.BSEFO).Rows.Add(drScrip)
                     End If
                 Next
             Next
-            m_dt(8).AcceptChanges()
+            m_dt(Custom.ExchSegment.BSEFO).AcceptChanges()
             ClearMasterAL(Custom.ExchSegment.BSEFO)
         Catch ex As Exception
             ErrorLog(ex)
@@ -584,23 +580,22 @@ Public Class clsScripMaster
             If m_htUnderlyings.Contains(Custom.ExchSegment.NSECurr) Then m_htUnderlyings.Remove(Custom.ExchSegment.NSECurr)
             Dim iScripGrpCount As Integer
             Dim iScripCount As Integer
-            ' Index 3 must stay the slot that AddCurrScrips2AL fills through ExchSegment.NSECurr.
-            For iScripGrpCount = 0 To m_alMasters(3).Count - 1
-                Dim stScripDetArr() As Custom.FNOMasterDetArray = CType(m_alMasters(3).Item(iScripGrpCount), Custom.FNOMasterDetArray())
+            For iScripGrpCount = 0 To m_alMasters(Custom.ExchSegment.NSECurr).Count - 1
+                Dim stScripDetArr() As Custom.FNOMasterDetArray = CType(m_alMasters(Custom.ExchSegment.NSECurr).Item(iScripGrpCount), Custom.FNOMasterDetArray())
                 For iScripCount = 0 To stScripDetArr.GetUpperBound(0)
                     Dim drScrip As DataRow
                     If stScripDetArr(iScripCount).ScripCode = 0 Then Continue For
                     Dim dr() As DataRow
                     If bFull = False Then
-                        dr = m_dt(3).Select("scripcode=" & stScripDetArr(iScripCount).ScripCode)
+                        dr = m_dt(Custom.ExchSegment.NSECurr).Select("scripcode=" & stScripDetArr(iScripCount).ScripCode)
                         If dr.Length = 0 Then
-                            drScrip = m_dt(3).NewRow
+                            drScrip = m_dt(Custom.ExchSegment.NSECurr).NewRow
                         Else
                             drScrip = dr(0)
                             bRowPresent = True
                         End If
                     Else
-                        drScrip = m_dt(3).NewRow
+                        drScrip = m_dt(Custom.ExchSegment.NSECurr).NewRow
                     End If
                     Dim stFNOSumm As Custom.FNOMasterSummArray = CType(m_htCurrSumm.Item(stScripDetArr(iScripCount).ContractID), Custom.FNOMasterSummArray)
                     drScrip.Item("Exch") = GetExch(Custom.ExchSegment.NSECurr)
@@ -620,12 +615,12 @@ Public Class clsScripMaster
                     If bRowPresent Then
                         bRowPresent = False
                     Else
-                        m_dt(3).Rows.Add(drScrip)
+                        m_dt(Custom.ExchSegment.NSECurr).Rows.Add(drScrip)
                     End If
 
                 Next
             Next
-            m_dt(3).AcceptChanges()
+            m_dt(Custom.ExchSegment.NSECurr).AcceptChanges()
             ClearMasterAL(Custom.ExchSegment.NSECurr)
         Catch ex As Exception
             ErrorLog(ex)
