@@ -1301,10 +1301,10 @@ Public Class clsScripMaster
         Try
             Dim dt As DataTable
             If Seg = Custom.ExchSegment.None Then
-                ' Merging into a copy keeps tables 0 and 1 unchanged while both are searched
+                ' Merging into a copy keeps the two cash tables unchanged while both are searched
                 ' together.
-                dt = m_dt(0).Copy
-                dt.Merge(m_dt(1))
+                dt = m_dt(Custom.ExchSegment.NSECash).Copy
+                dt.Merge(m_dt(Custom.ExchSegment.BSECash))
             Else
                 dt = m_dt(Seg)
             End If
@@ -1327,7 +1327,7 @@ Public Class clsScripMaster
     Public Function GetToken(ByVal sUnderlying As String, ByVal sInstType As String, ByVal sExpiry As String, ByVal sStrikePrice As String) As UInt32
         Try
             Dim sRowFilt As String = "name='" & sUnderlying.Trim & "' and (cptype='" & InstType2CPType(sInstType) & "') and Expiry=" & SecondsFrom1980(CDate(sExpiry)) + 52200 & " and strikeprice=" & Conv2Sng("0" & sStrikePrice)
-            Dim dr() As DataRow = m_dt(2).Select(sRowFilt)
+            Dim dr() As DataRow = m_dt(Custom.ExchSegment.NSEFO).Select(sRowFilt)
             ' When nothing matches, dr(0) throws. The error is logged and the caller gets 0.
             Return CType(dr(0).Item("scripcode"), UInt32)
         Catch ex As Exception
@@ -1496,11 +1496,11 @@ Public Class clsScripMaster
     Public Function GetNSEToken(ByVal iBSEToken As UInt32) As UInt32
         Try
             Dim sRowFilt As String = "scripcode=" & iBSEToken.ToString
-            Dim dr() As DataRow = m_dt(1).Select(sRowFilt)
+            Dim dr() As DataRow = m_dt(Custom.ExchSegment.BSECash).Select(sRowFilt)
             If dr.Length > 0 Then
                 Dim sName As String = dr(0).Item("name").ToString.Trim
                 sRowFilt = "name='" & sName & "' and exch='N' and exchtype='C' and series='EQ'"
-                dr = m_dt(0).Select(sRowFilt)
+                dr = m_dt(Custom.ExchSegment.NSECash).Select(sRowFilt)
                 If dr.Length > 0 Then
                     Return Conv2UInt(dr(0).Item("scripcode"))
                 End If
@@ -1512,11 +1512,11 @@ Public Class clsScripMaster
     Public Function GetBSEToken(ByVal iNSEToken As UInt32) As UInt32
         Try
             Dim sRowFilt As String = "scripcode=" & iNSEToken.ToString
-            Dim dr() As DataRow = m_dt(0).Select(sRowFilt)
+            Dim dr() As DataRow = m_dt(Custom.ExchSegment.NSECash).Select(sRowFilt)
             If dr.Length > 0 Then
                 Dim sName As String = dr(0).Item("name").ToString.Trim
                 sRowFilt = "name='" & sName & "' and exch='B' and exchtype='C'"
-                dr = m_dt(1).Select(sRowFilt)
+                dr = m_dt(Custom.ExchSegment.BSECash).Select(sRowFilt)
                 If dr.Length > 0 Then
                     Return Conv2UInt(dr(0).Item("scripcode"))
                 End If
