@@ -311,7 +311,7 @@ Public Module Custom
             For i = 0 To oSeg.Length - 1
                 ' Keeps segments that SegDenied does not flag and drops negative values, which
                 ' removes the "All Segments" row.
-                If gblVar.SegDenied(0, DirectCast(oSeg(i), clsValDescPair).Value) = False AndAlso Conv2Int(DirectCast(oSeg(i), clsValDescPair).Value) >= 0 Then
+                If gblVar.SegDenied(GlobalVars.cVIEWING, DirectCast(oSeg(i), clsValDescPair).Value) = False AndAlso Conv2Int(DirectCast(oSeg(i), clsValDescPair).Value) >= 0 Then
                     ' ReDim Preserve grows the array by one for each entry kept.
                     ReDim Preserve asSegments(asSegments.Length)
                     asSegments(asSegments.Length - 1) = oSeg(i)
@@ -335,7 +335,7 @@ Public Module Custom
             For i = 0 To oSeg.Length - 1
                 ' Returns at most one entry, the one equal to iSegShow, and only if it is not
                 ' denied. There is no ">= 0" test here, so ExchSegment.None can be returned.
-                If gblVar.SegDenied(0, DirectCast(oSeg(i), clsValDescPair).Value) = False AndAlso CShort(DirectCast(oSeg(i), clsValDescPair).Value) = iSegShow Then
+                If gblVar.SegDenied(GlobalVars.cVIEWING, DirectCast(oSeg(i), clsValDescPair).Value) = False AndAlso CShort(DirectCast(oSeg(i), clsValDescPair).Value) = iSegShow Then
                     ReDim Preserve asSegments(asSegments.Length)
                     asSegments(asSegments.Length - 1) = oSeg(i)
                 End If
@@ -358,7 +358,7 @@ Public Module Custom
             For i = 0 To oSeg.Length - 1
                 ' The entry equal to iSeg2Ignore is kept even when it is negative, so passing
                 ' ExchSegment.None keeps the "All Segments" row.
-                If gblVar.SegDenied(0, DirectCast(oSeg(i), clsValDescPair).Value) = False AndAlso (Conv2Int(DirectCast(oSeg(i), clsValDescPair).Value) >= 0 OrElse iSeg2Ignore = CShort(DirectCast(oSeg(i), clsValDescPair).Value)) Then
+                If gblVar.SegDenied(GlobalVars.cVIEWING, DirectCast(oSeg(i), clsValDescPair).Value) = False AndAlso (Conv2Int(DirectCast(oSeg(i), clsValDescPair).Value) >= 0 OrElse iSeg2Ignore = CShort(DirectCast(oSeg(i), clsValDescPair).Value)) Then
                     ReDim Preserve asSegments(asSegments.Length)
                     asSegments(asSegments.Length - 1) = oSeg(i)
                 End If
