@@ -4,8 +4,8 @@ Partial Public Module mdlStructures
 
     ''' <summary>
     ''' Every code the client and server exchange is one member of this enum, held as a UInt16,
-    ''' so each value must lie between 0 and 65535. The highest value used is 52509, which
-    ''' leaves 65535 − 52509 = 13026 numbers above it. Members are not declared in numeric
+    ''' so each value must lie between 0 and 65535. The highest value used is 52510, which
+    ''' leaves 65535 − 52510 = 13025 numbers above it. Members are not declared in numeric
     ''' order, and several names share a number. Before taking a number for a new code, search
     ''' the whole list, not just the neighbouring lines. Two members with the same value are one
     ''' and the same enum value: a Select Case runs only the first Case that matches both, and
@@ -2098,8 +2098,7 @@ Partial Public Module mdlStructures
         <Description("OnlineRiskMonitorDetails")> OnlineRiskMonitorDetails = 20010
         ''' <summary>
         ''' Codes 50001–50035 hold the MCX online monitor, client master, trade reconcile and
-        ''' RMS approval codes. Code 50033 has no member. At 50035 this is the highest value in
-        ''' the enum, 15500 below the UInt16 limit of 65535.
+        ''' RMS approval codes. Code 50033 has no member.
         ''' </summary>
         <Description("OnlineMonitor_MCX")> OnlineMonitor_MCX = 50001
         <Description("OmmOITMOIV_MCX")> OmmOITMOIV_MCX = 50002
