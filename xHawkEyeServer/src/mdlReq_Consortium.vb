@@ -17,21 +17,21 @@ Module mdlReq_Consortium
         Dim bReturn As Boolean = True
         Try
             Select Case Msgcd
-                Case 438
+                Case mdlStructures.MessageCodes.ConsortiumMarginReport
                     ProcessCONMarginRequest(BytesRes, SocketID, Msgcd)
-                Case 437
+                Case mdlStructures.MessageCodes.ConsortiumConsolidateReport
                     ProcessCONConsolidateRequest(BytesRes, SocketID, Msgcd)
                 ' 851 shares the consolidate handler. The reply goes out on whichever of 437 or
                 ' 851 was requested.
-                Case 851
+                Case mdlStructures.MessageCodes.ConsoritumConsolidatedReportNEW
                     ProcessCONConsolidateRequest(BytesRes, SocketID, Msgcd)
-                Case 435
+                Case mdlStructures.MessageCodes.ConsortiumDetailReport
                     ProcessCONDetailDataRequest(BytesRes, SocketID, Msgcd)
-                Case 442
+                Case mdlStructures.MessageCodes.ConsortiumOverAllCashSummary
                     ProcessCONOverAllCashSummaryRequest(BytesRes, SocketID, Msgcd)
-                Case 19266
+                Case mdlStructures.MessageCodes.ApprovedUnapproved
                     ProcessApprovedUnapprovedRequest(BytesRes, SocketID, Msgcd)
-                Case 19269
+                Case mdlStructures.MessageCodes.ApprovedUnapprovedPosn
                     ProcessApprovedUnapprovedPosnRequest(BytesRes, SocketID, Msgcd)
                 Case Else
                     bReturn = False
