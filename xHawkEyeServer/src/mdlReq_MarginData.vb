@@ -47,13 +47,13 @@ Public Module mdlReq_MarginData
 
         Try
             Select Case Msgcd
-                Case 190
+                Case mdlStructures.MessageCodes.M2MFNOSummaryI
                     ProcessM2MFnoSummary(BytesRes, SocketID, Msgcd)
 
-                Case 187 ' Request To Get M2M FNO Summary Report
+                Case mdlStructures.MessageCodes.M2MFNOSummaryII ' Request To Get M2M FNO Summary Report
                     ProcessM2MFnoSummaryAnt(BytesRes, SocketID, 1, Msgcd)
 
-                Case 185 ' Request To Get M2M FNO Summary Report
+                Case mdlStructures.MessageCodes.FNOM2MSummaryIII ' Request To Get M2M FNO Summary Report
                     ' The SPAN status is sent before the summary is built, so the terminal
                     ' receives it ahead of the summary packets.
                     SendSpanStatus(SocketID, 407, "")
@@ -61,33 +61,33 @@ Public Module mdlReq_MarginData
                     ' chooses which code the packets are sent back on.
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 2, Msgcd)
 
-                Case 684
+                Case mdlStructures.MessageCodes.MTMFNOSUMMARY
                     ProcessMTMFNOSUMMARY(BytesRes, SocketID, 4, Msgcd)
 
-                Case 197  ' Request To Get M2M FNO Summary Report INcl Margin
+                Case mdlStructures.MessageCodes.FNOM2MSummaryV  ' Request To Get M2M FNO Summary Report INcl Margin
                     SendSpanStatus(SocketID, 407, "")
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 3, Msgcd)
 
-                Case 189  ' Request To Get M2M FNO Summary Report
+                Case mdlStructures.MessageCodes.M2MFNOSummaryDet  ' Request To Get M2M FNO Summary Report
                     ProcessM2MFnoSummaryDetail(BytesRes, SocketID, Msgcd)
 
-                Case 188  ' Request To Get M2M FNO Summary Report
+                Case mdlStructures.MessageCodes.M2MFNOSummaryAntDet  ' Request To Get M2M FNO Summary Report
                     ProcessM2MFnoSummaryAntDetail(BytesRes, SocketID, 1, Msgcd)
 
-                Case 186  ' Request To Get M2M FNO Summary Report
+                Case mdlStructures.MessageCodes.M2MFNOSummaryVenDet  ' Request To Get M2M FNO Summary Report
                     ProcessM2MFnoSummaryAntDetail(BytesRes, SocketID, 2, Msgcd)
 
-                Case 18013  ' Request To Get M2M FNO Summary Report INcl Margin
+                Case mdlStructures.MessageCodes.FNOM2MBSEFnoSummaryV  ' Request To Get M2M FNO Summary Report INcl Margin
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 4, Msgcd)
 
-                Case 18015  ' Request To Get M2M FNO Summary Report INcl Margin
+                Case mdlStructures.MessageCodes.FNOBSEM2MSummaryIII  ' Request To Get M2M FNO Summary Report INcl Margin
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 5, Msgcd)
 
-                Case 19254
+                Case mdlStructures.MessageCodes.BNPelnenorFNOM2MSummaryV
                     SendSpanStatus(SocketID, 407, "")
                     ProcessFNOM2MSummaryVnew(BytesRes, SocketID, 3, Msgcd)
 
-                Case 19283
+                Case mdlStructures.MessageCodes.MTMReportSummary
                     ProcessMTMReportSummary(BytesRes, SocketID, Msgcd)
 
                 Case Else
@@ -104,85 +104,85 @@ Public Module mdlReq_MarginData
         Try
             Select Case Msgcd
 
-                Case 182
+                Case mdlStructures.MessageCodes.LatestSPAN
                     SendSpanStatus(SocketID, 407, "")
                     ProcessLatestSPAN(BytesRes, SocketID, Msgcd)
 
 
-                Case 19084
+                Case mdlStructures.MessageCodes.BSEFNOLatestSPAN
                     SendSpanStatus(SocketID, 407, "")
                     ProcessBSEFNOLatestSPAN(BytesRes, SocketID, Msgcd)
 
-                Case 648
+                Case mdlStructures.MessageCodes.MarginShortfall
                     ProcessMarginShortfallRequest(BytesRes, SocketID, Msgcd)
 
-                Case 912
+                Case mdlStructures.MessageCodes.FamilyWiseMarginShortfall
                     ProcessFamilyWiseMarginShortfallRequest(BytesRes, SocketID, Msgcd)
 
-                Case 204
+                Case mdlStructures.MessageCodes.NetMarginBranchWise
                     ProcessNetMarginBrWiseRequest(BytesRes, SocketID, Msgcd)
 
 
-                Case 206
+                Case mdlStructures.MessageCodes.NetMarginAllBranchWise
                     ProcessNetMarginAllBrWiseRequest(BytesRes, SocketID, Msgcd)
-                Case 209
+                Case mdlStructures.MessageCodes.BranchObligation
                     ProcessBranchObligationRequest(BytesRes, SocketID, Msgcd)
 
-                Case 208
+                Case mdlStructures.MessageCodes.BrObligationUni
                     ProcessObligationBranchRequest(BytesRes, SocketID, Msgcd)
-                Case 191
+                Case mdlStructures.MessageCodes.SummaryReport
                     ProcessSummaryReport(BytesRes, SocketID, Msgcd)
 
-                Case 192
+                Case mdlStructures.MessageCodes.SummaryReportPer
                     ProcessSummaryReportPer(BytesRes, SocketID, Msgcd)
 
-                Case 207
+                Case mdlStructures.MessageCodes.XM2MReport
                     ProcessXM2MReportRequest(BytesRes, SocketID, Msgcd)
 
                 ' 207 and 725 use the same handler with the same request bytes.
-                Case 725
+                Case mdlStructures.MessageCodes.XM2MReportNew
                     ProcessXM2MReportRequest(BytesRes, SocketID, Msgcd)
 
-                Case 184
+                Case mdlStructures.MessageCodes.ScripWiseMargin
                     ProcessScripMarginRequest(BytesRes, SocketID, Msgcd)
 
-                Case 183
+                Case mdlStructures.MessageCodes.ScripWiseClientMargin
                     ProcessScripClientMarginRequest(BytesRes, SocketID, 1, Msgcd)
 
-                Case 176
+                Case mdlStructures.MessageCodes.AllClientsMargin
                     ProcessScripClientMarginRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 198
+                Case mdlStructures.MessageCodes.ClientWiseScripMargin
                     ProcessClientWiseScripMarginRequest(BytesRes, SocketID, Msgcd)
 
-                Case 195
+                Case mdlStructures.MessageCodes.FNOM2MSummaryVDetail
                     ' The CRT handlers take a segment tag ("S1", "S2", "M", "F") and a flag, and
                     ' the dispatcher passes True for every code.
                     ProcessCRTRequest(BytesRes, SocketID, "S1", True, Msgcd)
 
-                Case 18039
+                Case mdlStructures.MessageCodes.MCXSXFNOM2MSummaryVDetail
                     ProcessCRTMCXSXRequest(BytesRes, SocketID, "S1", True, Msgcd)
 
-                Case 18014
+                Case mdlStructures.MessageCodes.FNOM2MBSESummaryVDetail
                     ProcessCRTRequest(BytesRes, SocketID, "S2", True, Msgcd)
 
-                Case 19233
+                Case mdlStructures.MessageCodes.DGCXSummarydetails
                     ProcessDGCXSummary(BytesRes, SocketID, Msgcd)
 
-                Case 535
+                Case mdlStructures.MessageCodes.IntheMoneyOuttheMoneyI
                     ProcessIntheMoneyOuttheMoneyIDataRequest(BytesRes, SocketID, Msgcd)
 
-                Case 536
+                Case mdlStructures.MessageCodes.IntheMoneyOuttheMoneyII
                     ProcessIntheMoneyOuttheMoneyIIDataRequest(BytesRes, SocketID, Msgcd)
 
 
-                Case 193 ' Request To Get Client Margin History
+                Case mdlStructures.MessageCodes.MgnHistory ' Request To Get Client Margin History
                     ProcessClMgnHistoryRequest(BytesRes, SocketID, Msgcd)
 
-                Case 194 ' Request To Get Client Margin History
+                Case mdlStructures.MessageCodes.MgnHistoryDetails ' Request To Get Client Margin History
                     ProcessClMgnHistoryDetailsRequest(BytesRes, SocketID, Msgcd)
 
-                Case 19250
+                Case mdlStructures.MessageCodes.MarginShortfallReply
                     ProcessMarginShortfallReplyRequest(BytesRes, SocketID, Msgcd)
 
                 Case Else
@@ -201,51 +201,51 @@ Public Module mdlReq_MarginData
 
                 ' Code 180 runs two handlers in order, scrip margin first and then expiry margin
                 ' with "M", and each sends its own reply.
-                Case 180
+                Case mdlStructures.MessageCodes.MarginCalcScripData
                     ProcessMarginScrip(BytesRes, SocketID, Msgcd)
                     ProcessMarginExpiry(BytesRes, SocketID, "M", Msgcd)
 
-                Case 181 ' ProcessCRTRequest
+                Case mdlStructures.MessageCodes.MarginCalc ' ProcessCRTRequest
                     ProcessCRTRequest(BytesRes, SocketID, "M", True, Msgcd)
 
-                Case 174 ' ProcessCRTRequest
+                Case mdlStructures.MessageCodes.MarginCalcNew ' ProcessCRTRequest
                     ProcessCRTRequest(BytesRes, SocketID, "F", True, Msgcd)
 
-                Case 18017 ' ProcessCRTRequest
+                Case mdlStructures.MessageCodes.MarginCalcMCXCommNew ' ProcessCRTRequest
                     ProcessCRTMCXCommRequest(BytesRes, SocketID, "F", True, Msgcd)
 
 
-                Case 18019 ' ProcessCRTRequest
+                Case mdlStructures.MessageCodes.MarginCalcNSECurrNew ' ProcessCRTRequest
                     ProcessCRTNSECurrRequest(BytesRes, SocketID, "F", True, Msgcd)
 
-                Case 19071 ' ProcessCRTRequest
+                Case mdlStructures.MessageCodes.MarginCalcMCXCurrNew ' ProcessCRTRequest
                     ProcessCRTMCXCurrRequest(BytesRes, SocketID, "F", True, Msgcd)
 
-                Case 18021 ' ProcessCRTRequest
+                Case mdlStructures.MessageCodes.MarginCalcNCDEXCommNew ' ProcessCRTRequest
                     ProcessCRTNCDEXCommRequest(BytesRes, SocketID, "F", True, Msgcd)
 
-                Case 178 ' Request To Get St Price
+                Case mdlStructures.MessageCodes.MarginCalcStPrice ' Request To Get St Price
                     ProcessMarginStPrice(BytesRes, SocketID, Msgcd)
 
-                Case 177
+                Case mdlStructures.MessageCodes.MarginActualCalc
                     ProcessActualMarginCalc(BytesRes, SocketID, Msgcd)
 
-                Case 175
+                Case mdlStructures.MessageCodes.MarginActualCalcNew
                     ProcessActualMarginCalcNew(BytesRes, SocketID, Msgcd)
 
-                Case 18016
+                Case mdlStructures.MessageCodes.MarginActualCalcNewComm
                     ProcessMarginCalcCommNew(BytesRes, SocketID, Msgcd)
 
-                Case 18018
+                Case mdlStructures.MessageCodes.MarginActualCalcNewNSEECurr
                     ProcessMarginCalcNSECurrNew(BytesRes, SocketID, Msgcd)
 
-                Case 18020
+                Case mdlStructures.MessageCodes.MarginActualCalcNewNCDEXComm
                     ProcessMarginCalcNCDEXCommNew(BytesRes, SocketID, Msgcd)
 
-                Case 19072
+                Case mdlStructures.MessageCodes.MarginActualCalcNewMCXCurr
                     ProcessMarginCalcMCXCurrNew(BytesRes, SocketID, Msgcd)
 
-                Case 19340
+                Case mdlStructures.MessageCodes.OpenInterestAnalysis
                     ProcessOpenInterestAnalysisRequest(BytesRes, SocketID, Msgcd)
 
                 Case Else
@@ -264,49 +264,49 @@ Public Module mdlReq_MarginData
             Select Case Msgcd
 
 
-                Case 19187
+                Case mdlStructures.MessageCodes.OptionGreeks
                     ProcessOptionGreeksRequest(BytesRes, SocketID, 1, Msgcd)
 
-                Case 19216
+                Case mdlStructures.MessageCodes.GreekCalculator
                     ProcessOptionGreeksRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19245
+                Case mdlStructures.MessageCodes.GreekCalculatorDetails
                     ProcessOptionGreeksDetailsRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19246
+                Case mdlStructures.MessageCodes.GreekCalculatorStockFuture
                     ProcessStockFutureRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19247
+                Case mdlStructures.MessageCodes.GreekCalculatorUser
                     ProcessOptionGreeksUserRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19270
+                Case mdlStructures.MessageCodes.AddGreekPosn
                     ProcessAddGreekPosnRequest(BytesRes, SocketID, Msgcd)
 
-                Case 19310
+                Case mdlStructures.MessageCodes.OptionGreek
                     ProcessOptionGreekRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19311
+                Case mdlStructures.MessageCodes.OptionGreekPortFolio
                     ProcessOptionGreekPortFolioRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19314
+                Case mdlStructures.MessageCodes.RiskManager
                     ProcessRiskManagerRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19315
+                Case mdlStructures.MessageCodes.RiskViewer
                     ProcessRiskViewerRequest(BytesRes, SocketID, 2, Msgcd)
 
-                Case 19383
+                Case mdlStructures.MessageCodes.PledgeNew
                     ProcessPledgeNewReport(BytesRes, SocketID, Msgcd)
 
-                Case 19384
+                Case mdlStructures.MessageCodes.PledgeNewDetails
                     ProcessPledgeNewDetailsReport(BytesRes, SocketID, Msgcd)
 
-                Case 19385
+                Case mdlStructures.MessageCodes.SavePledgeQty
                     ProcessSavePledgeQty(BytesRes, SocketID, Msgcd)
 
-                Case 19386
+                Case mdlStructures.MessageCodes.PledgeAllocProcess
                     ProcessPledgeAllocation(BytesRes, SocketID, Msgcd)
 
-                Case 20005
+                Case mdlStructures.MessageCodes.SaveReconcileQty
                     ProcessSaveReconcileQty(BytesRes, SocketID, Msgcd)
 
                 Case Else
