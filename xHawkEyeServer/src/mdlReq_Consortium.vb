@@ -135,7 +135,7 @@ Module mdlReq_Consortium
                     If ((iCtr + 1) Mod 150 = 0) Then
                         If Not (iCtr = dt.Rows.Count() - 1) Then
                             CMMResponse.Pktcount = CMMResponse.Pktcount - 1
-                            SendData2Clients(CMMResponse, 438, SocketID)
+                            SendData2Clients(CMMResponse, mdlStructures.MessageCodes.ConsortiumMarginReport, SocketID)
                             ' A fresh array is needed so that slots not refilled in the next,
                             ' possibly partial, packet do not repeat rows already sent.
                             CMMResponse.ConFNOData = New mdlStructures.stConFNOData(149) {}
@@ -145,7 +145,7 @@ Module mdlReq_Consortium
                 ' The final packet always carries Pktcount 0, which marks the end of the report
                 ' for the client.
                 CMMResponse.Pktcount = 0
-                SendData2Clients(CMMResponse, 438, SocketID)
+                SendData2Clients(CMMResponse, mdlStructures.MessageCodes.ConsortiumMarginReport, SocketID)
 
             Else
 
@@ -226,10 +226,10 @@ Module mdlReq_Consortium
 
                                 ' Any code other than 437 is answered as 851. Only those two codes
                                 ' reach this handler from the dispatcher.
-                                If Msgcd = 437 Then
-                                    SendData2Clients(ConsolResponse, 437, SocketID)
+                                If Msgcd = mdlStructures.MessageCodes.ConsortiumConsolidateReport Then
+                                    SendData2Clients(ConsolResponse, mdlStructures.MessageCodes.ConsortiumConsolidateReport, SocketID)
                                 Else
-                                    SendData2Clients(ConsolResponse, 851, SocketID)
+                                    SendData2Clients(ConsolResponse, mdlStructures.MessageCodes.ConsoritumConsolidatedReportNEW, SocketID)
                                 End If
 
                                 ConsolResponse.CONFNOData = New mdlStructures.stCONConsolidateData(99) {}
@@ -237,10 +237,10 @@ Module mdlReq_Consortium
                         End If
                     Next
                     ConsolResponse.Pktcount = 0
-                    If Msgcd = 437 Then
-                        SendData2Clients(ConsolResponse, 437, SocketID)
+                    If Msgcd = mdlStructures.MessageCodes.ConsortiumConsolidateReport Then
+                        SendData2Clients(ConsolResponse, mdlStructures.MessageCodes.ConsortiumConsolidateReport, SocketID)
                     Else
-                        SendData2Clients(ConsolResponse, 851, SocketID)
+                        SendData2Clients(ConsolResponse, mdlStructures.MessageCodes.ConsoritumConsolidatedReportNEW, SocketID)
                     End If
                 Else
                     ' No data packet is sent in this case, so the client gets no Pktcount 0 packet
@@ -320,13 +320,13 @@ Module mdlReq_Consortium
                     If ((iCtr + 1) Mod 200 = 0) Then
                         If Not (iCtr = dt.Rows.Count() - 1) Then
                             DetailDataResponse.Pktcount = DetailDataResponse.Pktcount - 1
-                            SendData2Clients(DetailDataResponse, 435, SocketID)
+                            SendData2Clients(DetailDataResponse, mdlStructures.MessageCodes.ConsortiumDetailReport, SocketID)
                             DetailDataResponse.CM2MData = New mdlStructures.stCONM2MData(199) {}
                         End If
                     End If
                 Next
                 DetailDataResponse.Pktcount = 0
-                SendData2Clients(DetailDataResponse, 435, SocketID)
+                SendData2Clients(DetailDataResponse, mdlStructures.MessageCodes.ConsortiumDetailReport, SocketID)
             Else
                 SendErrorMsg(SocketID, objFuncResponse.Msg, Msgcd)
             End If
@@ -380,13 +380,13 @@ Module mdlReq_Consortium
                     If ((iCtr + 1) Mod 200 = 0) Then
                         If Not (iCtr = dt.Rows.Count() - 1) Then
                             OverAllSummResponse.PktCount = OverAllSummResponse.PktCount - 1
-                            SendData2Clients(OverAllSummResponse, 442, SocketID)
+                            SendData2Clients(OverAllSummResponse, mdlStructures.MessageCodes.ConsortiumOverAllCashSummary, SocketID)
                             OverAllSummResponse.stSummData = New mdlStructures.stCONCashSummaryData(199) {}
                         End If
                     End If
                 Next
                 OverAllSummResponse.PktCount = 0
-                SendData2Clients(OverAllSummResponse, 442, SocketID)
+                SendData2Clients(OverAllSummResponse, mdlStructures.MessageCodes.ConsortiumOverAllCashSummary, SocketID)
             Else
                 SendErrorMsg(SocketID, objFuncResponse.Msg, MsgCd)
             End If
@@ -437,13 +437,13 @@ Module mdlReq_Consortium
                     If ((iCtr + 1) Mod 150 = 0) Then
                         If Not (iCtr = dt.Rows.Count() - 1) Then
                             CMMResponse.Pktcount = CMMResponse.Pktcount - 1
-                            SendData2Clients(CMMResponse, 19266, SocketID)
+                            SendData2Clients(CMMResponse, mdlStructures.MessageCodes.ApprovedUnapproved, SocketID)
                             CMMResponse.ConFNOData = New mdlStructures.stConFNOData(149) {}
                         End If
                     End If
                 Next
                 CMMResponse.Pktcount = 0
-                SendData2Clients(CMMResponse, 19266, SocketID)
+                SendData2Clients(CMMResponse, mdlStructures.MessageCodes.ApprovedUnapproved, SocketID)
             Else
                 SendErrorMsg(SocketID, objFuncResponse.Msg, msgcd)
             End If
@@ -543,13 +543,13 @@ Module mdlReq_Consortium
                     If ((iCtr + 1) Mod 150 = 0) Then
                         If (iCtr <> dt.Rows.Count() - 1) Then
                             ClientPositionDataResponse.Pktcount = ClientPositionDataResponse.Pktcount - 1
-                            SendData2Clients(ClientPositionDataResponse, 19269, SocketID)
+                            SendData2Clients(ClientPositionDataResponse, mdlStructures.MessageCodes.ApprovedUnapprovedPosn, SocketID)
                             ClientPositionDataResponse.stClPosnData = New mdlStructures.stClientPositionData(149) {}
                         End If
                     End If
                 Next
                 ClientPositionDataResponse.Pktcount = 0
-                SendData2Clients(ClientPositionDataResponse, 19269, SocketID)
+                SendData2Clients(ClientPositionDataResponse, mdlStructures.MessageCodes.ApprovedUnapprovedPosn, SocketID)
             Else
                 SendErrorMsg(SocketID, objFuncResponse.Msg, msgcd)
             End If
