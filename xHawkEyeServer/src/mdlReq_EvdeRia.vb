@@ -334,8 +334,8 @@ Module mdlReq_EvdeRia
                             ' The reply goes out under code 576 when the request arrived with it,
                             ' otherwise under REQ_JM_MARGIN_REPORT_I. The final send below keeps
                             ' the same rule.
-                            If MsgCd = 576 Then
-                                SendData2Clients(stJMMarginRepIResponse, 576, SocketID)
+                            If MsgCd = MessageCodes.JMMarginReportI Then
+                                SendData2Clients(stJMMarginRepIResponse, MessageCodes.JMMarginReportI, SocketID)
                             Else
                                 SendData2Clients(stJMMarginRepIResponse, MessageCodes.REQ_JM_MARGIN_REPORT_I, SocketID)
                             End If
@@ -346,8 +346,8 @@ Module mdlReq_EvdeRia
                 Next
                 PktCnt -= 1
                 stJMMarginRepIResponse.Pktcount = PktCnt
-                If MsgCd = 576 Then
-                    SendData2Clients(stJMMarginRepIResponse, 576, SocketID)
+                If MsgCd = MessageCodes.JMMarginReportI Then
+                    SendData2Clients(stJMMarginRepIResponse, MessageCodes.JMMarginReportI, SocketID)
                 Else
                     SendData2Clients(stJMMarginRepIResponse, MessageCodes.REQ_JM_MARGIN_REPORT_I, SocketID)
                 End If
