@@ -58,9 +58,9 @@ Partial Module mdlReq_MCXNCDEX
                         ' segment is compared untrimmed here, unlike the grid text above; any
                         ' value other than exactly MCX or MXU sends no packet.
                         If segment = "MCX" Then
-                            SendData2Clients(oResp, 606, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXClPosnwithBOD, SocketID)
                         ElseIf segment = "MXU" Then
-                            SendData2Clients(oResp, 621, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXCurrencyClPosnWithBOD, SocketID)
                         End If
 
                         ' A fresh array keeps a short final packet from carrying rows of the
@@ -82,9 +82,9 @@ Partial Module mdlReq_MCXNCDEX
                     oResp.Pktcount = PktsCount
 
                     If segment = "MCX" Then
-                        SendData2Clients(oResp, 606, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXClPosnwithBOD, SocketID)
                     ElseIf segment = "MXU" Then
-                        SendData2Clients(oResp, 621, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXCurrencyClPosnWithBOD, SocketID)
                     End If
 
                 End If
@@ -134,7 +134,7 @@ Partial Module mdlReq_MCXNCDEX
                         PktsCount = PktsCount - 1
                         oResp.Pktcount = PktsCount
                         ConvertDtSttoStruMCX(oResp, dt.Rows(j), i, False)
-                        SendData2Clients(oResp, 19148, SocketID)
+                        SendData2Clients(oResp, MessageCodes.DealerwiseClCombined, SocketID)
                         ' Reset so a short last packet holds no rows from the packet before it.
                         ReDim oResp.stMCXBaseData(99)
                         i = 0
@@ -148,7 +148,7 @@ Partial Module mdlReq_MCXNCDEX
 
                     PktsCount = PktsCount - 1
                     oResp.Pktcount = PktsCount
-                    SendData2Clients(oResp, 19148, SocketID)
+                    SendData2Clients(oResp, MessageCodes.DealerwiseClCombined, SocketID)
                 End If
             Else
                 SendErrorMsg(SocketID, oFResp.Msg, MsgCd)
@@ -198,9 +198,9 @@ Partial Module mdlReq_MCXNCDEX
                         ' Untrimmed comparison; a segment other than exactly MCX or MXU sends
                         ' nothing.
                         If segment = "MCX" Then
-                            SendData2Clients(oResp, 19102, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXClPosnWithBODNew, SocketID)
                         ElseIf segment = "MXU" Then
-                            SendData2Clients(oResp, 19105, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXSXClPosnWithBODNew, SocketID)
                         End If
 
                         ReDim oResp.stMCXBaseData(99)
@@ -217,9 +217,9 @@ Partial Module mdlReq_MCXNCDEX
                     oResp.Pktcount = PktsCount
 
                     If segment = "MCX" Then
-                        SendData2Clients(oResp, 19102, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXClPosnWithBODNew, SocketID)
                     ElseIf segment = "MXU" Then
-                        SendData2Clients(oResp, 19105, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXSXClPosnWithBODNew, SocketID)
                     End If
 
                 End If
@@ -269,7 +269,7 @@ Partial Module mdlReq_MCXNCDEX
                         PktsCount = PktsCount - 1
                         oResp.Pktcount = PktsCount
                         ConvertDtSttoStruMCX(oResp, dt.Rows(j), i, False)
-                        SendData2Clients(oResp, 19203, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXBRClPosnWithBODNew, SocketID)
                         ' Reset so a short last packet holds no rows from the packet before it.
                         ReDim oResp.stMCXBaseData(99)
                         i = 0
@@ -283,7 +283,7 @@ Partial Module mdlReq_MCXNCDEX
 
                     PktsCount = PktsCount - 1
                     oResp.Pktcount = PktsCount
-                    SendData2Clients(oResp, 19203, SocketID)
+                    SendData2Clients(oResp, MessageCodes.MCXBRClPosnWithBODNew, SocketID)
 
                 End If
             Else
@@ -327,9 +327,9 @@ Partial Module mdlReq_MCXNCDEX
                         ' Untrimmed comparison; a segment other than exactly MCX or MXU sends
                         ' nothing.
                         If segment = "MCX" Then
-                            SendData2Clients(oResp, 607, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXAllClBODPosn, SocketID)
                         ElseIf segment = "MXU" Then
-                            SendData2Clients(oResp, 622, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXCurrencyAllClBODPosn, SocketID)
                         End If
 
 
@@ -347,9 +347,9 @@ Partial Module mdlReq_MCXNCDEX
                     oResp.Pktcount = PktsCount
 
                     If segment = "MCX" Then
-                        SendData2Clients(oResp, 607, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXAllClBODPosn, SocketID)
                     ElseIf segment = "MXU" Then
-                        SendData2Clients(oResp, 622, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXCurrencyAllClBODPosn, SocketID)
                     End If
                 End If
             Else
@@ -396,7 +396,7 @@ Partial Module mdlReq_MCXNCDEX
                         ConvertDtSttoStruMCX(oResp, dt.Rows(j), i, False)
 
                         If segment = "MCX" Then
-                            SendData2Clients(oResp, 890, SocketID)
+                            SendData2Clients(oResp, MessageCodes.MCXAllPosnNew, SocketID)
                         End If
 
 
@@ -415,7 +415,7 @@ Partial Module mdlReq_MCXNCDEX
                     oResp.Pktcount = PktsCount
 
                     If segment = "MCX" Then
-                        SendData2Clients(oResp, 890, SocketID)
+                        SendData2Clients(oResp, MessageCodes.MCXAllPosnNew, SocketID)
                     End If
                 End If
             Else
