@@ -91,11 +91,11 @@ Partial Module mdlReq_MCXNCDEX
                             ' Only MCX, NCDEX and MXU have a message code. Any other segment sends
                             ' nothing here or in the final send.
                             If segment = "MCX" Then
-                                SendData2Clients(obj, 608, SocketID)
+                                SendData2Clients(obj, MessageCodes.MCXAllClTrades, SocketID)
                             ElseIf segment = "NCDEX" Then
-                                SendData2Clients(obj, 615, SocketID)
+                                SendData2Clients(obj, MessageCodes.NCDEXAllClTrades, SocketID)
                             ElseIf segment = "MXU" Then
-                                SendData2Clients(obj, 623, SocketID)
+                                SendData2Clients(obj, MessageCodes.MCXCurrencyAllTrades, SocketID)
                             End If
                             ' A fresh array means that a short final packet has default values
                             ' past its last row, not rows left from the previous packet.
@@ -108,11 +108,11 @@ Partial Module mdlReq_MCXNCDEX
                 ' of 50 empty entries.
                 obj.Pktcount = 0
                 If segment = "MCX" Then
-                    SendData2Clients(obj, 608, SocketID)
+                    SendData2Clients(obj, MessageCodes.MCXAllClTrades, SocketID)
                 ElseIf segment = "NCDEX" Then
-                    SendData2Clients(obj, 615, SocketID)
+                    SendData2Clients(obj, MessageCodes.NCDEXAllClTrades, SocketID)
                 ElseIf segment = "MXU" Then
-                    SendData2Clients(obj, 623, SocketID)
+                    SendData2Clients(obj, MessageCodes.MCXCurrencyAllTrades, SocketID)
                 End If
             Else
                 SendErrorMsg(SocketID, resp.Msg, msgcd)
@@ -188,11 +188,11 @@ Partial Module mdlReq_MCXNCDEX
                         If row <> TerminalWiseSummary.Rows.Count - 1 Then
                             obj.PktCount = obj.PktCount - 1
                             If segment = "MCX" Then
-                                SendData2Clients(obj, 609, SocketID)
+                                SendData2Clients(obj, MessageCodes.MCXTerminalWiseSummary, SocketID)
                             ElseIf segment = "NCDEX" Then
-                                SendData2Clients(obj, 616, SocketID)
+                                SendData2Clients(obj, MessageCodes.NCDEXTerminalWiseSummary, SocketID)
                             ElseIf segment = "MXU" Then
-                                SendData2Clients(obj, 625, SocketID)
+                                SendData2Clients(obj, MessageCodes.MCXCurrencyTerminalSummary, SocketID)
                             End If
                             obj.TerminalData = New xHawkEyeStructures.mdlStructures.stTerminalDetails(199) {}
                         End If
@@ -201,11 +201,11 @@ Partial Module mdlReq_MCXNCDEX
 
                 obj.PktCount = 0
                 If segment = "MCX" Then
-                    SendData2Clients(obj, 609, SocketID)
+                    SendData2Clients(obj, MessageCodes.MCXTerminalWiseSummary, SocketID)
                 ElseIf segment = "NCDEX" Then
-                    SendData2Clients(obj, 616, SocketID)
+                    SendData2Clients(obj, MessageCodes.NCDEXTerminalWiseSummary, SocketID)
                 ElseIf segment = "MXU" Then
-                    SendData2Clients(obj, 625, SocketID)
+                    SendData2Clients(obj, MessageCodes.MCXCurrencyTerminalSummary, SocketID)
                 End If
             Else
                 SendErrorMsg(SocketID, resp.Msg, MsgCd)
@@ -290,11 +290,11 @@ Partial Module mdlReq_MCXNCDEX
                         If row <> TerminalWiseSummary.Rows.Count - 1 Then
                             obj.PktCount = obj.PktCount - 1
                             If segment = "MCX" Then
-                                SendData2Clients(obj, 610, SocketID)
+                                SendData2Clients(obj, MessageCodes.MCXClWiseTerminalWiseSummary, SocketID)
                             ElseIf segment = "NCDEX" Then
-                                SendData2Clients(obj, 617, SocketID)
+                                SendData2Clients(obj, MessageCodes.NCDEXClWiseTerminalWiseSummary, SocketID)
                             ElseIf segment = "MXU" Then
-                                SendData2Clients(obj, 626, SocketID)
+                                SendData2Clients(obj, MessageCodes.MCXCurrencyClWiseTerminalSummary, SocketID)
                             End If
                             obj.TerminalData = New xHawkEyeStructures.mdlStructures.stTerminalDetails(199) {}
                         End If
@@ -305,11 +305,11 @@ Partial Module mdlReq_MCXNCDEX
                 ' holds only default entries.
                 obj.PktCount = 0
                 If segment = "MCX" Then
-                    SendData2Clients(obj, 610, SocketID)
+                    SendData2Clients(obj, MessageCodes.MCXClWiseTerminalWiseSummary, SocketID)
                 ElseIf segment = "NCDEX" Then
-                    SendData2Clients(obj, 617, SocketID)
+                    SendData2Clients(obj, MessageCodes.NCDEXClWiseTerminalWiseSummary, SocketID)
                 ElseIf segment = "MXU" Then
-                    SendData2Clients(obj, 626, SocketID)
+                    SendData2Clients(obj, MessageCodes.MCXCurrencyClWiseTerminalSummary, SocketID)
                 End If
             Else
                 SendErrorMsg(SocketID, resp.Msg, MsgCd)
