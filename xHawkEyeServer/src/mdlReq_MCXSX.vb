@@ -69,7 +69,7 @@ Module mdlReq_MCXSX
                 Case MessageCodes.MCXSX_Req_Latest_SPAN
                     ' The status is sent before the SPAN query runs, so the desk gets it even when
                     ' the query fails or returns no rows.
-                    SendSpanStatus(SocketID, 407, "")
+                    SendSpanStatus(SocketID, MessageCodes.FileDetails, "")
                     ProcessMCXSXLatestSPAN(BytesRes, SocketID, Msgcd)
 
                 Case Else
