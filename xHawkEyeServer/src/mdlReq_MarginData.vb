@@ -56,7 +56,7 @@ Public Module mdlReq_MarginData
                 Case mdlStructures.MessageCodes.FNOM2MSummaryIII ' Request To Get M2M FNO Summary Report
                     ' The SPAN status is sent before the summary is built, so the terminal
                     ' receives it ahead of the summary packets.
-                    SendSpanStatus(SocketID, 407, "")
+                    SendSpanStatus(SocketID, mdlStructures.MessageCodes.FileDetails, "")
                     ' 185 and 197 both use the GetFNOM2MSummaryIII data. The Type argument only
                     ' chooses which code the packets are sent back on.
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 2, Msgcd)
@@ -65,7 +65,7 @@ Public Module mdlReq_MarginData
                     ProcessMTMFNOSUMMARY(BytesRes, SocketID, 4, Msgcd)
 
                 Case mdlStructures.MessageCodes.FNOM2MSummaryV  ' Request To Get M2M FNO Summary Report INcl Margin
-                    SendSpanStatus(SocketID, 407, "")
+                    SendSpanStatus(SocketID, mdlStructures.MessageCodes.FileDetails, "")
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 3, Msgcd)
 
                 Case mdlStructures.MessageCodes.M2MFNOSummaryDet  ' Request To Get M2M FNO Summary Report
@@ -84,7 +84,7 @@ Public Module mdlReq_MarginData
                     ProcessFNOM2MSummaryIII(BytesRes, SocketID, 5, Msgcd)
 
                 Case mdlStructures.MessageCodes.BNPelnenorFNOM2MSummaryV
-                    SendSpanStatus(SocketID, 407, "")
+                    SendSpanStatus(SocketID, mdlStructures.MessageCodes.FileDetails, "")
                     ProcessFNOM2MSummaryVnew(BytesRes, SocketID, 3, Msgcd)
 
                 Case mdlStructures.MessageCodes.MTMReportSummary
@@ -105,12 +105,12 @@ Public Module mdlReq_MarginData
             Select Case Msgcd
 
                 Case mdlStructures.MessageCodes.LatestSPAN
-                    SendSpanStatus(SocketID, 407, "")
+                    SendSpanStatus(SocketID, mdlStructures.MessageCodes.FileDetails, "")
                     ProcessLatestSPAN(BytesRes, SocketID, Msgcd)
 
 
                 Case mdlStructures.MessageCodes.BSEFNOLatestSPAN
-                    SendSpanStatus(SocketID, 407, "")
+                    SendSpanStatus(SocketID, mdlStructures.MessageCodes.FileDetails, "")
                     ProcessBSEFNOLatestSPAN(BytesRes, SocketID, Msgcd)
 
                 Case mdlStructures.MessageCodes.MarginShortfall
@@ -360,7 +360,7 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> DTM2MSum.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 190, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryI, SocketID)
                                 ' ReDim without Preserve resets all 50 slots to default values.
                                 ' Without it, a short final packet would still carry rows from the
                                 ' previous packet in its unused slots.
@@ -371,7 +371,7 @@ Public Module mdlReq_MarginData
                     ' A final packet is always sent, even for an empty table: PktCount is 0 and
                     ' all 50 slots are default. That packet tells the terminal the stream is over.
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 190, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryI, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, oData.Msg, Msgcd)
@@ -424,13 +424,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> DTM2MSum.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 189, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryDet, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 189, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryDet, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, oData.Msg, Msgcd)
@@ -481,7 +481,7 @@ Public Module mdlReq_MarginData
                                 ' overwrite earlier slots.
                                 If Type = 1 Then
                                     .PktCount = .PktCount - 1
-                                    SendData2Clients(StM2MSum, 187, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryII, SocketID)
                                     ReDim .M2MCFSummary(49)
                                 End If
                             End If
@@ -489,7 +489,7 @@ Public Module mdlReq_MarginData
                     Next
                     .PktCount = 0
                     If Type = 1 Then
-                        SendData2Clients(StM2MSum, 187, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryII, SocketID)
                     End If
                 End With
             Else
@@ -660,13 +660,13 @@ Public Module mdlReq_MarginData
                                 ' 2 sends 185, 3 sends 197, 4 sends 18013 and 5 sends 18015, which
                                 ' are the codes the dispatcher maps to each Type.
                                 If Type = 2 Then
-                                    SendData2Clients(StM2MSum, 185, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOM2MSummaryIII, SocketID)
                                 ElseIf Type = 3 Then
-                                    SendData2Clients(StM2MSum, 197, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOM2MSummaryV, SocketID)
                                 ElseIf Type = 4 Then
-                                    SendData2Clients(StM2MSum, 18013, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOM2MBSEFnoSummaryV, SocketID)
                                 ElseIf Type = 5 Then
-                                    SendData2Clients(StM2MSum, 18015, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOBSEM2MSummaryIII, SocketID)
                                 End If
                                 ReDim .M2MCFSummary(49)
                             End If
@@ -674,13 +674,13 @@ Public Module mdlReq_MarginData
                     Next
                     .PktCount = 0
                     If Type = 2 Then
-                        SendData2Clients(StM2MSum, 185, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOM2MSummaryIII, SocketID)
                     ElseIf Type = 3 Then
-                        SendData2Clients(StM2MSum, 197, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOM2MSummaryV, SocketID)
                     ElseIf Type = 4 Then
-                        SendData2Clients(StM2MSum, 18013, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOM2MBSEFnoSummaryV, SocketID)
                     ElseIf Type = 5 Then
-                        SendData2Clients(StM2MSum, 18015, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.FNOBSEM2MSummaryIII, SocketID)
                     Else
 
                     End If
@@ -764,13 +764,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> DTM2MSum.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 684, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MTMFNOSUMMARY, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 684, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MTMFNOSUMMARY, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, oData.Msg, MsgCd)
@@ -821,10 +821,10 @@ Public Module mdlReq_MarginData
                                 ' Type 1 replies on 188 and Type 2 on 186, matching the two
                                 ' dispatcher cases that call this handler.
                                 If Type = 1 Then
-                                    SendData2Clients(StM2MSum, 188, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryAntDet, SocketID)
                                     ReDim .M2MCFSummary(49)
                                 ElseIf Type = 2 Then
-                                    SendData2Clients(StM2MSum, 186, SocketID)
+                                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryVenDet, SocketID)
                                     ReDim .M2MCFSummary(49)
                                 End If
                             End If
@@ -832,12 +832,12 @@ Public Module mdlReq_MarginData
                     Next
                     .PktCount = 0
                     If Type = 1 Then
-                        SendData2Clients(StM2MSum, 188, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryAntDet, SocketID)
                         ' This ReDim comes after the last send, so it no longer affects any
                         ' packet.
                         ReDim .M2MCFSummary(49)
                     ElseIf Type = 2 Then
-                        SendData2Clients(StM2MSum, 186, SocketID)
+                        SendData2Clients(StM2MSum, mdlStructures.MessageCodes.M2MFNOSummaryVenDet, SocketID)
                         ReDim .M2MCFSummary(49)
                     End If
 
@@ -933,13 +933,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> dtMargin.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 177, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalc, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 177, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalc, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1020,13 +1020,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> dtMargin.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 175, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNew, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 175, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNew, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1114,13 +1114,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> dtGridDataTemp.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 18016, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewComm, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 18016, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewComm, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1246,13 +1246,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> dtGridDataTemp.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 18018, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewNSEECurr, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 18018, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewNSEECurr, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1309,9 +1309,8 @@ Public Module mdlReq_MarginData
                         dtGridData.Rows.Add(drNew)
                     End If
                 Next
-                ' 19072 is passed as a literal here, matching the code the dispatcher routes to
-                ' this handler.
-                dtGridDataTemp = xSPAN.mdlSPAN.CalcSpanExpSingleClientCurr(dtGridData, "ScripCodeNse", "ClientCode", True, True, 19072)
+                ' The code passed is the one the dispatcher routes to this handler.
+                dtGridDataTemp = xSPAN.mdlSPAN.CalcSpanExpSingleClientCurr(dtGridData, "ScripCodeNse", "ClientCode", True, True, mdlStructures.MessageCodes.MarginActualCalcNewMCXCurr)
 
                 Dim StM2MSum As New mdlStructures.M2MSummaryRes
                 With StM2MSum
@@ -1327,13 +1326,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> dtGridDataTemp.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 19072, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewMCXCurr, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 19072, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewMCXCurr, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1409,13 +1408,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 50 = 0 Then
                             If i <> dtGridDataTemp.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StM2MSum, 18020, SocketID)
+                                SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewNCDEXComm, SocketID)
                                 ReDim .M2MCFSummary(49)
                             End If
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StM2MSum, 18020, SocketID)
+                    SendData2Clients(StM2MSum, mdlStructures.MessageCodes.MarginActualCalcNewNCDEXComm, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1471,9 +1470,9 @@ Public Module mdlReq_MarginData
                                 ' sType 1 replies on 19187 and sType 2 on 19216. Any other sType
                                 ' sends no packets.
                                 If sType = 1 Then
-                                    SendData2Clients(StGrpMgnWsRes, 19187, SocketID)
+                                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OptionGreeks, SocketID)
                                 ElseIf sType = 2 Then
-                                    SendData2Clients(StGrpMgnWsRes, 19216, SocketID)
+                                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculator, SocketID)
                                 End If
 
 
@@ -1483,9 +1482,9 @@ Public Module mdlReq_MarginData
                     Next
                     .Pktcount = 0
                     If sType = 1 Then
-                        SendData2Clients(StGrpMgnWsRes, 19187, SocketID)
+                        SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OptionGreeks, SocketID)
                     ElseIf sType = 2 Then
-                        SendData2Clients(StGrpMgnWsRes, 19216, SocketID)
+                        SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculator, SocketID)
                     End If
 
                 End With
@@ -1537,13 +1536,13 @@ Public Module mdlReq_MarginData
                                 .Pktcount = .Pktcount - 1
                                 ' 19310 has a single reply code, so sType is not used in this
                                 ' handler.
-                                SendData2Clients(StGrpMgnWsRes, 19310, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OptionGreek, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19310, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OptionGreek, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1593,13 +1592,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19314, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.RiskManager, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19314, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.RiskManager, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1648,13 +1647,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19315, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.RiskViewer, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19315, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.RiskViewer, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1708,13 +1707,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTStkFutData.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpstkFutRes, 19217, SocketID)
+                                SendData2Clients(StGrpstkFutRes, mdlStructures.MessageCodes.StockFuturesData, SocketID)
                                 ReDim .StockFuture(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpstkFutRes, 19217, SocketID)
+                    SendData2Clients(StGrpstkFutRes, mdlStructures.MessageCodes.StockFuturesData, SocketID)
 
                 End With
             Else
@@ -1760,13 +1759,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19245, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculatorDetails, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19245, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculatorDetails, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1808,13 +1807,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19311, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OptionGreekPortFolio, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19311, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OptionGreekPortFolio, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1860,13 +1859,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19246, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculatorStockFuture, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19246, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculatorStockFuture, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1908,13 +1907,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19247, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculatorUser, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19247, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.GreekCalculatorUser, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -1961,13 +1960,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19270, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.AddGreekPosn, SocketID)
                                 ReDim .OptionGreek(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19270, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.AddGreekPosn, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -2039,7 +2038,7 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 120 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .PktCount = .PktCount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19250, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.MarginShortfallReply, SocketID)
                                 ReDim .Data(119)
                             End If
                         End If
@@ -2047,7 +2046,7 @@ Public Module mdlReq_MarginData
 
                     Next
                     .PktCount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19250, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.MarginShortfallReply, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -2170,7 +2169,7 @@ Public Module mdlReq_MarginData
                         End If
                         If (i + 1) Mod 60 = 0 Then
                             If i <> DTClSumm.Rows.Count - 1 Then
-                                SendData2Clients(StSumData, 19283, SocketID)
+                                SendData2Clients(StSumData, mdlStructures.MessageCodes.MTMReportSummary, SocketID)
                                 ReDim .stSummData(59)
                                 ' Here PktCount is decremented after the send, not before as in
                                 ' the other reports. For 130 rows (60 per packet), PktCount starts
@@ -2180,7 +2179,7 @@ Public Module mdlReq_MarginData
                         End If
                     Next
                     .PktCount = 0
-                    SendData2Clients(StSumData, 19283, SocketID)
+                    SendData2Clients(StSumData, mdlStructures.MessageCodes.MTMReportSummary, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, oData.Msg, MsgCd)
@@ -2238,13 +2237,13 @@ Public Module mdlReq_MarginData
                         If (i + 1) Mod 40 = 0 Then
                             If i <> DTGrpMgnWs.Rows.Count - 1 Then
                                 .Pktcount = .Pktcount - 1
-                                SendData2Clients(StGrpMgnWsRes, 19340, SocketID)
+                                SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OpenInterestAnalysis, SocketID)
                                 ReDim .OpenInetrestAnalysis(39)
                             End If
                         End If
                     Next
                     .Pktcount = 0
-                    SendData2Clients(StGrpMgnWsRes, 19340, SocketID)
+                    SendData2Clients(StGrpMgnWsRes, mdlStructures.MessageCodes.OpenInterestAnalysis, SocketID)
                 End With
             Else
                 SendErrorMsg(SocketID, FuncRes.Msg, Msgcd)
@@ -2324,7 +2323,7 @@ Public Module mdlReq_MarginData
 
 
                 End If
-                SendData2Clients(DCFLmt(Indx), 19383, SocketID)
+                SendData2Clients(DCFLmt(Indx), mdlStructures.MessageCodes.PledgeNew, SocketID)
                 Indx = Indx + 1
             Loop
         Catch ex As Exception
@@ -2384,7 +2383,7 @@ Public Module mdlReq_MarginData
                 ' Each chunk is sent as soon as it is filled, so an exception partway through
                 ' leaves the terminal with the chunks already sent followed by the error message
                 ' from the catch.
-                SendData2Clients(DCFLmt(Indx), 19384, SocketID)
+                SendData2Clients(DCFLmt(Indx), mdlStructures.MessageCodes.PledgeNewDetails, SocketID)
                 Indx = Indx + 1
             Loop
         Catch ex As Exception
