@@ -88,7 +88,7 @@ Partial Public Module mdlReq_MoreReports
                         ' Pktcount counts the packets still to follow. So 120 rows start at 3 and
                         ' go out as 2, 1 and finally 0.
                         stJMRiskResponse.Pktcount = stJMRiskResponse.Pktcount - 1
-                        SendData2Clients(stJMRiskResponse, 19330, SocketID)
+                        SendData2Clients(stJMRiskResponse, MessageCodes.JMRiskReport, SocketID)
                         ' A fresh array keeps rows of the previous packet out of a short last
                         ' packet, whose unused slots stay at their defaults.
                         ReDim stJMRiskResponse.stJMRiskData(49)
@@ -98,7 +98,7 @@ Partial Public Module mdlReq_MoreReports
                 ' The closing packet always goes out with Pktcount 0 and marks the end. With no
                 ' rows it is the only packet and holds 50 empty entries.
                 stJMRiskResponse.Pktcount = 0
-                SendData2Clients(stJMRiskResponse, 19330, SocketID)
+                SendData2Clients(stJMRiskResponse, MessageCodes.JMRiskReport, SocketID)
             Else
                 ' Response.Msg from the lookup goes back to the terminal as it is.
                 SendErrorMsg(SocketID, Response.Msg, MsgCd)
@@ -155,13 +155,13 @@ Partial Public Module mdlReq_MoreReports
                     If (SeqNo + 1) Mod 50 = 0 Then
                         If SeqNo = MyDt.Rows.Count - 1 Then Continue For
                         stJMRiskResponse.Pktcount = stJMRiskResponse.Pktcount - 1
-                        SendData2Clients(stJMRiskResponse, 19342, SocketID)
+                        SendData2Clients(stJMRiskResponse, MessageCodes.GlobalServ, SocketID)
                         ReDim stJMRiskResponse.stJMRiskData(49)
                     End If
                 Next SeqNo
 
                 stJMRiskResponse.Pktcount = 0
-                SendData2Clients(stJMRiskResponse, 19342, SocketID)
+                SendData2Clients(stJMRiskResponse, MessageCodes.GlobalServ, SocketID)
             Else
                 SendErrorMsg(SocketID, Response.Msg, MsgCd)
             End If
@@ -204,13 +204,13 @@ Partial Public Module mdlReq_MoreReports
                     If (SeqNo + 1) Mod 50 = 0 Then
                         If SeqNo = MyDt.Rows.Count - 1 Then Continue For
                         stJMRiskResponse.Pktcount = stJMRiskResponse.Pktcount - 1
-                        SendData2Clients(stJMRiskResponse, 19347, SocketID)
+                        SendData2Clients(stJMRiskResponse, MessageCodes.MeltelorRMSReport, SocketID)
                         ReDim stJMRiskResponse.stJMRiskData(49)
                     End If
                 Next SeqNo
 
                 stJMRiskResponse.Pktcount = 0
-                SendData2Clients(stJMRiskResponse, 19347, SocketID)
+                SendData2Clients(stJMRiskResponse, MessageCodes.MeltelorRMSReport, SocketID)
             Else
                 SendErrorMsg(SocketID, Response.Msg, MsgCd)
             End If
@@ -271,7 +271,7 @@ Partial Public Module mdlReq_MoreReports
                 ' it as is, and the loop ends on the byte count.
                 If FileBytes.Length > FileContent.Length Then FileBytes = ClientServer.mdlCommon.ChopOff(FileBytes, FileContent.Length)
 
-                SendData2Clients(SendData(SeqNo), 19348, SocketID)
+                SendData2Clients(SendData(SeqNo), MessageCodes.MeltelorRMSDetails, SocketID)
                 SeqNo = SeqNo + 1
             Loop
 
@@ -317,7 +317,7 @@ Partial Public Module mdlReq_MoreReports
 
                 If FileBytes.Length > FileContent.Length Then FileBytes = ClientServer.mdlCommon.ChopOff(FileBytes, FileContent.Length)
 
-                SendData2Clients(SendData(SeqNo), 19343, SocketID)
+                SendData2Clients(SendData(SeqNo), MessageCodes.GlobalServDetails, SocketID)
                 SeqNo = SeqNo + 1
             Loop
 
