@@ -414,7 +414,7 @@ Partial Public Module mdlReq_MoreReports
                             If i <> dtLongShort.Rows.Count - 1 Then
                                 udtResponseStruct.PktCount = udtResponseStruct.PktCount - 1
                                 SendData2Clients(udtResponseStruct, _
-                                    CType(MessageCodes.ReqClientwise_Futures_Option_Positions_ResTemp, mdlStructures.MessageCodes), SocketID)
+                                    MessageCodes.ReqClientwise_Futures_Option_Positions_ResTemp, SocketID)
                                 ' This clears all 50 slots, so a shorter last packet does not
                                 ' repeat rows from the one before; its unused slots hold default
                                 ' values.
@@ -481,7 +481,7 @@ Partial Public Module mdlReq_MoreReports
                             If i <> dtLongShort.Rows.Count - 1 Then
                                 udtResponseStruct.PktCount = udtResponseStruct.PktCount - 1
                                 SendData2Clients(udtResponseStruct, _
-                                    CType(MessageCodes.ReqScripwise_Futures_Option_Posns_ResTemp, mdlStructures.MessageCodes), SocketID)
+                                    MessageCodes.ReqScripwise_Futures_Option_Posns_ResTemp, SocketID)
                                 ReDim udtResponseStruct.LSData(49)
                             End If
                         End If
