@@ -9,7 +9,7 @@ Module mdlReq_Options
     Public Function ProcessBytesResOptions(ByVal BytesRes As Byte(), ByVal SocketID As Integer, ByVal MsgCd As MessageCodes) As Boolean
         ProcessBytesResOptions = True
         Try
-            Select Case CType(MsgCd, MessageCodes)
+            Select Case MsgCd
 
             End Select
         Catch ex As Exception

@@ -21,7 +21,7 @@ Module mdlReq_SRE
         ProcessBytesResSRE = True
         Try
 
-            Select Case CType(MsgCd, MessageCodes)
+            Select Case MsgCd
 
                 Case MessageCodes.ReqCommodityMarginSummaryII_SRE
                     ProcessSRECommodityMarginSummaryIIRequest(BytesRes, SocketID, MsgCd)
