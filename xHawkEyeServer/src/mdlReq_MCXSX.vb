@@ -1460,7 +1460,7 @@ Module mdlReq_MCXSX
 
             ' The grid update runs before the status check, so it also happens for failed
             ' requests.
-            UpdateGrid(SocketID, "Client Trades Req For " & CType(objreq.BrCode.ToString, String), "", "", "")
+            UpdateGrid(SocketID, "Client Trades Req For " & objreq.BrCode.ToString, "", "", "")
             If oResponse.bStatus = True Then
 
                 Dim dt As New DataTable
