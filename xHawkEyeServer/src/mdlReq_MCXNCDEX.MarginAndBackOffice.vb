@@ -21,7 +21,7 @@ Partial Module mdlReq_MCXNCDEX
             ' unchanged and no data packets are sent.
             oFuncResp = g_oBusLogic.GetMINEZOCommodityMarginReportData(oReqPkt)
 
-            If CBool(oFuncResp.bStatus) Then
+            If oFuncResp.bStatus Then
                 Dim odt As New DataTable
 
                 odt = CType(oFuncResp.oRetObject, DataTable)
@@ -96,7 +96,7 @@ Partial Module mdlReq_MCXNCDEX
 
             oFuncResp = g_oBusLogic.GetCONCommodityMarginSummaryData(oReqPkt)
 
-            If CBool(oFuncResp.bStatus) Then
+            If oFuncResp.bStatus Then
                 Dim odt As New DataTable
 
                 odt = CType(oFuncResp.oRetObject, DataTable)
@@ -293,7 +293,7 @@ Partial Module mdlReq_MCXNCDEX
 
             oFuncResp = g_oBusLogic.GetCommArbitrageRep3Data(oReqPkt)
 
-            If CBool(oFuncResp.bStatus) Then
+            If oFuncResp.bStatus Then
                 Dim odt As DataTable
                 Dim pktcount As Integer
                 Dim StCommArbitrageRep3Result As stArbitrageRep3Response
@@ -361,7 +361,7 @@ Partial Module mdlReq_MCXNCDEX
 
             oFuncResp = g_oBusLogic.GetCommArbitrageRep3Details(oReqPkt)
 
-            If CBool(oFuncResp.bStatus) Then
+            If oFuncResp.bStatus Then
                 Dim odt As DataTable
                 Dim pktcount As Integer
                 Dim StCommArbitrageRep3Result As stArbitrageRep3Response
