@@ -134,7 +134,7 @@ Module mdlReq_AllCommodity
                     ' A full packet is sent here only when more rows follow. When the 80th row is
                     ' also the last, the packet is left for the final send with Pktcount 0. With
                     ' exactly 160 rows, packets leave with 1 and then 0.
-                    If CInt(iCount + 1) Mod 80 = 0 Then
+                    If (iCount + 1) Mod 80 = 0 Then
                         If iCount <> dtSummary.Rows.Count - 1 Then
                             stSummResponse.Pktcount = stSummResponse.Pktcount - 1
 
@@ -231,7 +231,7 @@ Module mdlReq_AllCommodity
 
                     ' Sends only when more rows follow. A packet filled by the last row goes out
                     ' in the final send below.
-                    If CInt(iCount + 1) Mod 50 = 0 Then
+                    If (iCount + 1) Mod 50 = 0 Then
                         If iCount <> dtXMis.Rows.Count - 1 Then
                             stxmis.Pktcount = stxmis.Pktcount - 1
                             SendData2Clients(stxmis, MessageCodes.ALLCommodity_Risk_Report, SocketID)
@@ -502,7 +502,7 @@ Module mdlReq_AllCommodity
 
                     ' Sends only when more rows follow. A packet filled by the last row goes out
                     ' in the final send with 0.
-                    If CInt(iCount + 1) Mod 60 = 0 Then
+                    If (iCount + 1) Mod 60 = 0 Then
                         If iCount <> dtSummary.Rows.Count - 1 Then
                             stSummResponse.PktCount = stSummResponse.PktCount - 1
                             If segment = "Ipsta" Then

@@ -127,8 +127,8 @@ Public Module mdlReq_mYReports
                     ' A full packet is sent only if rows remain. If the 100th slot holds the final
                     ' row, the send after the loop delivers it, so exactly Ceiling(rows/100)
                     ' packets go out.
-                    If CInt(i + 1) Mod 100 = 0 Then
-                        If i <> CInt(dt.Rows.Count - 1) Then
+                    If (i + 1) Mod 100 = 0 Then
+                        If i <> dt.Rows.Count - 1 Then
                             stNCMBtrdReport.PktCount = stNCMBtrdReport.PktCount - 1
                             SendData2Clients(stNCMBtrdReport, MessageCodes.MSG_CODE_EQRMS_REQ, SocketID)
                             ' A fresh array keeps rows from the packet just sent out of the next
@@ -316,8 +316,8 @@ Public Module mdlReq_mYReports
                         End If
                         ' Same flush rule as the equity report, using 50 slots: a full packet is
                         ' sent only if more rows follow.
-                        If CInt(i + 1) Mod 50 = 0 Then
-                            If i <> CInt(dt.Rows.Count - 1) Then
+                        If (i + 1) Mod 50 = 0 Then
+                            If i <> dt.Rows.Count - 1 Then
                                 stNCMBtrdReport.PktCount = stNCMBtrdReport.PktCount - 1
                                 SendData2Clients(stNCMBtrdReport, MessageCodes.MSG_CODE_FNOM2MSUMMARY, SocketID)
                                 stNCMBtrdReport.M2MCFSummary = New M2MSummary(49) {}
