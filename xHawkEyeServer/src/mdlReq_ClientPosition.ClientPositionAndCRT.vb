@@ -45,7 +45,7 @@ Partial Public Module mdlReq_ClientPosition
                 ' Pktcount counts down the packets still to come. For example, with 320 rows it
                 ' starts at 3. The packet after row 150 goes out with 2, the one after row 300
                 ' with 1, and the last 20 rows with 0.
-                oclientPositionDataResp.Pktcount = Math.Ceiling(CInt(dtData.Rows.Count) / 150)
+                oclientPositionDataResp.Pktcount = Math.Ceiling(dtData.Rows.Count / 150)
                 For I As Integer = 0 To dtData.Rows.Count - 1
                     Dim [rem] As Integer
                     ' Slot of this row in the current packet. For example, the 151st row (I = 150)
