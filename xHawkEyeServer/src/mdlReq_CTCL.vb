@@ -7,7 +7,7 @@ Module mdlReq_CTCL
     Function ProcessBytesResCTCL(ByVal BytesRes() As Byte, ByVal SocketID As Integer, ByVal Msgcd As MessageCodes) As Boolean
         ' Stays True for recognised codes even when the handler throws, so True means the code was
         ' known, not that handling succeeded.
-        Dim RubishByte As Boolean = True
+        Dim bReturn As Boolean = True
         Try
             Select Case Msgcd
                 Case MessageCodes.CTCLUserIDLogin
@@ -28,7 +28,7 @@ Module mdlReq_CTCL
 
                 Case Else
                     ' Only an unrecognised code returns False.
-                    RubishByte = False
+                    bReturn = False
 
             End Select
         Catch ex As Exception
@@ -37,7 +37,7 @@ Module mdlReq_CTCL
             mdlServer.SendErrorMsg(SocketID, "Failed to Process 'ProcessBytesResCTCL'", Msgcd)
         End Try
 
-        Return RubishByte
+        Return bReturn
     End Function
 
 End Module
