@@ -18,7 +18,7 @@ Partial Module mdlReq_MCXNCDEX
             If oRes.bStatus = True Then
                 Dim _CommPosnLimitDt As New DataTable
                 Dim _Pkt As stCommodityPositionLimitDataResponse
-                Dim _JKcou As Integer
+                Dim _PktRow As Integer
                 _CommPosnLimitDt = CType(oRes.oRetObject, DataTable)
                 _Pkt = New stCommodityPositionLimitDataResponse
                 ReDim _Pkt.stPosnLimitData(100 - 1)
@@ -27,8 +27,8 @@ Partial Module mdlReq_MCXNCDEX
                 ' packets carry 2, 1 and then 0.
                 _Pkt.Pktcount = Math.Ceiling(_CommPosnLimitDt.Rows.Count / 100)
                 For i = 0 To _CommPosnLimitDt.Rows.Count - 1
-                    _JKcou = i Mod 100
-                    With _Pkt.stPosnLimitData(_JKcou)
+                    _PktRow = i Mod 100
+                    With _Pkt.stPosnLimitData(_PktRow)
                         .Exch = _CommPosnLimitDt.Rows(i).Item("Exch").ToString.Trim
                         .ClientCode = _CommPosnLimitDt.Rows(i).Item("ClientCode").ToString.Trim
                         .ScripName = _CommPosnLimitDt.Rows(i).Item("ScripCodeNse").ToString.Trim
@@ -80,7 +80,7 @@ Partial Module mdlReq_MCXNCDEX
             If oRes.bStatus = True Then
                 Dim _CommPosnLimitDt As New DataTable
                 Dim _Pkt As stCommodityPositionLimitDataResponse
-                Dim _JKcou As Integer
+                Dim _PktRow As Integer
                 _CommPosnLimitDt = CType(oRes.oRetObject, DataTable)
                 _Pkt = New stCommodityPositionLimitDataResponse
                 ReDim _Pkt.stPosnLimitData(100 - 1)
@@ -88,8 +88,8 @@ Partial Module mdlReq_MCXNCDEX
                 ' down to 0, and an empty table still gets one packet marked 0.
                 _Pkt.Pktcount = Math.Ceiling(_CommPosnLimitDt.Rows.Count / 100)
                 For i = 0 To _CommPosnLimitDt.Rows.Count - 1
-                    _JKcou = i Mod 100
-                    With _Pkt.stPosnLimitData(_JKcou)
+                    _PktRow = i Mod 100
+                    With _Pkt.stPosnLimitData(_PktRow)
                         ' CStr throws on DBNull in these columns. The whole request then ends with
                         ' the generic error message below, even if some packets were already sent.
                         .ClientCode = CStr(_CommPosnLimitDt.Rows(i).Item("ClientCode"))
