@@ -74,7 +74,6 @@ Module mdlReq_EvdeRia
                     Dim i4Len, iSeqNmr, iSrcPtr As Integer
                     i4Len = byt.Length
                     iSeqNmr = 0
-                    Dim SRc As Byte() = byt
                     Dim bd As ByteData
                     ' Every packet carries the full payload length in TotalSize.
                     bd.TotalSize = i4Len
