@@ -383,12 +383,12 @@ Partial Public Module mdlReq_ClientPosition
         Try
             ' Builds its own business-logic instance from g_sConnStr instead of the shared
             ' g_oBusLogic.
-            Dim g_oBL As New xHawkEyeDataLayer.clsBusLogic(mdlCommon.g_sConnStr)
+            Dim oBL As New xHawkEyeDataLayer.clsBusLogic(mdlCommon.g_sConnStr)
 
             oTemp = ClientServer.mdlCommon.Bytes2Struct(BytesRecd, oTemp.GetType)
             Dim oFRResp As ClassLibrary.mdlStructure.FuncResponse
 
-            oFRResp = g_oBL.getCollateralData(oTemp, "C")
+            oFRResp = oBL.getCollateralData(oTemp, "C")
             ' dt is taken before bStatus is checked and may be Nothing. Only the success branch
             ' uses it.
             dt = oFRResp.oRetObject

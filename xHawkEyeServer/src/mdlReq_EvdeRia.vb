@@ -777,16 +777,16 @@ Module mdlReq_EvdeRia
             Dim dtr As New DataTable
 
             dtr.Clear()
-            Dim g_oRXD As ClassLibrary.clsSendRecvDT = Nothing
+            Dim oRXD As ClassLibrary.clsSendRecvDT = Nothing
             Dim byt As New ClassLibrary.mdlCommon.ByteData
             Dim g_lngCmprsdSz As Long
             byt = Bytes2Struct(Bytes2Process, byt.GetType())
 
             ' All access to the per-socket dictionary goes through this lock.
             SyncLock SendSmsBuffers
-                If Not SendSmsBuffers.TryGetValue(SocketID, g_oRXD) Then
-                    g_oRXD = New ClassLibrary.clsSendRecvDT()
-                    SendSmsBuffers(SocketID) = g_oRXD
+                If Not SendSmsBuffers.TryGetValue(SocketID, oRXD) Then
+                    oRXD = New ClassLibrary.clsSendRecvDT()
+                    SendSmsBuffers(SocketID) = oRXD
                 End If
                 If byt.SendComp Then
                     ' The entry is removed under the lock when the final chunk arrives, so the
@@ -797,12 +797,12 @@ Module mdlReq_EvdeRia
             End SyncLock
 
             ' Add and the assembly below run outside the lock on the local reference taken above.
-            g_oRXD.Add(byt)
+            oRXD.Add(byt)
             If byt.SendComp Then
 
                 ' GetDT is called with the same True flag that SendDt2Client passes to dt2bytes.
-                dtr = g_oRXD.GetDT(True)
-                g_oRXD.Clear()
+                dtr = oRXD.GetDT(True)
+                oRXD.Clear()
                 g_lngCmprsdSz = 0
 
                 ' The table is renamed to SendSMS before saving.
