@@ -690,7 +690,6 @@ Module mdlReq_EvdeRia
             End If
         Catch ex As Exception
             ErrorLog(ex)
-            Dim MessageCodesBrok As String = ""
             ' Any failure here answers with fixed text, not a message from the business call.
             SendErrorMsg(SocketID, "Unable to Process Segment Summary Request", MsgCd)
         End Try
@@ -779,7 +778,6 @@ Module mdlReq_EvdeRia
             dtr.Clear()
             Dim oRXD As ClassLibrary.clsSendRecvDT = Nothing
             Dim byt As New ClassLibrary.mdlCommon.ByteData
-            Dim g_lngCmprsdSz As Long
             byt = Bytes2Struct(Bytes2Process, byt.GetType())
 
             ' All access to the per-socket dictionary goes through this lock.
@@ -803,7 +801,6 @@ Module mdlReq_EvdeRia
                 ' GetDT is called with the same True flag that SendDt2Client passes to dt2bytes.
                 dtr = oRXD.GetDT(True)
                 oRXD.Clear()
-                g_lngCmprsdSz = 0
 
                 ' The table is renamed to SendSMS before saving.
                 dtr.TableName = "SendSMS"
