@@ -63,13 +63,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> odtGetTrades.Rows.Count - 1 Then
                             oTradePosRes.Pktcount = oTradePosRes.Pktcount - 1
-                            SendData2Clients(CType(oTradePosRes, Object), MessageCodes.TradesDataNew, SocketID)
+                            SendData2Clients(oTradePosRes, MessageCodes.TradesDataNew, SocketID)
                             ReDim oTradePosRes.TradePos(49)
                         End If
                     End If
                 Next
                 oTradePosRes.Pktcount = 0
-                SendData2Clients(CType(oTradePosRes, Object), MessageCodes.TradesDataNew, SocketID)
+                SendData2Clients(oTradePosRes, MessageCodes.TradesDataNew, SocketID)
             Else
                 SendErrorMsg(SocketID, udtResGetTradesData.Msg, MsgCd)
             End If
@@ -123,13 +123,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> odtGetTrades.Rows.Count - 1 Then
                             oTradePosRes.Pktcount = oTradePosRes.Pktcount - 1
-                            SendData2Clients(CType(oTradePosRes, Object), MessageCodes.TradesSLBM, SocketID)
+                            SendData2Clients(oTradePosRes, MessageCodes.TradesSLBM, SocketID)
                             ReDim oTradePosRes.TradePos(49)
                         End If
                     End If
                 Next
                 oTradePosRes.Pktcount = 0
-                SendData2Clients(CType(oTradePosRes, Object), MessageCodes.TradesSLBM, SocketID)
+                SendData2Clients(oTradePosRes, MessageCodes.TradesSLBM, SocketID)
             Else
                 SendErrorMsg(SocketID, udtResGetTradesData.Msg, MsgCd)
             End If
@@ -183,13 +183,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> odtGetTrades.Rows.Count - 1 Then
                             oTradePosRes.Pktcount = oTradePosRes.Pktcount - 1
-                            SendData2Clients(CType(oTradePosRes, Object), MessageCodes.DealerTradeDetails, SocketID)
+                            SendData2Clients(oTradePosRes, MessageCodes.DealerTradeDetails, SocketID)
                             ReDim oTradePosRes.TradePos(49)
                         End If
                     End If
                 Next
                 oTradePosRes.Pktcount = 0
-                SendData2Clients(CType(oTradePosRes, Object), MessageCodes.DealerTradeDetails, SocketID)
+                SendData2Clients(oTradePosRes, MessageCodes.DealerTradeDetails, SocketID)
             Else
                 SendErrorMsg(SocketID, udtResGetTradesData.Msg, MsgCd)
             End If
@@ -235,13 +235,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> odtGetTrades.Rows.Count - 1 Then
                             oTradePosRes.Pktcount = oTradePosRes.Pktcount - 1
-                            SendData2Clients(CType(oTradePosRes, Object), MessageCodes.CommRMSReport, SocketID)
+                            SendData2Clients(oTradePosRes, MessageCodes.CommRMSReport, SocketID)
                             ReDim oTradePosRes.TradePos(49)
                         End If
                     End If
                 Next
                 oTradePosRes.Pktcount = 0
-                SendData2Clients(CType(oTradePosRes, Object), MessageCodes.CommRMSReport, SocketID)
+                SendData2Clients(oTradePosRes, MessageCodes.CommRMSReport, SocketID)
             Else
                 SendErrorMsg(SocketID, udtResGetTradesData.Msg, MsgCd)
             End If
@@ -266,7 +266,7 @@ Partial Module mdlReq_xHawkEye
                 End If
             Next
             If oTradeUpdationReq.SendComp Then
-                SendData2Clients(CType(oTradeUpdationReq, Object), MessageCodes.DealerTradeDetailsUpdate, SocketID)
+                SendData2Clients(oTradeUpdationReq, MessageCodes.DealerTradeDetailsUpdate, SocketID)
             End If
         Catch ex As Exception
             ErrorLog(ex)
@@ -289,7 +289,7 @@ Partial Module mdlReq_xHawkEye
                 End If
             Next
             If oTradeUpdationReq.SendComp Then
-                SendData2Clients(CType(oTradeUpdationReq, Object), MessageCodes.DealerTradeDetailsUpdateNew, SocketID)
+                SendData2Clients(oTradeUpdationReq, MessageCodes.DealerTradeDetailsUpdateNew, SocketID)
             End If
         Catch ex As Exception
             ErrorLog(ex)
