@@ -40,13 +40,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod (40) = 0 Then
                         If i <> MrgnMonitorTable.Rows.Count - 1 Then
                             oMrgnMntrRes.Pktcount = oMrgnMntrRes.Pktcount - 1
-                            SendData2Clients(oMrgnMntrRes, 19145, SocketID)
+                            SendData2Clients(oMrgnMntrRes, MessageCodes.MgnMonitorClient, SocketID)
                             ReDim oMrgnMntrRes.NFNOSegment(40 - 1)
                         End If
                     End If
                 Next
                 oMrgnMntrRes.Pktcount = 0
-                SendData2Clients(oMrgnMntrRes, 19145, SocketID)
+                SendData2Clients(oMrgnMntrRes, MessageCodes.MgnMonitorClient, SocketID)
             Else
                 SendErrorMsg(SocketID, lError.Msg, Msgcd)
             End If
@@ -86,13 +86,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod (50) = 0 Then
                         If i <> MrgnMonitorTable.Rows.Count - 1 Then
                             oMrgnMntrRes.Pktcount = oMrgnMntrRes.Pktcount - 1
-                            SendData2Clients(oMrgnMntrRes, 19153, SocketID)
+                            SendData2Clients(oMrgnMntrRes, MessageCodes.TradedBanComm, SocketID)
                             ReDim oMrgnMntrRes.GalvetroResp(50 - 1)
                         End If
                     End If
                 Next
                 oMrgnMntrRes.Pktcount = 0
-                SendData2Clients(oMrgnMntrRes, 19153, SocketID)
+                SendData2Clients(oMrgnMntrRes, MessageCodes.TradedBanComm, SocketID)
             Else
                 SendErrorMsg(SocketID, lError.Msg, Msgcd)
             End If
@@ -162,7 +162,7 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod (50) = 0 Then
                         If i <> TradePosBCD.Rows.Count - 1 Then
                             oTradePosRes.Pktcount = oTradePosRes.Pktcount - 1
-                            SendData2Clients(oTradePosRes, 19154, SocketID)
+                            SendData2Clients(oTradePosRes, MessageCodes.BanCommTrades, SocketID)
                             ReDim oTradePosRes.TradePos(50 - 1)
                         End If
 
@@ -170,7 +170,7 @@ Partial Module mdlReq_xHawkEye
 
                 Next i
                 oTradePosRes.Pktcount = 0
-                SendData2Clients(oTradePosRes, 19154, SocketID)
+                SendData2Clients(oTradePosRes, MessageCodes.BanCommTrades, SocketID)
 
             Else
                 SendErrorMsg(SocketID, oError.Msg, msgcd)
@@ -222,13 +222,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 100 = 0 Then
                         If i <> IlliquidScripData.Rows.Count - 1 Then
                             oIllScripsResponse.PktCount = oIllScripsResponse.PktCount - 1
-                            SendData2Clients(oIllScripsResponse, 19155, SocketID)
+                            SendData2Clients(oIllScripsResponse, MessageCodes.BanCommSummary, SocketID)
                             ReDim oIllScripsResponse.stIllScripData(100 - 1)
                         End If
                     End If
                 Next i
                 oIllScripsResponse.PktCount = 0
-                SendData2Clients(oIllScripsResponse, 19155, SocketID)
+                SendData2Clients(oIllScripsResponse, MessageCodes.BanCommSummary, SocketID)
             Else
                 SendErrorMsg(SocketID, oError.Msg, Msgcd)
 
@@ -257,7 +257,7 @@ Partial Module mdlReq_xHawkEye
                 oADO.ExecuteNonQuery(sSql, mdlCommon.g_sConnStr)
                 SendErrorMsg(SocketID, "Done", Msgcd)
             End If
-            SendData2Clients(Result, 19178, SocketID)
+            SendData2Clients(Result, MessageCodes.QueryExecute, SocketID)
 
         Catch ex As Exception
             ErrorLog(ex)
@@ -292,14 +292,14 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod (50) = 0 Then
                         If i <> CommTurnOver.Rows.Count - 1 Then
                             oTradePosRes.Pktcount = oTradePosRes.Pktcount - 1
-                            SendData2Clients(oTradePosRes, 19202, SocketID)
+                            SendData2Clients(oTradePosRes, MessageCodes.CommTurnOver, SocketID)
                             ReDim oTradePosRes.TradePos(50 - 1)
                         End If
                     End If
 
                 Next i
                 oTradePosRes.Pktcount = 0
-                SendData2Clients(oTradePosRes, 19202, SocketID)
+                SendData2Clients(oTradePosRes, MessageCodes.CommTurnOver, SocketID)
 
             Else
                 SendErrorMsg(SocketID, oError.Msg, Msgcd)

@@ -103,7 +103,7 @@ Partial Module mdlReq_xHawkEye
                             If i <> dtProdData.Rows.Count - 1 Then
                                 iPacketCount -= 1
                                 Response.PktCount = iPacketCount
-                                SendData2Clients(Response, 19323, SocketID)
+                                SendData2Clients(Response, MessageCodes.NSEBSESummary, SocketID)
                                 ' A fresh array keeps rows from the previous packet out of the
                                 ' unused slots of the next, possibly partial, packet.
                                 Response.stNSEMCXReport = New stNSEMCX(149) {}
@@ -115,7 +115,7 @@ Partial Module mdlReq_xHawkEye
                 ' happens, so this sends one packet with all slots empty and PktCount -1.
                 iPacketCount -= 1
                 Response.PktCount = iPacketCount
-                SendData2Clients(Response, 19323, SocketID)
+                SendData2Clients(Response, MessageCodes.NSEBSESummary, SocketID)
             Else
                 SendErrorMsg(SocketID, stResp.Msg, MsgCd)
             End If
@@ -206,7 +206,7 @@ Partial Module mdlReq_xHawkEye
                             If i <> dtProdData.Rows.Count - 1 Then
                                 iPacketCount -= 1
                                 Response.PktCount = iPacketCount
-                                SendData2Clients(Response, 944, SocketID)
+                                SendData2Clients(Response, MessageCodes.NSEMCXSummaryDetails, SocketID)
                                 Response.stNSEMCXSummaryDetailsReport = New stNSEMCXSummaryDetails(199) {}
                             End If
                         End If
@@ -216,7 +216,7 @@ Partial Module mdlReq_xHawkEye
                 ' case one empty packet still goes out.
                 iPacketCount = 0
                 Response.PktCount = iPacketCount
-                SendData2Clients(Response, 944, SocketID)
+                SendData2Clients(Response, MessageCodes.NSEMCXSummaryDetails, SocketID)
             Else
                 SendErrorMsg(SocketID, stResp.Msg, MsgCd)
             End If
@@ -303,7 +303,7 @@ Partial Module mdlReq_xHawkEye
                             If i <> dtProdData.Rows.Count - 1 Then
                                 iPacketCount -= 1
                                 Response.PktCount = iPacketCount
-                                SendData2Clients(Response, 19324, SocketID)
+                                SendData2Clients(Response, MessageCodes.NSEBSESummaryDetails, SocketID)
                                 Response.stNSEMCXSummaryDetailsReport = New stNSEMCXSummaryDetails(199) {}
                             End If
                         End If
@@ -313,7 +313,7 @@ Partial Module mdlReq_xHawkEye
                 ' preceded it.
                 iPacketCount = 0
                 Response.PktCount = iPacketCount
-                SendData2Clients(Response, 19324, SocketID)
+                SendData2Clients(Response, MessageCodes.NSEBSESummaryDetails, SocketID)
             Else
                 SendErrorMsg(SocketID, stResp.Msg, MsgCd)
             End If
@@ -399,7 +399,7 @@ Partial Module mdlReq_xHawkEye
                             If i <> dtProdData.Rows.Count - 1 Then
                                 iPacketCount -= 1
                                 Response.Pktcount = iPacketCount
-                                SendData2Clients(Response, 928, SocketID)
+                                SendData2Clients(Response, MessageCodes.LiveMarketBulkDeals, SocketID)
                                 Response.stMrBulkDealData = New stMarketBulkDealData(99) {}
                             End If
                         End If
@@ -409,7 +409,7 @@ Partial Module mdlReq_xHawkEye
                 ' empty packet goes out with Pktcount -1.
                 iPacketCount -= 1
                 Response.Pktcount = iPacketCount
-                SendData2Clients(Response, 928, SocketID)
+                SendData2Clients(Response, MessageCodes.LiveMarketBulkDeals, SocketID)
             Else
                 SendErrorMsg(SocketID, stResp.Msg, MsgCd)
             End If

@@ -114,7 +114,7 @@ Partial Module mdlReq_xHawkEye
                             ' 3, then 2, then the final 0.
                             stNetMarginResponse.Pktcount = iPktCount
                             iPktCount = iPktCount - 1
-                            SendData2Clients(stNetMarginResponse, 204, SocketID)
+                            SendData2Clients(stNetMarginResponse, MessageCodes.NetMarginBranchWise, SocketID)
                             ' A fresh array clears the batch just sent, so unused slots in the
                             ' final packet hold default values, not repeated rows.
                             ReDim stNetMarginResponse.NetMarginBrWiseData(0 To 124)
@@ -124,7 +124,7 @@ Partial Module mdlReq_xHawkEye
                 ' Always sent, even with no rows, so the client always gets its end marker. With
                 ' zero rows this is a single packet of empty slots.
                 stNetMarginResponse.Pktcount = 0
-                SendData2Clients(stNetMarginResponse, 204, SocketID)
+                SendData2Clients(stNetMarginResponse, MessageCodes.NetMarginBranchWise, SocketID)
             Else
                 SendErrorMsg(SocketID, tmpResp.Msg, Msgcd)
             End If
@@ -194,13 +194,13 @@ Partial Module mdlReq_xHawkEye
                         If irow <> dtRet.Rows.Count - 1 Then
                             stNetMarginResponse.Pktcount = iPktCount
                             iPktCount = iPktCount - 1
-                            SendData2Clients(stNetMarginResponse, 206, SocketID)
+                            SendData2Clients(stNetMarginResponse, MessageCodes.NetMarginAllBranchWise, SocketID)
                             ReDim stNetMarginResponse.NetMarginBrWiseData(0 To 74)
                         End If
                     End If
                 Next
                 stNetMarginResponse.Pktcount = 0
-                SendData2Clients(stNetMarginResponse, 206, SocketID)
+                SendData2Clients(stNetMarginResponse, MessageCodes.NetMarginAllBranchWise, SocketID)
             Else
                 SendErrorMsg(SocketID, tmpResp.Msg, Msgcd)
             End If
@@ -258,13 +258,13 @@ Partial Module mdlReq_xHawkEye
                         ' packet.
                         If Index <> dtClientData.Rows.Count - 1 Then
                             stAZCatResponseData.SendComplete = 0
-                            SendData2Clients(stAZCatResponseData, 126, SocketID)
+                            SendData2Clients(stAZCatResponseData, MessageCodes.AZCatResponse, SocketID)
                             ReDim stAZCatResponseData.AZCatData(0 To 19)
                         End If
                     End If
                 Next
                 stAZCatResponseData.SendComplete = 1
-                SendData2Clients(stAZCatResponseData, 126, SocketID)
+                SendData2Clients(stAZCatResponseData, MessageCodes.AZCatResponse, SocketID)
             Else
                 SendErrorMsg(SocketID, tmpResp.Msg, Msgcd)
             End If
@@ -302,13 +302,13 @@ Partial Module mdlReq_xHawkEye
                     If (irow + 1) Mod 60 = 0 Then
                         If irow <> dtBrObligationUni.Rows.Count - 1 Then
                             stBrObligUniResp.SendComplete = 0
-                            SendData2Clients(stBrObligUniResp, 208, SocketID)
+                            SendData2Clients(stBrObligUniResp, MessageCodes.BrObligationUni, SocketID)
                             ReDim stBrObligUniResp.BrObligationData(0 To 59)
                         End If
                     End If
                 Next
                 stBrObligUniResp.SendComplete = 1
-                SendData2Clients(stBrObligUniResp, 208, SocketID)
+                SendData2Clients(stBrObligUniResp, MessageCodes.BrObligationUni, SocketID)
             Else
                 SendErrorMsg(SocketID, tmpResp.Msg, Msgcd)
             End If
@@ -354,7 +354,7 @@ Partial Module mdlReq_xHawkEye
                     If (irow + 1) Mod 60 = 0 Then
                         If irow <> dtBrObligation.Rows.Count - 1 Then
                             stBrObligresp.PktCount = stBrObligresp.PktCount - 1
-                            SendData2Clients(stBrObligresp, 209, SocketID)
+                            SendData2Clients(stBrObligresp, MessageCodes.BranchObligation, SocketID)
                             ReDim stBrObligresp.stObligationData(0 To 59)
                         End If
 
@@ -363,7 +363,7 @@ Partial Module mdlReq_xHawkEye
                 ' Zero marks the last packet, including the single empty one sent when there are
                 ' no rows.
                 stBrObligresp.PktCount = 0
-                SendData2Clients(stBrObligresp, 209, SocketID)
+                SendData2Clients(stBrObligresp, MessageCodes.BranchObligation, SocketID)
 
             Else
                 SendErrorMsg(SocketID, tmpResp.Msg, Msgcd)

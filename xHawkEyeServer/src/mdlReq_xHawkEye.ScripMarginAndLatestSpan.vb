@@ -98,9 +98,9 @@ Partial Module mdlReq_xHawkEye
                         If i <> m_dtscripwise.Rows.Count - 1 Then
                             tRes.PktCount = tRes.PktCount - 1
                             If Type = 1 Then
-                                SendData2Clients(tRes, 183, SocketID)
+                                SendData2Clients(tRes, MessageCodes.ScripWiseClientMargin, SocketID)
                             Else
-                                SendData2Clients(tRes, 176, SocketID)
+                                SendData2Clients(tRes, MessageCodes.AllClientsMargin, SocketID)
                             End If
                             ' The slots are cleared so that a shorter final batch does not carry
                             ' rows left over from the previous packet.
@@ -112,9 +112,9 @@ Partial Module mdlReq_xHawkEye
                 ' with every slot at its default.
                 tRes.PktCount = 0
                 If Type = 1 Then
-                    SendData2Clients(tRes, 183, SocketID)
+                    SendData2Clients(tRes, MessageCodes.ScripWiseClientMargin, SocketID)
                 Else
-                    SendData2Clients(tRes, 176, SocketID)
+                    SendData2Clients(tRes, MessageCodes.AllClientsMargin, SocketID)
                 End If
             Else
                 SendErrorMsg(SocketID, m_oFuncResp.Msg, MsgCd)
@@ -163,13 +163,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod MaxClientWiseSMgnPkt = 0 Then
                         If i <> m_dtscripwise.Rows.Count - 1 Then
                             tRes.PktCount = tRes.PktCount - 1
-                            SendData2Clients(tRes, 198, SocketID)
+                            SendData2Clients(tRes, MessageCodes.ClientWiseScripMargin, SocketID)
                             ReDim tRes.ClientWiseSMgn(MaxClientWiseSMgnPkt - 1)
                         End If
                     End If
                 Next
                 tRes.PktCount = 0
-                SendData2Clients(tRes, 198, SocketID)
+                SendData2Clients(tRes, MessageCodes.ClientWiseScripMargin, SocketID)
             Else
                 SendErrorMsg(SocketID, m_oFuncResp.Msg, MsgCd)
             End If
@@ -210,13 +210,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> m_dtscripwise.Rows.Count - 1 Then
                             tRes.PktCount = tRes.PktCount - 1
-                            SendData2Clients(tRes, 193, SocketID)
+                            SendData2Clients(tRes, MessageCodes.MgnHistory, SocketID)
                             ReDim tRes.M2MCFSummary(49)
                         End If
                     End If
                 Next
                 tRes.PktCount = 0
-                SendData2Clients(tRes, 193, SocketID)
+                SendData2Clients(tRes, MessageCodes.MgnHistory, SocketID)
             Else
                 SendErrorMsg(SocketID, m_oFuncResp.Msg, Msgcd)
             End If
@@ -257,13 +257,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> m_dtscripwise.Rows.Count - 1 Then
                             tRes.PktCount = tRes.PktCount - 1
-                            SendData2Clients(tRes, 194, SocketID)
+                            SendData2Clients(tRes, MessageCodes.MgnHistoryDetails, SocketID)
                             ReDim tRes.M2MCFSummary(49)
                         End If
                     End If
                 Next
                 tRes.PktCount = 0
-                SendData2Clients(tRes, 194, SocketID)
+                SendData2Clients(tRes, MessageCodes.MgnHistoryDetails, SocketID)
             Else
                 SendErrorMsg(SocketID, m_oFuncResp.Msg, Msgcd)
             End If
@@ -339,7 +339,7 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod MaxLatestSPANPkt = 0 Then
                         If i <> m_dts.Rows.Count - 1 Then
                             tRes.PktCount = tRes.PktCount - 1
-                            SendData2Clients(tRes, 182, SocketID)
+                            SendData2Clients(tRes, MessageCodes.LatestSPAN, SocketID)
                             ReDim tRes.stLatestSPAN(MaxLatestSPANPkt - 1)
                         End If
                     End If
@@ -351,7 +351,7 @@ Partial Module mdlReq_xHawkEye
                 ' the send therefore means an empty result gets no closing packet.
                 If tRes.PktCount <> 0 Then
                     tRes.PktCount = 0
-                    SendData2Clients(tRes, 182, SocketID)
+                    SendData2Clients(tRes, MessageCodes.LatestSPAN, SocketID)
                 End If
 
             Else

@@ -60,13 +60,13 @@ Partial Module mdlReq_xHawkEye
                             ' 237. The comparison uses the argument as passed in, not the trimmed
                             ' Segment. Any other value sends nothing for this packet.
                             If pSegment = "B" Then
-                                mdlServer.SendData2Clients(sttradeposn, 221, SocketID)
+                                mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalBSECashTO, SocketID)
                             ElseIf pSegment = "N" Then
-                                mdlServer.SendData2Clients(sttradeposn, 222, SocketID)
+                                mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalNSECashTO, SocketID)
                             ElseIf pSegment = "NB" Then
-                                mdlServer.SendData2Clients(sttradeposn, 216, SocketID)
+                                mdlServer.SendData2Clients(sttradeposn, MessageCodes.OverallCashTO, SocketID)
                             ElseIf pSegment = "F" Then
-                                mdlServer.SendData2Clients(sttradeposn, 237, SocketID)
+                                mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalNSEFNOTO, SocketID)
                             End If
                             ' ReDim without Preserve gives a fresh array. A shorter last packet
                             ' therefore holds default values after its last filled slot, not rows
@@ -82,13 +82,13 @@ Partial Module mdlReq_xHawkEye
                 ' This is the same segment mapping as in the loop. A segment outside these four
                 ' gets no final packet and no error message.
                 If pSegment = "B" Then
-                    mdlServer.SendData2Clients(sttradeposn, 221, SocketID)
+                    mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalBSECashTO, SocketID)
                 ElseIf pSegment = "N" Then
-                    mdlServer.SendData2Clients(sttradeposn, 222, SocketID)
+                    mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalNSECashTO, SocketID)
                 ElseIf pSegment = "NB" Then
-                    mdlServer.SendData2Clients(sttradeposn, 216, SocketID)
+                    mdlServer.SendData2Clients(sttradeposn, MessageCodes.OverallCashTO, SocketID)
                 ElseIf pSegment = "F" Then
-                    mdlServer.SendData2Clients(sttradeposn, 237, SocketID)
+                    mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalNSEFNOTO, SocketID)
                 End If
 
             Else
@@ -150,7 +150,7 @@ Partial Module mdlReq_xHawkEye
                             sttradeposn.Pktcount -= 1
                             ' Combined turnover always goes out as message 220, whatever the
                             ' requested segment.
-                            mdlServer.SendData2Clients(sttradeposn, 220, SocketID)
+                            mdlServer.SendData2Clients(sttradeposn, MessageCodes.ScripWiseCombinedTO, SocketID)
 
                             ReDim sttradeposn.TradePos(49)
                         End If
@@ -158,7 +158,7 @@ Partial Module mdlReq_xHawkEye
                 Next
 
                 sttradeposn.Pktcount = 0
-                mdlServer.SendData2Clients(sttradeposn, 220, SocketID)
+                mdlServer.SendData2Clients(sttradeposn, MessageCodes.ScripWiseCombinedTO, SocketID)
             Else
                 mdlServer.SendErrorMsg(SocketID, objMwResponse.Msg, MsgCd)
             End If
@@ -198,14 +198,14 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> (dtTotalTurnOver.Rows.Count - 1) Then
                             sttradeposn.Pktcount -= 1
-                            mdlServer.SendData2Clients(sttradeposn, 218, SocketID)
+                            mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalTurnover, SocketID)
                             ReDim sttradeposn.TradePos(49)
                         End If
                     End If
                 Next
 
                 sttradeposn.Pktcount = 0
-                mdlServer.SendData2Clients(sttradeposn, 218, SocketID)
+                mdlServer.SendData2Clients(sttradeposn, MessageCodes.TotalTurnover, SocketID)
             Else
                 mdlServer.SendErrorMsg(SocketID, objMwResponse.Msg, Msgcd)
             End If
@@ -253,13 +253,13 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> (dtTradeWithoutPAN.Rows.Count - 1) Then
                             sttradeposn.Pktcount -= 1
-                            mdlServer.SendData2Clients(sttradeposn, 256, SocketID)
+                            mdlServer.SendData2Clients(sttradeposn, MessageCodes.TradesWTPANNo, SocketID)
                             ReDim sttradeposn.TradePos(49)
                         End If
                     End If
                 Next
                 sttradeposn.Pktcount = 0
-                mdlServer.SendData2Clients(sttradeposn, 256, SocketID)
+                mdlServer.SendData2Clients(sttradeposn, MessageCodes.TradesWTPANNo, SocketID)
             Else
                 mdlServer.SendErrorMsg(SocketID, objMwResponse.Msg, Msgcd)
             End If
@@ -300,14 +300,14 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> (dtMarketPosn.Rows.Count - 1) Then
                             stMktPosnLimitData.PktCount -= 1
-                            mdlServer.SendData2Clients(stMktPosnLimitData, 265, SocketID)
+                            mdlServer.SendData2Clients(stMktPosnLimitData, MessageCodes.MarketWidePosnLimit, SocketID)
 
                             ReDim stMktPosnLimitData.MktPosn(49)
                         End If
                     End If
                 Next
                 stMktPosnLimitData.PktCount = 0
-                mdlServer.SendData2Clients(stMktPosnLimitData, 265, SocketID)
+                mdlServer.SendData2Clients(stMktPosnLimitData, MessageCodes.MarketWidePosnLimit, SocketID)
             Else
                 mdlServer.SendErrorMsg(SocketID, objMwResponse.Msg, Msgcd)
             End If
@@ -349,14 +349,14 @@ Partial Module mdlReq_xHawkEye
                     If (i + 1) Mod 50 = 0 Then
                         If i <> (dtMarketPosn.Rows.Count - 1) Then
                             stTMlimitData.PktCount -= 1
-                            mdlServer.SendData2Clients(stTMlimitData, 269, SocketID)
+                            mdlServer.SendData2Clients(stTMlimitData, MessageCodes.TradingMemberPosnLimit, SocketID)
 
                             ReDim stTMlimitData.stTMLimitData(49)
                         End If
                     End If
                 Next
                 stTMlimitData.PktCount = 0
-                mdlServer.SendData2Clients(stTMlimitData, 269, SocketID)
+                mdlServer.SendData2Clients(stTMlimitData, MessageCodes.TradingMemberPosnLimit, SocketID)
             Else
                 mdlServer.SendErrorMsg(SocketID, objMwResponse.Msg, Msgcd)
             End If
