@@ -53,7 +53,7 @@ Module mdlRequestProcessing
             End If
             UpdateGrid(SocketID, GetDescription(Msgcd) & " Request", "", "", "")
 
-            If Msgcd <> 12 Then
+            If Msgcd <> MessageCodes.VERNO Then
                 If Not m_htNewVerReqSent.Contains(SocketID) AndAlso Not CheckNewVersion(SocketID) Then
                     If Not m_htNewVerReqSent.Contains(SocketID) Then
                         m_htNewVerReqSent.Add(SocketID, Msgcd)
@@ -518,10 +518,10 @@ Module mdlRequestProcessing
                         g_sLoginID = LoginReq.ClientCode.Trim
                     End If
                     SendClientMemData(Bytes2Process, iSocketID, g_sLoginID)
-                    SendClientDetailsData(iSocketID, g_sLoginID, 15995)
+                    SendClientDetailsData(iSocketID, g_sLoginID, MessageCodes.ClientDetailsData)
                     SendEmailDetails(iSocketID, LoginReq.ClientCode, MsgCd)
                     SendUsrMenuRights(iSocketID, LoginReq.ClientCode, MsgCd)
-                    SendMenuNames(iSocketID, LoginReq.ClientCode, 19454)
+                    SendMenuNames(iSocketID, LoginReq.ClientCode, MessageCodes.MenuNames)
                     If gblVar.ClientType = "MINEZO" Then
                         ProcessAutoSaveTime(Bytes2Process, iSocketID, MsgCd)
                     End If
@@ -813,7 +813,7 @@ Module mdlRequestProcessing
             Dim dt As New DataTable
             dt = g_oBusLogic.GetMenuNames(sLoginID)
             If Not IsNothing(dt) AndAlso dt.Rows.Count >= 1 Then
-                SendDt2Client(SocketID, dt, 19454)
+                SendDt2Client(SocketID, dt, MessageCodes.MenuNames)
             End If
         Catch ex As Exception
             ErrorLog(ex)
