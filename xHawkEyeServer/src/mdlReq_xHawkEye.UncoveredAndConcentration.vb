@@ -28,7 +28,7 @@ Partial Module mdlReq_xHawkEye
                 stClientWiseUncoveredReportResp.stData = New mdlStructures.stClientWiseUncoveredReportData(200 - 1) {}
                 ' The 200 here must match the array size and the Mod 200 checks. If they differ,
                 ' iIdx runs past the array or Pktcount no longer matches the packets sent.
-                stClientWiseUncoveredReportResp.Pktcount = Math.Ceiling(CInt(ClientWiseUncoveredData.Rows.Count) / 200)
+                stClientWiseUncoveredReportResp.Pktcount = Math.Ceiling(ClientWiseUncoveredData.Rows.Count / 200)
                 Dim i As Integer
                 Dim iIdx As Integer
                 For i = 0 To ClientWiseUncoveredData.Rows.Count - 1
@@ -109,7 +109,7 @@ Partial Module mdlReq_xHawkEye
                 ClientWiseUncoveredData = DirectCast(oFuncResp.oRetObject, Global.System.Data.DataTable)
                 Dim stClientWiseUncoveredReportResp As New mdlStructures.stClientWiseUncoveredReportResp
                 stClientWiseUncoveredReportResp.stData = New mdlStructures.stClientWiseUncoveredReportData(200 - 1) {}
-                stClientWiseUncoveredReportResp.Pktcount = Math.Ceiling(CInt(ClientWiseUncoveredData.Rows.Count) / 200)
+                stClientWiseUncoveredReportResp.Pktcount = Math.Ceiling(ClientWiseUncoveredData.Rows.Count / 200)
                 Dim i As Integer
                 Dim iIdx As Integer
                 For i = 0 To ClientWiseUncoveredData.Rows.Count - 1
@@ -165,7 +165,7 @@ Partial Module mdlReq_xHawkEye
                 ClientWiseBranchWiseScripConReport = DirectCast(oFuncResp.oRetObject, Global.System.Data.DataTable)
                 Dim stBranchWiseScripConResp As New mdlStructures.stBranchWiseScripConReportResponse
                 stBranchWiseScripConResp.stData = New mdlStructures.stBranchWiseScripConReport(100 - 1) {}
-                stBranchWiseScripConResp.Pktcount = Math.Ceiling(CInt(ClientWiseBranchWiseScripConReport.Rows.Count) / 100)
+                stBranchWiseScripConResp.Pktcount = Math.Ceiling(ClientWiseBranchWiseScripConReport.Rows.Count / 100)
                 Dim i As Integer
                 Dim iIdx As Integer
                 For i = 0 To ClientWiseBranchWiseScripConReport.Rows.Count - 1
@@ -218,7 +218,7 @@ Partial Module mdlReq_xHawkEye
                 ClientWiseScripWisePortfolio = DirectCast(oFuncResp.oRetObject, Global.System.Data.DataTable)
                 Dim stGlobeClwisescripwiseportfolioResp As New mdlStructures.stGlobeClwisescripwiseportfolioResponse
                 stGlobeClwisescripwiseportfolioResp.Data = New mdlStructures.stGlobeClWiseScripWisePortfolioData(200 - 1) {}
-                stGlobeClwisescripwiseportfolioResp.PktCount = Math.Ceiling(CInt(ClientWiseScripWisePortfolio.Rows.Count) / 200)
+                stGlobeClwisescripwiseportfolioResp.PktCount = Math.Ceiling(ClientWiseScripWisePortfolio.Rows.Count / 200)
                 Dim i As Integer
                 Dim iIdx As Integer
                 For i = 0 To ClientWiseScripWisePortfolio.Rows.Count - 1
