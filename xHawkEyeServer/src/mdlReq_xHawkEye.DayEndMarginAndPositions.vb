@@ -116,10 +116,10 @@ Partial Module mdlReq_xHawkEye
                             ' Type 1 replies with message code 217 and any other Type with 218.
                             ' The same code must be used for every packet of one reply.
                             If [Type] = 1 Then
-                                mdlServer.SendData2Clients(TradePosRes, CType(217, mdlStructures.MessageCodes), SocketID)
+                                mdlServer.SendData2Clients(TradePosRes, mdlStructures.MessageCodes.TotalTrades, SocketID)
                                 TradePosRes.TradePos = New mdlStructures.TradePosition(49) {}
                             Else
-                                mdlServer.SendData2Clients(TradePosRes, CType(218, mdlStructures.MessageCodes), SocketID)
+                                mdlServer.SendData2Clients(TradePosRes, mdlStructures.MessageCodes.TotalTurnover, SocketID)
                                 TradePosRes.TradePos = New mdlStructures.TradePosition(49) {}
                             End If
                         End If
@@ -127,9 +127,9 @@ Partial Module mdlReq_xHawkEye
                 Next
                 TradePosRes.Pktcount = 0
                 If [Type] = 1 Then
-                    mdlServer.SendData2Clients(TradePosRes, CType(217, mdlStructures.MessageCodes), SocketID)
+                    mdlServer.SendData2Clients(TradePosRes, mdlStructures.MessageCodes.TotalTrades, SocketID)
                 Else
-                    mdlServer.SendData2Clients(TradePosRes, CType(218, mdlStructures.MessageCodes), SocketID)
+                    mdlServer.SendData2Clients(TradePosRes, mdlStructures.MessageCodes.TotalTurnover, SocketID)
                 End If
             Else
                 mdlServer.SendErrorMsg(SocketID, oResponse.Msg, MsgCd)
