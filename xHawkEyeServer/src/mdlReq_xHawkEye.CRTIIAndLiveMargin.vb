@@ -208,7 +208,7 @@ Partial Module mdlReq_xHawkEye
 			If gReq.bStatus Then
 				Dim dtVar As DataTable = New DataTable
 				dtVar = CType(gReq.oRetObject, DataTable)
-				Dim byVar() As Byte = objFileIO.CompressDataTable(CType(dtVar, System.Data.DataTable))
+				Dim byVar() As Byte = objFileIO.CompressDataTable(dtVar)
 				Dim lngbit As Long = byVar.Length
 				' curBytes(9999) is 10000 bytes, and dividing by 9999 always leaves enough slots.
 				' Example: 25000 bytes gives 25000 \ 9999 + 1 = 3 slots, for chunks of 10000,
@@ -258,7 +258,7 @@ Partial Module mdlReq_xHawkEye
 			If gReq.bStatus Then
 				Dim dtMarginDiff As DataTable = New DataTable
 				dtMarginDiff = CType(gReq.oRetObject, DataTable)
-				Dim byVar() As Byte = objFileIO.CompressDataTable(CType(dtMarginDiff, System.Data.DataTable))
+				Dim byVar() As Byte = objFileIO.CompressDataTable(dtMarginDiff)
 				Dim lngbit As Long = byVar.Length
 				' The chunking here is the same as in the Var Margin reply: 10000-byte buffers,
 				' with NoOfBytes marking the valid part and DownloadComplete set on the last

@@ -66,7 +66,7 @@ Partial Module mdlReq_xHawkEye
                         ' left for the closing send below, so it goes out with Pktcount 0. With
                         ' 300 rows, one packet carries 1 and the final one carries 0.
                         If k <> dt.Rows.Count - 1 Then
-                            oRes.Pktcount = CInt(oRes.Pktcount - 1)
+                            oRes.Pktcount = oRes.Pktcount - 1
                             mdlServer.SendData2Clients(oRes, mdlStructures.MessageCodes._SUMMARYDATAEOD, SocketID)
                             ' A fresh array means the unused slots of the last packet hold default
                             ' values rather than rows from the previous packet.
@@ -112,7 +112,7 @@ Partial Module mdlReq_xHawkEye
                     TradePosRes.TradePos(intIndex).TradePrice = CLng(CDbl(dt.Rows(i)("Total")) * 100)
                     If (i + 1) Mod 50 = 0 Then
                         If i <> dt.Rows.Count - 1 Then
-                            TradePosRes.Pktcount = CInt(TradePosRes.Pktcount - 1)
+                            TradePosRes.Pktcount = TradePosRes.Pktcount - 1
                             ' Type 1 replies with message code 217 and any other Type with 218.
                             ' The same code must be used for every packet of one reply.
                             If [Type] = 1 Then
@@ -237,7 +237,7 @@ Partial Module mdlReq_xHawkEye
                     End With
                     If (k + 1) Mod 150 = 0 Then
                         If k <> dt.Rows.Count - 1 Then
-                            oDayTradeDataResponse.Pktcount = CInt(oDayTradeDataResponse.Pktcount - 1)
+                            oDayTradeDataResponse.Pktcount = oDayTradeDataResponse.Pktcount - 1
                             ' The message code depends on both IsBod and Segment. A segment other
                             ' than CF, C or F, or an IsBod other than 0 or 1, sends no packet at
                             ' all.
