@@ -132,7 +132,7 @@ Partial Friend Module mdlReq_xHawkEye
                         If (i <> odtResult.Rows.Count - 1) Then
                             SendData2Clients(oresp, MessageCodes._ID_CLI_GET_PLEDGE_STATUS, SocketID)
                             ReDim oresp.stClPosnData(149)
-                            oresp.Pktcount = CInt(oresp.Pktcount) - 1
+                            oresp.Pktcount = oresp.Pktcount - 1
                         End If
                     End If
                 Next
@@ -175,7 +175,7 @@ Partial Friend Module mdlReq_xHawkEye
                         If (i <> odtResult.Rows.Count - 1) Then
                             SendData2Clients(oresp, MessageCodes._ID_CLI_GET_MAALPHODO_STATUS, SocketID)
                             ReDim oresp.stClPosnData(149)
-                            oresp.Pktcount = CInt(oresp.Pktcount) - 1
+                            oresp.Pktcount = oresp.Pktcount - 1
                         End If
                     End If
                 Next
