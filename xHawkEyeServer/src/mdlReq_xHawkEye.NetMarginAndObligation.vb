@@ -150,12 +150,12 @@ Partial Module mdlReq_xHawkEye
                 Dim stNetMarginResponse As New mdlStructures.NetMarginAllBrResponse
                 ReDim stNetMarginResponse.NetMarginBrWiseData(0 To 74)
                 Dim iPktCount As Integer = 0
-                Dim ktnal As Integer
+                Dim iRemainder As Integer
                 ' DivRem plus one for any remainder gives the ceiling: 160 rows are 2 remainder
                 ' 10, so 3 packets.
-                iPktCount = Math.DivRem(dtRet.Rows.Count, 75, ktnal)
+                iPktCount = Math.DivRem(dtRet.Rows.Count, 75, iRemainder)
 
-                If ktnal >= 1 Then
+                If iRemainder >= 1 Then
                     iPktCount = iPktCount + 1
                 End If
                 Dim index As Integer

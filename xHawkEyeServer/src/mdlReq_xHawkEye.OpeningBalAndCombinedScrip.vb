@@ -220,7 +220,7 @@ Partial Module mdlReq_xHawkEye
         Dim ConFlag As Boolean
         Dim pResp As New FuncResponse
         Dim dtClientData As DataTable
-        Dim DivSegOutMosRsSegOut As stClientDetails
+        Dim oClientDetails As stClientDetails
 
         Dim NoOfPkts As Integer
         Dim respCount As Integer
@@ -232,7 +232,7 @@ Partial Module mdlReq_xHawkEye
             pResp = g_oBusLogic.getCombinedClPosnBOD(pReq.ClientCode.Trim)
             If pResp.bStatus = True Then
 
-                DivSegOutMosRsSegOut = pResp.oRetObject
+                oClientDetails = pResp.oRetObject
                 ConFlag = False
 
                 RequiredPkt = New stClientPositionResponse
@@ -241,14 +241,14 @@ Partial Module mdlReq_xHawkEye
                 ' converted into the packet before it is sent, so a full packet carries 30 rows.
                 ' NoOfPkts is decremented before each send: 65 rows give 2, 1, 0 and 60 rows give
                 ' 1, 0.
-                NoOfPkts = Math.Ceiling(DivSegOutMosRsSegOut.dtClientData.Rows.Count / 30)
+                NoOfPkts = Math.Ceiling(oClientDetails.dtClientData.Rows.Count / 30)
                 RequiredPkt.Pktcount = NoOfPkts
                 ReDim RequiredPkt.stClientPosnRespData(29)
                 ' LedgerBalance is set once. The later ReDim resets only the row array, so every
                 ' packet carries the same ledger balance.
-                RequiredPkt.LedgerBalance = DivSegOutMosRsSegOut.LedgerBal
+                RequiredPkt.LedgerBalance = oClientDetails.LedgerBal
 
-                dtClientData = DivSegOutMosRsSegOut.dtClientData
+                dtClientData = oClientDetails.dtClientData
                 respCount = 0
 
                 For i As Int32 = 0 To dtClientData.Rows.Count - 1
@@ -368,7 +368,7 @@ Partial Module mdlReq_xHawkEye
         Dim pResp As New FuncResponse
         Dim NewSeries As String = ""
         Dim dtClientData As DataTable
-        Dim DivSegOutMosRsSegOut As stClientDetails
+        Dim oClientDetails As stClientDetails
 
         Dim NoOfPkts As Integer
         Dim respCount As Integer
@@ -392,18 +392,18 @@ Partial Module mdlReq_xHawkEye
             End If
             pResp = g_oBusLogic.GetCashScripQtyDetail(pReq)
             If pResp.bStatus = True Then
-                DivSegOutMosRsSegOut = pResp.oRetObject
+                oClientDetails = pResp.oRetObject
                 ConFlag = False
 
                 RequiredPkt = New stClientPositionResponse
 
                 ' This follows the same 30-row scheme as the combined BOD handler: the countdown
                 ' ends at 0, and nothing is sent for an empty table.
-                NoOfPkts = Math.Ceiling(DivSegOutMosRsSegOut.dtClientData.Rows.Count / 30)
+                NoOfPkts = Math.Ceiling(oClientDetails.dtClientData.Rows.Count / 30)
                 RequiredPkt.Pktcount = NoOfPkts
                 ReDim RequiredPkt.stClientPosnRespData(29)
 
-                dtClientData = DivSegOutMosRsSegOut.dtClientData
+                dtClientData = oClientDetails.dtClientData
                 respCount = 0
 
                 For i As Int32 = 0 To dtClientData.Rows.Count - 1
