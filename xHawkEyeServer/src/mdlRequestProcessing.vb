@@ -130,13 +130,11 @@ Module mdlRequestProcessing
 
     Public Function GetLoginId(ByVal SocketId As Integer) As String
         Dim i As Integer
-        Dim sClientCode As String
         GetLoginId = ""
         Try
             i = g_slClients.IndexOfValue(SocketId)
             If i <> -1 Then
-                sClientCode = g_slClients.GetKey(i).ToString.Trim
-                GetLoginId = sClientCode
+                GetLoginId = g_slClients.GetKey(i).ToString.Trim
             End If
         Catch ex As Exception
             ErrorLog(ex)
