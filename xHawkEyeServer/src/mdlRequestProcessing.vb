@@ -142,17 +142,17 @@ Module mdlRequestProcessing
     End Function
     Public Function GetSocketId(ByVal ClientCode As String) As Integer
         Dim i As Integer
-        Dim sClientCode As String
-        sClientCode = ""
+        Dim sSocketId As String
+        sSocketId = ""
         Try
             i = g_slClients.IndexOfKey(ClientCode)
             If i <> -1 Then
-                sClientCode = g_slClients.GetByIndex(i).ToString.Trim
+                sSocketId = g_slClients.GetByIndex(i).ToString.Trim
             End If
         Catch ex As Exception
             ErrorLog(ex)
         End Try
-        Return CInt(sClientCode)
+        Return CInt(sSocketId)
     End Function
     Public Function GetPublicIp(ByVal iSocketID As Integer) As String
         Dim sPublicIP As String = "NO IP"
