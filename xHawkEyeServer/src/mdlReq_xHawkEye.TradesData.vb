@@ -256,7 +256,7 @@ Partial Module mdlReq_xHawkEye
 
             oTradeUpdationReq = CType(Bytes2Struct(Bytes2Process, oTradeUpdationReq.GetType), TradeUpdationRes)
             Dim i As Integer
-            For i = 0 To 14
+            For i = 0 To TradeUpdationRes.cNoOfRecs - 1
                 If oTradeUpdationReq.TradePos(i).DealerID <> "" Then
                     Dim udtResGetTradesData As FuncResponse = g_oBusLogic.GetTradesDataUpdate(oTradeUpdationReq.TradePos(i).OrdTrdNo.Trim, oTradeUpdationReq.TradePos(i).Segment.Trim, oTradeUpdationReq.TradePos(i).DealerID.Trim, oTradeUpdationReq.TradePos(i).LoginId.Trim)
                     If Not udtResGetTradesData.bStatus Then
