@@ -87,7 +87,7 @@ Module mdlCTCL
                     ' 65 rows go out as 30, 30 and then 5 with SendComplete = 1.
                     Dim iIndex As Integer = ibCnt Mod 30
                     With oTerminalIdResp.DispCTCLData(iIndex)
-                        .CTCLData = CStr(oResp.Rows(ibCnt).Item("CTCLData").ToString.Trim)
+                        .CTCLData = oResp.Rows(ibCnt).Item("CTCLData").ToString.Trim
                         .MarketSegment = oResp.Rows(ibCnt).Item("MarketSegment").ToString.Trim
                         .NeatUserID = oResp.Rows(ibCnt).Item("NeatUserID").ToString.Trim
                         .LoginID = oResp.Rows(ibCnt).Item("LoginIDOfCTCL").ToString.Trim
