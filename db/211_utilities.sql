@@ -1,4 +1,4 @@
--- The utility requests (xHawkEyeServer mdlReq_Utilities; xHawkEyeDataLayer clsBusLogic.ArbitrageAndUtilityRequests, .AssetsAndCMS, .VouchersAndCTCL, clsBusLogic_Part): payment, circular, JV,
+-- The utility requests (xHawkEyeServer mdlReq_Utilities; xHawkEyeDataLayer clsBusLogic.ArbitrageAndUtilityRequests, .AssetsAndCMS, .VouchersAndCTCL, clsBusLogic.PaymentsCircularsAndJournals): payment, circular, JV,
 -- journal, asset, CMS and voucher entries that a branch makes and the head office accepts or rejects. The tables keep the
 -- names and columns of the code's own SQL text (the lists and the accept/reject updates); dates are D2N numbers.
 -- Loaded by the SQL Server stand-in (stubs/SqlServer) at start, in file-name order, batch by batch (GO).
@@ -194,7 +194,7 @@ GO
 
 IF OBJECT_ID('dbo.Proc_Util_SavePayReq') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SavePayReq
 GO
--- clsBusLogic.ArbitrageAndUtilityRequests SavePaymentReq, clsBusLogic_Part SavePaymentRequestwithChq (the cheque image is saved under iPSrNo).
+-- clsBusLogic.ArbitrageAndUtilityRequests SavePaymentReq, clsBusLogic.PaymentsCircularsAndJournals SavePaymentRequestwithChq (the cheque image is saved under iPSrNo).
 CREATE PROCEDURE dbo.Proc_Util_SavePayReq
     @PUId bigint, @PartyName varchar(100), @PUAmount money, @DtOfPayment bigint, @ReqBy varchar(20)
 AS
@@ -207,7 +207,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_SaveCirUpload') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SaveCirUpload
 GO
--- clsBusLogic_Part SaveCircularUpload: saves a circular; its file is kept under CUSrNo.
+-- clsBusLogic.PaymentsCircularsAndJournals SaveCircularUpload: saves a circular; its file is kept under CUSrNo.
 CREATE PROCEDURE dbo.Proc_Util_SaveCirUpload
     @CUId bigint, @CUTitle varchar(200), @CUDetails varchar(4000), @ReqBy varchar(20), @FileName varchar(300)
 AS
@@ -220,7 +220,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_SaveJVEntry') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SaveJVEntry
 GO
--- clsBusLogic_Part SaveJVEntry.
+-- clsBusLogic.PaymentsCircularsAndJournals SaveJVEntry.
 CREATE PROCEDURE dbo.Proc_Util_SaveJVEntry
     @clientCode varchar(20), @DtOfPayment bigint, @JVAmount money, @Remarks varchar(500), @Reason smallint,
     @DtCreditFrom bigint, @DtCreditTo bigint, @ReqBy varchar(20)
@@ -233,7 +233,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_SaveJournal') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_SaveJournal
 GO
--- clsBusLogic_Part SaveJournal.
+-- clsBusLogic.PaymentsCircularsAndJournals SaveJournal.
 CREATE PROCEDURE dbo.Proc_Util_SaveJournal
     @CrClient varchar(20), @DbClient varchar(20), @DtJournal bigint, @JAmount money, @JRemarks varchar(500), @ReqBy varchar(20)
 AS
@@ -308,7 +308,7 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_Util_ChqImage') IS NOT NULL DROP PROCEDURE dbo.Proc_Util_ChqImage
 GO
--- clsBusLogic_Part SaveImage2DB (a payment request with its cheque, SUTIL_SAVEREQUESTWITHCHQ): keeps the cheque image
+-- clsBusLogic.PaymentsCircularsAndJournals SaveImage2DB (a payment request with its cheque, SUTIL_SAVEREQUESTWITHCHQ): keeps the cheque image
 -- of the request (@ReqId = PUSrNo); Util_GetchqImg reads it back.
 CREATE PROCEDURE dbo.Proc_Util_ChqImage
     @ReqId bigint, @Image image
