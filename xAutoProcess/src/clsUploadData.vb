@@ -22,7 +22,7 @@ Public Class clsUploadData
 
     End Sub
 
-    Public Sub c(ByVal sFileGroup As String)
+    Public Sub SetFileGroup(ByVal sFileGroup As String)
         Try
             m_sFileGroup = sFileGroup
         Catch ex As Exception
