@@ -297,17 +297,17 @@ Public Class clsFTPDownload
       ' get the target file name
       g_AutoDownload.Add(String.Format("GetRightURL , SessionID:{0}, URL:{1}", g_sSessionID, m_sRawURL))
       Dim sFinalURL As String = AssignDt(m_sRawURL, m_Date)
-      ' For "<<ddMM>>0000.md" URLs the date comes from the server listing, and nsecurrurl keeps
+      ' For "<<ddMM>>0000.md" URLs the date comes from the server listing, and dtNseCurrFile keeps
       ' the date actually used so the save path can match it. If the listing fails, the URL falls
       ' back to m_Date.
       If m_sRawURL.Contains("<<ddMM>>0000.md") Then
         sFinalURL = bhavcopynsecurr(m_Date, m_sRawURL)
         If sFinalURL Is Nothing Then
           sFinalURL = AssignDt(m_sRawURL, m_Date)
-          nsecurrurl = m_Date
+          dtNseCurrFile = m_Date
         End If
       Else
-        nsecurrurl = m_Date
+        dtNseCurrFile = m_Date
       End If
 
       sFinalURL = AssignUsr(sFinalURL, m_sUSERID)
@@ -376,7 +376,7 @@ Public Class clsFTPDownload
 
   ''' <summary>
   ''' Lists the dated URL with the FTP LIST command and walks back one day at a time, updating
-  ''' nsecurrurl with the date tried.
+  ''' dtNseCurrFile with the date tried.
   ''' </summary>
   Private Function bhavcopynsecurr(ByVal dtStart As Date, ByVal sRawURL As String) As String
     Try
@@ -385,7 +385,7 @@ Public Class clsFTPDownload
 
       dtNsecurr = dtStart
 
-      nsecurrurl = dtStart
+      dtNseCurrFile = dtStart
 
       sFinalURL = AssignDt(sRawURL, dtNsecurr)
 
@@ -423,7 +423,7 @@ Public Class clsFTPDownload
 
         dtNsecurr = dtNsecurr.AddDays(-1)
 
-        nsecurrurl = dtNsecurr
+        dtNseCurrFile = dtNsecurr
 
         sFinalURL = AssignDt(sRawURL, dtNsecurr)
       Loop
@@ -450,7 +450,7 @@ Public Class clsFTPDownload
         End If
 
         If m_sRawSaveTo.Contains("<<ddMM>>0000.md") Then
-          m_sSaveTo = AssignDt(m_sRawSaveTo, nsecurrurl)
+          m_sSaveTo = AssignDt(m_sRawSaveTo, dtNseCurrFile)
         End If
 
         m_sSaveTo = AssignUsr(m_sSaveTo, m_sUSERID)

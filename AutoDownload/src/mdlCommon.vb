@@ -13,7 +13,7 @@ Public Module mdlCommon
     Public g_AutoDownload As New clsWriteLog(Application.StartupPath & "\Logs\AutoDownload_" & Now.ToString("yyyyMMdd") & ".txt")
     Public g_sSessionID As String = ""
 
-    Public nsecurrurl As Date
+    Public dtNseCurrFile As Date
     Public ncdexurl As Date
 
     ''' <summary>

@@ -133,12 +133,12 @@ Partial Public Class MDIRiskPert
                     ' never processed.
                     If objUploadDataNew.ostUploadData(iCnt).File2Upload = Nothing Then Exit For
                     If objUploadDataNew.ostUploadData(iCnt).sFileType = "BHAVCOPY (NSE-SX)" Then
-                        ' An unset Date formats as "00010101", so an unset nsecurrurl falls back
+                        ' An unset Date formats as "00010101", so an unset dtNseCurrFile falls back
                         ' to the current time.
-                        If nsecurrurl.ToString("yyyyMMdd") = "00010101" Then
-                            nsecurrurl = Now
+                        If dtNseCurrFile.ToString("yyyyMMdd") = "00010101" Then
+                            dtNseCurrFile = Now
                         End If
-                        sFile2Upload = GetRightFileName(sKey, gblVar.DwnldPath & "\" & objUploadDataNew.ostUploadData(iCnt).File2Upload, nsecurrurl, objUploadDataNew.ostUploadData(iCnt).HasDate, objUploadDataNew.ostUploadData(iCnt).sUserID)
+                        sFile2Upload = GetRightFileName(sKey, gblVar.DwnldPath & "\" & objUploadDataNew.ostUploadData(iCnt).File2Upload, dtNseCurrFile, objUploadDataNew.ostUploadData(iCnt).HasDate, objUploadDataNew.ostUploadData(iCnt).sUserID)
                     ElseIf objUploadDataNew.ostUploadData(iCnt).sFileType = "VaR FILE (BSE CASH)" Then
                         ' The search for this file type starts a week ahead and, if HasDate
                         ' allows, walks back day by day.
