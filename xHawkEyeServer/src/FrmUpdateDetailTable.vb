@@ -132,8 +132,10 @@ Public Class frmUpdateDetailTable
         Try
 
 
-            ' Only these two exact casings are accepted, so mixed case is rejected.
-            If xtbPwd.Text = "DETAIL" Or xtbPwd.Text = "detail" Then
+            ' The password is the DetailPwd setting of ServerConfig.cfg; only its upper- and lower-case
+            ' forms are accepted, so mixed case is rejected; a missing setting unlocks nothing.
+            Dim sPwd As String = g_oUserINFO.ReadValue("DetailPwd")
+            If sPwd <> "" AndAlso (xtbPwd.Text = sPwd.ToUpper Or xtbPwd.Text = sPwd.ToLower) Then
                 pnlPwd.Visible = False
                 pnlDetailGrid.Visible = True
 
