@@ -494,6 +494,24 @@ Public Class ServerMenuTests
             File.Delete(sCfg)
         End Try
     End Sub
+    ''' <summary>
+    ''' Zone Remarks: a save whose copy fails (a remark longer than the column) after the list was emptied keeps the saved list.
+    ''' </summary>
+    <Fact>
+    Public Sub ZoneRemarks_AFailedSaveKeepsTheSavedList()
+        DatabaseTests.Exec("DELETE FROM ZoneRmrk", "INSERT INTO ZoneRmrk (Remarks) VALUES ('KEPT')")
+        xHawkEyeServer.mdlCommon.g_sConnStr = DatabaseTests.ConnStr()
+        NeedMdi()
+        Using frm As New xHawkEyeServer.frmZoneDALNELIX
+            frm.Show()
+            Ctl(Of RadioButton)(frm, "rdZoneRemarks").Checked = True
+            Dim c1fg = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(frm, "c1fgZone")
+            c1fg.Rows.Count = 3
+            c1fg(2, 0) = New String("R"c, 201)
+            ClickIn(frm, "btnSave")
+        End Using
+        Assert.Equal("KEPT", Convert.ToString(Scalar("SELECT Remarks FROM ZoneRmrk")))
+    End Sub
     Private Shared Sub SelectText(ByVal cmb As ComboBox, ByVal sText As String)
         cmb.SelectedIndex = cmb.Items.Cast(Of Object).Select(Function(o) o.ToString).ToList.IndexOf(sText)
     End Sub
