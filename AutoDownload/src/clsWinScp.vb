@@ -275,6 +275,9 @@ Public Class clsWinScp
             End If
         Catch ex As Exception
             ErrorLog(ex)
+            ' A failure that no transfer event has reported yet (the session dropped in GetFiles) still
+            ' reaches the caller, which waits for one outcome per download.
+            If Not m_bDnldCompletedEvtCalled Then RaiseEvent EchoError(ex, m_sKey)
         End Try
     End Sub
 
