@@ -1626,16 +1626,17 @@ GO
 IF OBJECT_ID('dbo.Proc_Shi_SummaryReport') IS NOT NULL DROP PROCEDURE dbo.Proc_Shi_SummaryReport
 GO
 -- clsBusLogic.PositionLimitsAndSummaries.GetGalroriaSummaryReportData (mdlReq_Galroria): one row per client from DashClientRisk (X), narrowed by the
--- caller's SQL fragments: @SearchByBranch a WHERE on the client master (C), @SearchByMTMPerc a condition on X.MTMPerc,
--- @SearchByLogin a JOIN and WHERE that keep the clients (T1) under the login's entities (EntityMaster).
+-- caller's SQL fragments: @SearchByBranch a WHERE on the client master (C), @SearchByMTMPerc a condition on X.MTMPerc
+-- against @MTMPerc, @SearchByLogin a JOIN and WHERE that keep the clients (T1) under the login's entities (EntityMaster).
 CREATE PROCEDURE dbo.Proc_Shi_SummaryReport
     @SearchByBranch varchar(1000),
     @SearchByMTMPerc varchar(1000),
-    @SearchByLogin varchar(1000)
+    @SearchByLogin varchar(1000),
+    @MTMPerc float
 AS
 BEGIN
     SET NOCOUNT ON
-    DECLARE @sql varchar(4000), @Where varchar(10)
+    DECLARE @sql nvarchar(4000), @Where varchar(10)
     SET @Where = CASE WHEN @SearchByBranch = '' AND @SearchByMTMPerc <> '' THEN ' WHERE ' ELSE ' ' END
     SET @sql = 'SELECT X.* FROM (SELECT R.BranchID, R.ClientCode, R.LedgerBal, R.CollValue AS Collateral, R.TotalM2M AS MTM, R.M2MPerc AS MTMPerc,'
         + ' R.NetFund AS NetBal, R.CashBuyValue AS BuyValue, R.CashSellValue AS Sellvalue, R.CashSellValue - R.CashBuyValue AS NetCash,'
@@ -1643,7 +1644,7 @@ BEGIN
         + ' JOIN dbo.CUSTOMERMASTER C ON C.ClientCode = X.ClientCode'
         + ' JOIN (SELECT T1.ClientCode FROM dbo.CUSTOMERMASTER T1 ' + @SearchByLogin + ') L ON L.ClientCode = X.ClientCode '
         + @SearchByBranch + @Where + @SearchByMTMPerc + ' ORDER BY X.ClientCode'
-    EXEC (@sql)
+    EXEC sp_executesql @sql, N'@MTMPerc float', @MTMPerc = @MTMPerc
 END
 GO
 IF OBJECT_ID('dbo.PROC_SRE_CommodityMarginSummaryII') IS NOT NULL DROP PROCEDURE dbo.PROC_SRE_CommodityMarginSummaryII

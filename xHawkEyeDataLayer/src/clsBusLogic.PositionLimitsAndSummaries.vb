@@ -170,17 +170,20 @@ Partial Public Class clsBusLogic
             Dim sWhereMbrclientSumm As String = ""
             Dim sWhereMbrclientMTM As String = ""
 
-            If ReqStru.Series.Trim <> "" AndAlso Not IsSummaryMTMFilterValid(ReqStru.Series.Trim) Then
+            Dim oMTMFilter As Match = GetSummaryMTMFilter(ReqStru.Series.Trim)
+            If ReqStru.Series.Trim <> "" AndAlso Not oMTMFilter.Success Then
                 Return New FuncResponse With {.bStatus = False, .Msg = "Invalid MTM Filter For Summary Report"}
             End If
+            ' The operator goes into the filter; its figure goes to the procedure as @MTMPerc.
+            Dim sMTMFilter As String = oMTMFilter.Groups("op").Value + " @MTMPerc"
 
             If Not (ReqStru.ClientCode.Trim = "" OrElse ReqStru.Series.Trim = "") Then
                 sWhere = " WHERE C.BranchID = '" + ReqStru.ClientCode.Trim.Replace("'", "''") + "'"
-                sWhereMbrclientMTM = "AND X.MTMPerc " + ReqStru.Series.Trim + ""
+                sWhereMbrclientMTM = "AND X.MTMPerc " + sMTMFilter + ""
             ElseIf ReqStru.ClientCode.Trim <> "" AndAlso ReqStru.Series.Trim = "" Then
                 sWhere = " WHERE C.BranchID = '" + ReqStru.ClientCode.Trim.Replace("'", "''") + "'"
             ElseIf ReqStru.ClientCode.Trim = "" AndAlso ReqStru.Series.Trim <> "" Then
-                sWhereMbrclientMTM = " X.MTMPerc " + ReqStru.Series.Trim + ""
+                sWhereMbrclientMTM = " X.MTMPerc " + sMTMFilter + ""
             End If
 
             If ReqStru.LoginID.Trim = "" Then
@@ -195,6 +198,7 @@ Partial Public Class clsBusLogic
             ob_clsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@SearchByBranch", sWhere.Trim, ParameterDirection.Input)
             ob_clsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@SearchByMTMPerc", sWhereMbrclientMTM.Trim, ParameterDirection.Input)
             ob_clsADO.AddParameterToSQLCommand(SqlDbType.VarChar, "@SearchByLogin", sWhereMbrclientSumm.Trim, ParameterDirection.Input)
+            ob_clsADO.AddParameterToSQLCommand(SqlDbType.Float, "@MTMPerc", Val(oMTMFilter.Groups("value").Value), ParameterDirection.Input)
             dTable = ob_clsADO.GetDataTableFromSP(ConnectionString)
 
 
@@ -219,8 +223,8 @@ Partial Public Class clsBusLogic
         End Try
     End Function
 
-    Private Function IsSummaryMTMFilterValid(ByVal sSeries As String) As Boolean
-        Return Regex.IsMatch(sSeries, "^\s*((<=|>=|<>|!=|=|<|>)\s*-?[0-9]+(\.[0-9]+)?|BETWEEN\s+-?[0-9]+(\.[0-9]+)?\s+AND\s+-?[0-9]+(\.[0-9]+)?)\s*$", RegexOptions.IgnoreCase)
+    Private Function GetSummaryMTMFilter(ByVal sSeries As String) As Match
+        Return Regex.Match(sSeries, "^\s*(?<op><=|>=|<>|!=|=|<|>)\s*(?<value>-?[0-9]+(\.[0-9]+)?)\s*$")
     End Function
 
 
