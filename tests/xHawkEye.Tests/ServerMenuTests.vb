@@ -593,7 +593,8 @@ Public Class ServerMenuTests
     End Sub
 
     ''' <summary>
-    ''' The console's alert (clsxAlert, on its timer): the alerts raised today, under the alert's name.
+    ''' The console's alert (clsxAlert, on its timer): the alerts raised today, under the alert's name; an alert built from a
+    ''' row that marks it active sends them on its timer (every thirty seconds).
     ''' </summary>
     <Fact>
     Public Sub Alert_SendsTheAlertsRaisedToday()
@@ -603,6 +604,25 @@ Public Class ServerMenuTests
         Dim sMsg As String = oAlert.GetndSendData()
         Assert.StartsWith("Risk alerts", sMsg)
         Assert.Contains("Menu test : CL99 over limit", sMsg)
+
+        Dim dt As New DataTable
+        For Each sCol As String In {"Srno", "ReportName", "TimeInterval", "isActive", "ProcName"}
+            dt.Columns.Add(sCol)
+        Next
+        dt.Rows.Add(1, "Timed alerts", 1, True, "Proc_display2")
+        Dim oSent As New Threading.ManualResetEventSlim, sSent As String = ""
+        Dim oTimed As New xHawkEyeServer.clsxAlert(dt.Rows(0))
+        AddHandler oTimed.SendDetails, Sub(sDetails As String)
+                                           sSent = sDetails
+                                           oSent.Set()
+                                       End Sub
+        Try
+            Assert.True(oSent.Wait(40000))
+            Assert.StartsWith("Timed alerts", sSent)
+            Assert.Contains("Menu test : CL99 over limit", sSent)
+        Finally
+            oTimed.isActive = False
+        End Try
     End Sub
     ''' <summary>
     ''' Tools > FNO Settlement Rate, Reload: the settlement price file is downloaded from the address of the setting (a local

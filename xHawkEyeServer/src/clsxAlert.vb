@@ -9,7 +9,7 @@ Public Class clsxAlert
     Private m_sSettgName As String
     Private m_iTimeInterval As Integer
     Private m_bisActive As Boolean
-    Private m_bHasTimer As Boolean
+    Private m_bHasTimer As Boolean = True
     Private m_sProcName As String
     Private m_oTimer As Timer
 
