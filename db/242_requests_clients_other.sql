@@ -864,6 +864,21 @@ BEGIN
     DELETE FROM dbo.MaalPhodoClients
 END
 GO
+IF OBJECT_ID('dbo.PROC_VelveFenPhodoBrClDetails') IS NOT NULL DROP PROCEDURE dbo.PROC_VelveFenPhodoBrClDetails
+GO
+-- clsBusLogic.OtherExchangesAndPhodo.VelveFenPhodoBrClDetails (mdlReq_EvlaLia): the clients in debit whose ledger has entries
+-- @From to @To days old, with their branch.
+CREATE PROCEDURE dbo.PROC_VelveFenPhodoBrClDetails
+    @To int,
+    @From int
+AS
+BEGIN
+    SET NOCOUNT ON
+    SELECT R.ClientCode, R.BranchName FROM dbo.DashClientRisk R
+    WHERE R.LedgerBal < 0 AND EXISTS (SELECT 1 FROM dbo.Ledger L WHERE L.ClientCode = R.ClientCode AND DATEDIFF(day, L.VoucherDate, GETDATE()) BETWEEN @From AND @To)
+    ORDER BY R.ClientCode
+END
+GO
 IF OBJECT_ID('dbo.PROC_VelveFenPhodoBrCl_T30_Details') IS NOT NULL DROP PROCEDURE dbo.PROC_VelveFenPhodoBrCl_T30_Details
 GO
 -- clsBusLogic.OtherExchangesAndPhodo.VelveFenPhodoBrCl_T30_Details (mdlReq_EvlaLia): the clients in debit whose ledger has entries older

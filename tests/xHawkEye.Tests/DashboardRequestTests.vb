@@ -197,4 +197,21 @@ Public Class DashboardRequestTests
     Public Sub ClientFamilies_Reports(ByVal sFamily As String, ByVal eReq As MessageCodes, ByVal tReq As Type, ByVal sFields As String, ByVal eRes As MessageCodes, ByVal tRes As Type, ByVal sPath As String, ByVal sExpected As String)
         Assert.Equal(sExpected, Ask(eReq, tReq, sFields, eRes, tRes, sPath))
     End Sub
+
+    ''' <summary>
+    ''' mdlReq_EvlaLia's plain branch-client request lists the debit clients whose ledger entries are iFrom to iTo days old:
+    ''' for 5 to 15 days a client owing since 10 days back (DSH03, put in for this case alone), not DSH02 (40 days, the T-30 list).
+    ''' </summary>
+    <Fact>
+    Public Sub EvlaLia_BranchClientDetails_TakesTheDaysAsked()
+        Seed()
+        DatabaseTests.Exec("INSERT INTO CUSTOMERMASTER (ClientCode, ClientName, BranchID) VALUES ('DSH03', 'Dash Three', 'DSHBR')",
+            "INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH03', 'NSE', 'EQUITY', DATEADD(day, -10, GETDATE()), 5000, 'D')")
+        Try
+            Assert.Equal("DSH03", Ask(MessageCodes.VelveFenPhodoBrClDetRequest, GetType(MiretorClientDetReqMaalPhodo), "iFrom=5;iTo=15",
+                                      MessageCodes.VelveFenPhodoBrClDetRequest, GetType(MiretorClientDetRepMaalPhodo), "Data(0).ClientCode"))
+        Finally
+            DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'DSH03'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'DSH03'")
+        End Try
+    End Sub
 End Class

@@ -180,7 +180,7 @@ Public Module mdlReq_EvlaLia
         Try
             Dim RepMaalPhodoDataReq As xHawkEyeStructures.mdlStructures.MiretorClientDetReqMaalPhodo = New xHawkEyeStructures.mdlStructures.MiretorClientDetReqMaalPhodo()
             RepMaalPhodoDataReq = Bytes2Struct(BytesRecd, RepMaalPhodoDataReq.GetType)
-            Dim retMiretorClientDetRep As FuncResponse = g_oBusLogic.VelveFenPhodoBrCl_T30_Details()
+            Dim retMiretorClientDetRep As FuncResponse = g_oBusLogic.VelveFenPhodoBrClDetails(RepMaalPhodoDataReq.iTo, RepMaalPhodoDataReq.iFrom)
             Dim dt As DataTable = retMiretorClientDetRep.oRetObject
             Const iPacketSize As Short = 50
             Dim MiretorClientDetRep As xHawkEyeStructures.mdlStructures.MiretorClientDetRepMaalPhodo
