@@ -182,6 +182,19 @@ Public Class CommodityRequestTests
         AssertReply(Ask(MsgCd, sKind, sClient, RepCd), sText, dValue)
     End Sub
 
+    ''' <summary>
+    ''' The CSS NCDEX position reply (mdlReq_CSS, ConvertDttoStructNCDEX) carries the position's quantity unit, which the
+    ''' rows leave empty, not its exchange.
+    ''' </summary>
+    <Fact>
+    Public Sub CSS_NCDEXPositionCarriesTheQuantityUnit()
+        Dim stRes As xHawkEyeStructures.mdlStructNCDEX.stNCDEXClientPosnResponse = CType(ClientServer.mdlCommon.Bytes2Struct(
+            Ask(MessageCodes.GET_CSS_CLIENT_POSN_BOD, "P", "CMX01", MessageCodes.GET_CSS_CLIENT_POSN_BOD),
+            GetType(xHawkEyeStructures.mdlStructNCDEX.stNCDEXClientPosnResponse)), xHawkEyeStructures.mdlStructNCDEX.stNCDEXClientPosnResponse)
+        Assert.Equal("GUARSEED", stRes.stNCDEXBaseData(0).NSEScripCode)
+        Assert.Equal("", stRes.stNCDEXBaseData(0).Qtyunit)
+    End Sub
+
     <Theory>
     <InlineData(MessageCodes.medREQUEST_ACE_CLPOSN_POSN, "D", "CMX01", MessageCodes.medRESPONSE_ACE_CLPOSN_POSN, "COTTON", 860.0)>
     <InlineData(MessageCodes.medREQUEST_ACE_CLWISE_TRADES_ALL, "P", "", MessageCodes.medRESPONSE_ACE_CLWISE_TRADES_All, "COTTON", 55.0)>

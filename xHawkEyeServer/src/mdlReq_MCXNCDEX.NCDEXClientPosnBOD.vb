@@ -351,7 +351,7 @@ Partial Module mdlReq_MCXNCDEX
             oRes.stNCDEXBaseData(iRow).TokenNo = ScripCode
             oRes.stNCDEXBaseData(iRow).NSEScripCode = CStr(DtRow.Item("ScripCodeNSE")) 'ScripCode
             oRes.stNCDEXBaseData(iRow).Exchange = getStrDataIFColExists(DtRow, "Exchange")
-            oRes.stNCDEXBaseData(iRow).Qtyunit = getStrDataIFColExists(DtRow, "Exchange")
+            oRes.stNCDEXBaseData(iRow).Qtyunit = getStrDataIFColExists(DtRow, "QuantityUnit")
             oRes.stNCDEXBaseData(iRow).Price_Numerator = getNumDataIFColExists(DtRow, "Price_Numerator")
             oRes.stNCDEXBaseData(iRow).Price_Denominator = getNumDataIFColExists(DtRow, "Price_Denominator")
             ' SymbolSeries, BOD, Rate, BuyQty, SellQty and LastRate are read without column
