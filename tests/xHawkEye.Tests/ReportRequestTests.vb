@@ -390,7 +390,8 @@ Public Class ReportRequestTests
     ''' <summary>
     ''' mdlReq_xHawkEye's lists and display reports (the broker's lists, the display procedure of row 1 run for the login, the
     ''' ledger balance tables of the log database, the MCX contracts' expiries, the position conversion report of branch BRRPT,
-    ''' whose one row is CLRPT1's 10 bought and 4 sold) and mdlReq_CTCL's terminals (TRPT01 saved by Seed, NEAT id NEATRPT).
+    ''' whose one row is CLRPT1's 10 bought and 4 sold, the statement a query request carries, run and answered "Done") and
+    ''' mdlReq_CTCL's terminals (TRPT01 saved by Seed, NEAT id NEATRPT).
     ''' </summary>
     <Theory>
     <InlineData(MessageCodes.DTDisplay, MessageCodes.g_k_DT_DispReport, "Turnover against funds", 0, True)>
@@ -404,6 +405,7 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.CustomerTrade, MessageCodes.GETCUSTOMERTRADEDATARESPONSE, "45|9", 0, True)>
     <InlineData(MessageCodes.WelvinorPositionConversionReport, MessageCodes.GETWELVINORPOSITIONCONVERSIONREPORTDATARESPONSE, "CLRPT1|Report Client|RPTSCRIP", 0, True)>
     <InlineData(MessageCodes.CommExpiry, MessageCodes.CommExpiryResponse, "17-Dec-2026|1", 0, True)>
+    <InlineData(MessageCodes.QueryExecute, MessageCodes.Error_Msg, "Done", 0, False)>
     <InlineData(MessageCodes.CTCLUserIDLogin, MessageCodes.MsgCtclUserIdDisplayRes, "NEATRPT", 0, False)>
     <InlineData(MessageCodes.CTCLTerminalLogIn, MessageCodes.MsgCTCLTerminalIdDisplayRes, "RPT PERSON", 400001, False)>
     <InlineData(MessageCodes.GetCTCLRequest, MessageCodes.MsgCtclSaveRes, "", 0, False)>
@@ -418,6 +420,7 @@ Public Class ReportRequestTests
             Case MessageCodes.CommExpiry
                 oReq = PosnRequest("CLIENT1", "MCX")
             Case MessageCodes.WelvinorPositionConversionReport : oReq = PosnRequest("BRRPT")
+            Case MessageCodes.QueryExecute : oReq = New xHawkEyeStructures.mdlStructureSalesMisEVNOBEX.stQuerySolutionNew With {.Sql = "UPDATE GlobalValue SET Param = 'RPTVALUE' WHERE Tag = 'RPTTAG'"}
             Case MessageCodes.CTCLUserIDLogin : oReq = New Byte(3) {}
             Case MessageCodes.CTCLTerminalLogIn : oReq = New xHawkEyeStructures.clsCTCLStructures.stDisplayCTCLReq With {.TerminalID = "TRPT01"}
             Case MessageCodes.GetCTCLRequest : oReq = CtclRequest()

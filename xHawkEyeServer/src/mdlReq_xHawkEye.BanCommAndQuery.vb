@@ -246,6 +246,7 @@ Partial Module mdlReq_xHawkEye
             oError = New ClassLibrary.mdlStructure.FuncResponse
             Dim oADO As ClassLibrary.clsADO
             Dim stQuerySol As New xHawkEyeStructures.mdlStructureSalesMisEVNOBEX.stQuerySolutionNew
+            stQuerySol = Bytes2Struct(Bytes2Process, stQuerySol.GetType())
             Dim sSql As String = stQuerySol.Sql
             oADO = New ClassLibrary.clsADO
             Result = New DataTable()
