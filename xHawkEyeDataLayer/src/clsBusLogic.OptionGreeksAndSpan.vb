@@ -138,7 +138,7 @@ Partial Public Class clsBusLogic
                 oADO.AddParameterToSQLCommand(SqlDbType.Int, "@Volatity", stSendReq.TradedToday, ParameterDirection.Input)
                 oADO.AddParameterToSQLCommand(SqlDbType.Int, "@Return", stSendReq.Mode, ParameterDirection.Input)
                 oADO.AddParameterToSQLCommand(SqlDbType.Int, "@ShowAll", stSendReq.FilterType1, ParameterDirection.Input)
-                oADO.AddParameterToSQLCommand(SqlDbType.Float, "@SpotPrice", stSendReq.Mode, ParameterDirection.Input)
+                oADO.AddParameterToSQLCommand(SqlDbType.Float, "@SpotPrice", stSendReq.Amt, ParameterDirection.Input)
                 DTData = oADO.GetDataTableFromSP(Me.ConnectionString)
                 If Not IsNothing(DTData) Then
                     If Not DTData.Rows.Count < 1 Then
