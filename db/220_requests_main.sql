@@ -3423,20 +3423,19 @@ INSERT INTO dbo.ClientDisplayData (SrNo, DisplayName, DisplayTital, ProcName, IS
 GO
 IF OBJECT_ID('dbo.PMLAReportSetting') IS NOT NULL DROP TABLE dbo.PMLAReportSetting
 GO
--- The PMLA reports the client offers (clsBusLogic.MaalPhodoAndExchangeSummaries GetPMLAData, PMLAData, lists the active ones; Report and Param are
--- numbers, as the code's SQL text selects Report-Param); ProcName the display procedure the chosen report runs (clsBusLogic.PledgeHistoryAndPMLA
+-- The PMLA reports the client offers (clsBusLogic.MaalPhodoAndExchangeSummaries GetPMLAData, PMLAData, lists the active ones with their
+-- Report-Param, the report's field|value parameters); ProcName the display procedure the chosen report runs (clsBusLogic.PledgeHistoryAndPMLA
 -- GetPMLA). Set by the broker; no job writes it.
 CREATE TABLE dbo.PMLAReportSetting (
     SrNo int NOT NULL PRIMARY KEY,
     DisplayName varchar(100) NOT NULL,
     DisplayTitle varchar(100) NULL,
     ProcName varchar(100) NOT NULL,
-    Report int NOT NULL DEFAULT 0,
-    Param int NOT NULL DEFAULT 0,
+    [Report-Param] varchar(500) NULL,
     ISACTIVE int NOT NULL DEFAULT 1
 )
 GO
-INSERT INTO dbo.PMLAReportSetting (SrNo, DisplayName, DisplayTitle, ProcName, Report, Param, ISACTIVE) VALUES (1, 'Clients'' turnover against ledger and holdings', 'Turnover against funds', 'Proc_dspPMLA', 1, 0, 1)
+INSERT INTO dbo.PMLAReportSetting (SrNo, DisplayName, DisplayTitle, ProcName, [Report-Param], ISACTIVE) VALUES (1, 'Clients'' turnover against ledger and holdings', 'Turnover against funds', 'Proc_dspPMLA', 'ReportCode|1', 1)
 GO
 IF OBJECT_ID('dbo.DispHeader') IS NOT NULL DROP TABLE dbo.DispHeader
 GO

@@ -398,6 +398,7 @@ Public Class ReportRequestTests
     <InlineData(MessageCodes.DTReport1, MessageCodes.g_k_DT_Report, "Report Client", 0, True)>
     <InlineData(MessageCodes.DTReport2, MessageCodes.g_k_DT_Report, "Report Client", 0, True)>
     <InlineData(MessageCodes.PMLAData, MessageCodes.g_k_PMLA_Report, "Turnover against funds", 0, True)>
+    <InlineData(MessageCodes.PMLAData, MessageCodes.g_k_PMLA_Report, "ReportCode|1", 0, True)>
     <InlineData(MessageCodes.RiskHeaders, MessageCodes.RiskHeadersResponse, "Shortfall", 0, False)>
     <InlineData(MessageCodes.WelvinorAnalysis, MessageCodes._ID_CLI_GET_WELVINORANALYSISItem, "NSE F&O", 0, True)>
     <InlineData(MessageCodes.ParamRequest, MessageCodes._ParmiterRequestResponse, "RPTTAG|RPTVALUE", 0, True)>

@@ -162,7 +162,7 @@ Partial Public Class clsBusLogic
             Dim dtData As New DataTable
             Dim sSql As String = ""
 
-            sSql = "SELECT SrNo,DisplayName,DisplayTitle,Report-Param FROM PMLAReportSetting WTIH(NOLOCK) WHERE ISACTIVE=1"
+            sSql = "SELECT SrNo,DisplayName,DisplayTitle,[Report-Param] FROM PMLAReportSetting WTIH(NOLOCK) WHERE ISACTIVE=1"
             Return cmnd.GetDataTable(sSql, ConnectionString)
 
         Catch ex As Exception
