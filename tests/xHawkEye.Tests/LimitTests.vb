@@ -70,5 +70,8 @@ Public Class LimitTests
         dr = CType(oRes.oRetObject, DataTable).Rows.Cast(Of DataRow).Single
         Assert.Equal(iReqId, CInt(dr("ReqId")))
         Assert.Equal(40000.0, CDbl(dr("BMAPP")))
+        ' Two approval entries of 30000 each fill the 60000 left: each entry is checked with its own sum.
+        stApp.LimitApprovalArray(0).AppAmt = 30000
+        Assert.True(oBL.LimitApproval(New ArrayList From {stApp, stApp}).bStatus)
     End Sub
 End Class

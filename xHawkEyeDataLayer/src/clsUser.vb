@@ -339,6 +339,7 @@ Public Class clsUser
 
                 oLimitApproval = CType(alApp.Item(i), clsLimit.LimitApproval)
                 LimitApproval.bStatus = False
+                dCurReq = 0
 
                 For j = 0 To oLimitApproval.LimitApprovalArray.GetUpperBound(0)
                     If oLimitApproval.LimitApprovalArray(j).ReqID <> 0 Then
