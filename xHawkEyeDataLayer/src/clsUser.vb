@@ -220,6 +220,7 @@ Public Class clsUser
                     End If
                 Next
                 oADO.BulkCopy(oDataTable, "EntityLimitsUpload", Me.ConnectionString, 300, 500)
+                oDataTable.Rows.Clear()
                 oADO.BuildNewSQLCommand("Proc_EntityLimitsUploadUploadNew")
                 blnSuccess = oADO.ExecuteStoredProcedure(Me.ConnectionString, Nothing)
             Next
