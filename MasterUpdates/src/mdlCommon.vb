@@ -868,7 +868,7 @@ Public Module mdlCommon
                     ElseIf sFileType = "BSE CASH MASTER New".ToUpper Then
                         Return StartMASTERUPDATEBCNew(FullFilePath, g_sScripConnStr, sKey)
                     Else
-                        Return StartMASTERUPDATEBD(FullFilePath, g_sScripConnStr, sKey)
+                        Return False
                     End If
                 Case 8
                     ' Both sides are upper-cased, so this match ignores case. A Nothing sFileType

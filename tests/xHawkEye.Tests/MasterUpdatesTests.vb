@@ -92,6 +92,8 @@ Public Class MasterUpdatesTests
         Assert.True(oADO.ExecuteNonQuery("DELETE FROM ScripMaster WHERE Exch = 'N' AND ExchType = 'C' AND ScripCode >= 990000", sConn))
         Dim sFile As String = Path.Combine(Path.GetTempPath(), "security_" & Guid.NewGuid.ToString("N") & ".txt")
         File.WriteAllLines(sFile, New String() {"NEATCM|" & Format(Now, "ddMMyyyy"), NseCashLine(990011, "NOBAND", "", "1")})
+        ' Segment 1 with a file type it does not list loads nothing and says so.
+        Assert.False(MasterUpdates.mdlCommon.ProcessScripMasterUpdate(1, sFile, "NSE CASH MASTER"))
         Dim tmr As New Timer With {.Interval = 200}
         AddHandler tmr.Tick, AddressOf ServerStartTests.AnswerModalBoxes
         Assert.True(UploadNseCashFile(sConn, sFile, tmr))
