@@ -148,7 +148,7 @@ Public Class ImportTests
     ''' A configured upload (group sGroup of FileImport) of a file of its own through its class (xHawkEyeServer clsUploadData, as
     ''' frmFileImport and the automatic uploads run it), the upload's settings read from its FileImport row.
     ''' </summary>
-    Private Shared Function UploadFile(ByVal sGroup As String, ByVal sFileName As String, ByVal asLines() As String) As Boolean
+    Private Shared Function UploadFile(ByVal sGroup As String, ByVal sFileName As String, ByVal asLines() As String, Optional ByVal sSeparator As String = Nothing) As Boolean
         g_sConnStr = DatabaseTests.ConnStr()
         g_oDAL = New xHawkEyeDataLayer.clsDAL(g_sConnStr)
         g_oBusLogic.ConnectionString = g_sConnStr
@@ -165,7 +165,7 @@ Public Class ImportTests
             oUpload.FileGroup = dr("FileType").ToString
             oUpload.FileType = dr("FileType").ToString
             oUpload.Filter = dr("Extensions").ToString
-            oUpload.Separator = dr("Separator").ToString
+            oUpload.Separator = If(sSeparator, dr("Separator").ToString)
             oUpload.PreSP = dr("PreSP").ToString
             oUpload.DBName = dr("DBName").ToString
             oUpload.Seg = CType(CInt(dr("Segment")), xHawkEyeStructures.Custom.ExchSegment)
@@ -192,6 +192,10 @@ Public Class ImportTests
         Assert.Equal(0.0, CDbl(dt.Rows(1)("AddExpMgn")), 3)
         Assert.Equal(5.0, CDbl(dt.Rows(1)("TotalExpMgn")), 3)
         Assert.Equal("Success", Rows("SELECT Status FROM UploadLog WHERE FileName LIKE 'ael_%' ORDER BY UploadedOn DESC").Rows(0)(0).ToString)
+        ' The same file with tabs, its upload set up with a tab as its separator, is split into the same fields.
+        Assert.True(UploadFile("ExpMgn", "ael_" & Format(Today, "ddMMyyyy") & ".csv", New String() {
+            "Sr No" & vbTab & "Symbol", "1" & vbTab & "ELMIDX" & vbTab & "OTHIDX" & vbTab & "5" & vbTab & "1" & vbTab & "6"}, vbTab))
+        Assert.Equal(6.0, CDbl(Rows("SELECT TotalExpMgn FROM ExposureMargin WHERE ScripName = 'ELMIDX'").Rows(0)(0)), 3)
     End Sub
 
     ''' <summary>

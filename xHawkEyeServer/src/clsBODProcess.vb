@@ -148,15 +148,15 @@ Friend Class clsBODProcess
         End Set
     End Property
     ''' <summary>
-    ''' Trim runs on both set and get, so a space or tab separator is stored as an empty string.
+    ''' A separator made only of whitespace, such as a tab or a space, is kept as given; any other is stored trimmed.
     ''' Setting Nothing throws.
     ''' </summary>
     Public Property sSeparator() As String
         Get
-            Return m_sSeparator.Trim()
+            Return m_sSeparator
         End Get
         Set(ByVal Value As String)
-            m_sSeparator = Value.Trim()
+            If Value.Trim() <> "" Then m_sSeparator = Value.Trim() Else m_sSeparator = Value
         End Set
     End Property
     Public Property sFields() As String

@@ -85,7 +85,7 @@ Public Class clsUploadFile
             m_sConn = sConn.Trim
             m_sDBName = sDBName.Trim
             m_bIgnoreFooter = bIgnoreFooter
-            m_sSeparator = sSplitBy.Trim
+            If sSplitBy.Trim <> "" Then m_sSeparator = sSplitBy.Trim Else m_sSeparator = sSplitBy
             m_bIgnoreFirstLine = bIgnoreFirstline
             m_iIgnoreTopLines = iIgnoreTopLines
             m_sErrMsg = String.Empty

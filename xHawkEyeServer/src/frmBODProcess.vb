@@ -353,7 +353,7 @@ Public Class frmBODProcess
                     objBODProcess.sDescription = CStr(oDt.Rows(i)("Description")).Trim()
                     objBODProcess.bIgnoreFirstLine = CBool(oDt.Rows(i)("IgnoreFirstLine"))
                     objBODProcess.sFileType = CStr(oDt.Rows(i)("FileType")).Trim()
-                    objBODProcess.sSeparator = CStr(oDt.Rows(i)("Separator")).Trim()
+                    objBODProcess.sSeparator = CStr(oDt.Rows(i)("Separator"))
                     objBODProcess.iSegment = CInt(oDt.Rows(i)("Segment"))
                     objBODProcess.sPreSPName = CStr(oDt.Rows(i)("PreSP")).Trim()
                     objBODProcess.sPostSPName = CStr(oDt.Rows(i)("PostSP")).Trim()

@@ -803,7 +803,7 @@ Public Class frmFileImport
                     ' them. CStr on a DBNull throws, so a null in a column read here ends filling
                     ' in the Catch and leaves later rows without UserData.
                     If dt.Columns.IndexOf("Separator") <> -1 Then
-                        objUploadData.Separator = CStr(dt.Rows(i)("Separator")).Trim
+                        objUploadData.Separator = CStr(dt.Rows(i)("Separator"))
                     Else
                         objUploadData.Separator = ","
                     End If
