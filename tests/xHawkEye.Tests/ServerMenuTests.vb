@@ -823,6 +823,14 @@ Public Class ServerMenuTests
             ClickIn(frm, "btnImport")
         End Using
         Assert.Equal("001122|State Bank", CStr(Scalar("SELECT AccNo + '|' + BankName FROM Customer_BankMaster WHERE ClientCode = 'CB01'")))
+        ' A file whose copy fails (an account number longer than its column) keeps the accounts already loaded.
+        File.WriteAllText(sBank, "CB02," & New String("9"c, 31) & ",SAVINGS,State Bank,BR1,SBIN0001,Y,NSE" & vbCrLf)
+        Using frm As New xHawkEyeServer.frmCustBankImport
+            frm.Show()
+            Ctl(Of Control)(frm, "xtbFileName").Text = sBank
+            ClickIn(frm, "btnImport")
+        End Using
+        Assert.Equal("001122|State Bank", CStr(Scalar("SELECT AccNo + '|' + BankName FROM Customer_BankMaster WHERE ClientCode = 'CB01'")))
         DatabaseTests.Exec("UPDATE TradeMasterImport SET FileName = 'C:\Trades\nsecash.txt' WHERE FileType = 'NSE'")
         Using frm As New xHawkEyeServer.frmAllTrades
             frm.Show()

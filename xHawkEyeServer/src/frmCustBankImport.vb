@@ -114,11 +114,25 @@ Public Class frmCustBankImport
                 'Delete Existing data 
                 m_sExecSQLstring = "TRUNCATE TABLE Customer_BankMaster"
                 ' This runs only after every line has parsed, so a parse error never empties the
-                ' table.
-                m_oADO.ExecuteNonQuery(m_sExecSQLstring, g_sConnStr)
+                ' table. The truncate and the copy run in one transaction, so a failed copy keeps
+                ' the old rows.
+                Using oConn As New SqlClient.SqlConnection(g_sConnStr)
+                    oConn.Open()
+                    Using oTran As SqlClient.SqlTransaction = oConn.BeginTransaction()
+                        Dim oCmd As New SqlClient.SqlCommand(m_sExecSQLstring, oConn, oTran)
+                        oCmd.ExecuteNonQuery()
 
-                'Bulkcopy to sql table
-                m_bDumpCheck = m_oADO.BulkCopy(dt, "Customer_BankMaster", g_sConnStr, 300, 500)
+                        'Bulkcopy to sql table
+                        Using oBulk As New SqlClient.SqlBulkCopy(oConn, SqlClient.SqlBulkCopyOptions.Default, oTran)
+                            oBulk.DestinationTableName = "Customer_BankMaster"
+                            oBulk.BulkCopyTimeout = 300
+                            oBulk.BatchSize = 500
+                            oBulk.WriteToServer(dt)
+                        End Using
+                        oTran.Commit()
+                        m_bDumpCheck = True
+                    End Using
+                End Using
 
                 If m_bDumpCheck = True Then
                     Dim up As New clsUploadData
