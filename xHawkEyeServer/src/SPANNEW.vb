@@ -1072,7 +1072,7 @@ Module SPANNEW
 
                         If g_SPANSpreadExist Then UpdateDtRiskArray(sPFCode, sExpiry, stOpt, sngStrikePrice, sngA, stOptSettlePr, sngDelta, sngp)
                     Next
-                    m_dtRiskArray.AcceptChanges()
+                    If g_SPANSpreadExist Then m_dtRiskArray.AcceptChanges()
                     '------------------------------------------------
                 Next
                 If Not IsNothing(frmScripMst) Then frmScripMst.IncrementPgb(iTotPfCount, iPfCount)
@@ -1151,7 +1151,7 @@ Module SPANNEW
                         If g_SPANSpreadExist Then UpdateDtRiskArray(sPFCode, sExpiry, stOpt, sngStrikePrice, sngA, stOptSettlePr, sngDelta, sngp)
                     Next
 
-                    m_dtRiskArray.AcceptChanges()
+                    If g_SPANSpreadExist Then m_dtRiskArray.AcceptChanges()
                 Next
 
                 frmScripMst.IncrementPgb(iTotPfCount, iPfCount)
