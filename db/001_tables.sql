@@ -245,10 +245,11 @@ SET @Cols =
     'Expirydt varchar(20) NULL, Seg int NULL'
 EXEC dbo.CreateTables 'SPANNEW, SPANNSECurr, SPANMCX, SPANMCXCurr, SPANNCDEX, SPANDGCX, SPANBSE, SPANBSECurr', @Cols
 GO
--- Risk arrays of the SPAN files (SPAN.vb UpdateRiskArray): Expiry a D2N time, a1..a16 one long unit's scenario values.
+-- Risk arrays of the SPAN files (SPAN.vb UpdateRiskArray; SPANNEW.vb UpdateDtRiskArray also fills Contract): Expiry a D2N time,
+-- a1..a16 one long unit's scenario values.
 DECLARE @Cols varchar(4000)
 SET @Cols =
-    'UnderLying varchar(50) NULL, Expiry int NULL, CPType varchar(2) NULL, StrikePrice float NULL, ' +
+    'UnderLying varchar(50) NULL, Contract varchar(50) NULL, Expiry int NULL, CPType varchar(2) NULL, StrikePrice float NULL, ' +
     'a1 float NULL, a2 float NULL, a3 float NULL, a4 float NULL, a5 float NULL, a6 float NULL, a7 float NULL, a8 float NULL, ' +
     'a9 float NULL, a10 float NULL, a11 float NULL, a12 float NULL, a13 float NULL, a14 float NULL, a15 float NULL, ' +
     'a16 float NULL, ANOV float NULL, delta float NULL, price float NULL, segment int NULL'

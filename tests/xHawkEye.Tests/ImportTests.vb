@@ -233,6 +233,14 @@ Public Class ImportTests
         Assert.Equal(2000.0, CDbl(dt.Rows(0)("NonSpreadMarginLot")), 3)
         Assert.Equal(3000.0, CDbl(dt.Rows(0)("Total")), 3)
         Assert.Equal(Path.GetFileName(sFile), Rows("SELECT TOP 1 FName FROM UploadFileName WHERE FType = 'SPAN' ORDER BY DataDt DESC").Rows(0)(0).ToString)
+        ' An NCO segment's file goes through SPANNEW, which keeps its risk arrays in SPAN_RiskArray for the next start.
+        Dim sNco As String = Path.Combine(Path.GetTempPath(), "nco_" & Guid.NewGuid.ToString("N") & ".spn")
+        File.WriteAllText(sNco, "<spanFile><pointInTime><clearingOrg><futPf><pfCode>SPANNCO</pfCode><fut><setlDate>" & Expiry.ToString("yyyyMMdd") &
+                          "</setlDate><p>1000</p>" & sRA & "</fut></futPf></clearingOrg></pointInTime></spanFile>")
+        Dim oNco As New clsReadSpan With {.FilePath = sNco.Replace("/"c, "\"c), .Segment = "NCO", .ConStr = g_sConnStr, .Seg = xHawkEyeStructures.Custom.ExchSegment.NCO}
+        oNco.StartReadingSpan(Nothing)
+        File.Delete(sNco)
+        Assert.Equal(80.0, CDbl(Rows("SELECT a1 FROM SPAN_RiskArray WHERE UnderLying LIKE 'SPANNCO%'").Rows(0)(0)), 3)
     End Sub
 
     ''' <summary>
