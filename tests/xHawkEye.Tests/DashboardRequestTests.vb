@@ -214,4 +214,17 @@ Public Class DashboardRequestTests
             DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'DSH03'", "DELETE FROM CUSTOMERMASTER WHERE ClientCode = 'DSH03'")
         End Try
     End Sub
+
+    ''' <summary>mdlReq_Dorlalix's combined report II sends each commodity figure in its own field: DSH01's commodity ledger (put in for this case alone).</summary>
+    <Fact>
+    Public Sub Dorlalix_CombinedReportII_SendsTheCommodityLedger()
+        Seed()
+        DatabaseTests.Exec("INSERT INTO Ledger (ClientCode, Exchange, Segment, VoucherDate, Amount, DrCr) VALUES ('DSH01', 'MCX', 'COMMODITY', GETDATE(), 3000, 'C')")
+        Try
+            Assert.Equal("300000", Ask(MessageCodes.DORLALIX_COMBINED_REP_II_REQ, GetType(ClientPosnRequest), "LoginID=DASHRM",
+                                       MessageCodes.DORLALIX_COMBINED_REP_II_REQ, GetType(stVENCombinedReportIIResponse), "stCombIIData[ClientCode=DSH01].CommLedbal"))
+        Finally
+            DatabaseTests.Exec("DELETE FROM Ledger WHERE ClientCode = 'DSH01' AND Segment = 'COMMODITY'")
+        End Try
+    End Sub
 End Class

@@ -463,11 +463,11 @@ Public Module mdlReq_Dorlalix
                         If dt.Columns.IndexOf("CollateralStockValue") <> -1 Then .CollStock = CLng(CDbl(dt.Rows(i).Item("CollateralStockValue")) * 100)
                         If dt.Columns.IndexOf("AllowMarginTrading") <> -1 Then .AllowMarginTrading = dt.Rows(i).Item("AllowMarginTrading").ToString.Trim
                         If dt.Columns.IndexOf("AllowIntraDeliveryOrders") <> -1 Then .AllowIntraDelOrder = dt.Rows(i).Item("AllowIntraDeliveryOrders").ToString.Trim
-                        If dt.Columns.IndexOf("CommLedbal") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("CommLedbal")) * 100)
-                        If dt.Columns.IndexOf("Commdayobl") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("Commdayobl")) * 100)
-                        If dt.Columns.IndexOf("Comminitialmrg") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("Comminitialmrg")) * 100)
-                        If dt.Columns.IndexOf("CommtotalCurrmrg") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("CommtotalCurrmrg")) * 100)
-                        If dt.Columns.IndexOf("Commoptionliqvalue") <> -1 Then .DPHolding = CLng(CDbl(dt.Rows(i).Item("Commoptionliqvalue")) * 100)
+                        If dt.Columns.IndexOf("CommLedbal") <> -1 Then .CommLedbal = CLng(CDbl(dt.Rows(i).Item("CommLedbal")) * 100)
+                        If dt.Columns.IndexOf("Commdayobl") <> -1 Then .Commdayobl = CLng(CDbl(dt.Rows(i).Item("Commdayobl")) * 100)
+                        If dt.Columns.IndexOf("Comminitialmrg") <> -1 Then .Comminitialmrg = CLng(CDbl(dt.Rows(i).Item("Comminitialmrg")) * 100)
+                        If dt.Columns.IndexOf("CommtotalCurrmrg") <> -1 Then .CommtotalCurrmrg = CLng(CDbl(dt.Rows(i).Item("CommtotalCurrmrg")) * 100)
+                        If dt.Columns.IndexOf("Commoptionliqvalue") <> -1 Then .Commoptionliqvalue = CLng(CDbl(dt.Rows(i).Item("Commoptionliqvalue")) * 100)
                     End With
                     If (i + 1) Mod 30 = 0 Then
                         If i = dt.Rows.Count - 1 Then Exit For
