@@ -637,15 +637,17 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXSalesPersonMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXSalesPersonMaster
 GO
--- clsBusLogic.SurveillanceAndObligations.GetSalesPersonMasterDetails (mdlReq_EVNOBEX): the sales persons (MA) of the login's clients.
+-- clsBusLogic.SurveillanceAndObligations.GetSalesPersonMasterDetails (mdlReq_EVNOBEX): the sales persons (MA) of the login's clients,
+-- each with its name (DashTargets SPERSON; the code where it has none).
 CREATE PROCEDURE dbo.Proc_EVNOBEXSalesPersonMaster
     @LoginId varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT DISTINCT MACode AS DealerId FROM dbo.DashClients
-    WHERE MACode <> '' AND (@LoginId = '' OR ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
-    ORDER BY MACode
+    SELECT C.MACode AS DealerId, ISNULL(MAX(T.EntityName), C.MACode) AS DealerName
+    FROM dbo.DashClients C LEFT JOIN dbo.DashTargets T ON T.EntityType = 'SPERSON' AND T.EntityID = C.MACode
+    WHERE C.MACode <> '' AND (@LoginId = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    GROUP BY C.MACode ORDER BY C.MACode
 END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXTradedClientDetails') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXTradedClientDetails
