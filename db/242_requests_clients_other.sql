@@ -624,15 +624,17 @@ END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXDealerMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXDealerMaster
 GO
--- clsBusLogic.SurveillanceAndObligations.GetDealerMasterDetails (mdlReq_EVNOBEX): the dealers of the login's clients.
+-- clsBusLogic.SurveillanceAndObligations.GetDealerMasterDetails (mdlReq_EVNOBEX): the dealers of the login's clients, each with its
+-- name (DashTargets DEALER; the code where it has none).
 CREATE PROCEDURE dbo.Proc_EVNOBEXDealerMaster
     @LoginId varchar(20)
 AS
 BEGIN
     SET NOCOUNT ON
-    SELECT DISTINCT DealerID AS DealerId FROM dbo.DashClients
-    WHERE DealerID <> '' AND (@LoginId = '' OR ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
-    ORDER BY DealerID
+    SELECT C.DealerID AS DealerId, ISNULL(MAX(T.EntityName), C.DealerID) AS DealerName
+    FROM dbo.DashClients C LEFT JOIN dbo.DashTargets T ON T.EntityType = 'DEALER' AND T.EntityID = C.DealerID
+    WHERE C.DealerID <> '' AND (@LoginId = '' OR C.ClientCode IN (SELECT ClientCode FROM dbo.DashLoginClients WHERE LoginID = @LoginId))
+    GROUP BY C.DealerID ORDER BY C.DealerID
 END
 GO
 IF OBJECT_ID('dbo.Proc_EVNOBEXSalesPersonMaster') IS NOT NULL DROP PROCEDURE dbo.Proc_EVNOBEXSalesPersonMaster

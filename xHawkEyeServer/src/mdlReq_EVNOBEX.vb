@@ -971,7 +971,7 @@ Module mdlReq_EVNOBEX
                     PktNo = index Mod 50
                     With sResponse.Data(PktNo)
                         .DealerID = Data.Rows(index)("DealerId").ToString.Trim
-                        .DealerName = Data.Rows(index)("DealerId").ToString.Trim
+                        .DealerName = Data.Rows(index)("DealerName").ToString.Trim
 
                     End With
                     If (index + 1) Mod 50 = 0 Then
