@@ -803,7 +803,6 @@ Public Class ServerMenuTests
     <Fact>
     Public Sub MenuTables_TakeAndListWhatTheFormsWrite()
         Dim sBank As String = Path.Combine(Path.GetTempPath, "custbank.csv")
-        File.WriteAllText(sBank, "CB01,001122,SAVINGS,State Bank,BR1,SBIN0001,Y,NSE" & vbCrLf)
         Dim sMenus As String = Path.Combine(Application.StartupPath, "FormMaster.csv")
         File.Delete(sMenus)
         DatabaseTests.Exec("DELETE FROM formmaster", "UPDATE TradeMasterImport SET FileName = '' WHERE FileType = 'NSE'")
@@ -817,20 +816,16 @@ Public Class ServerMenuTests
             ClickIn(frm, "btnUpdate")
         End Using
         Assert.Equal(3, CInt(Scalar("SELECT FUNDTRFDAY FROM FUNDTRFDAYUPDATE")))
-        Using frm As New xHawkEyeServer.frmCustBankImport
-            frm.Show()
-            Ctl(Of Control)(frm, "xtbFileName").Text = sBank
-            ClickIn(frm, "btnImport")
-        End Using
-        Assert.Equal("001122|State Bank", CStr(Scalar("SELECT AccNo + '|' + BankName FROM Customer_BankMaster WHERE ClientCode = 'CB01'")))
-        ' A file whose copy fails (an account number longer than its column) keeps the accounts already loaded.
-        File.WriteAllText(sBank, "CB02," & New String("9"c, 31) & ",SAVINGS,State Bank,BR1,SBIN0001,Y,NSE" & vbCrLf)
-        Using frm As New xHawkEyeServer.frmCustBankImport
-            frm.Show()
-            Ctl(Of Control)(frm, "xtbFileName").Text = sBank
-            ClickIn(frm, "btnImport")
-        End Using
-        Assert.Equal("001122|State Bank", CStr(Scalar("SELECT AccNo + '|' + BankName FROM Customer_BankMaster WHERE ClientCode = 'CB01'")))
+        ' The second file's copy fails (an account number longer than its column), and the accounts already loaded stay.
+        For Each sLine As String In New String() {"CB01,001122", "CB02," & New String("9"c, 31)}
+            File.WriteAllText(sBank, sLine & ",SAVINGS,State Bank,BR1,SBIN0001,Y,NSE" & vbCrLf)
+            Using frm As New xHawkEyeServer.frmCustBankImport
+                frm.Show()
+                Ctl(Of Control)(frm, "xtbFileName").Text = sBank
+                ClickIn(frm, "btnImport")
+            End Using
+            Assert.Equal("001122|State Bank", CStr(Scalar("SELECT AccNo + '|' + BankName FROM Customer_BankMaster WHERE ClientCode = 'CB01'")))
+        Next
         DatabaseTests.Exec("UPDATE TradeMasterImport SET FileName = 'C:\Trades\nsecash.txt' WHERE FileType = 'NSE'")
         Using frm As New xHawkEyeServer.frmAllTrades
             frm.Show()
