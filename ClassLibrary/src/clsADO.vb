@@ -232,6 +232,29 @@ Public Class clsADO
             Throw
         End Try
     End Function
+
+    ''' <summary>
+    ''' Runs sDeleteSql and copies dt into sTableName (as BulkCopy) in one transaction, so a failed copy
+    ''' keeps the old rows; the failure is thrown to the caller.
+    ''' </summary>
+    Public Function ReplaceTable(ByVal sDeleteSql As String, ByVal dt As DataTable, ByVal sTableName As String, ByVal sConnStr As String, _
+                                 Optional ByVal iTimeout As Integer = 30, Optional ByVal iBatchSize As Integer = 0) As Boolean
+        Using oConn As New SqlConnection(sConnStr)
+            oConn.Open()
+            Using oTran As SqlTransaction = oConn.BeginTransaction()
+                Dim oCmd As New SqlCommand(sDeleteSql, oConn, oTran)
+                oCmd.ExecuteNonQuery()
+                Using oBulk As New SqlBulkCopy(oConn, SqlBulkCopyOptions.Default, oTran)
+                    oBulk.DestinationTableName = sTableName
+                    oBulk.BulkCopyTimeout = iTimeout
+                    oBulk.BatchSize = iBatchSize
+                    oBulk.WriteToServer(dt)
+                End Using
+                oTran.Commit()
+            End Using
+        End Using
+        Return True
+    End Function
 #End Region
 
 End Class

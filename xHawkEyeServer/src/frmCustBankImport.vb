@@ -116,23 +116,8 @@ Public Class frmCustBankImport
                 ' This runs only after every line has parsed, so a parse error never empties the
                 ' table. The truncate and the copy run in one transaction, so a failed copy keeps
                 ' the old rows.
-                Using oConn As New SqlClient.SqlConnection(g_sConnStr)
-                    oConn.Open()
-                    Using oTran As SqlClient.SqlTransaction = oConn.BeginTransaction()
-                        Dim oCmd As New SqlClient.SqlCommand(m_sExecSQLstring, oConn, oTran)
-                        oCmd.ExecuteNonQuery()
-
-                        'Bulkcopy to sql table
-                        Using oBulk As New SqlClient.SqlBulkCopy(oConn, SqlClient.SqlBulkCopyOptions.Default, oTran)
-                            oBulk.DestinationTableName = "Customer_BankMaster"
-                            oBulk.BulkCopyTimeout = 300
-                            oBulk.BatchSize = 500
-                            oBulk.WriteToServer(dt)
-                        End Using
-                        oTran.Commit()
-                        m_bDumpCheck = True
-                    End Using
-                End Using
+                'Bulkcopy to sql table
+                m_bDumpCheck = m_oADO.ReplaceTable(m_sExecSQLstring, dt, "Customer_BankMaster", g_sConnStr, 300, 500)
 
                 If m_bDumpCheck = True Then
                     Dim up As New clsUploadData

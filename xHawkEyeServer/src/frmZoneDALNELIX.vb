@@ -289,7 +289,7 @@ Public Class frmZoneDALNELIX
             If rdZoneID.Checked = True Then
                 ' The stored list is replaced as a whole: the table is emptied, then every row in
                 ' dt is copied in, both in one transaction, so a failed copy keeps the old list.
-                ReplaceTable("Truncate Table ZoneId", "ZoneId")
+                oclsADO.ReplaceTable("Truncate Table ZoneId", dt, "ZoneId", g_sConnStr, 300, 500)
 
                 If sMsg <> "" Then
                     MsgBox("Data Saved Successfully, Login IDs:" + sMsg + " Does not exists")
@@ -298,7 +298,7 @@ Public Class frmZoneDALNELIX
                 End If
             Else
                 ' Remarks are saved without any check against the database.
-                ReplaceTable("Truncate Table zonermrk", "zonermrk")
+                oclsADO.ReplaceTable("Truncate Table zonermrk", dt, "zonermrk", g_sConnStr, 300, 500)
                 MsgBox("Data Saved Successfully")
             End If
 
@@ -309,27 +309,6 @@ Public Class frmZoneDALNELIX
 
         End Try
 
-    End Sub
-
-    ''' <summary>
-    ''' Runs sTruncateSql and copies dt into sTableName in one transaction; a failure rolls both back
-    ''' and is thrown on to btnSave's message.
-    ''' </summary>
-    Private Sub ReplaceTable(ByVal sTruncateSql As String, ByVal sTableName As String)
-        Using oConn As New SqlClient.SqlConnection(g_sConnStr)
-            oConn.Open()
-            Using oTran As SqlClient.SqlTransaction = oConn.BeginTransaction()
-                Dim oCmd As New SqlClient.SqlCommand(sTruncateSql, oConn, oTran)
-                oCmd.ExecuteNonQuery()
-                Using oBulk As New SqlClient.SqlBulkCopy(oConn, SqlClient.SqlBulkCopyOptions.Default, oTran)
-                    oBulk.DestinationTableName = sTableName
-                    oBulk.BulkCopyTimeout = 300
-                    oBulk.BatchSize = 500
-                    oBulk.WriteToServer(dt)
-                End Using
-                oTran.Commit()
-            End Using
-        End Using
     End Sub
 
     Private Sub c1fgZone_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles c1fgZone.KeyDown
