@@ -148,15 +148,14 @@ Friend Class clsBODProcess
         End Set
     End Property
     ''' <summary>
-    ''' A separator made only of whitespace, such as a tab or a space, is kept as given; any other is stored trimmed.
-    ''' Setting Nothing throws.
+    ''' Kept as given: clsUploadFile trims it, unless it is only whitespace, such as a tab or a space.
     ''' </summary>
     Public Property sSeparator() As String
         Get
             Return m_sSeparator
         End Get
         Set(ByVal Value As String)
-            If Value.Trim() <> "" Then m_sSeparator = Value.Trim() Else m_sSeparator = Value
+            m_sSeparator = Value
         End Set
     End Property
     Public Property sFields() As String
