@@ -168,7 +168,8 @@ Public Class DashboardRequestTests
     ''' <summary>
     ''' The client-specific families (mdlReq_ClientSpecific): one or two requests of each module for the login DASHRM, and a
     ''' figure of DSH01 (ledger 400000, cash 24000 bought, SPAN 150000 + exposure 30000) or DSH02 (ledger -25000, cheque
-    ''' 15000, SPAN 50000 + 10000) in hundredths where the reply carries them so.
+    ''' 15000, SPAN 50000 + 10000) in hundredths where the reply carries them so. Altador is mdlReq_xHawkEye's new M2M report,
+    ''' whose cash margin (the exposure) goes out as it is.
     ''' </summary>
     <Theory>
     <InlineData("Lanvira", MessageCodes.INT_ReqLanviraM2M, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.INT_ReqLanviraM2M, GetType(stAlmM2MResponse), "AlmM2MData[ClientCode=DSH01].GrossLedBal", "40000000")>
@@ -179,6 +180,7 @@ Public Class DashboardRequestTests
     <InlineData("Synergy", MessageCodes.cs_FO_GET_JOBBER_DETAILS, GetType(SynDataReqStructNew), "UserID=DASHRM", MessageCodes.cs_FO_GET_JOBBER_DETAILS, GetType(stSynJobberDashBoard), "stRespData[JobberCode=DSH01].SpanMgn", "15000000")>
     <InlineData("SRE", MessageCodes.ReqCommodityMarginSummaryII_SRE, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ReqCommodityMarginSummaryII_SRE, GetType(mdlStructMCX.stSRECommodityMarginSummaryResponse), "stSREMgnSummData[ClientCode=DSH02].UncLear", "1500000")>
     <InlineData("Enrich", MessageCodes.ENRICH_M2M_REPORT, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ENRICH_M2M_REPORT, GetType(stXM2MResponse), "XM2MData[ClientCode=DSH01].CashBuyValue", "2400000")>
+    <InlineData("Altador", MessageCodes.NewMTMReport, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.XM2M_RESP_CLIENT, GetType(stXM2MResponse), "XM2MData[ClientCode=DSH01].CashBuyValue", "30000")>
     <InlineData("Alvomex", MessageCodes.ALVOMEXSENDCOMBM2MREPORTREQUEST, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ALVOMEXSENDCOMBM2MREPORTREQUEST, GetType(stAlvomexCombinedM2MReportResponse), "stAlvomexCombM2MDt[ClientCode=DSH01].FNOMargin", "180000")>
     <InlineData("Consortium", MessageCodes.ConsortiumOverAllCashSummary, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.ConsortiumOverAllCashSummary, GetType(stCONCashSummaryResponse), "stSummData[ClientCode=DSH02].LedgerBal", "-2500000")>
     <InlineData("Dorlalix", MessageCodes.DORLALIX_SUMM_REQ, GetType(ClientPosnRequest), "LoginID=DASHRM", MessageCodes.DORLALIX_SUMM_REQ, GetType(stVenSummResponse), "SummData[ClientCode=DSH02].LedBal", "-2500000")>

@@ -59,7 +59,7 @@ Partial Module mdlReq_xHawkEye
                         If oDtMoM.Columns.IndexOf("Cashmargin") <> -1 Then .CashBuyValue = oDtMoM.Rows(i)("Cashmargin")
                         If oDtMoM.Columns.IndexOf("Splmargin") <> -1 Then .SMgn = oDtMoM.Rows(i)("Splmargin")
                         If oDtMoM.Columns.IndexOf("CashMTM") <> -1 Then .CMTM = oDtMoM.Rows(i)("CashMTM")
-                        If oDtMoM.Columns.IndexOf("HoldValue") <> -1 Then .CashBuyValue = oDtMoM.Rows(i)("HoldValue")
+                        If oDtMoM.Columns.IndexOf("HoldValue") <> -1 Then .BODGHVPerc = oDtMoM.Rows(i)("HoldValue")
                         If oDtMoM.Columns.IndexOf("HoldMTM") <> -1 Then .TodaysCURRMTM = oDtMoM.Rows(i)("HoldMTM")
                         If oDtMoM.Columns.IndexOf("FOTurnOver") <> -1 Then .TurnOver = oDtMoM.Rows(i)("FOTurnOver")
                         If oDtMoM.Columns.IndexOf("CashTurnOver") <> -1 Then .CTurnover = oDtMoM.Rows(i)("CashTurnOver")
