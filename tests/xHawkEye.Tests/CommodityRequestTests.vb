@@ -80,6 +80,9 @@ Public Class CommodityRequestTests
                 DatabaseTests.Exec("DELETE FROM SPANNEW WHERE ScripName = '" & sSym & "'")
                 DatabaseTests.Exec("INSERT INTO SPANNEW (ScripName, LotSize, ClosePrice, SPANMgnPerLot, ExpMgnPerLot, Expirydt, Seg) VALUES ('" & sSym & "', 1, 61, 7.25, 0, '20270205', " & sSeg & ")")
             Next
+            ' A cash buy of 73 SXCASH at 51, which the MCX-SX cash scrip-wise request reads.
+            DatabaseTests.Exec("INSERT INTO Trades (Seg, Exch, ExchType, TradeDate, TradeTime, ClientCode, BranchID, ScripCode, Symbol, Series, BuySell, Qty, Rate, Value, TradeNo, OrderNo, TerminalID) " &
+                 "VALUES (0, 'N', 'C', GETDATE(), GETDATE(), 'CMX01', 'BR01', '1099', 'SXCASH', 'EQ', 'B', 73, 51, 3723, '80010', '8001', '201')")
             m_bSeeded = True
         End SyncLock
     End Sub
@@ -263,6 +266,7 @@ Public Class CommodityRequestTests
     <InlineData(MessageCodes.MCXSX_Long_Short_Report, "P", "", MessageCodes.MCXSX_Long_Short_Report_Res, "CMX01", 3660.0)>
     <InlineData(MessageCodes.MCXSX_Req_Scrip_Wise_Margin, "P", "", MessageCodes.MCXSX_Req_Scrip_Wise_Margin_Res, "SXFUT", 435.0)>
     <InlineData(MessageCodes.MCXSX_Req_Naked_Short, "X", "", MessageCodes.MCXSX_Req_Naked_Short_Res, "CMX01", 100.0, "CMX02")>
+    <InlineData(MessageCodes.MCXSX_Client_Scrip_Wise_Cash_Request, "P", "SXCASH", MessageCodes.MCXSX_All_Cl_Scrip_Wise_Cash_Qty_Res, "CMX01", 73.0)>
     Public Sub MCXSX_RequestAnswersFromTheRows(ByVal MsgCd As MessageCodes, ByVal sKind As String, ByVal sClient As String,
                                                ByVal RepCd As MessageCodes, ByVal sText As String, ByVal dValue As Double, Optional ByVal sAbsent As String = "")
         Dim aPayLoad() As Byte = Ask(MsgCd, sKind, sClient, RepCd)

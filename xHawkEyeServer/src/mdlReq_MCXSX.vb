@@ -1145,10 +1145,10 @@ Module mdlReq_MCXSX
                         Pktcount -= 1
                         oClPosDataRes.Pktcount = Pktcount
                         ConvertDtSttoStru(oClPosDataRes, dtClientDetails.Rows(iRow), ClientCntr, False)
-                        ' "C" answers under MCXSX_Client_Scrip_Wise_Cash_Request. Every other
+                        ' "C" answers under MCXSX_All_Cl_Scrip_Wise_Cash_Qty_Res, the cash reply. Every other
                         ' segment answers under the universal FNO reply.
                         If segment = "C" Then
-                            SendData2Clients(oClPosDataRes, MessageCodes.MCXSX_Client_Scrip_Wise_Cash_Request, SocketID)
+                            SendData2Clients(oClPosDataRes, MessageCodes.MCXSX_All_Cl_Scrip_Wise_Cash_Qty_Res, SocketID)
                         Else
                             SendData2Clients(oClPosDataRes, MessageCodes.MCXSX_Req_ScripWise_FNO_Qty_Res_Universal, SocketID)
                         End If
@@ -1165,7 +1165,7 @@ Module mdlReq_MCXSX
                     Pktcount -= 1
                     oClPosDataRes.Pktcount = Pktcount
                     If segment = "C" Then
-                        SendData2Clients(oClPosDataRes, MessageCodes.MCXSX_Client_Scrip_Wise_Cash_Request, SocketID)
+                        SendData2Clients(oClPosDataRes, MessageCodes.MCXSX_All_Cl_Scrip_Wise_Cash_Qty_Res, SocketID)
                     Else
                         SendData2Clients(oClPosDataRes, MessageCodes.MCXSX_Req_ScripWise_FNO_Qty_Res_Universal, SocketID)
                     End If
