@@ -2079,16 +2079,15 @@ Partial Public Module mdlStructures
         <Description("Client Position Report")> ClientPositionFenlario = 19387
         <Description("DGCXAllEXCHSummary")> DGCXAllEXCHSummary = 19388
         ''' <summary>
-        ''' Codes 20001–20010 are declared after 19388 and before the 50000 run. PledgeHistDates
-        ''' at 20005 shares its number with SaveReconcileQty.
+        ''' Codes 20001–20010 are declared after 19388 and before the 50000 run.
         ''' </summary>
         <Description("MaalPhodoCashMTM1")> MaalPhodoCashMTM1 = 20001
         <Description("MaalPhodoCashMTM2")> MaalPhodoCashMTM2 = 20002
         <Description("OnlineRiskMonitor")> OnlineRiskMonitor = 20003
         <Description("PledgeHistory")> PledgeHistory = 20004
         ''' <summary>
-        ''' PledgeHistDates is 20005, the same value as SaveReconcileQty, which is declared
-        ''' further down.
+        ''' PledgeHistDates is 20005. SaveReconcileQty, which is declared further down, has a
+        ''' number of its own (50033).
         ''' </summary>
         <Description("PledgeHistDates")> PledgeHistDates = 20005
         <Description("OnlineRiskMonitorFamily")> OnlineRiskMonitorFamily = 20006
@@ -2098,7 +2097,7 @@ Partial Public Module mdlStructures
         <Description("OnlineRiskMonitorDetails")> OnlineRiskMonitorDetails = 20010
         ''' <summary>
         ''' Codes 50001–50035 hold the MCX online monitor, client master, trade reconcile and
-        ''' RMS approval codes. Code 50033 has no member.
+        ''' RMS approval codes. Code 50033 is SaveReconcileQty, declared after AlertSettings.
         ''' </summary>
         <Description("OnlineMonitor_MCX")> OnlineMonitor_MCX = 50001
         <Description("OmmOITMOIV_MCX")> OmmOITMOIV_MCX = 50002
@@ -2140,10 +2139,10 @@ Partial Public Module mdlStructures
         <Description("Alerts")> Alerts = 50034
         <Description("AlertSettings")> AlertSettings = 50035
         ''' <summary>
-        ''' SaveReconcileQty is 20005, the same value as PledgeHistDates, and it is declared
-        ''' after the 50000 run. A Select Case on 20005 cannot route these two apart.
+        ''' SaveReconcileQty is 50033, the free number after TradeReconcileStatus, and it is
+        ''' declared after the 50000 run.
         ''' </summary>
-        <Description("SaveReconcileQty")> SaveReconcileQty = 20005
+        <Description("SaveReconcileQty")> SaveReconcileQty = 50033
         ''' <summary>
         ''' Codes 19420–19478 are declared after the 50000 run. Numerically they follow 19388,
         ''' with 19389–19419, 19422 and 19459 having no member.
