@@ -15,11 +15,9 @@ Partial Public Module mdlStructures
     ''' </summary>
     Public Enum MessageCodes As UInt16
         ''' <summary>
-        ''' ScripDetailRequest and LogOffRequest are both 3. A message carrying code 3 cannot
-        ''' say by its code which of the two was meant. Reading the name or caption back from
-        ''' the value gives only one of them.
+        ''' ScripDetailRequest is 91, next to RemoveScripFromBcast (92) and apart from LogOffRequest (3).
         ''' </summary>
-        <Description("")> ScripDetailRequest = 3
+        <Description("")> ScripDetailRequest = 91
         <Description("")> RemoveScripFromBcast = 92
         ''' <summary>
         ''' Request and reply codes mostly sit next to each other, request first. Odd or even
@@ -29,7 +27,7 @@ Partial Public Module mdlStructures
         <Description("")> LoginRequest = 1
         <Description("")> LoginResponse = 2
         ''' <summary>
-        ''' Shares 3 with ScripDetailRequest, so a handler keyed on the code receives both.
+        ''' LogOffRequest is 3, with its reply LogOffResponse at 4.
         ''' </summary>
         <Description("")> LogOffRequest = 3
         <Description("")> LogOffResponse = 4
