@@ -73,5 +73,11 @@ Public Class LimitTests
         ' Two approval entries of 30000 each fill the 60000 left: each entry is checked with its own sum.
         stApp.LimitApprovalArray(0).AppAmt = 30000
         Assert.True(oBL.LimitApproval(New ArrayList From {stApp, stApp}).bStatus)
+        ' A status file whose first row has a status the upload does not know fails, though its last row is stored.
+        Dim stBU As New Lmt.BUBranchRequest
+        stBU.BUploadDet = New Lmt.BUploadData(49) {}
+        stBU.BUploadDet(0).LimitId = iReqId : stBU.BUploadDet(0).StatusFile = "CLEARED" : stBU.BUploadDet(0).UpdatedBy = "LMTBM1" : stBU.BUploadDet(0).Remark = "x"
+        stBU.BUploadDet(1).LimitId = iReqId : stBU.BUploadDet(1).StatusFile = "UPDATED" : stBU.BUploadDet(1).UpdatedBy = "LMTBM1" : stBU.BUploadDet(1).Remark = "cleared"
+        Assert.False(oBL.BUStatus(New ArrayList From {stBU}).bStatus)
     End Sub
 End Class

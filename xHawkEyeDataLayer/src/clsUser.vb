@@ -102,6 +102,7 @@ Public Class clsUser
             Dim dAmount As Double
             Dim tQry, sErrQry As String
             Dim iStatus As Boolean
+            Dim bFailed As Boolean
             CreateUploadLog("Limit Status Updation Accounts", "Limit", Me.ConnectionString, "Started")
             For i = 0 To (alData.Count - 1)
                 oLimitUpdate = CType(alData(i), clsLimit.BUBranchRequest)
@@ -125,11 +126,12 @@ Public Class clsUser
 
                         End If
                         iStatus = RunSql(sErrQry, oLimitUpdate.BUploadDet(j).LimitId, oLimitUpdate.BUploadDet(j).UpdatedBy.Trim)
+                        If Not iStatus Then bFailed = True
                         RunSql(tQry, oLimitUpdate.BUploadDet(j).LimitId, oLimitUpdate.BUploadDet(j).Remark.Trim)
                     End If
                 Next
             Next
-            If iStatus = True Then
+            If iStatus = True And Not bFailed Then
                 BUStatus.bStatus = True
                 CreateUploadLog("Limit Status Updation Accounts", "Limit", Me.ConnectionString, "Success")
             Else
