@@ -79,5 +79,6 @@ Public Class LimitTests
         stBU.BUploadDet(0).LimitId = iReqId : stBU.BUploadDet(0).StatusFile = "CLEARED" : stBU.BUploadDet(0).UpdatedBy = "LMTBM1" : stBU.BUploadDet(0).Remark = "x"
         stBU.BUploadDet(1).LimitId = iReqId : stBU.BUploadDet(1).StatusFile = "UPDATED" : stBU.BUploadDet(1).UpdatedBy = "LMTBM1" : stBU.BUploadDet(1).Remark = "cleared"
         Assert.False(oBL.BUStatus(New ArrayList From {stBU}).bStatus)
+        Assert.False(oBL.BUBouncedChqStatus(New ArrayList From {stBU}).bStatus)
     End Sub
 End Class

@@ -156,6 +156,7 @@ Public Class clsUser
             Dim dAmount As Double
             Dim tQry, sErrQry As String
             Dim iStatus As Boolean
+            Dim bFailed As Boolean
             CreateUploadLog("Bounced cheques status updation", "Limit", Me.ConnectionString, "Started")
             For i = 0 To (alData.Count - 1)
                 oLimitUpdate = CType(alData(i), clsLimit.BUBranchRequest)
@@ -179,11 +180,12 @@ Public Class clsUser
 
                         End If
                         iStatus = RunSql(sErrQry, oLimitUpdate.BUploadDet(j).LimitId, oLimitUpdate.BUploadDet(j).UpdatedBy.Trim)
+                        If Not iStatus Then bFailed = True
                         RunSql(tQry, oLimitUpdate.BUploadDet(j).LimitId, oLimitUpdate.BUploadDet(j).Remark.Trim)
                     End If
                 Next
             Next
-            If iStatus = True Then
+            If iStatus = True And Not bFailed Then
                 BUBouncedChqStatus.bStatus = True
                 CreateUploadLog("Bounced cheques status updation", "Limit", Me.ConnectionString, "Success")
             Else
