@@ -57,6 +57,7 @@ Partial Public Class clsLimit
             Dim oClsADO As New clsADO
             Dim sSQL As String = ""
             Dim bFlag As Boolean = False
+            Dim bFailed As Boolean = False
 
             For k = 0 To alData.Count - 1
                 oClsPOUTData = CType(alData.Item(k), xHawkEyeStructures.clsLimit.POUT)
@@ -72,8 +73,8 @@ Partial Public Class clsLimit
                             ",PODNO=@PODNO" &
                             ",Vendor=@Vendor" &
                             " WHERE ReqId=@ReqId "
-                        ' bFlag is overwritten on every row, so the message reflects only the last
-                        ' update that ran. If no row qualifies, it stays False.
+                        ' bFlag is overwritten on every row, and bFailed keeps any row that failed. If
+                        ' no row qualifies, bFlag stays False.
                         bFlag = ExecuteUpdate(sSQL,
                             New SqlParameter("@CustomerId", oClsPOUTData.POUTData(i).ClientCode.Trim),
                             New SqlParameter("@Segment", oClsPOUTData.POUTData(i).Segment.Trim),
@@ -83,13 +84,14 @@ Partial Public Class clsLimit
                             New SqlParameter("@PODNO", oClsPOUTData.POUTData(i).PODNO.Trim),
                             New SqlParameter("@Vendor", oClsPOUTData.POUTData(i).VENDOR.Trim),
                             New SqlParameter("@ReqId", oClsPOUTData.POUTData(i).ReqID))
+                        If Not bFlag Then bFailed = True
                     End If
                 Next
             Next
 
             ' bStatus is True in both branches, so callers must read Msg to tell the outcomes
             ' apart. bStatus is False only when an exception reaches the outer Catch.
-            If bFlag = True Then
+            If bFlag = True And Not bFailed Then
                 mReturn.bStatus = True
                 mReturn.Msg = "Uploaded successfully"
             Else
