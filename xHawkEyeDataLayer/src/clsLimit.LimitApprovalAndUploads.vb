@@ -147,6 +147,7 @@ Partial Public Class clsLimit
             Dim oClsADO As New clsADO
             Dim sSQL As String = ""
             Dim bFlag As Boolean = False
+            Dim bFailed As Boolean = False
 
             For k = 0 To alData.Count - 1
                 oClsPOUTData = CType(alData.Item(k), xHawkEyeStructures.clsLimit.POUT)
@@ -159,11 +160,12 @@ Partial Public Class clsLimit
                             New SqlParameter("@PODNO", oClsPOUTData.POUTData(i).PODNO.Trim),
                             New SqlParameter("@Vendor", oClsPOUTData.POUTData(i).VENDOR.Trim),
                             New SqlParameter("@ReqId", oClsPOUTData.POUTData(i).ReqID))
+                        If Not bFlag Then bFailed = True
                     End If
                 Next
             Next
 
-            If bFlag = True Then
+            If bFlag = True And Not bFailed Then
                 mReturn.bStatus = True
                 mReturn.Msg = "Uploaded successfully"
             Else
