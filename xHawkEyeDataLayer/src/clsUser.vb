@@ -796,7 +796,7 @@ Public Class clsUser
 
                 Dim iSrno As Integer = CType(oADO.ExecuteScalarQuery("SELECT MAX(Srno) FROM LimitRequest WITH(nolock)", Me.ConnectionString), Integer)
                 sQry = "INSERT INTO LimitRequestPaymentDetails  (SrNo,REqId,Comp_Bank_Name,Comp_Bank_ACNo,PaymentMode,IsNewAc, Client_Bank_Name,ClientBankAccNo,DepositDate,MICRNO,ChqRefNo,Remarks,Chq_Date,ReqAmt,DepositMode)  VALUES(" & iSrno & "," & iReqId & ",@p0,@p1,@p2,@p3,@p4,@p5," & SecondsFrom1980(stLimitRequest.ReqDate) & ", @p6,@p7,@p8," & SecondsFrom1980(stLimitRequest.ChqDate) & ",@p9,@p10)"
-                SaveLimitRequest.bStatus = RunSql(sQry, stLimitRequest.CompanyBankName.Trim, stLimitRequest.CompanyBankAccNo.Trim, stLimitRequest.PaymentOption.Trim, CStr(stLimitRequest.bIsNew), stLimitRequest.BankName.Trim, stLimitRequest.BankAccNo.Trim, " " & stLimitRequest.MicrNo.Trim, stLimitRequest.ChqRefNo.Trim, stLimitRequest.Remark.Trim, stLimitRequest.ReqAmt, stLimitRequest.Mode.Trim)
+                SaveLimitRequest.bStatus = RunSql(sQry, stLimitRequest.CompanyBankName.Trim, stLimitRequest.CompanyBankAccNo.Trim, stLimitRequest.PaymentOption.Trim, CStr(stLimitRequest.bIsNew), stLimitRequest.BankName.Trim, stLimitRequest.BankAccNo.Trim, " " & stLimitRequest.MicrNo.Trim, stLimitRequest.ChqRefNo.Trim, stLimitRequest.Remark.Trim, stLimitRequest.ReqAmt, stLimitRequest.Mode.Trim) And SaveLimitRequest.bStatus
 
                 sQry0 = "INSERT INTO LimitRequestTransaction  (SrNo,ReqId,Status,Amt,UpdatedBy,UpdatedOn) " & "VALUES(" & iSrno & "," & iReqId & ",1,@p0,@p1," & SecondsFrom1980(Date.Now) & ")"
                 RunSql(sQry0, stLimitRequest.ReqAmt, stLimitRequest.RequestedBy.Trim)
