@@ -256,6 +256,12 @@ Partial Public Class Engine
                                                                 Dim d As Double
                                                                 Return If(Not IsNull(a) AndAlso Double.TryParse(Conv.ToStr(a), NumberStyles.Float, CultureInfo.InvariantCulture, d), 1L, 0L)
                                                             End Function, True)
+        Conn.CreateFunction(Of Object, Object, Object)("parsename", Function(s, n)
+                                                                       If IsNull(s) OrElse IsNull(n) Then Return DBNull.Value
+                                                                       Dim a = Conv.ToStr(s).Split("."c)
+                                                                       Dim i = a.Length - CInt(Conv.ToLong(n))
+                                                                       Return If(i < 0 OrElse i >= a.Length, DBNull.Value, CObj(a(i)))
+                                                                   End Function, True)
         Conn.CreateFunction(Of Object)("newid", Function() Guid.NewGuid().ToString().ToUpperInvariant(), False)
         Conn.CreateFunction(Of Object, Object)("year", Function(a) DatePartOf("year", a), True)
         Conn.CreateFunction(Of Object, Object)("month", Function(a) DatePartOf("month", a), True)
