@@ -196,7 +196,7 @@ Public Class clsUploadFile
                         ' "AB" and "ABCDEFG" becomes "ABCDE".
                         objRow(j) = fields(j).PadRight(iLen + 1).Remove(iLen).TrimEnd
                     ElseIf objTmp(0).ToString = "datetime" OrElse objTmp(0).ToString = "smalldatetime" OrElse objTmp(0).ToString = "text" _
-                        OrElse objTmp(0).ToString = "nvarchar" OrElse objTmp(0).ToString = "nchar" Then
+                        OrElse objTmp(0).ToString = "nvarchar" OrElse objTmp(0).ToString = "nchar" OrElse objTmp(0).ToString = "date" Then
                         ' Datetime and numeric text is stored as a string, and the DataTable
                         ' column does the conversion.
                         objRow(j) = fields(j)

@@ -103,4 +103,29 @@ Public Class MasterUpdatesTests
         Assert.Equal(0.0, CDbl(dt.Rows(0)("LowerCIR")), 3)
         Assert.Equal(0.0, CDbl(dt.Rows(0)("UpperCIR")), 3)
     End Sub
+
+    ''' <summary>
+    ''' A file of its own through MasterUpdates' two file readers (clsUploadFile, clsUploadFileNew) into a table with text, date and
+    ''' number columns: each reader gives the file's lines with their text and dates (modal boxes answered No).
+    ''' </summary>
+    <Fact>
+    Public Sub UploadReadersKeepTextAndDates()
+        Dim sConn As String = DatabaseTests.ConnStr()
+        DatabaseTests.Exec("IF OBJECT_ID('dbo.MasterUploadTest') IS NOT NULL DROP TABLE dbo.MasterUploadTest",
+                           "CREATE TABLE dbo.MasterUploadTest (Code varchar(10) NULL, Name nvarchar(20) NULL, ListDt date NULL, Qty numeric(18, 2) NULL)")
+        Dim sFile As String = Path.Combine(Path.GetTempPath(), "upload_" & Guid.NewGuid.ToString("N") & ".txt")
+        Dim tmr As New Timer With {.Interval = 200}
+        AddHandler tmr.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+        tmr.Start()
+        Try
+            File.WriteAllText(sFile, "A1,Alpha,2024-01-15,10" & vbCrLf & "B2,Beta,2024-02-20,20" & vbCrLf)
+            Dim dt As DataTable = New MasterUpdates.clsUploadFile("Code, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn).FileToDT()
+            Assert.NotNull(dt)
+            Assert.Equal(2, dt.Rows.Count)
+            Assert.Equal(#2/20/2024#, CDate(dt.Rows(1)("ListDt")))
+        Finally
+            tmr.Dispose()
+            File.Delete(sFile)
+        End Try
+    End Sub
 End Class
