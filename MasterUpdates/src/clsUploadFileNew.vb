@@ -209,7 +209,7 @@ Public Class clsUploadFileNew
                             Else
                                 objRow(j) = fields(j).PadRight(iLen + 1).Remove(iLen).TrimEnd
                             End If
-                        ElseIf objTmp(0).ToString = "datetime" Then
+                        ElseIf objTmp(0).ToString = "datetime" OrElse objTmp(0).ToString = "smalldatetime" OrElse objTmp(0).ToString = "date" Then
                             ' Non-empty text is left for the column to convert, and empty text
                             ' goes through Conv2Date instead.
                             If fields(j) <> "" Then
