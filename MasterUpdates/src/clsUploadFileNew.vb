@@ -186,7 +186,11 @@ Public Class clsUploadFileNew
 
             ' Skips the given number of header and footer pieces. With 5 pieces, one header line
             ' and one footer line, pieces 1 to 3 are loaded.
-            For iCnt = iStart To lines.GetUpperBound(0) - m_iNoofLine2Ignorefromftr
+            ' A blank last piece, the text after a trailing separator, is no line, so the footer
+            ' lines are counted before it.
+            Dim iEnd As Integer = lines.GetUpperBound(0)
+            If lines(iEnd).Trim() = "" Then iEnd -= 1
+            For iCnt = iStart To iEnd - m_iNoofLine2Ignorefromftr
                 ' Blank and whitespace-only lines are skipped rather than loaded as rows. This
                 ' includes the empty piece after a trailing separator.
                 If lines(iCnt).Trim() <> "" Then

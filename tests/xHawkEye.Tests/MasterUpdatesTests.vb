@@ -127,6 +127,7 @@ Public Class MasterUpdatesTests
             File.WriteAllText(sFile, "HDR,2" & vbLf & "A1,Alpha,2024-01-15,10" & vbLf & "B2,Beta,2024-02-20,20" & vbLf & "TRL,2" & vbLf)
             dt = New MasterUpdates.clsUploadFileNew("Code, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn, ",", "10", 1, 1).FileToDT()
             Assert.NotNull(dt)
+            Assert.Equal(2, dt.Rows.Count)
             Assert.Equal(#2/20/2024#, CDate(dt.Rows(1)("ListDt")))
         Finally
             tmr.Dispose()
