@@ -213,6 +213,9 @@ Public Class clsUploadFileNew
                             Else
                                 objRow(j) = fields(j).PadRight(iLen + 1).Remove(iLen).TrimEnd
                             End If
+                        ElseIf objTmp(0).ToString = "nvarchar" OrElse objTmp(0).ToString = "nchar" OrElse objTmp(0).ToString = "text" Then
+                            ' Unicode and long text is kept as text, trailing spaces dropped.
+                            objRow(j) = fields(j).TrimEnd
                         ElseIf objTmp(0).ToString = "datetime" OrElse objTmp(0).ToString = "smalldatetime" OrElse objTmp(0).ToString = "date" Then
                             ' Non-empty text is left for the column to convert, and empty text
                             ' goes through Conv2Date instead.

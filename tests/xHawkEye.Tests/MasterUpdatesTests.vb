@@ -128,6 +128,7 @@ Public Class MasterUpdatesTests
             dt = New MasterUpdates.clsUploadFileNew("Code, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn, ",", "10", 1, 1).FileToDT()
             Assert.NotNull(dt)
             Assert.Equal(2, dt.Rows.Count)
+            Assert.Equal("Beta", dt.Rows(1)("Name").ToString)
             Assert.Equal(#2/20/2024#, CDate(dt.Rows(1)("ListDt")))
         Finally
             tmr.Dispose()
