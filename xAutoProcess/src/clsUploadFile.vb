@@ -231,13 +231,14 @@ Public Class clsUploadFile
                 ' unset.
                 For nCol = 0 To sText.GetUpperBound(0)
                     oField = DirectCast(htColTypes(dt.Columns(nCol).ColumnName.ToUpper()), Object())
-                    If oField(0).ToString() = "varchar" Then
+                    If oField(0).ToString() = "varchar" OrElse oField(0).ToString() = "char" Then
                         ' Padding to size+1 keeps Remove(size) inside the string, so values are
                         ' cut to the column length. With size 5, "ABCDEFG" becomes "ABCDE" and
                         ' "AB" stays "AB".
                         Dim size As Integer = CInt(oField(1))
                         drNew(nCol) = sText(nCol).PadRight(size + 1).Remove(size).TrimEnd()
-                    ElseIf oField(0).ToString() = "datetime" Then
+                    ElseIf oField(0).ToString() = "datetime" OrElse oField(0).ToString() = "smalldatetime" OrElse oField(0).ToString() = "date" _
+                        OrElse oField(0).ToString() = "text" OrElse oField(0).ToString() = "nvarchar" OrElse oField(0).ToString() = "nchar" Then
                         ' Passed as text; the DataTable column converts it.
                         drNew(nCol) = sText(nCol)
                     ElseIf oField(0).ToString() = "numeric" Then
