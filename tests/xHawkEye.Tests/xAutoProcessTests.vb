@@ -27,8 +27,8 @@ Public Class xAutoProcessTests
     End Sub
 
     ''' <summary>
-    ''' A file of its own through xAutoProcess' file reader (clsUploadFile) into a table with text, date and number columns: the
-    ''' lines come back with their text and dates (modal boxes answered No).
+    ''' A file of its own through xAutoProcess' file reader (clsUploadFile) into a table with text, date and number columns: every
+    ''' line comes back, the last one with no line break after it, with its text and dates (modal boxes answered No).
     ''' </summary>
     <Fact>
     Public Sub UploadReaderKeepsEveryLineWithItsTextAndDates()
@@ -46,6 +46,9 @@ Public Class xAutoProcessTests
             Assert.Equal("EQ", dt.Rows(0)("Series").ToString)
             Assert.Equal("Alpha", dt.Rows(0)("Name").ToString)
             Assert.Equal(#1/15/2024#, CDate(dt.Rows(0)("ListDt")))
+            ' The last line, with no line break after it, is loaded too.
+            Assert.Equal(2, dt.Rows.Count)
+            Assert.Equal("Beta", dt.Rows(1)("Name").ToString)
         Finally
             tmr.Dispose()
             File.Delete(sFile)

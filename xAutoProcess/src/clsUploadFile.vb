@@ -219,9 +219,10 @@ Public Class clsUploadFile
             oField = Nothing
 
             nIndex = IIf(m_bIgnoreFirstLine, 1, 0)
-            ' The last split element is never loaded. When the file ends with a line break it is
-            ' the empty tail, but a final line without one is dropped.
-            For nRow = nIndex To (sSplitLines.GetUpperBound(0) - 1)
+            ' The last split element is loaded only when it holds text. It is the empty tail
+            ' after a trailing line break.
+            For nRow = nIndex To sSplitLines.GetUpperBound(0)
+                If nRow = sSplitLines.GetUpperBound(0) AndAlso sSplitLines(nRow) = "" Then Exit For
                 sText = Split(sSplitLines(nRow), m_sSplitBy)
 
                 drNew = dt.NewRow
