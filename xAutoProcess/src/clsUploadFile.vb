@@ -278,7 +278,7 @@ Public Class clsUploadFile
         Try
 
             ' Single quotes in the table name are doubled so the name stays one SQL literal.
-            Dim sSql As String = "SELECT c.name, t.name datatype, c.length FROM SysColumns c inner join systypes t on c.xtype=t.xtype WHERE id IN (SELECT id FROM sysobjects WHERE name ='" & m_sTableName.Replace("'", "''") & "') ORDER BY C.ColID "
+            Dim sSql As String = "SELECT c.name, t.name datatype, c.length FROM SysColumns c inner join systypes t on c.xusertype=t.xusertype WHERE id IN (SELECT id FROM sysobjects WHERE name ='" & m_sTableName.Replace("'", "''") & "') ORDER BY C.ColID "
             Dim dt As DataTable
             Dim nCnt As Integer
 
