@@ -155,8 +155,8 @@ Public Class clsWinScp
             ' Ticks are 100-nanosecond units counted from StartDownload.
             Dim ts As TimeSpan = TimeSpan.FromTicks(Now.Ticks - m_StartTime)
             sElapsedTime = "Elapsed Time: " & String.Format("{0:00}:{1:00}:{2:00}", ts.TotalHours, ts.Minutes, ts.Seconds)
-            ' Bytes moved since the previous call, so the speed covers one timer interval. 250000
-            ' bytes gives "250.00 KB/s".
+            ' The bytes per second the session last reported (session_FileTransferProgress puts them
+            ' past m_iPrevBytes). 250000 bytes gives "250.00 KB/s".
             Dim iCurrentBytes As Long = m_iCurrBytes - m_iPrevBytes
             sSpeed = "Speed: " & (iCurrentBytes / 1000).ToString("#.00") & " KB/s"
             m_iPrevBytes = m_iCurrBytes
@@ -292,8 +292,11 @@ Public Class clsWinScp
 
     Private Sub session_FileTransferProgress(ByVal sender As Object, ByVal e As WinSCP.FileTransferProgressEventArgs) Handles m_session.FileTransferProgress
         Try
-            m_iCurrBytes = Conv2Lng(e.FileProgress)
-            RaiseEvent EchoProgress(m_sKey, Conv2Int(e.FileProgress), Conv2Int(e.OverallProgress), Conv2Int(e.FileProgress))
+            ' FileProgress and OverallProgress are fractions (0 to 1) and CPS is bytes per second; the
+            ' event carries no byte counts, so the bar gets the file's percentage and the byte totals
+            ' go as 0 (not known). DownloadProgress reads the speed as the bytes past m_iPrevBytes.
+            m_iCurrBytes = m_iPrevBytes + e.CPS
+            RaiseEvent EchoProgress(m_sKey, Conv2Int(e.FileProgress * 100), 0, 0)
         Catch ex As Exception
             ErrorLog(ex)
             RaiseEvent EchoError(ex, m_sKey)

@@ -44,12 +44,13 @@ Namespace WinSCP
         Public Property Data() As String
     End Class
 
-    ''' <summary>FileProgress and OverallProgress are percentages (0 to 100) of the current file and of the whole operation.</summary>
+    ''' <summary>FileProgress and OverallProgress are fractions (0 to 1) of the current file and of the whole operation; CPS is the speed in bytes per second.</summary>
     Public Class FileTransferProgressEventArgs
         Inherits EventArgs
         Public Property FileName() As String
         Public Property FileProgress() As Double
         Public Property OverallProgress() As Double
+        Public Property CPS() As Integer
     End Class
 
     Public Class TransferEventArgs
@@ -157,7 +158,7 @@ Namespace WinSCP
             Dim oTransfer As New TransferEventArgs With {.FileName = sRemotePath, .Destination = sLocalFile}
             Try
                 Dim eStatus As FtpStatus = Client.DownloadFile(sLocalFile, sRemotePath, FtpLocalExists.Overwrite, FtpVerify.None,
-                    Sub(p As FtpProgress) RaiseEvent FileTransferProgress(Me, New FileTransferProgressEventArgs With {.FileName = sRemotePath, .FileProgress = p.Progress, .OverallProgress = p.Progress}))
+                    Sub(p As FtpProgress) RaiseEvent FileTransferProgress(Me, New FileTransferProgressEventArgs With {.FileName = sRemotePath, .FileProgress = p.Progress / 100, .OverallProgress = p.Progress / 100, .CPS = CInt(p.TransferSpeed)}))
                 If eStatus <> FtpStatus.Success Then Throw New IOException("Download of " & sRemotePath & " failed.")
                 If bRemove Then Client.DeleteFile(sRemotePath)
             Catch ex As Exception
