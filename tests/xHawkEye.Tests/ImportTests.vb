@@ -145,6 +145,33 @@ Public Class ImportTests
     End Sub
 
     ''' <summary>
+    ''' Transaction > MCX GiveUp Trades Import (frmTradesImport as its menu opens it), Start with today's MCX scrip master
+    ''' in: the read logs to the MCX give-up log.
+    ''' </summary>
+    <Fact>
+    Public Sub McxGiveUpTradesImport_LogsToItsOwnFile()
+        g_sConnStr = DatabaseTests.ConnStr()
+        Assert.True(New clsADO().ExecuteNonQuery("DELETE FROM ScripMasterMCX WHERE ScripCode = 880023", g_sConnStr))
+        Assert.True(New clsADO().ExecuteNonQuery("INSERT INTO ScripMasterMCX (Exch, ExchType, ScripCode, Name, RecordUpdatedOn) VALUES ('M', 'N', 880023, 'GUTEST', " & CLng((Now - #1/1/1980#).TotalSeconds) & ")", g_sConnStr))
+        Dim tp As Type = GetType(frmTradesImport)
+        Dim eFlags As Reflection.BindingFlags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using tmrAnswer As New Windows.Forms.Timer With {.Interval = 200}
+            AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
+            tmrAnswer.Start()
+            Using frm As New frmTradesImport With {.UploadType = eUploadType.MCXGiveUpTradeImport}
+                frm.Show()
+                CType(frm.Controls.Find("btnStartReading", True)(0), Windows.Forms.Button).PerformClick()
+                Dim dtEnd As Date = Now.AddMilliseconds(500)
+                Do While Now < dtEnd
+                    Windows.Forms.Application.DoEvents()
+                Loop
+                Assert.EndsWith("\logs\MCXNewUploadLog" & Now.ToString("yyMMdd") & ".txt", CType(tp.GetField("m_TrdReadLog", eFlags).GetValue(frm), clsWriteLog).FileName)
+                frm.Close()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' A configured upload (group sGroup of FileImport) of a file of its own through its class (xHawkEyeServer clsUploadData, as
     ''' frmFileImport and the automatic uploads run it), the upload's settings read from its FileImport row.
     ''' </summary>

@@ -271,16 +271,16 @@ Public Class frmTradesImport
                 End If
             ElseIf m_UploadType = eUploadType.MCXGU Then
                 m_Seg = xHawkEyeStructures.Custom.ExchSegment.MCX
-                ' For MCXGU the scrip master check only chooses the log file name; the file is
-                ' read in both branches and no prompt is shown.
+                ' For MCXGU the scrip master check shows no prompt: both branches read the file
+                ' alike.
                 If SpanFile.chkScripMasterUpload("MN") = False Then
-                    g_iNDRecds = g_iNDRecds + ReadnUpdateFile()
-                    Me.lblCount.Text = g_iNDRecds.ToString
+                    g_iMXGURecds = g_iMXGURecds + ReadnUpdateFile()
+                    Me.lblCount.Text = g_iMXGURecds.ToString
                     TradeReadFilePath = Application.StartupPath & "\logs\MCXNewUploadLog" & Now.ToString("yyMMdd") & ".txt"
                 Else
-                    g_iNDRecds = g_iNDRecds + ReadnUpdateFile()
-                    Me.lblCount.Text = g_iNDRecds.ToString
-                    TradeReadFilePath = Application.StartupPath & "\logs\NSEFNOUploadLog" & Now.ToString("yyMMdd") & ".txt"
+                    g_iMXGURecds = g_iMXGURecds + ReadnUpdateFile()
+                    Me.lblCount.Text = g_iMXGURecds.ToString
+                    TradeReadFilePath = Application.StartupPath & "\logs\MCXNewUploadLog" & Now.ToString("yyMMdd") & ".txt"
                 End If
             ElseIf m_UploadType = eUploadType.NSEFNOPro Then
                 m_Seg = xHawkEyeStructures.Custom.ExchSegment.NSEFNO
