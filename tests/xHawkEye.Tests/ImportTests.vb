@@ -145,8 +145,8 @@ Public Class ImportTests
     End Sub
 
     ''' <summary>
-    ''' Transaction > MCX GiveUp Trades Import (frmTradesImport as its menu opens it), Start with today's MCX scrip master
-    ''' in: the read logs to the MCX give-up log.
+    ''' Transaction > MCX GiveUp Trades Import (frmTradesImport as its menu opens it): the file picked is the one the window
+    ''' opens with again (as Reload Trades reopens it), and Start with today's MCX scrip master in logs to the MCX give-up log.
     ''' </summary>
     <Fact>
     Public Sub McxGiveUpTradesImport_LogsToItsOwnFile()
@@ -158,7 +158,12 @@ Public Class ImportTests
         Using tmrAnswer As New Windows.Forms.Timer With {.Interval = 200}
             AddHandler tmrAnswer.Tick, AddressOf ServerStartTests.AnswerModalBoxes
             tmrAnswer.Start()
+            ' What btnOpenFile does once its dialog returns the file chosen.
             Using frm As New frmTradesImport With {.UploadType = eUploadType.MCXGiveUpTradeImport}
+                tp.GetProperty("FilePath", eFlags).SetValue(frm, "C:\Trades\giveup.txt")
+            End Using
+            Using frm As New frmTradesImport With {.UploadType = eUploadType.MCXGiveUpTradeImport}
+                Assert.Equal("C:\Trades\giveup.txt", CStr(tp.GetField("m_sFileName", eFlags).GetValue(frm)))
                 frm.Show()
                 CType(frm.Controls.Find("btnStartReading", True)(0), Windows.Forms.Button).PerformClick()
                 Dim dtEnd As Date = Now.AddMilliseconds(500)

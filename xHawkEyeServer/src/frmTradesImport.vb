@@ -83,7 +83,7 @@ Public Class frmTradesImport
             ElseIf m_UploadType = eUploadType.IPSTA Then
                 m_sFileName = g_sIPSTAFilePath
             ElseIf m_UploadType = eUploadType.MCXGU Then
-                m_sFileName = g_sNSFilePath
+                m_sFileName = g_sMCXGUFilePath
             ElseIf m_UploadType = eUploadType.MCXOIAlert Then
                 m_sFileName = g_sMCXOIAlertFilePath
             ElseIf m_UploadType = eUploadType.MCXMarginAlert Then
@@ -147,7 +147,7 @@ Public Class frmTradesImport
             ElseIf m_UploadType = eUploadType.IPSTA Then
                 g_sIPSTAFilePath = value
             ElseIf m_UploadType = eUploadType.MCXGU Then
-                g_sIPSTAFilePath = value
+                g_sMCXGUFilePath = value
             ElseIf m_UploadType = eUploadType.MCXOIAlert Then
                 g_sMCXOIAlertFilePath = value
             ElseIf m_UploadType = eUploadType.MCXMarginAlert Then
