@@ -105,31 +105,36 @@ Public Class MasterUpdatesTests
     End Sub
 
     ''' <summary>
-    ''' A file of its own through MasterUpdates' two file readers (clsUploadFile, clsUploadFileNew) into a table with text, date and
-    ''' number columns: each reader gives the file's lines with their text and dates (modal boxes answered No).
+    ''' A file of its own through MasterUpdates' two file readers (clsUploadFile, clsUploadFileNew) and xAutoProcess' (clsUploadFile)
+    ''' into a table with text, date and number columns: each reader gives every line, the last one with no line break after it,
+    ''' with its text and dates (modal boxes answered No).
     ''' </summary>
     <Fact>
     Public Sub UploadReadersKeepTextAndDates()
         Dim sConn As String = DatabaseTests.ConnStr()
         DatabaseTests.Exec("IF OBJECT_ID('dbo.MasterUploadTest') IS NOT NULL DROP TABLE dbo.MasterUploadTest",
-                           "CREATE TABLE dbo.MasterUploadTest (Code varchar(10) NULL, Name nvarchar(20) NULL, ListDt date NULL, Qty numeric(18, 2) NULL)")
+                           "CREATE TABLE dbo.MasterUploadTest (Code varchar(10) NULL, Series char(2) NULL, Name nvarchar(20) NULL, ListDt date NULL, Qty numeric(18, 2) NULL)")
         Dim sFile As String = Path.Combine(Path.GetTempPath(), "upload_" & Guid.NewGuid.ToString("N") & ".txt")
         Dim tmr As New Timer With {.Interval = 200}
         AddHandler tmr.Tick, AddressOf ServerStartTests.AnswerModalBoxes
         tmr.Start()
         Try
-            File.WriteAllText(sFile, "A1,Alpha,2024-01-15,10" & vbCrLf & "B2,Beta,2024-02-20,20" & vbCrLf)
-            Dim dt As DataTable = New MasterUpdates.clsUploadFile("Code, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn).FileToDT()
-            Assert.NotNull(dt)
-            Assert.Equal(2, dt.Rows.Count)
-            Assert.Equal(#2/20/2024#, CDate(dt.Rows(1)("ListDt")))
+            File.WriteAllText(sFile, "A1,EQ,Alpha,2024-01-15,10" & vbCrLf & "B2,BE,Beta,2024-02-20,20")
+            For Each dt As DataTable In {New MasterUpdates.clsUploadFile("Code, Series, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn).FileToDT(),
+                                         New xAutoProcess.clsUploadFile("Code, Series, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn).FileToDT()}
+                Assert.NotNull(dt)
+                Assert.Equal(2, dt.Rows.Count)
+                Assert.Equal("EQ", dt.Rows(0)("Series").ToString)
+                Assert.Equal("Beta", dt.Rows(1)("Name").ToString)
+                Assert.Equal(#2/20/2024#, CDate(dt.Rows(1)("ListDt")))
+            Next
             ' A header line and a footer line to skip, the file ending with a line break.
-            File.WriteAllText(sFile, "HDR,2" & vbLf & "A1,Alpha,2024-01-15,10" & vbLf & "B2,Beta,2024-02-20,20" & vbLf & "TRL,2" & vbLf)
-            dt = New MasterUpdates.clsUploadFileNew("Code, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn, ",", "10", 1, 1).FileToDT()
-            Assert.NotNull(dt)
-            Assert.Equal(2, dt.Rows.Count)
-            Assert.Equal("Beta", dt.Rows(1)("Name").ToString)
-            Assert.Equal(#2/20/2024#, CDate(dt.Rows(1)("ListDt")))
+            File.WriteAllText(sFile, "HDR,2" & vbLf & "A1,EQ,Alpha,2024-01-15,10" & vbLf & "B2,BE,Beta,2024-02-20,20" & vbLf & "TRL,2" & vbLf)
+            Dim dtNew As DataTable = New MasterUpdates.clsUploadFileNew("Code, Series, Name, ListDt, Qty", "MasterUploadTest", "Test", sFile, sConn, ",", "10", 1, 1).FileToDT()
+            Assert.NotNull(dtNew)
+            Assert.Equal(2, dtNew.Rows.Count)
+            Assert.Equal("Beta", dtNew.Rows(1)("Name").ToString)
+            Assert.Equal(#2/20/2024#, CDate(dtNew.Rows(1)("ListDt")))
         Finally
             tmr.Dispose()
             File.Delete(sFile)

@@ -1,7 +1,6 @@
-' Tests of xAutoProcess: the timed SPAN download fetches the file the database names next from an HTTP server on
-' 127.0.0.1 (an HttpListener in the test) into SPAN\; its file reader loads a file into a table's columns. Needs the
-' SQL Server stand-in that ./test.sh starts; the test database and HTTP server (AutoDownloadTestDb, LocalHttpServer)
-' stand in AutoDownloadTests.vb.
+' Test of xAutoProcess: the timed SPAN download fetches the file the database names next from an HTTP server on
+' 127.0.0.1 (an HttpListener in the test) into SPAN\. Needs the SQL Server stand-in that ./test.sh starts; the
+' test database and HTTP server (AutoDownloadTestDb, LocalHttpServer) stand in AutoDownloadTests.vb.
 Imports System.Threading
 Imports System.Windows.Forms
 
@@ -24,35 +23,6 @@ Public Class xAutoProcessTests
         Dim sFile As String = "nsccl.test9303.i1.zip"
         Dim bZip() As Byte = LocalHttpServer.ZipOf("nsccl.test9303.i1.spn", "<spanFile/>")
         Assert.Equal(Application.StartupPath & "\SPAN\" & sFile, DownloadThroughTheProcess(sFile, bZip, False))
-    End Sub
-
-    ''' <summary>
-    ''' A file of its own through xAutoProcess' file reader (clsUploadFile) into a table with text, date and number columns: every
-    ''' line comes back, the last one with no line break after it, with its text and dates (modal boxes answered No).
-    ''' </summary>
-    <Fact>
-    Public Sub UploadReaderKeepsEveryLineWithItsTextAndDates()
-        Dim sConn As String = DatabaseTests.ConnStr()
-        DatabaseTests.Exec("IF OBJECT_ID('dbo.AutoUploadTest') IS NOT NULL DROP TABLE dbo.AutoUploadTest",
-                           "CREATE TABLE dbo.AutoUploadTest (Code varchar(10) NULL, Series char(2) NULL, Name nvarchar(20) NULL, ListDt smalldatetime NULL, Qty numeric(18, 2) NULL)")
-        Dim sFile As String = Path.Combine(Path.GetTempPath(), "upload_" & Guid.NewGuid.ToString("N") & ".txt")
-        File.WriteAllText(sFile, "A1,EQ,Alpha,2024-01-15,10" & vbCrLf & "B2,BE,Beta,2024-02-20,20")
-        Dim tmr As New Windows.Forms.Timer With {.Interval = 200}
-        AddHandler tmr.Tick, AddressOf ServerStartTests.AnswerModalBoxes
-        tmr.Start()
-        Try
-            Dim dt As DataTable = New xAutoProcess.clsUploadFile("Code, Series, Name, ListDt, Qty", "AutoUploadTest", "Test", sFile, sConn).FileToDT()
-            Assert.NotNull(dt)
-            Assert.Equal("EQ", dt.Rows(0)("Series").ToString)
-            Assert.Equal("Alpha", dt.Rows(0)("Name").ToString)
-            Assert.Equal(#1/15/2024#, CDate(dt.Rows(0)("ListDt")))
-            ' The last line, with no line break after it, is loaded too.
-            Assert.Equal(2, dt.Rows.Count)
-            Assert.Equal("Beta", dt.Rows(1)("Name").ToString)
-        Finally
-            tmr.Dispose()
-            File.Delete(sFile)
-        End Try
     End Sub
 
     ''' <summary>
