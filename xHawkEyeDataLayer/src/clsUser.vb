@@ -799,7 +799,7 @@ Public Class clsUser
                 SaveLimitRequest.bStatus = RunSql(sQry, stLimitRequest.CompanyBankName.Trim, stLimitRequest.CompanyBankAccNo.Trim, stLimitRequest.PaymentOption.Trim, CStr(stLimitRequest.bIsNew), stLimitRequest.BankName.Trim, stLimitRequest.BankAccNo.Trim, " " & stLimitRequest.MicrNo.Trim, stLimitRequest.ChqRefNo.Trim, stLimitRequest.Remark.Trim, stLimitRequest.ReqAmt, stLimitRequest.Mode.Trim) And SaveLimitRequest.bStatus
 
                 sQry0 = "INSERT INTO LimitRequestTransaction  (SrNo,ReqId,Status,Amt,UpdatedBy,UpdatedOn) " & "VALUES(" & iSrno & "," & iReqId & ",1,@p0,@p1," & SecondsFrom1980(Date.Now) & ")"
-                RunSql(sQry0, stLimitRequest.ReqAmt, stLimitRequest.RequestedBy.Trim)
+                SaveLimitRequest.bStatus = RunSql(sQry0, stLimitRequest.ReqAmt, stLimitRequest.RequestedBy.Trim) And SaveLimitRequest.bStatus
 
                 If SaveLimitRequest.bStatus And Not IsNothing(ChequeImageData) Then
                     output = AddChequeImage(ChequeImageData, iReqId)
